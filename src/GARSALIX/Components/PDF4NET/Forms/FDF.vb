@@ -1,0 +1,199 @@
+#Region " Imports "
+
+Imports System
+Imports System.Runtime.InteropServices
+Imports System.ComponentModel
+Imports System.Collections
+Imports System.Drawing
+Imports System.Drawing.Imaging
+
+Imports GARSALIX.Components.PDF4NET.PDFFile
+
+#End Region
+
+Namespace GARSALIX.Components.PDF4NET.Forms
+
+#Region " FDFField "
+
+	''' <summary>
+	''' Holds one form field's name and value. The Friend constructor means instances are only
+	''' created inside this assembly.
+	''' </summary>
+	<ComVisible(True)>
+	Public NotInheritable Class FDFField
+
+		Inherits PDFImportedObject
+
+		Friend Sub New()
+		End Sub
+
+		Friend Property dictionary() As Global.pdf4net_symbol00008.pdf4net_symbol000031
+		Friend Property dictionaryObjectID() As Integer
+		Friend Property parentField() As FDFField
+		Friend Property childFields() As FDFFieldCollection
+		''' <summary>
+		''' Starts as an empty string, so Name is never Nothing unless a caller assigns it.
+		''' </summary>
+		Friend Property fieldName() As String = ""
+
+		Public ReadOnly Property Name() As String
+			Get
+				Return fieldName
+			End Get
+		End Property
+
+		Friend Property fieldValue() As String = ""
+
+		Public ReadOnly Property Value() As String
+			Get
+				Return fieldValue
+			End Get
+		End Property
+
+		''' <summary>
+		''' Offsets and lengths default to Long.MaxValue until assigned.
+		''' </summary>
+		Friend Property contentTextOffset() As Int64 = Long.MaxValue
+		Friend Property contentTextLength() As Int64 = Long.MaxValue
+		Friend Property nameOffset() As Int64 = Long.MaxValue
+		Friend Property nameLength() As Int64 = Long.MaxValue
+		Friend Property valueOffset() As Int64 = Long.MaxValue
+		Friend Property valueLength() As Int64 = Long.MaxValue
+		Friend Property widgetsList() As ArrayList
+		Friend Property psWidgetObject() As Global.pdf4net_symbol00009.q
+		Friend Property parentDocument() As Global.pdf4net_symbol00002.p
+		Friend Property referencingArray() As Global.pdf4net_symbol00001.pdf4net_symbol000061
+
+	End Class
+
+#End Region
+
+#Region " FDFFieldCollection "
+
+	''' <summary>
+	''' Contains a collection of fields from a form
+	''' </summary>
+	<ComVisible(True)>
+	Public NotInheritable Class FDFFieldCollection
+
+		Implements IEnumerator
+		Implements IEnumerable
+
+		''' <summary>
+		''' The collection is its own enumerator, so every enumeration of one instance shares this
+		''' single position.
+		''' </summary>
+		Private currentEnumeratorIndex As Int32 = -1
+		Private fieldList As ArrayList = New ArrayList()
+
+		Friend Sub New()
+		End Sub
+
+		''' <summary>
+		''' Gets the number of fields in this collection
+		''' </summary>
+		Public ReadOnly Property Count() As Int32
+			Get
+				Return fieldList.Count
+			End Get
+		End Property
+
+		''' <summary>
+		''' Gets a field based on its order
+		''' </summary>
+		''' <remarks>Orders start at index 0.</remarks>
+		Default Public ReadOnly Property Item(ByVal index As Int32) As FDFField
+			Get
+				' Valid indexes are 0 to Count - 1. Any other value throws instead of returning
+				' Nothing.
+				If index < 0 OrElse index >= fieldList.Count Then
+					Throw New ArgumentOutOfRangeException("index", index, "The index is out of range.")
+				End If
+
+				Return CType(fieldList.Item(index), FDFField)
+			End Get
+		End Property
+
+		''' <summary>
+		''' Gets a field based on its name
+		''' </summary>
+		Default Public ReadOnly Property Item(ByVal name As String) As FDFField
+			Get
+				' Linear search that returns the first match. A later field with the same name is
+				' reachable only by index.
+				For i As Integer = 0 To fieldList.Count - 1
+					If Me.Item(i).Name = name Then Return Me.Item(i)
+				Next
+				' Unknown names give Nothing, not an exception.
+				Return Nothing
+			End Get
+		End Property
+
+		''' <summary>
+		''' Returns the current FDFField when enumerating objects
+		''' </summary>
+		Public ReadOnly Property Current() As Object Implements IEnumerator.Current
+			Get
+				' Before the first MoveNext or after the end the index is -1, and the ArrayList
+				' throws.
+				Return fieldList.Item(currentEnumeratorIndex)
+			End Get
+		End Property
+
+
+		''' <summary>
+		''' Advances the internal enumerator to the next field of the FDFFieldCollection
+		''' </summary>
+		''' <returns>True if the enumerator was successfully advanced to the next element; False if the enumerator has passed the end of the collection.</returns>
+		Public Function MoveNext() As Boolean Implements IEnumerator.MoveNext
+			currentEnumeratorIndex += 1
+
+			If currentEnumeratorIndex >= fieldList.Count Then
+				' Resetting at the end lets the next For Each start from the first field again.
+				Reset()
+				Return False
+			End If
+			Return True
+		End Function
+
+
+		''' <summary>
+		''' Sets the enumerator to its initial position, which is before the first element in the collection.
+		''' </summary>
+		Public Sub Reset() Implements IEnumerator.Reset
+			currentEnumeratorIndex = -1
+		End Sub
+
+		''' <summary>
+		''' Returns an enumerator that iterates through the collection.
+		''' </summary>
+		Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+			Return CType(Me, IEnumerator)
+		End Function
+
+		Friend Sub clear()
+			fieldList.Clear()
+		End Sub
+
+		Friend Sub add(ByVal field As FDFField)
+			fieldList.Add(field)
+		End Sub
+
+		Friend Sub add(ByVal fields As FDFFieldCollection)
+			' The loop bound is read once, so passing this same collection appends each field a
+			' second time instead of looping forever.
+			For fieldIndex As Integer = 0 To fields.Count - 1
+				' Copies references, so both collections hold the same FDFField objects.
+				fieldList.Add(fields(fieldIndex))
+			Next
+		End Sub
+
+		Public Function IndexOf(ByVal field As FDFField) As Int32
+			Return fieldList.IndexOf(field)
+		End Function
+
+	End Class
+
+#End Region
+
+End Namespace

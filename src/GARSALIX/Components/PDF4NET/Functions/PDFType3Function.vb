@@ -1,0 +1,210 @@
+Imports System.Text
+
+Namespace GARSALIX.Components.PDF4NET.Functions
+	<System.Runtime.InteropServices.ComVisible(True)> _
+	Public Class PDFType3Function
+		Inherits PDFFunction
+		Protected functions_Renamed As PDFFunctions = New PDFFunctions()
+
+		Public Sub New()
+		End Sub
+
+		Public ReadOnly Property Functions() As PDFFunctions
+			Get
+				Return Me.functions_Renamed
+			End Get
+		End Property
+
+		Friend Sub SetFunctions(ByVal newFunctions As PDFFunctions)
+			Me.functions_Renamed = newFunctions
+		End Sub
+
+		Protected bounds_Renamed() As Single
+		Public Property Bounds() As Single()
+			Get
+				Return Me.bounds_Renamed
+			End Get
+			Set(ByVal Value As Single())
+				Me.bounds_Renamed = Value
+			End Set
+		End Property
+
+		Private encode_Renamed() As Single
+		Public Property Encode() As Single()
+			Get
+				Return Me.encode_Renamed
+			End Get
+			Set(ByVal Value As Single())
+				Me.encode_Renamed = Value
+			End Set
+		End Property
+
+		Friend Overrides Sub WriteContentTo(ByVal pdfStream As System.IO.Stream, ByRef lenObj As Integer)
+			If isObjectSaved AndAlso lastSaveObjectStream Is pdfStream Then Return
+			isObjectSaved = True
+			lastSaveObjectStream = pdfStream
+			Dim i As Integer
+			For i = 0 To Me.functions_Renamed.Count - 1
+				Me.functions_Renamed(i).AssignToDocument(Me.document)
+				Me.functions_Renamed(i).WriteContentTo(pdfStream, lenObj)
+			Next
+
+			MyBase.WriteContentTo(pdfStream, lenObj)
+
+			Dim sb As New System.Text.StringBuilder
+			sb.AppendFormat("{0} 0 obj" & ControlChars.Lf & "<</FunctionType 3" & ControlChars.Lf, Me.objectID)
+			If MyBase.domain IsNot Nothing Then
+				sb.Append("/Domain [")
+				For i = 0 To MyBase.domain.Length - 1
+					sb.AppendFormat("{0:0.###} ", MyBase.domain(i))
+				Next
+				sb.Append("]" & ControlChars.Lf)
+			End If
+			If MyBase.range IsNot Nothing Then
+				sb.Append("/Range [")
+				For i = 0 To MyBase.range.Length - 1
+					sb.AppendFormat("{0:0.###} ", MyBase.range(i))
+				Next
+				sb.Append("]" & ControlChars.Lf)
+			End If
+			If Me.functions_Renamed.Count > 0 Then
+				sb.Append("/Functions [")
+				For i = 0 To Me.functions_Renamed.Count - 1
+					sb.AppendFormat("{0} 0 R ", CType(Me.functions_Renamed(i), PDFBaseObject).GetObjectID())
+				Next
+				sb.Append("]" & ControlChars.Lf)
+			End If
+			If Me.encode_Renamed IsNot Nothing Then
+				sb.Append("/Encode [")
+				For i = 0 To Me.encode_Renamed.Length - 1
+					sb.AppendFormat("{0:0.###} ", Me.encode_Renamed(i))
+				Next
+				sb.Append("]" & ControlChars.Lf)
+			End If
+			If Me.bounds_Renamed IsNot Nothing Then
+				sb.Append("/Bounds [")
+				For i = 0 To Me.bounds_Renamed.Length - 1
+					sb.AppendFormat("{0:0.###} ", Me.bounds_Renamed(i))
+				Next
+				sb.Append("]" & ControlChars.Lf)
+			End If
+			sb.Append(">>" & ControlChars.Lf & "endobj" & ControlChars.Lf)
+
+			WriteStringToStream(pdfStream, sb.ToString())
+		End Sub
+
+		Friend Overrides Sub WriteContentTo(ByVal pdfStream As System.IO.Stream)
+			If isXrefSaved AndAlso lastSaveXrefStream Is pdfStream Then Return
+			isXrefSaved = True
+			lastSaveXrefStream = pdfStream
+			For i As Integer = 0 To Me.functions_Renamed.Count - 1
+				Me.functions_Renamed(i).WriteContentTo(pdfStream)
+			Next
+			MyBase.WriteContentTo(pdfStream)
+		End Sub
+
+		Protected Friend Overrides Sub AssignObjectToFirstPage(ByVal firstPageID As Integer)
+			MyBase.AssignObjectToFirstPage(firstPageID)
+			For i As Integer = 0 To Me.functions_Renamed.Count - 1
+				Me.functions_Renamed(i).AssignObjectToFirstPage(firstPageID)
+			Next
+		End Sub
+
+		Protected Friend Overrides Sub AssignObjectID(ByVal saveSessionID As Integer, ByRef pdfObjectID As Long, ByVal assignMode As Integer)
+			For i As Integer = 0 To Me.functions_Renamed.Count - 1
+				Me.functions_Renamed(i).AssignObjectID(saveSessionID, pdfObjectID, assignMode)
+			Next
+			MyBase.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
+		End Sub
+
+		Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As System.IO.Stream)
+			If IsSaved(doc.GetSaveID()) Then Return
+			For i As Integer = 0 To Me.functions_Renamed.Count - 1
+				Me.functions_Renamed(i).SaveObject(doc, pdfStream)
+			Next
+			MyBase.SaveObject(doc, pdfStream)
+			Dim sb As System.Text.StringBuilder = New StringBuilder
+			sb.AppendFormat("{0} 0 obj" & ControlChars.Lf & "<</FunctionType 3" & ControlChars.Lf, Me.objectID)
+			If MyBase.domain IsNot Nothing Then
+				sb.Append("/Domain [")
+				For i As Integer = 0 To MyBase.domain.Length - 1
+					sb.AppendFormat("{0:0.###} ", MyBase.domain(i))
+				Next i
+				sb.Append("]" & ControlChars.Lf)
+			End If
+			If MyBase.range IsNot Nothing Then
+				sb.Append("/Range [")
+				For i As Integer = 0 To MyBase.range.Length - 1
+					sb.AppendFormat("{0:0.###} ", MyBase.range(i))
+				Next i
+				sb.Append("]" & ControlChars.Lf)
+			End If
+			If Me.functions_Renamed.Count > 0 Then
+				sb.Append("/Functions [")
+				For i As Integer = 0 To Me.functions_Renamed.Count - 1
+					sb.AppendFormat("{0} 0 R ", CType(Me.functions_Renamed(i), PDFBaseObject).GetObjectID())
+				Next i
+				sb.Append("]" & ControlChars.Lf)
+			End If
+			If Me.encode_Renamed IsNot Nothing Then
+				sb.Append("/Encode [")
+				For i As Integer = 0 To Me.encode_Renamed.Length - 1
+					sb.AppendFormat("{0:0.###} ", Me.encode_Renamed(i))
+				Next i
+				sb.Append("]" & ControlChars.Lf)
+			End If
+			If Me.bounds_Renamed IsNot Nothing Then
+				sb.Append("/Bounds [")
+				For i As Integer = 0 To Me.bounds_Renamed.Length - 1
+					sb.AppendFormat("{0:0.###} ", Me.bounds_Renamed(i))
+				Next i
+				sb.Append("]" & ControlChars.Lf)
+			End If
+			sb.Append(">>" & ControlChars.Lf & "endobj" & ControlChars.Lf)
+			Dim startPos As Long = pdfStream.Position
+			WriteObjectToStream(pdfStream, sb)
+			Dim endPos As Long = pdfStream.Position
+			doc.SetOffset(objectID, endPos - startPos)
+		End Sub
+
+		Public Overrides Function Equals(ByVal obj As Object) As Boolean
+			Dim other As PDFType3Function = TryCast(obj, PDFType3Function)
+			If other Is Nothing Then Return False
+			Dim ret As Boolean = MyBase.Equals(obj)
+			If Not ret Then Return False
+			ret = Global.pdf4net.Utils.ArraysEqual(Me.bounds_Renamed, other.Bounds)
+			If Not ret Then Return False
+			ret = Global.pdf4net.Utils.ArraysEqual(Me.encode_Renamed, other.Encode)
+			If Not ret Then Return False
+			If Me.functions_Renamed.Count <> other.Functions.Count Then Return False
+			For i As Integer = 0 To Me.functions_Renamed.Count - 1
+				If Not Me.functions_Renamed(i).Equals(other.Functions(i)) Then Return False
+			Next
+			Return True
+		End Function
+
+		Friend Overrides Function ToIndirectObject() As Global.pdf4net.PdfIndirectObject
+			Dim ret As Global.pdf4net.PdfIndirectObject = New Global.pdf4net.PdfIndirectObject()
+			If Me.domain IsNot Nothing Then
+				ret.ObjectBody.AddArray("/Domain", Me.domain)
+			End If
+			If Me.range IsNot Nothing Then
+				ret.ObjectBody.AddArray("/Range", Me.range)
+			End If
+			If Me.functions_Renamed.Count > 0 Then
+				Dim arr As Global.pdf4net.PdfArrayOfObjects = New Global.pdf4net.PdfArrayOfObjects()
+				For i As Integer = 0 To Me.functions_Renamed.Count - 1
+					arr.Items().Add(CType(Me.functions_Renamed(i).ToIndirectObject(), Global.pdf4net.PdfBaseObject))
+				Next
+				ret.ObjectBody.Dictionary()("/Functions") = arr
+			End If
+			If Me.encode_Renamed IsNot Nothing Then
+				ret.ObjectBody.AddArray("/Encode", Me.encode_Renamed)
+			End If
+			If Me.bounds_Renamed IsNot Nothing Then
+				ret.ObjectBody.AddArray("/Bounds", Me.bounds_Renamed)
+			End If
+			Return ret
+		End Function
+	End Class
+End Namespace

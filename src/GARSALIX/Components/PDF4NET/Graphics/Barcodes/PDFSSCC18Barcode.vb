@@ -1,0 +1,99 @@
+Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
+
+#Region "PDFSSCC18Barcode"
+    ''' <summary>
+    ''' Represents a SSCC18 Barcode
+    ''' </summary>
+    <System.Runtime.InteropServices.ComVisible(True)> _
+    Public Class PDFSSCC18Barcode
+        Inherits PDFCode128CBarcode
+
+        Public Sub New()
+            MyBase.New()
+        End Sub
+
+        Public Sub New(ByVal data As String, ByVal left As Single, ByVal top As Single)
+            MyBase.New(data, left, top)
+        End Sub
+
+        ''' <summary>
+        ''' Construct a SSCC18 barcode object
+        ''' </summary>
+        Public Sub New(ByVal data As String)
+            Me.New(data, 0F, 0F)
+        End Sub
+
+        Protected Overrides Sub Initialize()
+            MyBase.Initialize()
+            allowedSymbols = "0123456789"
+            ' Seventeen digits; the appended check digit makes eighteen.
+            requiredLength = New Integer() {17}
+            displayCheckSum = True
+            enableCheckSum = True
+        End Sub
+
+        Protected Friend Overrides Function GetCheckSumSymbols() As Char()
+            If Not enableCheckSum Then
+                Return Nothing
+            End If
+            Dim chk As Char()
+            Dim sum As Integer = 0
+            Dim weight As Integer
+            Dim isOdd As Boolean = True
+
+            ' Mod-10 check with weights 3, 1 from the rightmost digit. For example,
+            ' "00000000000000001" sums to 3, so the check digit is 7.
+            For i As Integer = data.Length - 1 To 0 Step -1
+                weight = If(isOdd, 3, 1)
+                ' Assumes data holds only digits.
+                Dim value As Integer = AscW(data(i)) - AscW("0"c)
+                sum += value * weight
+                isOdd = Not isOdd
+            Next
+
+            chk = New Char(0) {}
+            If sum Mod 10 = 0 Then
+                chk(0) = "0"c
+            Else
+                chk(0) = ChrW(AscW("0"c) + (10 - (sum Mod 10)))
+            End If
+
+            Return chk
+        End Function
+        Protected Overrides Function GetBarcodeText() As String
+            Dim chk As String = ""
+            If displayCheckSum Then
+                Dim ach As Char() = Me.GetCheckSumSymbols()
+                If ach IsNot Nothing Then
+                    chk = New String(ach(0), 1)
+                End If
+            End If
+
+            ' The readable text has the "(00)" prefix in parentheses; the bars encode plain "00".
+            Return "(00)" & data & chk
+
+        End Function
+        ''' <summary>
+        ''' Returns the final string containing barcode symbols, concatenating
+        ''' start symbol, checksum symbol and stop symbol
+        ''' </summary>
+        ''' <returns>String containing the barcode symbols</returns>
+        Protected Overrides Function GetBarcodeSymbols() As String
+            Dim cStart As String = If(startSymbol <> ControlChars.NullChar AndAlso displayStartStopSymbols, New String(startSymbol, 1), "")
+            Dim cStop As String = If(stopSymbol <> ControlChars.NullChar AndAlso displayStartStopSymbols, New String(stopSymbol, 1), "")
+
+            ' This special symbol is placed before the "00" prefix.
+            Dim special As New String(ChrW(&HF0), 1)
+
+            Dim ach As Char() = GetCheckSumSymbols()
+
+            ' ach is Nothing when enableCheckSum is False, and then this line throws.
+            Dim chk As New String(ach(0), 1)
+
+            Return cStart & special & "00" & data & chk & cStop
+        End Function
+
+    End Class
+#End Region
+
+End Namespace

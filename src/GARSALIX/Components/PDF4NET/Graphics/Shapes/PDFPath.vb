@@ -1,0 +1,551 @@
+Option Strict On
+Imports GARSALIX.Components.PDF4NET.Graphics
+Imports GARSALIX.Components.PDF4NET.PDFFile
+Imports System.Text.StringBuilder
+Imports PathHelpers
+Imports ShapeTypes
+
+Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
+
+    ''' <summary>
+    ''' Represents a path, composed of a series of lines, rectangles, ellipses, arcs and Bézier curves, that can be outlined, filled, or used as a clipping region.
+    ''' Inherits from <see cref="PDFGraphic"/> .
+    ''' </summary>
+    <System.Runtime.InteropServices.ComVisible(True)> _
+    Public Class PDFPath
+        Inherits PDFGraphic
+
+
+        ''' <summary>
+        ''' Every emitted path starts with a move to this point, even when the first recorded
+        ''' operation is itself a MoveTo. GetCorners always includes it in the bounding box.
+        ''' </summary>
+        Private m_startPoint As PDFPoint
+        ''' <summary>
+        ''' Each entry is one recorded operation. Element 0 is a tag that ToString and GetCorners
+        ''' cast to PDFGrapPath and dispatch on, and the rest are coordinates in user units. A new
+        ''' tag must match a PDFGrapPath member that both readers handle.
+        ''' </summary>
+        Private path As ArrayList ' of float()
+        Private m_fillMode As FillMode
+
+
+        ''' <summary>
+        ''' Default constructor for class PDFPath
+        ''' </summary>
+        Public Sub New()
+            m_startPoint = New PDFPoint()
+            path = New ArrayList()
+            ' With NonZeroWinding, Draw paints with plain f or B. Any other mode appends "*" to
+            ' select the even-odd rule.
+            m_fillMode = FillMode.NonZeroWinding
+        End Sub
+
+        ''' <summary>
+        ''' Creates a PDFPath starting by the point (x, y)
+        ''' </summary>
+        ''' <param name="x">The x position of start point</param>
+        ''' <param name="y">The y position of start point</param>
+        Public Sub New(ByVal x As Single, ByVal y As Single)
+            Me.New()
+            m_startPoint.X = x
+            m_startPoint.Y = y
+        End Sub
+
+        ''' <summary>
+        ''' Specifies how areas that intersect with themselves or each other are filled.
+        ''' </summary>
+        Public Overloads Property FillMode() As FillMode
+            Get
+                Return m_fillMode
+            End Get
+            Set(ByVal value As FillMode)
+                m_fillMode = value
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' Specifies a start point for a new subpath
+        ''' </summary>
+        ''' <param name="x">The x position of start point</param>
+        ''' <param name="y">The y position of start point</param>
+        Public Overloads Sub MoveTo(ByVal x As Single, ByVal y As Single)
+            ' Record layout is {tag, x, y}. ToString decides whether the previous subpath gets
+            ' closed before this move.
+            Dim dim_ As Single() = New Single(2) {}
+            dim_(0) = 1
+            dim_(1) = x
+            dim_(2) = y
+            path.Add(dim_)
+        End Sub
+
+        ''' <summary>
+        ''' Specifies a start point for a line
+        ''' </summary>
+        ''' <param name="x">The x position of start point</param>
+        ''' <param name="y">The y position of start point</param>
+        Public Overloads Sub LineTo(ByVal x As Single, ByVal y As Single)
+            Dim dim_ As Single() = New Single(2) {}
+            dim_(0) = 2
+            dim_(1) = x
+            dim_(2) = y
+            path.Add(dim_)
+        End Sub
+
+        ''' <summary>
+        ''' Specifies a continuous sequence of lines
+        ''' </summary>
+        ''' <param name="points">The points that define the lines</param>
+        ''' <exception cref="System.ArgumentNullException"> If points is null</exception>
+        Public Overloads Sub PolyLineTo(ByVal points As PDFPoint())
+            If points Is Nothing Then
+                Throw New ArgumentNullException("points", """points"" can not be null.")
+            End If
+
+            ' One tag, then an x,y pair per point. For example, 3 points give 7 elements: tag, x0,
+            ' y0, x1, y1, x2, y2. An empty array records the tag alone, which draws nothing.
+            Dim dim_ As Single() = New Single(1 + points.Length * 2 - 1) {}
+            dim_(0) = 3
+            Dim i As Integer = 1
+
+            ' i is always odd, so point (i - 1) \ 2 lands in slots i and i + 1. For example, i = 5
+            ' reads point 2.
+            While i < dim_.Length
+
+                dim_(i) = points((i - 1) \ 2).X
+                dim_(i + 1) = points((i - 1) \ 2).Y
+
+                i += 2
+            End While
+            path.Add(dim_)
+        End Sub
+
+        ''' <summary>
+        ''' Specifies a closed polygon
+        ''' </summary>
+        ''' <param name="points">The points that define the polygon</param>
+        Public Overloads Sub Polygon(ByVal points As PDFPoint())
+            If points Is Nothing Then
+                Throw New ArgumentNullException("points", """points"" can not be null.")
+            End If
+
+            ' Same layout as PolyLineTo. ToString turns the first point into a move and closes the
+            ' polygon itself.
+            Dim dim_ As Single() = New Single(1 + points.Length * 2 - 1) {}
+            dim_(0) = 4
+            Dim i As Integer = 1
+
+            While i < dim_.Length
+
+                dim_(i) = points((i - 1) \ 2).X
+                dim_(i + 1) = points((i - 1) \ 2).Y
+
+                i += 2
+            End While
+            path.Add(dim_)
+        End Sub
+
+        ''' <summary>
+        ''' Defines a rectangle
+        ''' </summary>
+        ''' <param name="left">The x position of top-left corner of the rectangle.</param>
+        ''' <param name="top">The y position of top-left corner of the rectangle.</param>
+        ''' <param name="width">The width of the rectangle.</param>
+        ''' <param name="height">The height of the rectangle.</param>
+        Public Overloads Sub Rectangle(ByVal left As Single, ByVal top As Single, ByVal width As Single, ByVal height As Single)
+            ' Width and height are stored rather than the opposite corner. ToString and GetCorners
+            ' each add them to left and top.
+            Dim dim_ As Single() = New Single(4) {}
+            dim_(0) = 5
+            dim_(1) = left
+            dim_(2) = top
+            dim_(3) = width
+            dim_(4) = height
+            path.Add(dim_)
+        End Sub
+
+        ''' <summary>
+        ''' Defines a rounded rectangle
+        ''' </summary>
+        ''' <param name="left">The x position of top-left corner of the rectangle.</param>
+        ''' <param name="top">The y position of top-left corner of the rectangle.</param>
+        ''' <param name="width">The width of the rectangle.</param>
+        ''' <param name="height">The height of the rectangle.</param>
+        ''' <param name="ellipseWidth">The width of the ellipse used to draw the corner of the rounded rectangle. Default value is zero.</param>
+        ''' <param name="ellipseHeight">The height of rounded rectangle. Default value is zero.</param>
+        Public Overloads Sub RoundRectangle(ByVal left As Single, ByVal top As Single, ByVal width As Single, ByVal height As Single, ByVal ellipseWidth As Single, ByVal ellipseHeight As Single)
+            ' Seven values: tag, the four box values, then the two corner ellipse sizes.
+            Dim dim_ As Single() = New Single(6) {}
+            dim_(0) = 10
+            dim_(1) = left
+            dim_(2) = top
+            dim_(3) = width
+            dim_(4) = height
+            dim_(5) = ellipseWidth
+            dim_(6) = ellipseHeight
+            path.Add(dim_)
+        End Sub
+
+        ''' <summary>
+        ''' Defines a cubic Bézier curve that starts at the last point in the path and ends at the point specified.
+        ''' </summary>
+        ''' <param name="x1">The x coordinate of the first control point of the Bézier spline. </param>
+        ''' <param name="y1">The y coordinate of the first control point of the Bézier spline.</param>
+        ''' <param name="x2">The x coordinate of the second control point of the Bézier spline. </param>
+        ''' <param name="y2">The y coordinate of the second control point of the Bézier spline.</param>
+        ''' <param name="x3">The x coordinate of the ending point of the Bézier spline. </param>
+        ''' <param name="y3">The y coordinate of the ending point of the Bézier spline.</param>
+        Public Overloads Sub BezierTo(ByVal x1 As Single, ByVal y1 As Single, ByVal x2 As Single, ByVal y2 As Single, ByVal x3 As Single, ByVal y3 As Single)
+            Dim dim_ As Single() = New Single(6) {}
+            dim_(0) = 6
+            dim_(1) = x1
+            dim_(2) = y1
+            dim_(3) = x2
+            dim_(4) = y2
+            dim_(5) = x3
+            dim_(6) = y3
+            path.Add(dim_)
+        End Sub
+
+        ''' <summary>
+        ''' Specifies a cubic Bézier curve and draws one or more Bézier curves
+        ''' </summary>
+        ''' <param name="points">The polyline to draw. The array must contain the ending point of the previous curve or the starting point of the curve (hence the number of points must be 1, 4, 7, ...)</param>
+        ''' <remarks>The default color of the line is black</remarks>
+        ''' <exception cref="System.ArgumentNullException"> If points is null</exception>
+        Public Overloads Sub PolyBezierTo(ByVal points As PDFPoint())
+            If points Is Nothing Then
+                Throw New ArgumentNullException("points", """points"" can not be null.")
+            End If
+
+            ' All points are stored. ToString draws only whole groups of three points, and any
+            ' leftover points are ignored.
+            Dim dim_ As Single() = New Single(1 + points.Length * 2 - 1) {}
+            dim_(0) = 7
+            Dim i As Integer = 1
+
+            While i < dim_.Length
+                dim_(i) = points((i - 1) \ 2).X
+                dim_(i + 1) = points((i - 1) \ 2).Y
+
+                i += 2
+            End While
+            path.Add(dim_)
+        End Sub
+
+        ''' <summary>
+        ''' Defines an ellipse
+        ''' </summary>
+        ''' <param name="left">The x position of top-left corner of the bounding rectangle.</param>
+        ''' <param name="top">The y position of top-left corner of the bounding rectangle.</param>
+        ''' <param name="width">The width  of the bounding rectangle.</param>
+        ''' <param name="height">The height of the bounding rectangle.</param>
+        Public Overloads Sub Ellipse(ByVal left As Single, ByVal top As Single, ByVal width As Single, ByVal height As Single)
+            Dim dim_ As Single() = New Single(4) {}
+            dim_(0) = 8
+            dim_(1) = left
+            dim_(2) = top
+            dim_(3) = width
+            dim_(4) = height
+            path.Add(dim_)
+        End Sub
+
+
+        ''' <summary>
+        ''' Closes the current subpath and draws a straight line from the last point to the initial point of this subpath.
+        ''' </summary>
+        Public Overloads Sub CloseSubpath()
+            ' Tag only, no coordinates. GetCorners skips it.
+            Dim dim_ As Single() = New Single(0) {}
+            dim_(0) = &H63
+            path.Add(dim_)
+        End Sub
+
+        ''' <summary>
+        ''' Picks the PDF painting operator: no pen fills, no brush strokes, both fill and stroke.
+        ''' </summary>
+        Friend Overrides Sub Draw(ByVal outputStream As System.IO.Stream, ByRef objectId As Integer)
+            Dim oper As String
+            ' Stroking ignores the fill rule, so S never gets the "*" suffix.
+            Dim bstar As String = If(m_fillMode = FillMode.NonZeroWinding, "", "*")
+            ' With neither pen nor brush nothing is written, not even the base output.
+            If Pen Is Nothing AndAlso Brush Is Nothing Then
+                Return
+            End If
+            If Pen Is Nothing Then
+                oper = "f" & bstar
+            Else
+                If Brush Is Nothing Then
+                    oper = "S"
+                Else
+                    oper = "B" & bstar
+                End If
+            End If
+            ' The base output goes before the path construction, and the painting operator comes
+            ' last so it applies to the whole path.
+            MyBase.Draw(outputStream, 0)
+
+            Dim sb As New System.Text.StringBuilder(128)
+            sb.Append(Me.ToString())
+            sb.Append(oper & vbLf)
+            WriteStringToStream(outputStream, sb.ToString())
+
+        End Sub
+
+        ''' <summary>
+        ''' Returns a String that represents the current Object.
+        ''' </summary>
+        ''' <returns>A String that represents the current Object. </returns>
+        Public Overrides Function ToString() As String
+
+            ' Implicit closing with "h" between subpaths happens only when a brush is set.
+            ' Outline-only paths keep their subpaths open.
+            Dim alsoFilled As Boolean = False
+            ' True when the last emitted operation already closed its subpath, so no extra "h" is
+            ' needed. It starts True for the start point.
+            Dim lastOper As Boolean = True
+            Dim closePath As Boolean = True
+            Dim lastPath As Single() = Nothing
+
+            If Brush IsNot Nothing Then
+                alsoFilled = True
+            End If
+            ' Every converted coordinate is multiplied by these origin factors. Rectangle and
+            ' ellipse sizes are not multiplied.
+            Dim dw As Integer = Me.ownerCanvas.OriginX
+            Dim dh As Integer = Me.ownerCanvas.OriginY
+            Dim lu As PDFLogicalUnitBase = Me.ownerCanvas.LogicalUnit
+
+            Dim sb As New System.Text.StringBuilder(128)
+
+            sb.Append(PathOperators.MoveTo(dw * lu.ToPDFUnitX(m_startPoint.X), dh * lu.ToPDFUnitY(m_startPoint.Y)).ToString() & vbLf)
+
+            For i As Integer = 0 To path.Count - 1
+                Dim oper As Single() = DirectCast(path(i), Single())
+                Select Case CType(CInt(Fix(oper(0))), PDFGrapPath)
+
+                    Case PDFGrapPath.Pie
+                        'Impossible case
+                    Case PDFGrapPath.MoveTo
+                        ' No "h" when this is the first record or directly follows a MoveTo,
+                        ' because there is no drawn subpath to close.
+                        closePath = True
+                        If i > 0 Then
+                            lastPath = DirectCast(Me.path(i - 1), Single())
+                            Dim p As PDFGrapPath = CType(CInt(Fix(lastPath(0))), PDFGrapPath)
+                            If p = PDFGrapPath.MoveTo Then
+                                closePath = False
+                            End If
+                        Else
+                            closePath = False
+                        End If
+                        If alsoFilled AndAlso Not lastOper Then
+                            If closePath Then
+                                sb.Append("h" & vbLf)
+                            End If
+                        End If
+                        ' lastOper becomes False because the new subpath is open until a line,
+                        ' shape or CloseSubpath ends it.
+                        sb.Append(PathOperators.MoveTo(dw * lu.ToPDFUnitX(oper(1)), dh * lu.ToPDFUnitY(oper(2))).ToString() & vbLf)
+                        lastOper = False
+                    Case PDFGrapPath.LineTo
+                        sb.Append(PathOperators.LineTo(dw * lu.ToPDFUnitX(oper(1)), dh * lu.ToPDFUnitY(oper(2))).ToString() & vbLf)
+                        lastOper = False
+                    Case PDFGrapPath.PolyLineTo
+                        For j As Integer = 1 To oper.Length - 1 Step 2
+                            sb.Append(PathOperators.LineTo(dw * lu.ToPDFUnitX(oper(j)), dh * lu.ToPDFUnitY(oper(j + 1))).ToString() & vbLf)
+                        Next
+                        lastOper = False
+                    Case PDFGrapPath.Polygon
+                        closePath = True
+                        If i > 0 Then
+                            lastPath = DirectCast(Me.path(i - 1), Single())
+                            Dim p As PDFGrapPath = CType(CInt(Fix(lastPath(0))), PDFGrapPath)
+                            If p = PDFGrapPath.MoveTo Then
+                                closePath = False
+                            End If
+                        Else
+                            closePath = False
+                        End If
+                        If alsoFilled AndAlso Not lastOper Then
+                            If closePath Then
+                                sb.Append("h" & vbLf)
+                            End If
+                        End If
+                        For j As Integer = 1 To oper.Length - 1 Step 2
+                            If j = 1 Then
+                                sb.Append(PathOperators.MoveTo(dw * lu.ToPDFUnitX(oper(j)), dh * lu.ToPDFUnitY(oper(j + 1))).ToString() & vbLf)
+                            Else
+                                sb.Append(PathOperators.LineTo(dw * lu.ToPDFUnitX(oper(j)), dh * lu.ToPDFUnitY(oper(j + 1))).ToString() & vbLf)
+                            End If
+                        Next
+                        ' The polygon closes itself, so a later shape must not close it again.
+                        sb.Append("h" & vbLf)
+                        lastOper = True
+                        ' Moves back to the first vertex so a following LineTo continues from
+                        ' there rather than from the last vertex.
+                        sb.Append(PathOperators.MoveTo(dw * lu.ToPDFUnitX(oper(1)), dh * lu.ToPDFUnitY(oper(2))).ToString() & vbLf)
+                    Case PDFGrapPath.Rectangle
+                        closePath = True
+                        If i > 0 Then
+                            lastPath = DirectCast(Me.path(i - 1), Single())
+                            Dim p As PDFGrapPath = CType(CInt(Fix(lastPath(0))), PDFGrapPath)
+                            If p = PDFGrapPath.MoveTo Then
+                                closePath = False
+                            End If
+                        Else
+                            closePath = False
+                        End If
+                        If alsoFilled AndAlso Not lastOper Then
+                            If closePath Then
+                                sb.Append("h" & vbLf)
+                            End If
+                        End If
+                        ' The y passed is top + height, the opposite edge from top. For example,
+                        ' top 20 and height 30 pass 50 before conversion.
+                        sb.Append(PathOperators.Rectangle(dw * lu.ToPDFUnitX(oper(1)), dh * lu.ToPDFUnitY(oper(2) + oper(4)), lu.ToPDFUnitX(oper(3)), lu.ToPDFUnitY(oper(4))).ToString() & vbLf)
+                        lastOper = True
+                        ' After the closed rectangle, the current point is reset to its left,top
+                        ' corner for any following line.
+                        sb.Append(PathOperators.MoveTo(dw * lu.ToPDFUnitX(oper(1)), dh * lu.ToPDFUnitY(oper(2))).ToString() & vbLf)
+                    Case PDFGrapPath.RoundRectangle
+                        closePath = True
+                        If i > 0 Then
+                            lastPath = DirectCast(Me.path(i - 1), Single())
+                            Dim p As PDFGrapPath = CType(CInt(Fix(lastPath(0))), PDFGrapPath)
+                            If p = PDFGrapPath.MoveTo Then
+                                closePath = False
+                            End If
+                        Else
+                            closePath = False
+                        End If
+                        If alsoFilled AndAlso Not lastOper Then
+                            If closePath Then
+                                sb.Append("h" & vbLf)
+                            End If
+                        End If
+                        sb.Append(PathOperators.RoundRectangle(dw * lu.ToPDFUnitX(oper(1)), dh * lu.ToPDFUnitY(oper(2)), dw * lu.ToPDFUnitX(oper(3)), dh * lu.ToPDFUnitY(oper(4)), dw * lu.ToPDFUnitX(oper(5)), dh * lu.ToPDFUnitY(oper(6))).ToString() & vbLf)
+                        lastOper = True
+                        sb.Append(PathOperators.MoveTo(dw * lu.ToPDFUnitX(oper(1)), dh * lu.ToPDFUnitY(oper(2))).ToString() & vbLf)
+                    Case PDFGrapPath.BezierTo
+                        sb.Append(PathOperators.CurveTo(dw * lu.ToPDFUnitX(oper(1)), dh * lu.ToPDFUnitY(oper(2)), dw * lu.ToPDFUnitX(oper(3)), dh * lu.ToPDFUnitY(oper(4)), dw * lu.ToPDFUnitX(oper(5)), dh * lu.ToPDFUnitY(oper(6))).ToString() & vbLf)
+                        lastOper = False
+                    Case PDFGrapPath.PolyBezierTo
+                        ' Only whole curves of three points (six values) are drawn. For example, 4
+                        ' points give 8 values, truncated to 6: one curve from the first three
+                        ' points, with the fourth dropped.
+                        Dim length As Integer = oper.Length - 1
+                        length = length - length Mod 6
+
+                        For j As Integer = 1 To length Step 6
+                            sb.Append(PathOperators.CurveTo(dw * lu.ToPDFUnitX(oper(j)), dh * lu.ToPDFUnitY(oper(j + 1)), dw * lu.ToPDFUnitX(oper(j + 2)), dh * lu.ToPDFUnitY(oper(j + 3)), dw * lu.ToPDFUnitX(oper(j + 4)), dh * lu.ToPDFUnitY(oper(j + 5))).ToString() & vbLf)
+                        Next
+                        lastOper = False
+                    Case PDFGrapPath.Ellipse
+                        closePath = True
+                        If i > 0 Then
+                            lastPath = DirectCast(Me.path(i - 1), Single())
+                            Dim p As PDFGrapPath = CType(CInt(Fix(lastPath(0))), PDFGrapPath)
+                            If p = PDFGrapPath.MoveTo Then
+                                closePath = False
+                            End If
+                        Else
+                            closePath = False
+                        End If
+                        If alsoFilled AndAlso Not lastOper Then
+                            If closePath Then
+                                sb.Append("h" & vbLf)
+                            End If
+                        End If
+                        sb.Append(PathOperators.Ellipse(dw * lu.ToPDFUnitX(oper(1)), dh * lu.ToPDFUnitY(oper(2)), lu.ToPDFUnitX(oper(3)), lu.ToPDFUnitY(oper(4))).ToString() & vbLf)
+                        lastOper = True
+                        sb.Append(PathOperators.MoveTo(dw * lu.ToPDFUnitX(oper(1)), dh * lu.ToPDFUnitY(oper(2))).ToString() & vbLf)
+                    Case PDFGrapPath.CloseSubpath
+                        ' An explicit close sets lastOper, so a following shape or MoveTo does not
+                        ' emit a second "h".
+                        sb.Append("h" & vbLf)
+                        lastOper = True
+                End Select
+            Next
+            Return sb.ToString()
+        End Function
+
+
+        ''' <summary>
+        ''' Returns {min, max} over the recorded coordinates in user units, before any unit
+        ''' conversion. Bézier control points are included, so the box can be larger than the drawn
+        ''' curve.
+        ''' </summary>
+        Friend Overrides Function GetCorners() As PDFPoint()
+            Dim p As PDFPoint() = New PDFPoint(1) {}
+            ' Sentinel min and max. The start point is added first, so they are always replaced by
+            ' real coordinates.
+            p(0) = New PDFPoint(999999, 999999)
+            p(1) = New PDFPoint(-999999, -999999)
+
+            p = AddCorner(p, m_startPoint.X, m_startPoint.Y)
+            For i As Integer = 0 To path.Count - 1
+                Dim oper As Single() = DirectCast(path(i), Single())
+                Select Case CType(CInt(Fix(oper(0))), PDFGrapPath)
+                    Case PDFGrapPath.MoveTo
+                        p = AddCorner(p, oper(1), oper(2))
+                    Case PDFGrapPath.LineTo
+                        p = AddCorner(p, oper(1), oper(2))
+                    Case PDFGrapPath.PolyLineTo
+                        For j As Integer = 1 To oper.Length - 1 Step 2
+                            p = AddCorner(p, oper(j), oper(j + 1))
+                        Next
+                    Case PDFGrapPath.Polygon
+                        For j As Integer = 1 To oper.Length - 1 Step 2
+                            p = AddCorner(p, oper(j), oper(j + 1))
+                        Next
+                    Case PDFGrapPath.Rectangle
+                        p = AddCorner(p, oper(1), oper(2))
+                        p = AddCorner(p, oper(1) + oper(3), oper(2) + oper(4))
+                    Case PDFGrapPath.RoundRectangle
+                        p = AddCorner(p, oper(1), oper(2))
+                        p = AddCorner(p, oper(1) + oper(3), oper(2) + oper(4))
+                    Case PDFGrapPath.BezierTo
+                        p = AddCorner(p, oper(1), oper(2))
+                        p = AddCorner(p, oper(3), oper(4))
+                        p = AddCorner(p, oper(5), oper(6))
+                    Case PDFGrapPath.PolyBezierTo
+                        ' Same truncation as ToString, stepping by point. For example, 14 values
+                        ' become 12, so j runs 1, 3, …, 11 over six points.
+                        Dim length As Integer = oper.Length - 1
+                        length = length - length Mod 6
+                        For j As Integer = 1 To length Step 2
+                            p = AddCorner(p, oper(j), oper(j + 1))
+                        Next
+                    Case PDFGrapPath.Ellipse
+                        p = AddCorner(p, oper(1), oper(2))
+                        p = AddCorner(p, oper(1) + oper(3), oper(2) + oper(4))
+                End Select
+            Next
+            Return p
+        End Function
+
+
+        ''' <summary>
+        ''' Widens P in place, with P(0) as the minimum and P(1) as the maximum, and returns the
+        ''' same array. Each axis is checked independently, so negative widths or heights still give
+        ''' a correct box.
+        ''' </summary>
+        Private Function AddCorner(ByVal P As PDFPoint(), ByVal x As Single, ByVal y As Single) As PDFPoint()
+            If x <= P(0).X Then
+                P(0).X = x
+            End If
+            If x >= P(1).X Then
+                P(1).X = x
+            End If
+            If y <= P(0).Y Then
+                P(0).Y = y
+            End If
+            If y >= P(1).Y Then
+                P(1).Y = y
+            End If
+            Return P
+        End Function
+
+    End Class
+End Namespace

@@ -1,0 +1,185 @@
+Imports System.IO
+Imports System.Runtime.InteropServices
+
+Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
+	''' <summary>
+	''' Class for existing <see cref="P:GARSALIX.Components.PDF4NET.Graphics.Shapes.PDFTextRemoteDocLink.Text"/> adding as a remote document link operation to existing PDF document in <see cref="T:GARSALIX.Components.PDF4NET.PDFDocument"/>.
+	''' </summary>
+	<ComVisible(True)> _
+	Public Class PDFTextRemoteDocLink
+		Inherits PDFAreaRemoteDocLink
+		Private txt As PDFText
+
+		''' <summary>
+		''' Creates a new instance of <see cref="T:GARSALIX.Components.PDF4NET.Graphics.Shapes.PDFTextRemoteDocLink"/> object for appending <paramref name="text"/> to existing pdf document. Text will be with specified <paramref name="font"/> and will be aligned by vertical at point (x,y). 
+		''' </summary>
+		''' <param name="text">Text that will be used in <see cref="T:GARSALIX.Components.PDF4NET.Graphics.Shapes.PDFTextRemoteDocLink"/> for existing pdf content.</param>
+		''' <param name="font">The <see cref="P:GARSALIX.Components.PDF4NET.Graphics.Shapes.PDFTextRemoteDocLink.Font"/> that will be used in drawing.</param>
+		''' <param name="pen">The <see cref="P:GARSALIX.Components.PDF4NET.Graphics.Shapes.PDFTextRemoteDocLink.Pen"/> that will be used  to draw contour.</param>
+		''' <param name="brush">The <see cref="P:GARSALIX.Components.PDF4NET.Graphics.Shapes.PDFTextRemoteDocLink.Brush"/>  that will be used to fill the text.</param>
+		''' <param name="x">The x-coordinate of the origin of the text.</param>
+		''' <param name="y">The y-coordinate of the origin of the text.</param>
+		''' <param name="align">The value that determined how <paramref name="text"/> is aligned in with respect of the origin.</param>
+		Public Sub New(ByVal documentPath As String, ByVal text As String, ByVal font As PDFFont, ByVal pen As PDFPen, ByVal brush As PDFBrush, ByVal x As Single, ByVal y As Single, ByVal align As TextAlign, ByVal borderPen As PDFPen)
+			' Width and height start at 0. The real link area is computed from the font and text
+			' just before writing.
+			MyBase.New(documentPath, x, y, 0, 0, borderPen)
+			Me.txt = New PDFText(text, font, pen, brush, x, y, 0, align)
+		End Sub
+
+		''' <summary>
+		''' Creates a new instance of <see cref="T:GARSALIX.Components.PDF4NET.Graphics.Shapes.PDFTextRemoteDocLink"/> object.
+		''' </summary>
+		Public Sub New()
+			' Always creates a PDFText, so the text properties never dereference a missing txt.
+			Me.txt = New PDFText
+		End Sub
+
+		Friend ReadOnly Property TextObject() As PDFText
+			Get
+				Return txt
+			End Get
+		End Property
+
+		''' <summary>
+		''' Gets or sets a <see cref="P:GARSALIX.Components.PDF4NET.Graphics.Shapes.PDFTextRemoteDocLink.Font"/> objects used to draw the text.
+		''' </summary>
+		Public Property Font() As PDFFont
+			Get
+				Return txt.Font
+			End Get
+			Set(ByVal value As PDFFont)
+				txt.Font = value
+			End Set
+		End Property
+
+		''' <summary>
+		''' Gets or sets a <see cref="T:GARSALIX.Components.PDF4NET.Graphics.TextAlign"/> value that determined how text is aligned in with respect of the location <see cref="P:GARSALIX.Components.PDF4NET.Graphics.Shapes.PDFTextRemoteDocLink.X"/> and <see cref="P:GARSALIX.Components.PDF4NET.Graphics.Shapes.PDFTextRemoteDocLink.Y"/>.
+		''' </summary>
+		Public Property TextAlign() As TextAlign
+			Get
+				Return txt.Align
+			End Get
+			Set(ByVal value As TextAlign)
+				txt.Align = value
+			End Set
+		End Property
+
+		''' <summary>
+		''' Gets or sets a text that will be shown as a link to a remote document.
+		''' </summary>
+		Public Property Text() As String
+			Get
+				Return txt.Text
+			End Get
+			Set(ByVal value As String)
+				txt.Text = value
+			End Set
+		End Property
+
+		''' <summary>
+		''' Gets or sets the x-coordinate of the origin of the text.
+		''' </summary>
+		Public Shadows Property X() As Single
+			Get
+				' Only the text's coordinate is stored here. The link area follows it once
+				' pdf4net_symbol00007 recomputes Left and Top before writing.
+				Return txt.X
+			End Get
+			Set(ByVal value As Single)
+				txt.X = value
+			End Set
+		End Property
+
+		''' <summary>
+		''' Gets or sets the y-coordinate of the origin of the text.
+		''' </summary>
+		Public Shadows Property Y() As Single
+			Get
+				Return Me.txt.Y
+			End Get
+			Set(ByVal value As Single)
+				Me.txt.Y = value
+			End Set
+		End Property
+
+		''' <summary>
+		''' Gets or sets <see cref="P:GARSALIX.Components.PDF4NET.Graphics.Shapes.PDFTextRemoteDocLink.Pen"/> that is used to draw text 
+		''' </summary>
+		Public Property Pen() As PDFPen
+			Get
+				Return txt.Pen
+			End Get
+			Set(ByVal value As PDFPen)
+				txt.Pen = value
+			End Set
+		End Property
+
+		''' <summary>
+		''' Gets or sets <see cref="P:GARSALIX.Components.PDF4NET.Graphics.Shapes.PDFTextRemoteDocLink.Brush"/> that is used to fill region text
+		''' </summary>
+		Public Property Brush() As PDFBrush
+			Get
+				Return txt.Brush
+			End Get
+			Set(ByVal value As PDFBrush)
+				txt.Brush = value
+			End Set
+		End Property
+
+		''' <summary>
+		''' The area is recomputed on every write, so Text, Font, TextAlign, X or Y changed after
+		''' construction are all reflected in the link rectangle.
+		''' </summary>
+		Friend Overrides Sub pdf4net_symbol00008(ByVal ntentsEndOffset As Stream, ByRef pageId As Integer)
+			Me.pdf4net_symbol00007()
+			MyBase.pdf4net_symbol00008(ntentsEndOffset, pageId)
+		End Sub
+
+		''' <summary>
+		''' Fits the link rectangle to the text. The alignment checks are independent, so when
+		''' several flags match, the last one checked wins: Bottom over Middle over Top, and Right
+		''' over Center over Left. If no flag matches, the offset stays 0, the same as Top or Left.
+		''' </summary>
+		Friend Overrides Sub pdf4net_symbol00007()
+			Dim dx As Single = 0.0F
+			Dim dy As Single = 0.0F
+
+			Dim centerPoint As PDFPoint = New PDFPoint(Me.X, Me.Y)
+			' Height depends on the font alone, so it does not change with the text. The width
+			' below depends on both font and text.
+			Dim textHeight As Single = pdf4net_symbol00010.pdf4net_symbol000061.pdf4net_symbol00002(Me.Font)
+			If (Me.TextAlign And TextAlign.TopAlign) = TextAlign.TopAlign Then
+				dy = 0
+			End If
+
+			If (Me.TextAlign And TextAlign.MiddleVAlign) = TextAlign.MiddleVAlign Then
+				dy = textHeight / 2
+			End If
+
+			If (Me.TextAlign And TextAlign.BottomAlign) = TextAlign.BottomAlign Then
+				dy = textHeight
+			End If
+
+			Dim textWidth As Single = pdf4net_symbol00010.pdf4net_symbol000061.pdf4net_symbol00001(Me.Font, Me.Text)
+			If (Me.TextAlign And TextAlign.LeftAlign) = TextAlign.LeftAlign Then
+				dx = 0
+			End If
+			If (Me.TextAlign And TextAlign.CenterHAlign) = TextAlign.CenterHAlign Then
+				dx = textWidth / 2
+			End If
+
+			If (Me.TextAlign And TextAlign.RightAlign) = TextAlign.RightAlign Then
+				dx = textWidth
+			End If
+
+			' Needs ownerCanvas to be set. Offsets and sizes are divided by the ToPDFUnitX/Y
+			' result for 1.0F. For example, a text 120 wide with CenterHAlign and a factor of 2
+			' gives dx = 60, Left = X - 30 and Width = 60.
+			Left = X - dx / ownerCanvas.pdf4net_symbol00001().ToPDFUnitX(1.0F)
+			Top = Y - dy / ownerCanvas.pdf4net_symbol00001().ToPDFUnitY(1.0F)
+			Width = textWidth / ownerCanvas.pdf4net_symbol00001().ToPDFUnitX(1.0F)
+			Height = textHeight / ownerCanvas.pdf4net_symbol00001().ToPDFUnitY(1.0F)
+		End Sub
+	End Class
+End Namespace

@@ -1,0 +1,32 @@
+Imports GARSALIX.Components.PDF4NET.Forms
+Imports System.Collections
+
+Namespace GARSALIX.Components.PDF4NET
+	Friend Class WidgetComparer
+		Implements IComparer
+		#Region "IComparer Members"
+
+		''' <summary>
+		''' Orders by page index, then by CalcOrderIndex. When either page has no document, both
+		''' indexes stay -1, so only CalcOrderIndex decides.
+		''' </summary>
+		Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements IComparer.Compare
+			Dim widgetA As PDFWidgetAnnotation = DirectCast(x, PDFWidgetAnnotation)
+			Dim widgetB As PDFWidgetAnnotation = DirectCast(y, PDFWidgetAnnotation)
+			Dim indexA As Integer = -1
+			Dim indexB As Integer = -1
+			If widgetA.Parent.Document IsNot Nothing AndAlso widgetB.Parent.Document IsNot Nothing Then
+				indexA = widgetA.Parent.Document.Pages.IndexOf(widgetA.Parent)
+				indexB = widgetB.Parent.Document.Pages.IndexOf(widgetB.Parent)
+			End If
+
+			If indexA <> indexB Then
+				Return indexA - indexB
+			End If
+
+			Return widgetA.CalcOrderIndex - widgetB.CalcOrderIndex
+		End Function
+
+		#End Region
+	End Class
+End Namespace

@@ -1,0 +1,202 @@
+Imports System.IO
+Imports System.Text
+
+Namespace pdf4net_symbol00007
+	''' <summary>
+	''' Reads font info from AFM (Adobe font metrics) files.
+	''' </summary>
+	Friend Class Afm_FontReader
+		''' <summary>
+		''' Reads the specified font file.
+		''' </summary>
+		''' <param name="fileName">File name of the font to read.</param>
+		''' <returns>FontInfo object.</returns>
+		''' <exception cref="System.Exception">
+		''' File is empty or invalid or some other font reading error.
+		''' </exception>
+		Friend Shared Function Read(fileName As String) As Global.pdf4net_symbol00009.FontInfo
+			' The check ignores case, so ".AFM" passes; any other extension is rejected before the
+			' file is opened.
+			If (Not fileName.ToLower().EndsWith(".afm")) Then
+				Throw New Exception("The '" + fileName + "' file does not have .afm extension.")
+			End If
+
+			Dim fs As FileStream
+			Dim sr As StreamReader
+			Try
+				fs = New FileStream(fileName, FileMode.Open, FileAccess.Read, FileShare.Read)
+				sr = New StreamReader(fs, Encoding.ASCII)
+			Catch exc As Exception
+				Throw New Exception("Can not open file '" + fileName + "' for reading. Error: " + exc.Message)
+			End Try
+
+			Dim line As String = sr.ReadLine()
+			If line Is Nothing Then
+				Throw New Exception("The '" + fileName + "' file is empty.")
+			End If
+
+			' Only the first line is checked for the start tag; an empty file is reported
+			' separately above.
+			If (Not line.StartsWith("StartFontMetrics")) Then
+				Throw New Exception("The '" + fileName + "' file is not a valid afm file because it does not starts with StartFontMetrics tag.")
+			End If
+
+			Dim info As New Global.pdf4net_symbol00009.FontInfo()
+			Dim found As Boolean = False
+
+			' Keys not listed below are ignored. A key missing from the file leaves the FontInfo
+			' default for that field. The loop ends at StartCharMetrics or at end of file.
+			Do
+				line = sr.ReadLine()
+				If line Is Nothing Then
+					Exit Do
+				End If
+
+				Dim tag As New Global.pdf4net_symbol000021.pdf4net_symbol00008(line)
+				Select Case tag.pdf4net_symbol00001()
+					Case "FontName"
+						info.FontName = tag.pdf4net_symbol00001()
+					Case "FullName"
+						info.FullName = tag.pdf4net_symbol00001()
+					Case "FamilyName"
+						info.FamilyName = tag.pdf4net_symbol00001()
+					Case "Weight"
+						info.Weight = tag.pdf4net_symbol00001()
+
+					Case "FontBBox"
+						info.FontBBox.LLX = Single.Parse(tag.pdf4net_symbol00001())
+						info.FontBBox.LLY = Single.Parse(tag.pdf4net_symbol00001())
+						info.FontBBox.URX = Single.Parse(tag.pdf4net_symbol00001())
+						info.FontBBox.URY = Single.Parse(tag.pdf4net_symbol00001())
+
+					Case "EncodingScheme"
+						info.EncodingScheme = tag.pdf4net_symbol00001()
+					Case "CharacterSet"
+						info.CharacterSet = tag.pdf4net_symbol00001()
+					Case "CapHeight"
+						info.CapHeight = Single.Parse(tag.pdf4net_symbol00001())
+					Case "XHeight"
+						info.XHeight = Single.Parse(tag.pdf4net_symbol00001())
+					Case "Ascender"
+						info.Ascender = Single.Parse(tag.pdf4net_symbol00001())
+					Case "Descender"
+						info.Descender = Single.Parse(tag.pdf4net_symbol00001())
+					Case "StdHW"
+						info.StdHW = Single.Parse(tag.pdf4net_symbol00001())
+					Case "StdVW"
+						info.StdVW = Single.Parse(tag.pdf4net_symbol00001())
+
+					Case "UnderlinePosition"
+						info.UnderlinePosition = Single.Parse(tag.pdf4net_symbol00001())
+					Case "UnderlineThickness"
+						info.UnderlineThickness = Single.Parse(tag.pdf4net_symbol00001())
+
+					Case "ItalicAngle"
+						info.ItalicAngle = Single.Parse(tag.pdf4net_symbol00001())
+					Case "IsFixedPitch"
+						info.IsFixedPitch = Boolean.Parse(tag.pdf4net_symbol00001())
+
+					Case "StartCharMetrics"
+						found = True
+				End Select
+			Loop While Not found
+
+			' This is False only when the file ended before StartCharMetrics was seen.
+			If Not found Then
+				Throw New Exception("The StartCharMetrics section is missing in '" + fileName + "' file.")
+			End If
+
+			found = False
+
+			' Starting minCode at 999 lets any real code replace it. If no entry has a code other
+			' than -1, FirstChar stays 999 and LastChar stays 0. SpaceWidth stays 0 when no entry
+			' has code 32.
+			Dim w As Single = 0F
+			Dim maxW As Single = 0F
+			Dim minCode As Integer = 999
+			Dim maxCode As Integer = 0
+			Do
+				line = sr.ReadLine()
+				If line Is Nothing Then
+					Exit Do
+				End If
+
+				If line.StartsWith("EndCharMetrics") Then
+					found = True
+					Exit Do
+				End If
+
+				Dim m As New Global.pdf4net_symbol00010.pdf4net_symbol00004()
+
+				Dim ff As New Global.pdf4net_symbol000021.pdf4net_symbol00008(line, ";"c)
+				Dim tag1 As New Global.pdf4net_symbol000021.pdf4net_symbol00008(ff.pdf4net_symbol00001())
+				tag1.pdf4net_symbol00001()
+				m.pdf4net_symbol00001 = Integer.Parse(tag1.pdf4net_symbol00001())
+
+				tag1 = New Global.pdf4net_symbol000021.pdf4net_symbol00008(ff.pdf4net_symbol00001())
+				tag1.pdf4net_symbol00001()
+				m.xe = Single.Parse(tag1.pdf4net_symbol00001())
+
+				tag1 = New Global.pdf4net_symbol000021.pdf4net_symbol00008(ff.pdf4net_symbol00001())
+				tag1.pdf4net_symbol00001()
+				m.xf = tag1.pdf4net_symbol00001()
+
+				' Entries with code -1 are still added to CharMetrics. They are left out of the
+				' code range, the space width and the max advance.
+				If m.pdf4net_symbol00001 <> -1 Then
+					If m.pdf4net_symbol00001 = 32 Then
+						w = m.xe
+					End If
+
+					If m.pdf4net_symbol00001 < minCode Then
+						minCode = m.pdf4net_symbol00001
+					End If
+
+					If m.pdf4net_symbol00001 > maxCode Then
+						maxCode = m.pdf4net_symbol00001
+					End If
+
+					If m.xe > maxW Then
+						maxW = m.xe
+					End If
+				End If
+
+				info.CharMetrics.Add(m)
+
+			Loop While True
+
+			' These values are stored before the EndCharMetrics check, but a missing tag still
+			' throws, so the caller never receives them.
+			info.SpaceWidth = w
+			info.FirstChar = minCode
+			info.LastChar = maxCode
+			info.MaxAdvance = maxW
+
+			If Not found Then
+				Throw New Exception("The EndCharMetrics section is missing in '" + fileName + "' file.")
+			End If
+
+			found = False
+
+			' Everything between EndCharMetrics and EndFontMetrics is skipped unread.
+			Do
+				line = sr.ReadLine()
+				If line Is Nothing Then
+					Exit Do
+				End If
+
+				If line.StartsWith("EndFontMetrics") Then
+					found = True
+					Exit Do
+				End If
+
+			Loop While True
+
+			If Not found Then
+				Throw New Exception("The EndFontMetrics section is missing in '" + fileName + "' file.")
+			End If
+
+			Return info
+		End Function
+	End Class
+End Namespace
