@@ -54,16 +54,16 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
 				' Read the start symbol only after GetDataToEncode, because that call sets
 				' MyBase.startSymbol to the A, B or C start. Reading it earlier would weight the
 				' checksum with a stale start value.
-				Dim startSymbol As BarcodeSymbolTable.BarcodeSymbol = DirectCast(MyBase.barcodeSymbols(MyBase.startSymbol), BarcodeSymbolTable.BarcodeSymbol)
-				Dim checkSumNo As Integer = startSymbol.GetValue()
+				Dim startSymbol As PDFCodeSymbol = DirectCast(MyBase.barcodeSymbols(MyBase.startSymbol), PDFCodeSymbol)
+				Dim checkSumNo As Integer = startSymbol.Value
 
 				Dim i As Integer = 0
 				Do While i < encodedData.Length
-					Dim symbol As BarcodeSymbolTable.BarcodeSymbol = DirectCast(MyBase.barcodeSymbols(encodedData(i)), BarcodeSymbolTable.BarcodeSymbol)
+					Dim symbol As PDFCodeSymbol = DirectCast(MyBase.barcodeSymbols(encodedData(i)), PDFCodeSymbol)
 					If symbol IsNot Nothing Then
 						' Each data symbol is weighted by its 1-based position. Characters with no
 						' entry in barcodeSymbols add nothing but still take up a position.
-						checkSumNo += symbol.GetValue() * (i + 1)
+						checkSumNo += symbol.Value * (i + 1)
 					End If
 					i += 1
 				Loop
@@ -91,7 +91,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
 			' The running check value. It starts at the start symbol's value (103, 104 or 105 for
 			' A, B or C) and is reduced modulo 103 at the end.
 			Dim enc128Index As Integer = 0
-			Dim symbolUsed As BarcodeSymbolTable.BarcodeSymbol = Nothing
+			Dim symbolUsed As PDFCodeSymbol = Nothing
 
 			'Determine if it is a 128A,128B or a 128C
 			' Create three objects 128A, 128B, 128C
@@ -101,7 +101,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
 
 			' Empty input produces no data characters. Only the start, stop and ChrW(0) patterns
 			' are registered, and an empty string is returned.
-			If Global.Utilities.StringHelper.IsEmpty(originalData) Then
+			If String.IsNullOrEmpty(originalData) Then
 				MyBase.startSymbol = C128A.GetStartSymbol()
 				MyBase.barcodeSymbols(C128A.GetStartSymbol()) = C128A.GetSymbolTable()(C128A.GetStartSymbol())
 				MyBase.stopSymbol = C128A.GetStopSymbol()
@@ -118,11 +118,11 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
 					MyBase.stopSymbol = C128A.GetStopSymbol()
 					MyBase.barcodeSymbols(C128A.GetStopSymbol()) = C128A.GetSymbolTable()(C128A.GetStopSymbol())
 					MyBase.barcodeSymbols(originalData.Chars(0)) = C128A.GetSymbolTable()(originalData.Chars(0))
-					symbolUsed = DirectCast(C128A.GetSymbolTable()(originalData.Chars(0)), BarcodeSymbolTable.BarcodeSymbol)
+					symbolUsed = DirectCast(C128A.GetSymbolTable()(originalData.Chars(0)), PDFCodeSymbol)
 					' The A start contributes 103, so (103 + v) Mod 103 = v. The check symbol is
 					' the data symbol's own value, and its pattern is registered so it can be
 					' drawn.
-					enc128Index = (enc128Index + symbolUsed.GetValue()) Mod 103
+					enc128Index = (enc128Index + symbolUsed.Value) Mod 103
 
 					Dim checkSumSymbol As Char = C128A.GetSymbolByValue(enc128Index)
 					MyBase.barcodeSymbols(checkSumSymbol) = C128A.GetSymbolTable()(checkSumSymbol)
@@ -135,10 +135,10 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
 					MyBase.barcodeSymbols(C128B.GetStopSymbol()) = C128B.GetSymbolTable()(C128B.GetStopSymbol())
 
 					MyBase.barcodeSymbols(originalData.Chars(0)) = C128B.GetSymbolTable()(originalData.Chars(0))
-					symbolUsed = DirectCast(C128B.GetSymbolTable()(originalData.Chars(0)), BarcodeSymbolTable.BarcodeSymbol)
+					symbolUsed = DirectCast(C128B.GetSymbolTable()(originalData.Chars(0)), PDFCodeSymbol)
 					' With the B start value 104, (104 + v) Mod 103 gives (v + 1) Mod 103. For
 					' example, v = 102 gives 0.
-					enc128Index = (enc128Index + symbolUsed.GetValue()) Mod 103
+					enc128Index = (enc128Index + symbolUsed.Value) Mod 103
 
 					Dim checkSumSymbol As Char = C128B.GetSymbolByValue(enc128Index)
 					MyBase.barcodeSymbols(checkSumSymbol) = C128B.GetSymbolTable()(checkSumSymbol)
@@ -169,8 +169,8 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
 				MyBase.barcodeSymbols(newChar) = C128C.GetSymbolTable()(newChar)
 				resultEncoded.Append(newChar)
 				i = i + 2
-				symbolUsed = DirectCast(C128C.GetSymbolTable()(newChar), BarcodeSymbolTable.BarcodeSymbol)
-				enc128Index += (symbolUsed.GetValue() * usedIdx)
+				symbolUsed = DirectCast(C128C.GetSymbolTable()(newChar), PDFCodeSymbol)
+				enc128Index += (symbolUsed.Value * usedIdx)
 				usedIdx = usedIdx + 1
 				'check if we should try first if the string is B
 			ElseIf (C128B.GetAllowedSymbols().IndexOf(originalData.Chars(0)) <> -1) AndAlso (C128B.GetAllowedSymbols().IndexOf(originalData.Chars(1)) <> -1) Then
@@ -184,11 +184,11 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
 				MyBase.barcodeSymbols(originalData.Chars(1)) = C128B.GetSymbolTable()(originalData.Chars(1))
 				resultEncoded.Append(originalData.Chars(1))
 				i = i + 2
-				symbolUsed = DirectCast(C128B.GetSymbolTable()(originalData.Chars(0)), BarcodeSymbolTable.BarcodeSymbol)
-				enc128Index += (symbolUsed.GetValue() * usedIdx)
+				symbolUsed = DirectCast(C128B.GetSymbolTable()(originalData.Chars(0)), PDFCodeSymbol)
+				enc128Index += (symbolUsed.Value * usedIdx)
 				usedIdx = usedIdx + 1
-				symbolUsed = DirectCast(C128B.GetSymbolTable()(originalData.Chars(1)), BarcodeSymbolTable.BarcodeSymbol)
-				enc128Index += (symbolUsed.GetValue() * usedIdx)
+				symbolUsed = DirectCast(C128B.GetSymbolTable()(originalData.Chars(1)), PDFCodeSymbol)
+				enc128Index += (symbolUsed.Value * usedIdx)
 				usedIdx = usedIdx + 1
 			ElseIf (C128A.GetAllowedSymbols().IndexOf(originalData.Chars(0)) <> -1) AndAlso (C128A.GetAllowedSymbols().IndexOf(originalData.Chars(1)) <> -1) Then
 				'check first char A
@@ -201,11 +201,11 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
 				resultEncoded.Append(originalData.Chars(0))
 				resultEncoded.Append(originalData.Chars(1))
 				i = i + 2
-				symbolUsed = DirectCast(C128A.GetSymbolTable()(originalData.Chars(0)), BarcodeSymbolTable.BarcodeSymbol)
-				enc128Index += (symbolUsed.GetValue() * usedIdx)
+				symbolUsed = DirectCast(C128A.GetSymbolTable()(originalData.Chars(0)), PDFCodeSymbol)
+				enc128Index += (symbolUsed.Value * usedIdx)
 				usedIdx = usedIdx + 1
-				symbolUsed = DirectCast(C128A.GetSymbolTable()(originalData.Chars(1)), BarcodeSymbolTable.BarcodeSymbol)
-				enc128Index += (symbolUsed.GetValue() * usedIdx)
+				symbolUsed = DirectCast(C128A.GetSymbolTable()(originalData.Chars(1)), PDFCodeSymbol)
+				enc128Index += (symbolUsed.Value * usedIdx)
 				usedIdx = usedIdx + 1
 			ElseIf C128B.GetAllowedSymbols().IndexOf(originalData.Chars(0)) <> -1 Then
 				tableUsed = "B"
@@ -215,8 +215,8 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
 				MyBase.barcodeSymbols(originalData.Chars(0)) = C128B.GetSymbolTable()(originalData.Chars(0))
 				resultEncoded.Append(originalData.Chars(0))
 				i += 1
-				symbolUsed = DirectCast(C128B.GetSymbolTable()(originalData.Chars(0)), BarcodeSymbolTable.BarcodeSymbol)
-				enc128Index += (symbolUsed.GetValue() * usedIdx)
+				symbolUsed = DirectCast(C128B.GetSymbolTable()(originalData.Chars(0)), PDFCodeSymbol)
+				enc128Index += (symbolUsed.Value * usedIdx)
 				usedIdx = usedIdx + 1
 			Else
 				tableUsed = "A"
@@ -226,8 +226,8 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
 				MyBase.barcodeSymbols(originalData.Chars(0)) = C128A.GetSymbolTable()(originalData.Chars(0))
 				resultEncoded.Append(originalData.Chars(0))
 				i += 1
-				symbolUsed = DirectCast(C128A.GetSymbolTable()(originalData.Chars(0)), BarcodeSymbolTable.BarcodeSymbol)
-				enc128Index += (symbolUsed.GetValue() * usedIdx)
+				symbolUsed = DirectCast(C128A.GetSymbolTable()(originalData.Chars(0)), PDFCodeSymbol)
+				enc128Index += (symbolUsed.Value * usedIdx)
 				usedIdx = usedIdx + 1
 
 			End If
@@ -255,14 +255,14 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
 						tableUsed = "C"
 						resultEncoded.Append(ChrW(&HFC))
 						MyBase.barcodeSymbols(ChrW(&HFC)) = C128A.GetSymbolTable()(ChrW(&HFC))
-						symbolUsed = DirectCast(C128A.GetSymbolTable()(ChrW(&HFC)), BarcodeSymbolTable.BarcodeSymbol)
-						enc128Index += (symbolUsed.GetValue() * usedIdx)
+						symbolUsed = DirectCast(C128A.GetSymbolTable()(ChrW(&HFC)), PDFCodeSymbol)
+						enc128Index += (symbolUsed.Value * usedIdx)
 						usedIdx += 1
 					ElseIf C128A.GetAllowedSymbols().IndexOf(originalData.Chars(i)) <> -1 Then
 						resultEncoded.Append(originalData.Chars(i))
 						MyBase.barcodeSymbols(originalData.Chars(i)) = C128A.GetSymbolTable()(originalData.Chars(i))
-						symbolUsed = DirectCast(C128A.GetSymbolTable()(originalData.Chars(i)), BarcodeSymbolTable.BarcodeSymbol)
-						enc128Index += (symbolUsed.GetValue() * usedIdx)
+						symbolUsed = DirectCast(C128A.GetSymbolTable()(originalData.Chars(i)), PDFCodeSymbol)
+						enc128Index += (symbolUsed.Value * usedIdx)
 						usedIdx += 1
 						i += 1
 					ElseIf C128B.GetAllowedSymbols().IndexOf(originalData.Chars(i)) <> -1 Then
@@ -271,19 +271,19 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
 							tableUsed = "B"
 							resultEncoded.Append(ChrW(&HFB))
 							MyBase.barcodeSymbols(ChrW(&HFB)) = C128A.GetSymbolTable()(ChrW(&HFB))
-							symbolUsed = DirectCast(C128A.GetSymbolTable()(ChrW(&HFB)), BarcodeSymbolTable.BarcodeSymbol)
-							enc128Index += (symbolUsed.GetValue() * usedIdx)
+							symbolUsed = DirectCast(C128A.GetSymbolTable()(ChrW(&HFB)), PDFCodeSymbol)
+							enc128Index += (symbolUsed.Value * usedIdx)
 							usedIdx += 1
 						Else
 							resultEncoded.Append(ChrW(&HF4))
 							MyBase.barcodeSymbols(ChrW(&HF4)) = C128A.GetSymbolTable()(ChrW(&HF4))
 							resultEncoded.Append(originalData.Chars(i))
 							MyBase.barcodeSymbols(originalData.Chars(i)) = C128B.GetSymbolTable()(originalData.Chars(i))
-							symbolUsed = DirectCast(C128A.GetSymbolTable()(ChrW(&HF4)), BarcodeSymbolTable.BarcodeSymbol)
-							enc128Index += (symbolUsed.GetValue() * usedIdx)
+							symbolUsed = DirectCast(C128A.GetSymbolTable()(ChrW(&HF4)), PDFCodeSymbol)
+							enc128Index += (symbolUsed.Value * usedIdx)
 							usedIdx += 1
-							symbolUsed = DirectCast(C128B.GetSymbolTable()(originalData.Chars(i)), BarcodeSymbolTable.BarcodeSymbol)
-							enc128Index += (symbolUsed.GetValue() * usedIdx)
+							symbolUsed = DirectCast(C128B.GetSymbolTable()(originalData.Chars(i)), PDFCodeSymbol)
+							enc128Index += (symbolUsed.Value * usedIdx)
 							usedIdx += 1
 							i += 1
 
@@ -306,14 +306,14 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
 						tableUsed = "C"
 						resultEncoded.Append(ChrW(&HFC))
 						MyBase.barcodeSymbols(ChrW(&HFC)) = C128B.GetSymbolTable()(ChrW(&HFC))
-						symbolUsed = DirectCast(C128B.GetSymbolTable()(ChrW(&HFC)), BarcodeSymbolTable.BarcodeSymbol)
-						enc128Index += (symbolUsed.GetValue() * usedIdx)
+						symbolUsed = DirectCast(C128B.GetSymbolTable()(ChrW(&HFC)), PDFCodeSymbol)
+						enc128Index += (symbolUsed.Value * usedIdx)
 						usedIdx += 1
 					ElseIf C128B.GetAllowedSymbols().IndexOf(originalData.Chars(i)) <> -1 Then
 						resultEncoded.Append(originalData.Chars(i))
 						MyBase.barcodeSymbols(originalData.Chars(i)) = C128B.GetSymbolTable()(originalData.Chars(i))
-						symbolUsed = DirectCast(C128B.GetSymbolTable()(originalData.Chars(i)), BarcodeSymbolTable.BarcodeSymbol)
-						enc128Index += (symbolUsed.GetValue() * usedIdx)
+						symbolUsed = DirectCast(C128B.GetSymbolTable()(originalData.Chars(i)), PDFCodeSymbol)
+						enc128Index += (symbolUsed.Value * usedIdx)
 						usedIdx += 1
 						i += 1
 
@@ -324,19 +324,19 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
 							resultEncoded.Append(ChrW(&HFA))
 
 							MyBase.barcodeSymbols(ChrW(&HFA)) = C128B.GetSymbolTable()(ChrW(&HFA))
-							symbolUsed = DirectCast(C128B.GetSymbolTable()(ChrW(&HFA)), BarcodeSymbolTable.BarcodeSymbol)
-							enc128Index += (symbolUsed.GetValue() * usedIdx)
+							symbolUsed = DirectCast(C128B.GetSymbolTable()(ChrW(&HFA)), PDFCodeSymbol)
+							enc128Index += (symbolUsed.Value * usedIdx)
 							usedIdx += 1
 						Else
 							resultEncoded.Append(ChrW(&HF4))
 							MyBase.barcodeSymbols(ChrW(&HF4)) = C128B.GetSymbolTable()(ChrW(&HF4))
 							resultEncoded.Append(originalData.Chars(i))
 							MyBase.barcodeSymbols(originalData.Chars(i)) = C128A.GetSymbolTable()(originalData.Chars(i))
-							symbolUsed = DirectCast(C128B.GetSymbolTable()(ChrW(&HF4)), BarcodeSymbolTable.BarcodeSymbol)
-							enc128Index += (symbolUsed.GetValue() * usedIdx)
+							symbolUsed = DirectCast(C128B.GetSymbolTable()(ChrW(&HF4)), PDFCodeSymbol)
+							enc128Index += (symbolUsed.Value * usedIdx)
 							usedIdx += 1
-							symbolUsed = DirectCast(C128A.GetSymbolTable()(originalData.Chars(i)), BarcodeSymbolTable.BarcodeSymbol)
-							enc128Index += (symbolUsed.GetValue() * usedIdx)
+							symbolUsed = DirectCast(C128A.GetSymbolTable()(originalData.Chars(i)), PDFCodeSymbol)
+							enc128Index += (symbolUsed.Value * usedIdx)
 							usedIdx += 1
 							i += 1
 						End If
@@ -353,36 +353,36 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
 						MyBase.barcodeSymbols(newChar) = C128C.GetSymbolTable()(newChar)
 						resultEncoded.Append(newChar)
 						i = i + 2
-						symbolUsed = DirectCast(C128C.GetSymbolTable()(newChar), BarcodeSymbolTable.BarcodeSymbol)
-						enc128Index += (symbolUsed.GetValue() * usedIdx)
+						symbolUsed = DirectCast(C128C.GetSymbolTable()(newChar), PDFCodeSymbol)
+						enc128Index += (symbolUsed.Value * usedIdx)
 						usedIdx += 1
 					ElseIf (i + 1 < originalData.Length) AndAlso (C128B.GetAllowedSymbols().IndexOf(originalData.Chars(i)) <> -1) AndAlso (C128B.GetAllowedSymbols().IndexOf(originalData.Chars(i + 1)) <> -1) Then
 						tableUsed = "B"
 						resultEncoded.Append(ChrW(&HFB))
 						MyBase.barcodeSymbols(ChrW(&HFB)) = C128C.GetSymbolTable()(ChrW(&HFB))
-						symbolUsed = DirectCast(C128C.GetSymbolTable()(ChrW(&HFB)), BarcodeSymbolTable.BarcodeSymbol)
-						enc128Index += (symbolUsed.GetValue() * usedIdx)
+						symbolUsed = DirectCast(C128C.GetSymbolTable()(ChrW(&HFB)), PDFCodeSymbol)
+						enc128Index += (symbolUsed.Value * usedIdx)
 						usedIdx += 1
 					ElseIf (i + 1 < originalData.Length) AndAlso (C128A.GetAllowedSymbols().IndexOf(originalData.Chars(i)) <> -1) AndAlso (C128A.GetAllowedSymbols().IndexOf(originalData.Chars(i)) <> -1) Then
 						tableUsed = "A"
 						resultEncoded.Append(ChrW(&HFA))
 						MyBase.barcodeSymbols(ChrW(&HFA)) = C128C.GetSymbolTable()(ChrW(&HFA))
-						symbolUsed = DirectCast(C128C.GetSymbolTable()(ChrW(&HFA)), BarcodeSymbolTable.BarcodeSymbol)
-						enc128Index += (symbolUsed.GetValue() * usedIdx)
+						symbolUsed = DirectCast(C128C.GetSymbolTable()(ChrW(&HFA)), PDFCodeSymbol)
+						enc128Index += (symbolUsed.Value * usedIdx)
 						usedIdx += 1
 					ElseIf C128B.GetAllowedSymbols().IndexOf(originalData.Chars(i)) <> -1 Then
 						tableUsed = "B"
 						resultEncoded.Append(ChrW(&HFB))
 						MyBase.barcodeSymbols(ChrW(&HFB)) = C128C.GetSymbolTable()(ChrW(&HFB))
-						symbolUsed = DirectCast(C128C.GetSymbolTable()(ChrW(&HFB)), BarcodeSymbolTable.BarcodeSymbol)
-						enc128Index += (symbolUsed.GetValue() * usedIdx)
+						symbolUsed = DirectCast(C128C.GetSymbolTable()(ChrW(&HFB)), PDFCodeSymbol)
+						enc128Index += (symbolUsed.Value * usedIdx)
 						usedIdx += 1
 					Else
 						tableUsed = "A"
 						resultEncoded.Append(ChrW(&HFA))
 						MyBase.barcodeSymbols(ChrW(&HFA)) = C128C.GetSymbolTable()(ChrW(&HFA))
-						symbolUsed = DirectCast(C128C.GetSymbolTable()(ChrW(&HFA)), BarcodeSymbolTable.BarcodeSymbol)
-						enc128Index += (symbolUsed.GetValue() * usedIdx)
+						symbolUsed = DirectCast(C128C.GetSymbolTable()(ChrW(&HFA)), PDFCodeSymbol)
+						enc128Index += (symbolUsed.Value * usedIdx)
 						usedIdx += 1
 					End If
 

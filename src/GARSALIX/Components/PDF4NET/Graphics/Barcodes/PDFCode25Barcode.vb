@@ -141,10 +141,10 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
 		''' </summary>
 		''' <param name="c">the code for which to get the width</param>
 		''' <returns>The code width if code can be represented as PDF content; 0f otherwise</returns>
-		Friend Overrides Function ComputeCharCodeWidth(ByVal c As [Char]) As [Single]
+		Friend Overrides Function GetCharacterWidth(ByVal c As [Char]) As [Single]
 			Dim barcodeSymbol As PDFCodeSymbol = CType(Me.barcodeSymbols(c), PDFCodeSymbol)
 
-			' An unknown character measures 0 wide, matching DrawCharCode, which draws nothing for
+			' An unknown character measures 0 wide, matching RenderSymbol, which draws nothing for
 			' it and returns 0.
 			If barcodeSymbol Is Nothing Then
 				Return 0F
@@ -162,27 +162,27 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
 		''' <param name="height">The height</param>
 		''' <param name="charWidthScale">The scale parameter</param>
 		''' <returns>The width of drawn character</returns>
-		Friend Overrides Function DrawCharCode(ByVal c As [Char], ByVal currentLeft As [Single], ByVal bottom As [Single], ByVal height As [Single], ByVal charWidthScale As [Single]) As [Single]
+		Friend Overrides Function RenderSymbol(ByVal c As [Char], ByVal currentLeft As [Single], ByVal bottom As [Single], ByVal height As [Single], ByVal charWidthScale As [Single]) As [Single]
 			Dim barcodeSymbol As PDFCodeSymbol = CType(Me.barcodeSymbols(c), PDFCodeSymbol)
 			' currentLeft arrives relative to Me.left, so the start is saved here; the return
 			' value is then the width advanced rather than an absolute position.
 			Dim code As [Single] = currentLeft
 			currentLeft = Me.left + currentLeft
 			If barcodeSymbol IsNot Nothing Then
-				For i As Integer = 0 To barcodeSymbol.BarPattern().Length - 1
+				For i As Integer = 0 To barcodeSymbol.Lines.Length - 1
 					If i Mod 2 = 0 Then 'draw black bar
 						' Any element above 1 is drawn at WideToNarrowRatio narrow units, so the 3
 						' in the patterns only marks an element as wide. Example: with scale 1 and
 						' ratio 3, "0" advances 2*3 + 7*1 = 13 units.
-						If barcodeSymbol.BarPattern()(i) > 1 Then
-							Me.graphics.DrawBox(currentLeft, bottom, charWidthScale * wideToNarrowRatioValue, height, Me.barColor)
+						If barcodeSymbol.Lines(i) > 1 Then
+							Me.canvas.FillRectangle(currentLeft, bottom, charWidthScale * wideToNarrowRatioValue, height, Me.barColor)
 							currentLeft += charWidthScale * wideToNarrowRatioValue
 						Else
-							Me.graphics.DrawBox(currentLeft, bottom, charWidthScale, height, Me.barColor)
+							Me.canvas.FillRectangle(currentLeft, bottom, charWidthScale, height, Me.barColor)
 							currentLeft += charWidthScale
 						End If
 					Else 'draw white bar
-						If barcodeSymbol.BarPattern()(i) > 1 Then
+						If barcodeSymbol.Lines(i) > 1 Then
 							currentLeft += charWidthScale * wideToNarrowRatioValue
 						Else
 							currentLeft += charWidthScale

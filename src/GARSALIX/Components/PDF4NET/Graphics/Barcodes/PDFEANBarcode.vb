@@ -424,7 +424,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
                 Dim symbols As String = Me.GetSupplementSymbols()
                 For i As Integer = 0 To symbols.Length - 1
                     Dim symbol As DigitPattern = CType(barcodeSymbols(symbols.Chars(i)), DigitPattern)
-                    supplementWidth += symbol.GetTotalWidth(1.0F) * xDimension
+                    supplementWidth += symbol.GetWidth(1.0F) * xDimension
                 Next
                 ' The gap and right quiet zone are added only when a supplement exists. With none,
                 ' the result is 0 and the width is unchanged.
@@ -460,7 +460,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
             End If
             Dim barTop As Single = top + topQuietZone * xDimension
             If backColor IsNot Nothing Then
-                BarcodeGraphics.FillRectangle(Me.left, Me.top, actualWidth, actualHeight, backColor)
+                canvas.FillRectangle(Me.left, Me.top, actualWidth, actualHeight, backColor)
             End If
 
             actualHeight -= (topQuietZone + bottomQuietZone) * xDimension
@@ -504,7 +504,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
                     ' the guard bottoms.
                     verticalOffset = (symbolHeightDifference + fontSize / 2.0F)
                 End If
-                cellWidth = RenderDigit(symbols(i), symbolLeft, barTop + verticalOffset, yDimension - symbolHeightDifference, xDimension)
+                cellWidth = RenderSymbol(symbols(i), symbolLeft, barTop + verticalOffset, yDimension - symbolHeightDifference, xDimension)
                 symbolLeft += cellWidth
             Next
 
@@ -513,7 +513,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
             ' draw the first digit
             If (firstDigitWidth > 0) Then
                 digitAlignment = If(dataDisplayLocation = BarcodeTextLocation.AboveEmbedded, TextAlign.Top Or TextAlign.Left, TextAlign.Bottom Or TextAlign.Left)
-                BarcodeGraphics.DrawString(Me.GetFirstDigit(), Me.font, Me.left + leftQuietZone * xDimension, barTop + fontSize / 2.0F, firstDigitWidth, actualHeight - fontSize, firstDigitWidth, digitAlignment, Me.textColor, Nothing)
+                canvas.DrawText(Me.GetFirstDigit(), Me.font, Me.left + leftQuietZone * xDimension, barTop + fontSize / 2.0F, firstDigitWidth, actualHeight - fontSize, firstDigitWidth, digitAlignment, Me.textColor, Nothing)
             End If
 
             ' draw the data text
@@ -533,7 +533,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
 
                 Dim firstPart As String = barcodeText.Substring(starts, Me.groupDisplayCount)
                 textWidth = Me.font.MeasureString(firstPart)
-                BarcodeGraphics.DrawString(firstPart, Me.font, Me.left + leftQuietZone * xDimension + firstDigitWidth + spacing, barTop, groupWidth, actualHeight, textWidth, textAlignment, Me.textColor, Nothing)
+                canvas.DrawText(firstPart, Me.font, Me.left + leftQuietZone * xDimension + firstDigitWidth + spacing, barTop, groupWidth, actualHeight, textWidth, textAlignment, Me.textColor, Nothing)
 
 
                 Dim secondPart As String = barcodeText.Substring(Me.groupDisplayCount + starts)
@@ -544,7 +544,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
                 textWidth = Me.font.MeasureString(secondPart)
                 ' The second group starts after the first group, a second spacing and one more
                 ' module.
-                BarcodeGraphics.DrawString(secondPart, Me.font, Me.left + leftQuietZone * xDimension + firstDigitWidth + spacing + groupWidth + spacing + xDimension, barTop, groupWidth, actualHeight, textWidth, textAlignment, Me.textColor, Nothing)
+                canvas.DrawText(secondPart, Me.font, Me.left + leftQuietZone * xDimension + firstDigitWidth + spacing + groupWidth + spacing + xDimension, barTop, groupWidth, actualHeight, textWidth, textAlignment, Me.textColor, Nothing)
             Else
 
                 textWidth = symbolWidth * xDimension * Me.requiredLength(0) + spacing
@@ -555,7 +555,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
                 If (separateCheckDigit) Then
                     text = text.Substring(0, text.Length - 1)
                 End If
-                BarcodeGraphics.DrawString(text, Me.font, Me.left + leftQuietZone * xDimension + firstDigitWidth + 1.0F + spacing, barTop, textWidth, actualHeight, textWidth, textAlignment, Me.textColor, Nothing)
+                canvas.DrawText(text, Me.font, Me.left + leftQuietZone * xDimension + firstDigitWidth + 1.0F + spacing, barTop, textWidth, actualHeight, textWidth, textAlignment, Me.textColor, Nothing)
             End If
 
             ' draw the check digit
@@ -564,7 +564,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
                 ' zones, offset by the left quiet zone and the first digit's width.
                 Dim newWidth As Single = MyBase.GetActualWidth() - (leftQuietZone + rightQuietZone) * xDimension
                 Dim text As String = barcodeText.Substring(barcodeText.Length - 1)
-                BarcodeGraphics.DrawString(text, Me.font, Me.left + leftQuietZone * xDimension + firstDigitWidth + newWidth, barTop + fontSize / 2.0F, checkDigitWidth, actualHeight - fontSize, checkDigitWidth, textAlignment, Me.textColor, Nothing)
+                canvas.DrawText(text, Me.font, Me.left + leftQuietZone * xDimension + firstDigitWidth + newWidth, barTop + fontSize / 2.0F, checkDigitWidth, actualHeight - fontSize, checkDigitWidth, textAlignment, Me.textColor, Nothing)
             End If
             ' draw the supplement
             RenderSupplement(actualHeight - (topQuietZone + bottomQuietZone) * xDimension, fontSize)
@@ -597,7 +597,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
                 End If
                 Dim symbols As String = GetSupplementSymbols()
                 For i As Integer = 0 To symbols.Length - 1
-                    cellWidth = RenderDigit(symbols(i), symbolLeft, symbolTop, supplementYDimension, xDimension)
+                    cellWidth = RenderSymbol(symbols(i), symbolLeft, symbolTop, supplementYDimension, xDimension)
                     symbolLeft += cellWidth
                 Next
 
@@ -605,7 +605,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
                 If Me._supplementDisplayLocation <> BarcodeTextLocation.None Then
                     Dim textAlignment As TextAlign = If(_supplementDisplayLocation = BarcodeTextLocation.AboveEmbedded OrElse _supplementDisplayLocation = BarcodeTextLocation.Above, (TextAlign.Top Or TextAlign.Right), (TextAlign.Bottom Or TextAlign.Right))
                     Dim textWidth As Single = font.MeasureString(_supplement)
-                    BarcodeGraphics.DrawString(_supplement, Me.font, Me.left + Me.Width - supplementWidth, _
+                    canvas.DrawText(_supplement, Me.font, Me.left + Me.Width - supplementWidth, _
                     barTop, supplementWidth, supplementSymbolHeight, textWidth, textAlignment, _
                     Me.textColor, Nothing)
                 End If
@@ -843,13 +843,13 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
             End If
 
             If backColor IsNot Nothing Then
-                BarcodeGraphics.FillRectangle(left, top, barWidth, Height, backColor)
+                canvas.FillRectangle(left, top, barWidth, Height, backColor)
             End If
             ' Positions are relative to left; RenderDigit adds Me.left.
             Dim symbolLeft As Single = leftQuietZone * xDimension
 
             For i As Integer = 0 To symbols.Length - 1
-                Dim digitWidth As Single = Me.RenderDigit(symbols.Chars(i), symbolLeft, barTop, barHeight, xDimension)
+                Dim digitWidth As Single = Me.RenderSymbol(symbols.Chars(i), symbolLeft, barTop, barHeight, xDimension)
                 ' Each step adds the digit width plus the intercharacter gap in modules.
                 symbolLeft += digitWidth + intercharacterGapSize * xDimension
             Next
@@ -857,12 +857,12 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
             If dataDisplayLocation <> BarcodeTextLocation.None Then
                 Dim textAlignment As TextAlign = If(dataDisplayLocation = BarcodeTextLocation.Above OrElse dataDisplayLocation = BarcodeTextLocation.AboveEmbedded, (TextAlign.Top Or TextAlign.Right), (TextAlign.Bottom Or TextAlign.Right))
                 ' Text spans the full width between the quiet zones and is right-aligned.
-                BarcodeGraphics.DrawString(barcodeText, font, left, top + topQuietZone * xDimension, Width, Height - (topQuietZone + bottomQuietZone) * xDimension, textWidth, textAlignment, textColor, backColor)
+                canvas.DrawText(barcodeText, font, left, top + topQuietZone * xDimension, Width, Height - (topQuietZone + bottomQuietZone) * xDimension, textWidth, textAlignment, textColor, backColor)
             End If
         End Sub
 
         ' Renders the digit to the PDFContents stream.
-        Friend Overrides Function RenderDigit(digit As Char, symbolLeft As Single, barTop As Single, barHeight As Single, moduleWidth As Single) As Single
+        Friend Overrides Function RenderSymbol(digit As Char, symbolLeft As Single, barTop As Single, barHeight As Single, moduleWidth As Single) As Single
             Dim digitPattern As HeightModulatedDigitPattern = CType(barcodeSymbols(digit), HeightModulatedDigitPattern)
 
             Dim startLeft As Single = symbolLeft
@@ -871,29 +871,29 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
             If (digitPattern IsNot Nothing) Then
                 ' Each element is one module wide, with a one-module gap after every element
                 ' except the last. Five elements span 9 modules.
-                For i As Integer = 0 To digitPattern.Pattern().Length - 1
+                For i As Integer = 0 To digitPattern.Lines.Length - 1
                     ' Element values: 1 fills the lower half, 2 the full height, 3 the top 62.5%,
                     ' 0 the band from 37.5% to 62.5%, and 6 the bottom 62.5%. Any other value
                     ' leaves a blank module that still advances.
-                    If (digitPattern.Pattern()(i) = 1) Then
-                        BarcodeGraphics.FillRectangle(symbolLeft, barTop + barHeight / 2.0F, moduleWidth, barHeight / 2.0F, barColor)
+                    If (digitPattern.Lines(i) = 1) Then
+                        canvas.FillRectangle(symbolLeft, barTop + barHeight / 2.0F, moduleWidth, barHeight / 2.0F, barColor)
                     End If
-                    If (digitPattern.Pattern()(i) = 2) Then
-                        BarcodeGraphics.FillRectangle(symbolLeft, barTop, moduleWidth, barHeight, barColor)
+                    If (digitPattern.Lines(i) = 2) Then
+                        canvas.FillRectangle(symbolLeft, barTop, moduleWidth, barHeight, barColor)
                     End If
-                    If (digitPattern.Pattern()(i) = 3) Then
-                        BarcodeGraphics.FillRectangle(symbolLeft, barTop, moduleWidth, 0.625F * barHeight, barColor)
-                    End If
-
-                    If (digitPattern.Pattern()(i) = 0) Then
-                        BarcodeGraphics.FillRectangle(symbolLeft, barTop + 0.375F * barHeight, moduleWidth, 0.25F * barHeight, barColor)
+                    If (digitPattern.Lines(i) = 3) Then
+                        canvas.FillRectangle(symbolLeft, barTop, moduleWidth, 0.625F * barHeight, barColor)
                     End If
 
-                    If (digitPattern.Pattern()(i) = 6) Then
-                        BarcodeGraphics.FillRectangle(symbolLeft, barTop + 0.375F * barHeight, moduleWidth, 0.625F * barHeight, barColor)
+                    If (digitPattern.Lines(i) = 0) Then
+                        canvas.FillRectangle(symbolLeft, barTop + 0.375F * barHeight, moduleWidth, 0.25F * barHeight, barColor)
+                    End If
+
+                    If (digitPattern.Lines(i) = 6) Then
+                        canvas.FillRectangle(symbolLeft, barTop + 0.375F * barHeight, moduleWidth, 0.625F * barHeight, barColor)
                     End If
                     symbolLeft += moduleWidth
-                    If (i <> digitPattern.Pattern().Length - 1) Then
+                    If (i <> digitPattern.Lines.Length - 1) Then
                         symbolLeft += moduleWidth
                     End If
                 Next

@@ -76,19 +76,19 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
 
         End Sub
         ''' <summary>
-        ''' Draws one bar per symbol. Only whether the first pl() entry exceeds 1 matters, so the
+        ''' Draws one bar per symbol. Only whether the first Lines entry exceeds 1 matters, so the
         ''' wide width comes from WideToNarrowRatio, not the table's 3. Returns the bar width,
         ''' without any gap.
         ''' </summary>
-        Friend Overrides Function pdf4net_symbol00005(ByVal c As Char, ByVal x As Single, ByVal y As Single, ByVal blockHeight As Single, ByVal narrowWidth As Single) As Single
+        Friend Overrides Function RenderSymbol(ByVal c As Char, ByVal x As Single, ByVal y As Single, ByVal blockHeight As Single, ByVal narrowWidth As Single) As Single
             Dim symbol As pdf4net_symbol000051.pdf4net_symbol00002 = DirectCast(barcodeSymbols(c), pdf4net_symbol000051.pdf4net_symbol00002)
             Dim totalWidth As Single = x
             x = left + x
-            If (symbol.pl()(0) > 1) Then
-                nv.pdf4net_symbol00002(x, y, narrowWidth * wideToNarrowRatioValue, blockHeight, barColor)
+            If (symbol.Lines(0) > 1) Then
+                canvas.FillRectangle(x, y, narrowWidth * wideToNarrowRatioValue, blockHeight, barColor)
                 x = x + narrowWidth * wideToNarrowRatioValue
             Else
-                nv.pdf4net_symbol00002(x, y, narrowWidth, blockHeight, barColor)
+                canvas.FillRectangle(x, y, narrowWidth, blockHeight, barColor)
                 x = x + narrowWidth
             End If
             Return x - left - totalWidth

@@ -98,8 +98,8 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
                 Dim sum2 As Integer = 0 ' barcode columns
                 For j As Integer = 0 To data.Length - 1
                     Dim sc As pdf4net_symbol00004.d = DirectCast(barcodeSymbols(data.Chars(j)), pdf4net_symbol00004.d)
-                    sum1 += sc.pl() >> 8
-                    sum2 += sc.pl() And 255
+                    sum1 += sc.Value >> 8
+                    sum2 += sc.Value And 255
                 Next
                 'calculate offsets for passing to 2d-array
                 sum1 = sum1 Mod 6
@@ -119,15 +119,15 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
                 Dim c2 As Integer = 0
                 Dim code As Integer = 0
                 Dim factor() As Integer = New Integer() {4, 2, 1, 0}
-                For j As Integer = 0 To sc.pl().Length - 1
-                    If sc.pl()(j) = 2 Then
+                For j As Integer = 0 To sc.Lines.Length - 1
+                    If sc.Lines(j) = 2 Then
                         c1 += factor(j)
                         c2 += factor(j)
                     End If
-                    If sc.pl()(j) = 3 Then
+                    If sc.Lines(j) = 3 Then
                         c1 += factor(j)
                     End If
-                    If sc.pl()(j) = 6 Then
+                    If sc.Lines(j) = 6 Then
                         c2 += factor(j)
                     End If
                 Next

@@ -116,7 +116,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
             If dataDisplayLocation <> BarcodeTextLocation.None Then
                 Dim align As TextAlign = If((dataDisplayLocation = BarcodeTextLocation.AboveEmbedded OrElse dataDisplayLocation = BarcodeTextLocation.Above), TextAlign.BottomCenter, TextAlign.TopCenter)
                 ' Text is laid out in the area between the quiet zones.
-                canvas.FillText(text, font, left, top + topQuietZone * xDimension, barcodeWidth, actualHeight, _
+                canvas.DrawText(text, font, left, top + topQuietZone * xDimension, barcodeWidth, actualHeight, _
                    textWidth, align, Me.textColor, Me.backColor)
             End If
 

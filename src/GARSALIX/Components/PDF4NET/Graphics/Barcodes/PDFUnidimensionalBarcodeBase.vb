@@ -228,7 +228,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
                     ' Even entries are bars and odd entries are spaces, and each is a multiple of
                     ' dimension. A space only moves x forward.
                     If i Mod 2 = 0 Then 'Render Lines
-                        PDFGraphicsTools.FillRectangle(x, y, _
+                        Me.canvas.FillRectangle(x, y, _
                                                       symb.Lines(i) * dimension, height, Me.barColor)
                     End If
 
@@ -369,7 +369,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
 
             ' draw background
             If backColor IsNot Nothing Then
-                PDFGraphicsTools.FillRectangle(Me.left, Me.top, width, height, backColor)
+                Me.canvas.FillRectangle(Me.left, Me.top, width, height, backColor)
             End If
 
             ' draw barcode
@@ -418,7 +418,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
                 ' The text box spans the full barcode width, quiet zones included, and the height
                 ' between the top and bottom quiet zones. The text is therefore centred over the
                 ' whole symbol.
-                PDFGraphicsTools.DrawStringEx(barcodeData, m_font, Me.left, Me.top + topQuietZone * xDimension, _
+                Me.canvas.DrawText(barcodeData, m_font, Me.left, Me.top + topQuietZone * xDimension, _
                     barcodeWidth, height, textWidth, _align, textColor, backColor)
             End If
 
