@@ -60,6 +60,16 @@ Namespace GARSALIX.Components.PDF4NET
     End Enum
 
     ''' <summary>
+    ''' Which objects a save pass numbers and writes: all of them, only those shared between pages, or
+    ''' only the others.
+    ''' </summary>
+    Friend Enum PDFSaveMode
+        AllObjects = 0
+        SharedObjects = 1
+        NonSharedObjects = 2
+    End Enum
+
+    ''' <summary>
     ''' Specifies the Document Page Orientation
     ''' </summary>
     <ComVisible(True)> _

@@ -86,12 +86,12 @@ Namespace GARSALIX.Components.PDF4NET
 		''' <summary>
 		''' Mode 0 accepts every object whether shared or not.
 		''' </summary>
-		Friend Function ShouldAssign(mode As AssignMode) As Boolean
+		Friend Function MatchesSaveMode(mode As PDFSaveMode) As Boolean
 			If CInt(mode) = 0 Then
 				Return True
-			ElseIf mode = AssignMode.SharedObjects Then
+			ElseIf mode = PDFSaveMode.SharedObjects Then
 				Return Me.IsSharedObject
-			ElseIf mode = AssignMode.NonSharedObjects Then
+			ElseIf mode = PDFSaveMode.NonSharedObjects Then
 				Return Not Me.IsSharedObject
 			End If
 			Return False
@@ -103,6 +103,40 @@ Namespace GARSALIX.Components.PDF4NET
 		Protected Friend Overridable Sub SaveObject(doc As PDFDocument, pdfStream As Stream)
 			Me.saveSessionID = doc.GetSaveSessionID()
 		End Sub
+
+		Friend Function pdf4net_symbol00001(mode As PDFSaveMode) As Boolean
+			Return MatchesSaveMode(mode)
+		End Function
+
+		''' <summary>
+		''' The object number, under the names the callers use.
+		''' </summary>
+		Friend Function pdf4net_symbol00001() As Long
+			Return objectID
+		End Function
+
+		Friend ReadOnly Property ID() As Long
+			Get
+				Return objectID
+			End Get
+		End Property
+
+		Friend ReadOnly Property ReferenceID() As Long
+			Get
+				Return objectID
+			End Get
+		End Property
+
+		Friend Function GetObjectID() As Long
+			Return objectID
+		End Function
+
+		''' <summary>
+		''' The object number that keys the encryption of this object's strings and streams.
+		''' </summary>
+		Protected Function GetBaseObjectSecObjID() As Integer
+			Return CInt(objectID)
+		End Function
 
 		Protected Sub WriteObjectToStream(pdfStream As Stream, objectData As StringBuilder)
 			WriteObjectToStream(pdfStream, objectData.ToString())

@@ -454,6 +454,30 @@ Namespace GARSALIX.Components.PDF4NET
             Return m_Items.IndexOf(outline)
         End Function
 
+        Friend Function IsEmpty() As Boolean
+            Return m_Items.Count = 0
+        End Function
+
+        ''' <summary>
+        ''' The number of objects the bookmarks write, with their children and actions, each counted
+        ''' once in the counting session given.
+        ''' </summary>
+        Friend Function GetObjectsCount(ByVal countingSessionID As Guid) As Integer
+            Dim count As Integer = 0
+            For i As Integer = 0 To m_Items.Count - 1
+                Dim outline As PDFOutline = CType(m_Items(i), PDFOutline)
+                If Not outline._IsCounted(countingSessionID) Then
+                    outline.CountingSessionID = countingSessionID
+                    count += 1 + outline.Outlines.GetObjectsCount(countingSessionID)
+                    If outline.Action IsNot Nothing AndAlso Not outline.Action._IsCounted(countingSessionID) Then
+                        outline.Action.CountingSessionID = countingSessionID
+                        count += 1
+                    End If
+                End If
+            Next
+            Return count
+        End Function
+
         Friend Overrides Sub SaveXRefEntries(ByVal pdfStream As System.IO.Stream, ByRef lastOffset As Integer)
             For i As Integer = 0 To m_Items.Count - 1
                 CType(m_Items(i), PDFOutline).SaveXRefEntries(pdfStream, lastOffset)

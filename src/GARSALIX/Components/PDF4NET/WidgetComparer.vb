@@ -30,3 +30,16 @@ Namespace GARSALIX.Components.PDF4NET
 		#End Region
 	End Class
 End Namespace
+
+Namespace GARSALIX.Components.PDF4NET
+	''' <summary>
+	''' Orders widgets by their tab order index.
+	''' </summary>
+	Friend Class WidgetTabOrderComparer
+		Implements IComparer
+
+		Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements IComparer.Compare
+			Return DirectCast(x, PDFWidgetAnnotation).TabOrder.CompareTo(DirectCast(y, PDFWidgetAnnotation).TabOrder)
+		End Function
+	End Class
+End Namespace
