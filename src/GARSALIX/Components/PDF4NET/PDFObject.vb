@@ -9,7 +9,7 @@ Namespace GARSALIX.Components.PDF4NET
 	''' </summary>
 	<ComVisible(True)> _
 	Public MustInherit Class PDFBaseObject
-		Protected objectID As Long
+		Protected Friend objectID As Long
 		Protected saveSessionID As Integer
 		Protected assignSessionID As Integer
 		Protected firstPageID As Integer
@@ -254,6 +254,168 @@ Namespace GARSALIX.Components.PDF4NET
 			writeStringToStream(outStream, [String].Format("{0:0000000000} 00000 n " & Convert.ToChar(10), Me.inStreamOffset))
 		End Sub
 
+
+		''' <summary>
+		''' A unique name for a resource, under the names the callers use.
+		''' </summary>
+		Friend Shared Function GenerateUniqueID() As String
+			Return _NewCodeID()
+		End Function
+
+		Friend Shared Function GetUniqueID() As String
+			Return _NewCodeID()
+		End Function
+
+		Friend Shared Function GetUniqueString() As String
+			Return _NewCodeID()
+		End Function
+
+		Friend Shared Function NewObjectName() As String
+			Return _NewCodeID()
+		End Function
+
+		Friend Shared Function NextObjectNameIndex() As String
+			Return _NewCodeID()
+		End Function
+
+		Friend Property StreamPosition() As Long
+			Get
+				Return inStreamOffset
+			End Get
+			Set(value As Long)
+				inStreamOffset = value
+			End Set
+		End Property
+
+		''' <summary>
+		''' The members of the writer that numbers objects as it writes them, under the names the
+		''' classes built on PDFObject override: each saves in stream (_SaveObjectInStream), writes
+		''' the cross-reference entry (_SaveXReference), numbers (_AssignObjectCodes) or counts
+		''' (_CountRefs).
+		''' </summary>
+		Friend Overridable Function pdf4net_symbol00001(countingSessionID As Guid) As Integer
+			Return _CountRefs(countingSessionID)
+		End Function
+
+		Friend Overridable Sub pdf4net_symbol00002(ByRef objectNumber As Integer)
+			_AssignObjectCodes(objectNumber)
+		End Sub
+
+		Friend Overridable Sub ReadFormatedContent(ByRef objectNumber As Integer)
+			_AssignObjectCodes(objectNumber)
+		End Sub
+
+		Friend Overridable Sub CollectReferencedFonts(ByRef objectNumber As Integer)
+			_AssignObjectCodes(objectNumber)
+		End Sub
+
+		Friend Overridable Sub pdf4net_symbol00003(outStream As Stream, ByRef objectNumber As Integer)
+			_SaveObjectInStream(outStream, objectNumber)
+		End Sub
+
+		Friend Overloads Overridable Sub SaveObject(outStream As Stream, ByRef objectNumber As Integer)
+			_SaveObjectInStream(outStream, objectNumber)
+		End Sub
+
+		Friend Overridable Sub Save(outStream As Stream, ByRef objectNumber As Integer)
+			_SaveObjectInStream(outStream, objectNumber)
+		End Sub
+
+		Friend Overridable Sub SaveGraphic(outStream As Stream, ByRef objectNumber As Integer)
+			_SaveObjectInStream(outStream, objectNumber)
+		End Sub
+
+		Friend Overridable Sub SaveDependentObjects(outStream As Stream, ByRef objectNumber As Integer)
+			_SaveObjectInStream(outStream, objectNumber)
+		End Sub
+
+		Friend Overridable Sub SaveObjectToMemoryInternal(outStream As Stream, ByRef objectNumber As Integer)
+			_SaveObjectInStream(outStream, objectNumber)
+		End Sub
+
+		Friend Overridable Sub SavePDFObject(outStream As Stream, ByRef objectNumber As Integer)
+			_SaveObjectInStream(outStream, objectNumber)
+		End Sub
+
+		Friend Overridable Sub SaveXRefEntries(outStream As Stream, ByRef objectNumber As Integer)
+			_SaveObjectInStream(outStream, objectNumber)
+		End Sub
+
+		Friend Overridable Sub WriteFormatedContent(outStream As Stream, ByRef objectNumber As Integer)
+			_SaveObjectInStream(outStream, objectNumber)
+		End Sub
+
+		Friend Overridable Sub WriteObjectBody(outStream As Stream, ByRef objectNumber As Integer)
+			_SaveObjectInStream(outStream, objectNumber)
+		End Sub
+
+		Friend Overloads Overridable Sub WriteObjectToStream(outStream As Stream, ByRef objectNumber As Integer)
+			_SaveObjectInStream(outStream, objectNumber)
+		End Sub
+
+		Friend Overridable Sub WriteToStream(outStream As Stream, ByRef objectNumber As Integer)
+			_SaveObjectInStream(outStream, objectNumber)
+		End Sub
+
+		Friend Overridable Sub Load(outStream As Stream, ByRef objectNumber As Integer)
+			_SaveObjectInStream(outStream, objectNumber)
+		End Sub
+
+		Friend Overridable Sub PrepareForSave(outStream As Stream, ByRef objectNumber As Integer)
+			_SaveObjectInStream(outStream, objectNumber)
+		End Sub
+
+		Friend Overridable Sub pdf4net_symbol00004(outStream As Stream)
+			_SaveXReference(outStream)
+		End Sub
+
+		Friend Overridable Sub SaveXRefStream(outStream As Stream)
+			_SaveXReference(outStream)
+		End Sub
+
+		Friend Overridable Sub SaveXRefEntry(outStream As Stream)
+			_SaveXReference(outStream)
+		End Sub
+
+		Friend Overridable Sub WriteToStream(outStream As Stream)
+			_SaveXReference(outStream)
+		End Sub
+
+		Friend Overridable Sub WriteTrailer(outStream As Stream)
+			_SaveXReference(outStream)
+		End Sub
+
+		Friend Overridable Sub WriteXRefEntry(outStream As Stream)
+			_SaveXReference(outStream)
+		End Sub
+
+		Friend Overridable Sub WriteXrefToStream(outStream As Stream)
+			_SaveXReference(outStream)
+		End Sub
+
+		Friend Overridable Sub ParseFilePosition(outStream As Stream)
+			_SaveXReference(outStream)
+		End Sub
+
+		Friend Overridable Sub SaveDependentObjectsAssemblyLine(outStream As Stream)
+			_SaveXReference(outStream)
+		End Sub
+
+		Friend Overridable Sub SaveObjectToStreamInternal(outStream As Stream)
+			_SaveXReference(outStream)
+		End Sub
+
+		Friend Overridable Sub SaveReferencedResources(outStream As Stream)
+			_SaveXReference(outStream)
+		End Sub
+
+		Friend Overridable Sub WriteObjectOffset(outStream As Stream)
+			_SaveXReference(outStream)
+		End Sub
+
+		Friend Overridable Sub WriteObject(outStream As Stream)
+			_SaveXReference(outStream)
+		End Sub
 
 		Protected Friend Overridable Sub SavePDFObject(document As PDFDocument, outputStream As Stream, ByRef objID As Int32)
 			MyBase.ObjectNumber = CLng(objID)
