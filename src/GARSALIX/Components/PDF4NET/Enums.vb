@@ -387,6 +387,7 @@ Namespace GARSALIX.Components.PDF4NET.Actions
         '''ASCII string in URL encoding     
         ''' </summary>
         HTML = 0
+        URL = HTML
         ''' <summary>
         ''' Forms Data Format. Do not use this option on form fields whose normal values are
         '''constant (such as push buttons). For those fields, form submission is equivalent
@@ -660,6 +661,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
         ''' explicit deactivation specifies that the annotation does not activate on any state change, but only by another annotation.
         ''' </summary>
         ExplicitDeactivation
+        PageClosed = PageClose
     End Enum
 
     ''' <summary>
@@ -986,6 +988,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
         ''' This is the only member (0), so every default value is XML.
         ''' </summary>
         XML
+        XMLData = XML
     End Enum
 
     ''' <summary>
@@ -1013,6 +1016,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
         ''' </summary>
         Embed
         Link
+        Export = Link
     End Enum
 
     ''' <summary>
@@ -1284,6 +1288,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         ''' </summary>
         RemoveActiveWidget = 0
         RemoveAllWidgets
+        RemoveSingleWidget = RemoveActiveWidget
     End Enum
 
     ''' <summary>
@@ -1296,6 +1301,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         ''' </summary>
         RenameActiveWidget = 0
         RenameAllWidgets
+        OnlySingleField = RenameActiveWidget
     End Enum
 
     ''' <summary>
@@ -1796,6 +1802,34 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
         ''' Specifies bottom justified alignment
         ''' </summary>
         BottomJustified = 76
+        ''' <summary>
+        ''' The single flags the values above are made of, for combining with Or: Top Or Left is
+        ''' TopLeft. The Align names and the others after Justified name the same flags.
+        ''' </summary>
+        Top = 1
+        Middle = 2
+        Bottom = 4
+        Left = 8
+        Center = 16
+        Right = 32
+        Justified = 64
+        AlignTop = 1
+        AlignMiddle = 2
+        AlignBottom = 4
+        AlignLeft = 8
+        AlignCenter = 16
+        AlignRight = 32
+        AlignJustify = 64
+        TopAlign = 1
+        MiddleAlign = 2
+        MiddleVAlign = 2
+        BottomAlign = 4
+        LeftAlign = 8
+        CenterAlign = 16
+        CenterHAlign = 16
+        RightAlign = 32
+        HorizontalJustified = 64
+        Justify = 64
     End Enum
 
     ''' <summary>
@@ -1904,6 +1938,8 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
         ''' Specifies DCT compression filter
         ''' </summary>
         JPEG
+        FlateCompression = Deflate
+        JpegCompression = JPEG
     End Enum
 
     ''' <summary>
