@@ -11,7 +11,7 @@ Namespace GARSALIX.Components.PDF4NET.Actions
 	<ComVisible(True)> Public MustInherit Class PDFAction
 		Inherits PDFObject
 
-		Protected document As PDFDocument
+		Protected Friend document As PDFDocument
 		Protected annotation As Annotations.PDFAnnotation
 		Protected actionList As New ArrayList()
 
@@ -358,5 +358,82 @@ Namespace GARSALIX.Components.PDF4NET.Actions
 			Next
 			MyBase.SaveObject(doc, pdfStream)
 		End Sub
+#Region "Writing by running object number"
+
+		''' <summary>
+		''' Writes the chained actions, then takes the next object number for this action and
+		''' records where it starts. Each action overrides it to write its dictionary after this
+		''' call.
+		''' </summary>
+		Friend Overridable Sub Save(ByVal fs As Stream, ByRef eofPos As Integer)
+			For i As Integer = 0 To actionList.Count - 1
+				CType(actionList(i), PDFAction).ActionDocument = document
+				CType(actionList(i), PDFAction).Save(fs, eofPos)
+				CType(actionList(i), PDFAction).ActionDocument = Nothing
+			Next i
+			MyBase._SaveObjectInStream(fs, eofPos)
+		End Sub
+
+		''' <summary>
+		''' Writes the cross-reference entries of the chained actions and of this one, in the order
+		''' Save wrote them.
+		''' </summary>
+		Friend Overridable Sub SetPositionInFile(ByVal fs As Stream)
+			For i As Integer = 0 To actionList.Count - 1
+				CType(actionList(i), PDFAction).SetPositionInFile(fs)
+			Next i
+			MyBase._SaveXReference(fs)
+		End Sub
+
+		''' <summary>
+		''' Adds to count the objects Save writes: this action and its chained actions.
+		''' </summary>
+		Friend Overridable Sub AssignID(ByRef count As Integer)
+			For i As Integer = 0 To actionList.Count - 1
+				CType(actionList(i), PDFAction).AssignID(count)
+			Next i
+			count += 1
+		End Sub
+
+		Friend Sub writeActionToStream(ByVal fs As Stream, ByRef eofPos As Integer)
+			Save(fs, eofPos)
+		End Sub
+
+		Friend Sub Load(ByVal fs As Stream, ByRef eofPos As Integer)
+			Save(fs, eofPos)
+		End Sub
+
+		Friend Sub WriteToStream(ByVal fs As Stream, ByRef eofPos As Integer)
+			Save(fs, eofPos)
+		End Sub
+
+		Friend Sub ParseFilePosition(ByVal fs As Stream)
+			SetPositionInFile(fs)
+		End Sub
+
+		Friend Sub performCloseActions(ByVal fs As Stream)
+			SetPositionInFile(fs)
+		End Sub
+
+		Friend Sub UpdateStreamOffsets(ByVal fs As Stream)
+			SetPositionInFile(fs)
+		End Sub
+
+		Friend Sub ModifyObject(ByRef count As Integer)
+			AssignID(count)
+		End Sub
+
+		Friend Sub CalculateSize(ByRef count As Integer)
+			AssignID(count)
+		End Sub
+
+		''' <summary>
+		''' The annotation that the action belongs to, as a rendition action's /AN names it.
+		''' </summary>
+		Friend Sub SetAnnotation(ByVal annotation As Annotations.PDFAnnotation)
+			Me.annotation = annotation
+		End Sub
+
+#End Region
 	End Class
 End Namespace

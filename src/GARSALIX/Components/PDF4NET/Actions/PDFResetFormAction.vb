@@ -99,7 +99,7 @@ Public Class PDFResetFormAction
 			For i = 0 To Me._fields.Count - 1
 				' Each name is converted to a PDF string before encryption. It uses this object's
 				' number and generation 0, which matches the "0 obj" header.
-				Dim fieldName As String = Me.Document.SecurityManager.EncryptString(Me.ObjectID, 0, PDFEncodingManager.StringToPDF(Me._fields(i)))
+				Dim fieldName As String = Annotations.PDFCommon.EncryptStringIfNeeded(Me.Document.SecurityManager, CInt(Me.ObjectID), 0, PDFEncodingManager.StringToPDF(Me._fields(i)))
 				sb.AppendFormat("{0}", fieldName)
 
 				' A break follows indices 5, 10, 15 and so on, so the first line holds six names
@@ -134,7 +134,7 @@ Public Class PDFResetFormAction
 
 			Dim i As Integer
 			For i = 0 To Me._fields.Count - 1
-				Dim fieldName As String = doc.SecurityManager.EncryptString(Me.ObjectID, 0, PDFEncodingManager.StringToPDF(Me._fields(i)))
+				Dim fieldName As String = Annotations.PDFCommon.EncryptStringIfNeeded(doc.SecurityManager, CInt(Me.ObjectID), 0, PDFEncodingManager.StringToPDF(Me._fields(i)))
 				sb.AppendFormat("{0}", fieldName)
 
 				If i Mod 5 = 0 AndAlso i <> 0 Then

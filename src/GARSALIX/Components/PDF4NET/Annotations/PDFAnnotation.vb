@@ -21,7 +21,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 	Public MustInherit Class PDFAnnotation
 		Inherits PDFObject
 		Protected srcObjectID As Integer
-		Protected page As PDFPage
+		Protected Friend page As PDFPage
 
 		Protected annotationBorder As PDFAnnotationBorder
 
@@ -321,15 +321,15 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 
 		End Sub
 
-		Friend Overrides Sub ReadFormatedContent(ByRef r As Integer)
-			MyBase.ReadFormatedContent(r)
+		Friend Overrides Sub _AssignObjectCodes(ByRef r As Integer)
+			MyBase._AssignObjectCodes(r)
 		End Sub
 
-		Friend Overrides Sub WriteFormatedContent(ByVal stream As Global.System.IO.Stream, ByRef r As Integer)
-			MyBase.WriteFormatedContent(stream, r)
+		Friend Overrides Sub _SaveObjectInStream(ByVal stream As Global.System.IO.Stream, ByRef r As Integer)
+			savePDFObjectToStream(stream, r)
 		End Sub
 
-		Friend Shared Function Import(ByVal importedAnnotation As PDFImportedAnnotation, ByVal dstPage As PDFPage) As PDFAnnotation
+		Friend Shared Function FromImported(ByVal importedAnnotation As PDFImportedAnnotation, ByVal dstPage As PDFPage) As PDFAnnotation
 			Dim result As PDFAnnotation = Nothing
 
 			' The subtypes are mutually exclusive, so at most one branch sets result. Any other
@@ -753,5 +753,86 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 
 			MyBase.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
 		End Sub
+#Region "Writing by running object number"
+
+		''' <summary>
+		''' Gives the annotation its page; a popup or action saved with it refers to the same page.
+		''' </summary>
+		Friend Sub AssignPage(ByVal page As PDFPage)
+			Me.page = page
+		End Sub
+
+		''' <summary>
+		''' Takes the next object number from objectCount and records where the object starts.
+		''' Each annotation overrides it, or one of the names below, to write its dictionary after
+		''' this call and its popup or action before it.
+		''' </summary>
+		Friend Overridable Sub savePDFObjectToStream(ByVal fileStream As Global.System.IO.Stream, ByRef objectCount As Integer)
+			MyBase._SaveObjectInStream(fileStream, objectCount)
+		End Sub
+
+		''' <summary>
+		''' Writes the cross-reference entry of the annotation.
+		''' </summary>
+		Friend Overridable Sub saveOffsetsToFile(ByVal fileStream As Global.System.IO.Stream)
+			MyBase._SaveXReference(fileStream)
+		End Sub
+
+		''' <summary>
+		''' Adds the objects that the annotation writes to count: one for itself.
+		''' </summary>
+		Friend Overridable Sub IncrementObjectCount(ByRef count As Integer)
+			count += 1
+		End Sub
+
+		Friend Overridable Sub writeAnnotationToStream(ByVal pdfStream As Global.System.IO.Stream, ByRef objCount As Integer)
+			savePDFObjectToStream(pdfStream, objCount)
+		End Sub
+
+		Friend Overridable Sub WriteObjectToPageContent(ByVal outputStream As Global.System.IO.Stream, ByRef objID As Integer)
+			savePDFObjectToStream(outputStream, objID)
+		End Sub
+
+		Friend Overridable Sub ConstructObject(ByVal stream As Global.System.IO.Stream, ByRef annotationObjectsCount As Integer)
+			savePDFObjectToStream(stream, annotationObjectsCount)
+		End Sub
+
+		Friend Overridable Sub WriteToStream(ByVal objectStream As Global.System.IO.Stream, ByRef xrefOffset As Integer)
+			savePDFObjectToStream(objectStream, xrefOffset)
+		End Sub
+
+		Friend Overridable Sub writeStream(ByVal outputStream As Global.System.IO.Stream, ByRef objID As Integer)
+			savePDFObjectToStream(outputStream, objID)
+		End Sub
+
+		Friend Overridable Sub Serialize(ByVal stream As Global.System.IO.Stream, ByRef offset As Integer)
+			savePDFObjectToStream(stream, offset)
+		End Sub
+
+		Friend Overridable Sub Serialize(ByVal stream As Global.System.IO.Stream)
+			saveOffsetsToFile(stream)
+		End Sub
+
+		Friend Overridable Sub performCloseActions(ByVal pdfStream As Global.System.IO.Stream)
+			saveOffsetsToFile(pdfStream)
+		End Sub
+
+		Friend Overridable Sub UpdateStreamOffsets(ByVal objectStream As Global.System.IO.Stream)
+			saveOffsetsToFile(objectStream)
+		End Sub
+
+		Friend Overridable Sub assignObject(ByVal outputStream As Global.System.IO.Stream)
+			saveOffsetsToFile(outputStream)
+		End Sub
+
+		Friend Overridable Sub ModifyObject(ByRef objCount As Integer)
+			IncrementObjectCount(objCount)
+		End Sub
+
+		Friend Overridable Sub CalculateSize(ByRef length As Integer)
+			IncrementObjectCount(length)
+		End Sub
+
+#End Region
 	End Class
 End Namespace

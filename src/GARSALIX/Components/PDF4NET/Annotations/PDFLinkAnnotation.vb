@@ -75,12 +75,12 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             If Not Me.action Is Nothing Then
                 ' RelatedDocument is set only while the action writes itself and is reset to
                 ' Nothing right after, so the action holds no document reference between saves.
-                action.RelatedDocument = objectFather.document
+                action.ActionDocument = page.Document
                 If TypeOf Me.action Is PDFGoToAction Then
-                    CType(action, PDFGoToAction).destListDuplicatesPos = -2
+                    CType(action, PDFGoToAction).NPageIndex = -2
                 End If
                 action.writeActionToStream(pdfStream, objCount)
-                action.RelatedDocument = Nothing
+                action.ActionDocument = Nothing
             End If
             MyBase.writeAnnotationToStream(pdfStream, objCount)
 

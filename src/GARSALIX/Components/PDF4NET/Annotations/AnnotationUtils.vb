@@ -1,0 +1,287 @@
+Imports System.IO
+Imports System.Text
+Imports GARSALIX.Components.PDF4NET.Graphics.Shapes
+Imports GARSALIX.Components.PDF4NET.Security
+Imports GARSALIX.Components.PDF4NET.Util
+
+Namespace GARSALIX.Components.PDF4NET.Annotations
+
+	''' <summary>
+	''' The string, date and rectangle helpers that the annotation and action classes call, under
+	''' the names each of them uses. Text is encoded by PdfCore.PdfUtils, rectangles are mapped by
+	''' PDFUtil, and a string is written as a hex string, encrypted under its object when the
+	''' document has a security manager.
+	''' </summary>
+	Friend Class PDFCommon
+
+		''' <summary>
+		''' The bytes as a PDF hex string, encrypted with the object's key when securityManager is
+		''' set. Example: "AB" with no security manager gives &lt;4142&gt;.
+		''' </summary>
+		Friend Shared Function EncryptStringIfNeeded(ByVal securityManager As PDFSecurityManager, ByVal objectNumber As Integer, ByVal generation As Integer, ByVal data As Byte()) As String
+			If securityManager IsNot Nothing Then
+				data = securityManager.encryptData(data, objectNumber, generation)
+			End If
+			Return PdfCore.PdfUtils.ToHexLiteral(data)
+		End Function
+
+		''' <summary>
+		''' Windows-1252 bytes, or FE FF and UTF-16BE when a character is above 255.
+		''' </summary>
+		Friend Shared Function EncodeText(ByVal text As String) As Byte()
+			Return PdfCore.PdfUtils.EncodeText(text)
+		End Function
+
+		''' <summary>
+		''' One windows-1252 byte per character, for text that needs no Unicode.
+		''' </summary>
+		Friend Shared Function AnsiBytes(ByVal text As String) As Byte()
+			Return Encoding.GetEncoding("windows-1252").GetBytes(text)
+		End Function
+
+		Friend Shared Function AdjustRotation(ByVal rect As RectangleF, ByVal page As PDFPage, ByVal rotation As Integer) As PDFRect
+			Return PDFUtil.MapRectangle(rect, page, rotation)
+		End Function
+
+		Friend Shared Function IsNullOrEmpty(ByVal text As String) As Boolean
+			Return String.IsNullOrEmpty(text)
+		End Function
+	End Class
+
+	''' <summary>
+	''' The date form of PDF: D:YYYYMMDDHHmmSS with the local offset.
+	''' </summary>
+	Friend Class PDFDateOperations
+		Friend Shared Shadows Function ToString(ByVal value As DateTime) As String
+			Return PdfCore.PdfUtils.FormatPdfDate(value)
+		End Function
+	End Class
+
+	Friend Class PDFDateConverter
+		Friend Shared Function ConvertDateTime(ByVal value As DateTime) As String
+			Return PdfCore.PdfUtils.FormatPdfDate(value)
+		End Function
+	End Class
+
+	Friend Class PDFUtils
+		Friend Shared Function checkPDFStringSpecialChar(ByVal securityManager As PDFSecurityManager, ByVal objectNumber As Long, ByVal generation As Integer, ByVal data As Byte()) As String
+			Return PDFCommon.EncryptStringIfNeeded(securityManager, CInt(objectNumber), generation, data)
+		End Function
+
+		Friend Shared Function checkStringUnicode(ByVal text As String) As Boolean
+			Return PdfCore.PdfUtils.IsUnicode(text)
+		End Function
+
+		Friend Shared Function toByteAddedFE(ByVal text As String) As Byte()
+			Return PDFCommon.AnsiBytes(text)
+		End Function
+
+		Friend Shared Function getPDFTextBytes(ByVal text As String) As Byte()
+			Return PdfCore.PdfUtils.EncodeText(text)
+		End Function
+
+		Friend Shared Function getDatePDFFormat(ByVal value As DateTime) As String
+			Return PdfCore.PdfUtils.FormatPdfDate(value)
+		End Function
+
+		Friend Shared Function MapRectToAnnotation(ByVal rect As RectangleF, ByVal page As PDFPage, ByVal rotation As Integer) As PDFRect
+			Return PDFUtil.MapRectangle(rect, page, rotation)
+		End Function
+
+		Friend Shared Function MapPointToAnnotation(ByVal point As PointF, ByVal page As PDFPage) As PointF
+			Return PDFUtil.MapPoint(point, page)
+		End Function
+	End Class
+
+	Friend Class UtilMethods
+		Friend Shared Function EncryptString(ByVal securityManager As PDFSecurityManager, ByVal objectNumber As Integer, ByVal generation As Integer, ByVal data As Byte()) As String
+			Return PDFCommon.EncryptStringIfNeeded(securityManager, objectNumber, generation, data)
+		End Function
+
+		Friend Shared Function NeedUnicode(ByVal text As String) As Boolean
+			Return PdfCore.PdfUtils.IsUnicode(text)
+		End Function
+
+		Friend Shared Function EncodeData(ByVal text As String) As Byte()
+			Return PDFCommon.AnsiBytes(text)
+		End Function
+
+		Friend Shared Function EncodeTextData(ByVal text As String) As Byte()
+			Return PdfCore.PdfUtils.EncodeText(text)
+		End Function
+
+		''' <summary>
+		''' The text of a PDF name without its slash, delimiters and spaces written as #xx.
+		''' </summary>
+		Friend Shared Function EncodeName(ByVal name As String) As String
+			Return PDFUtil.ToPDFString(name)
+		End Function
+
+		Friend Shared Function ConvertRectangle(ByVal rect As RectangleF, ByVal page As PDFPage, ByVal rotation As Integer) As PDFRect
+			Return PDFUtil.MapRectangle(rect, page, rotation)
+		End Function
+	End Class
+
+	Friend Class PdfObjectsTool
+		Friend Shared Function GetEncryptedString(ByVal securityManager As PDFSecurityManager, ByVal objectNumber As Integer, ByVal generation As Integer, ByVal data As Byte()) As String
+			Return PDFCommon.EncryptStringIfNeeded(securityManager, objectNumber, generation, data)
+		End Function
+
+		Friend Shared Function GetEncryptedTextString(ByVal securityManager As PDFSecurityManager, ByVal objectNumber As Integer, ByVal generation As Integer, ByVal data As Byte()) As String
+			Return PDFCommon.EncryptStringIfNeeded(securityManager, objectNumber, generation, data)
+		End Function
+
+		Friend Shared Function StringToByteArray(ByVal text As String) As Byte()
+			Return PdfCore.PdfUtils.EncodeText(text)
+		End Function
+
+		Friend Shared Function GetRectangleValue(ByVal rect As RectangleF, ByVal page As PDFPage, ByVal rotation As Integer) As PDFRect
+			Return PDFUtil.MapRectangle(rect, page, rotation)
+		End Function
+	End Class
+
+	Friend Class PdfTextTool
+		Friend Shared Function TextToByteArray(ByVal text As String) As Byte()
+			Return PdfCore.PdfUtils.EncodeText(text)
+		End Function
+
+		Friend Shared Function FormatDate(ByVal value As DateTime) As String
+			Return PdfCore.PdfUtils.FormatPdfDate(value)
+		End Function
+	End Class
+
+	''' <summary>
+	''' Line break written between the entries of an annotation dictionary.
+	''' </summary>
+	Friend Module AnnotationConstants
+		Friend Const constNewLine As String = vbLf
+	End Module
+
+End Namespace
+
+Namespace GARSALIX.Components.PDF4NET.Util
+
+	''' <summary>
+	''' The members that the free text, line, link and markup annotations call on PDFUtil.
+	''' </summary>
+	Partial Friend Class PDFUtil
+
+		Friend Shared Function IsUnicode(ByVal text As String) As Boolean
+			Return PdfCore.PdfUtils.IsUnicode(text)
+		End Function
+
+		Friend Shared Function IsNothing(ByVal text As String) As Boolean
+			Return String.IsNullOrEmpty(text)
+		End Function
+
+		Friend Shared Function EncodeTextString(ByVal text As String) As Byte()
+			Return PdfCore.PdfUtils.EncodeText(text)
+		End Function
+
+		''' <summary>
+		''' One windows-1252 byte per character; the hex form of the string needs no escapes.
+		''' </summary>
+		Friend Shared Function EscapeString(ByVal text As String) As Byte()
+			Return Encoding.GetEncoding("windows-1252").GetBytes(text)
+		End Function
+
+		Friend Shared Function EscapedStringToPDFString(ByVal securityManager As GARSALIX.Components.PDF4NET.Security.PDFSecurityManager, ByVal objectNumber As Long, ByVal generation As Integer, ByVal data As Byte()) As String
+			Return GARSALIX.Components.PDF4NET.Annotations.PDFCommon.EncryptStringIfNeeded(securityManager, CInt(objectNumber), generation, data)
+		End Function
+
+		Friend Shared Function EscapedTextToPDFString(ByVal securityManager As GARSALIX.Components.PDF4NET.Security.PDFSecurityManager, ByVal objectNumber As Long, ByVal generation As Integer, ByVal data As Byte()) As String
+			Return GARSALIX.Components.PDF4NET.Annotations.PDFCommon.EncryptStringIfNeeded(securityManager, CInt(objectNumber), generation, data)
+		End Function
+
+		Friend Shared Function GetRect(ByVal rect As RectangleF, ByVal page As PDFPage, ByVal rotation As Integer) As GARSALIX.Components.PDF4NET.Graphics.Shapes.PDFRect
+			Return MapRectangle(rect, page, rotation)
+		End Function
+	End Class
+
+End Namespace
+
+Namespace GARSALIX.Components.PDF4NET.IO
+
+	''' <summary>
+	''' Text helpers of the free text and line annotations.
+	''' </summary>
+	Friend Class PDFTextUtil
+		Friend Shared Function EscapeText(ByVal text As String) As Byte()
+			Return PdfCore.PdfUtils.EncodeText(text)
+		End Function
+
+		Friend Shared Function FormatDate(ByVal value As DateTime) As String
+			Return PdfCore.PdfUtils.FormatPdfDate(value)
+		End Function
+	End Class
+
+	''' <summary>
+	''' Text to the bytes of a PDF string, for the URI, submit and reset form actions.
+	''' </summary>
+	Friend Class PDFEncodingManager
+		Friend Shared Function StringToPDF(ByVal text As String) As Byte()
+			Return Encoding.GetEncoding("windows-1252").GetBytes(text)
+		End Function
+
+		Friend Shared Function UnicodeToPDF(ByVal text As String) As Byte()
+			Return PdfCore.PdfUtils.EncodeText(text)
+		End Function
+	End Class
+
+End Namespace
+
+Namespace PDF4NET.Security
+
+	''' <summary>
+	''' String encryption of the hide, launch and remote go-to actions.
+	''' </summary>
+	Friend Class RC4Encryptor
+		Friend Shared Function EncryptText(ByVal securityManager As GARSALIX.Components.PDF4NET.Security.PDFSecurityManager, ByVal objectNumber As Integer, ByVal generation As Integer, ByVal data As Byte()) As String
+			Return GARSALIX.Components.PDF4NET.Annotations.PDFCommon.EncryptStringIfNeeded(securityManager, objectNumber, generation, data)
+		End Function
+
+		Friend Shared Function ToAnsi(ByVal text As String) As Byte()
+			Return Encoding.GetEncoding("windows-1252").GetBytes(text)
+		End Function
+	End Class
+
+End Namespace
+
+Namespace pdf4net
+
+	''' <summary>
+	''' Helpers of the movie and popup annotations.
+	''' </summary>
+	Friend Class Helpers
+		Friend Shared Function ConvertStringToString(ByVal securityManager As GARSALIX.Components.PDF4NET.Security.PDFSecurityManager, ByVal objectNumber As Integer, ByVal generation As Integer, ByVal data As Byte()) As String
+			Return GARSALIX.Components.PDF4NET.Annotations.PDFCommon.EncryptStringIfNeeded(securityManager, objectNumber, generation, data)
+		End Function
+
+		Friend Shared Function IsUnicode(ByVal text As String) As Boolean
+			Return PdfCore.PdfUtils.IsUnicode(text)
+		End Function
+
+		Friend Shared Function GetBytesFromStringLiteral(ByVal text As String) As Byte()
+			Return Encoding.GetEncoding("windows-1252").GetBytes(text)
+		End Function
+
+		Friend Shared Function TranslateRectangle(ByVal rect As RectangleF, ByVal page As GARSALIX.Components.PDF4NET.PDFPage, ByVal rotation As Integer) As GARSALIX.Components.PDF4NET.Graphics.Shapes.PDFRect
+			Return GARSALIX.Components.PDF4NET.Util.PDFUtil.MapRectangle(rect, page, rotation)
+		End Function
+
+		Friend Shared Sub WriteString(ByVal stream As Stream, ByVal text As String, ByVal encoding As Encoding)
+			GARSALIX.Components.PDF4NET.Util.PDFUtil.WriteToStream(stream, text, encoding)
+		End Sub
+	End Class
+
+End Namespace
+
+Namespace PdfStreams
+
+	Friend Class PDFDateHelper
+		Friend Shared Function PDFDateStringFromDate(ByVal value As DateTime) As String
+			Return PdfCore.PdfUtils.FormatPdfDate(value)
+		End Function
+	End Class
+
+End Namespace
