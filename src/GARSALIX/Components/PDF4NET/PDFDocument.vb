@@ -412,7 +412,7 @@ Namespace GARSALIX.Components.PDF4NET
             Return result
         End Function
 
-        Private Sub CollectFields(ByVal items As ArrayList, ByVal page As PDFPage, ByVal result As ArrayList)
+        Friend Shared Sub CollectFields(ByVal items As ArrayList, ByVal page As PDFPage, ByVal result As ArrayList)
             For Each item As Object In items
                 Dim field As PDFField = TryCast(item, PDFField)
                 If field Is Nothing Then Continue For

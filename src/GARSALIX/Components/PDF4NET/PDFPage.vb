@@ -1425,7 +1425,7 @@ Namespace GARSALIX.Components.PDF4NET
             resourceDictionaryID = CInt(pdfObjectID)
             pdfObjectID = pdfObjectID + 1
 
-            Me.AssignIDToResources(saveSessionID, pdfObjectID, assignMode, saveMode)
+            Me.AssignIDToResourceObjects(saveSessionID, pdfObjectID, assignMode, saveMode)
             Me.AssignIDToContentStreams(saveSessionID, pdfObjectID, assignMode)
 
             If Not converter Is Nothing Then
@@ -1639,7 +1639,7 @@ Namespace GARSALIX.Components.PDF4NET
             End If
 
             SaveResourceDictionaryObject(doc, pdfStream)
-            Me.SaveResources(doc, pdfStream, saveMode)
+            Me.SaveObjects(doc, pdfStream, saveMode)
             Me.SaveContentStreams(doc, pdfStream)
 
             If Not converter Is Nothing Then
@@ -1936,6 +1936,181 @@ Namespace GARSALIX.Components.PDF4NET
         End Function
 
 #End Region 'Methods
+
+#Region " Members under the names their callers use "
+
+        Protected m_NextCreationOrderIndex As Integer = 0
+        Protected m_XObjects As New ArrayList
+
+        ''' <summary>
+        ''' The creation order the next field added to the page takes.
+        ''' </summary>
+        Friend Property NextCreationOrderIndex() As Integer
+            Get
+                Return m_NextCreationOrderIndex
+            End Get
+            Set(ByVal Value As Integer)
+                m_NextCreationOrderIndex = Value
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' The form XObjects drawn on the page.
+        ''' </summary>
+        Friend ReadOnly Property pdfXObjects() As ArrayList
+            Get
+                Return m_XObjects
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' The color space of the owner document, RGB for a page without one.
+        ''' </summary>
+        Friend ReadOnly Property ColorSpace() As GARSALIX.Components.PDF4NET.ColorSpace
+            Get
+                If ownerDocument Is Nothing Then Return GARSALIX.Components.PDF4NET.ColorSpace.RGB
+                Return ownerDocument.ColorSpace
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' The page's object number.
+        ''' </summary>
+        Friend ReadOnly Property PDFObjectID() As Long
+            Get
+                Return objectID
+            End Get
+        End Property
+
+        Friend ReadOnly Property ObjectIdentifier() As Long
+            Get
+                Return objectID
+            End Get
+        End Property
+
+        Friend Function GetObjID() As Long
+            Return objectID
+        End Function
+
+        ''' <summary>
+        ''' A vertical length in the page's logical unit, in PDF points.
+        ''' </summary>
+        Friend Function ToPDFUnitY(ByVal value As Single) As Single
+            Return m_LogicalUnit.ToPDFUnitY(value)
+        End Function
+
+        ''' <summary>
+        ''' The terminal fields of a page that belongs to no document yet.
+        ''' </summary>
+        Friend Function GetFields() As ArrayList
+            Dim result As New ArrayList
+            PDFDocument.CollectFields(m_Fields.RootFields, Nothing, result)
+            Return result
+        End Function
+
+        Friend Function GetField(ByVal name As String) As PDFField
+            For Each field As PDFField In GetFields()
+                If field.Name = name Then Return field
+            Next
+            Return Nothing
+        End Function
+
+        Friend Function GetFieldAtLocation(ByVal bounds As RectangleF) As PDFField
+            Return GetFieldAt(bounds)
+        End Function
+
+        ''' <summary>
+        ''' Converts the page's imported annotations again, after the form data they show changed.
+        ''' </summary>
+        Friend Sub ForceUpdateVersion()
+            ImportAnnotations()
+        End Sub
+
+        ''' <summary>
+        ''' Takes the separation a layer or imported content brings as the page's own.
+        ''' </summary>
+        Friend Sub RegisterSeparation(ByVal separation As PDFFile.PDFSeparationInfo)
+            If separation IsNot Nothing Then separationInfo = separation
+        End Sub
+
+        ''' <summary>
+        ''' Releases the page; classes built on the page release their own parts and then call this.
+        ''' </summary>
+        Friend Overridable Sub Clear()
+            ReleaseResources()
+        End Sub
+
+        Friend Overridable Function CombinePDFDictionaryEntries(ByVal entries As String, ByVal resourceKey As String) As String
+            Return MergeResources(entries, resourceKey)
+        End Function
+
+        ''' <summary>
+        ''' Numbers the page's resources; classes built on the page number their own first.
+        ''' </summary>
+        Friend Overridable Sub AssignIDToResourceObjects(ByVal saveSessionID As Integer, ByRef pdfObjectID As Long, ByVal assignMode As Integer, ByVal objectMode As PDFSaveMode)
+            AssignIDToResources(saveSessionID, pdfObjectID, assignMode, objectMode)
+        End Sub
+
+        ''' <summary>
+        ''' Writes the page's resources; classes built on the page write their own first.
+        ''' </summary>
+        Friend Overridable Sub SaveObjects(ByVal doc As PDFDocument, ByVal pdfStream As Stream, ByVal saveMode As PDFSaveMode)
+            SaveResources(doc, pdfStream, saveMode)
+        End Sub
+
+        ''' <summary>
+        ''' Numbers the fonts and images of the page's canvas and layers in the stream-order writer.
+        ''' </summary>
+        Friend Overridable Sub AssignIDToFontsAndImagesObjects(ByVal objID As Integer)
+            m_Canvas.AssignIDToImagesAndFontsObjects(objID)
+            m_Canvas.Layers.AssignIDToImagesAndFontsObjects(objID)
+        End Sub
+
+        ''' <summary>
+        ''' The stream-order writer's save of the page and its resource dictionary.
+        ''' </summary>
+        Friend Overridable Sub SavePageAndResources(ByVal outputStream As Stream, ByRef objID As Integer)
+            SavePDFObject(ownerDocument, outputStream, objID)
+        End Sub
+
+        Friend Overrides Sub pdf4net_symbol00003(ByVal outStream As Stream, ByRef objectNumber As Integer)
+            SavePageAndResources(outStream, objectNumber)
+        End Sub
+
+        Friend Overrides Sub pdf4net_symbol00004(ByVal outStream As Stream)
+            SaveXRef(outStream)
+        End Sub
+
+        ''' <summary>
+        ''' The page's separation info (obfuscated name of PageSeparationInfo).
+        ''' </summary>
+        Friend Shadows Function pdf4net_symbol00001() As PDFFile.PDFSeparationInfo
+            Return separationInfo
+        End Function
+
+        ''' <summary>
+        ''' The page's imported annotations that are written as imported.
+        ''' </summary>
+        Friend Function pdf4net_symbol000011() As ArrayList
+            Return rawAnnotations
+        End Function
+
+        Friend Sub pdf4net_symbol00002(ByVal index As Integer)
+            m_PageIndex = index
+        End Sub
+
+        ''' <summary>
+        ''' Draws the page number, once the page knows its index.
+        ''' </summary>
+        Friend Sub efq()
+            DrawPageNumber()
+        End Sub
+
+        Friend Sub pdf4net_symbol00005()
+            Clear()
+        End Sub
+
+#End Region
 
     End Class
 

@@ -121,6 +121,13 @@ Namespace GARSALIX.Components.PDF4NET
         End Sub
 
         ''' <summary>
+        ''' Puts the page into the list at index; the document calls this when a page joins it.
+        ''' </summary>
+        Friend Sub AddPage(ByVal index As Integer, ByVal page As PDFPage)
+            pdf4net_symbol00001(index, page)
+        End Sub
+
+        ''' <summary>
         ''' Adds the given page at the end of the page collection.
         ''' </summary>
         ''' <param name="page">The page to add</param>
@@ -261,7 +268,7 @@ Namespace GARSALIX.Components.PDF4NET
                 ' Sorting an array copy leaves page.Annotations in its stored order. Every
                 ' annotation pass sorts with the same comparer, so all passes visit the
                 ' annotations in the same order.
-                Array.Sort(annots, New pdf4net_symbol000011.pdf4net_symbol00008)
+                Array.Sort(annots, New PdfMarkup.PdfMarkupComparer)
                 For Each pa As PDFAnnotation In annots
                     pa.pdf4net_symbol00002(objectId)
                 Next
@@ -285,7 +292,7 @@ Namespace GARSALIX.Components.PDF4NET
             Do While i < m_pagesArray.Count
                 Dim page As PDFPage = CType(m_pagesArray(i), PDFPage)
                 Dim annots() As PDFAnnotation = CType(page.Annotations.pdf4net_symbol00001().ToArray(GetType(PDFAnnotation)), PDFAnnotation())
-                Array.Sort(annots, New pdf4net_symbol000011.pdf4net_symbol00008)
+                Array.Sort(annots, New PdfMarkup.PdfMarkupComparer)
                 Dim j As Integer = 0
                 Do While j < annots.Length
                     Dim annot As PDFAnnotation = annots(j)
@@ -303,7 +310,7 @@ Namespace GARSALIX.Components.PDF4NET
             Do While i < m_pagesArray.Count
                 Dim page As PDFPage = CType(m_pagesArray(i), PDFPage)
                 Dim annots() As PDFAnnotation = CType(page.Annotations.pdf4net_symbol00001().ToArray(GetType(PDFAnnotation)), PDFAnnotation())
-                Array.Sort(annots, New pdf4net_symbol000011.pdf4net_symbol00008)
+                Array.Sort(annots, New PdfMarkup.PdfMarkupComparer)
                 Dim j As Integer = 0
                 Do While j < annots.Length
                     Dim annot As PDFAnnotation = annots(j)
@@ -681,7 +688,7 @@ Namespace GARSALIX.Components.PDF4NET
                 ' Unlike the annotation passes, this sorts the page's own list in place.
                 ' pdf4net_symbol000031 walks the same list without sorting it.
                 If page.pdf4net_symbol000011() IsNot Nothing Then
-                    Dim sorter2 As New pdf4net_symbol00001.pdf4net_symbol00010()
+                    Dim sorter2 As New pdf4net_symbol00001.ParentFirstComparer()
                     page.pdf4net_symbol000011().Sort(sorter2)
                     Dim co As Integer = 0
                     Do While co < page.pdf4net_symbol000011().Count
@@ -717,9 +724,9 @@ Namespace GARSALIX.Components.PDF4NET
                         If annot.Font IsNot Nothing Then
                             ' An appearance object still held in the document's list is detached
                             ' from the document and removed from that list first.
-                            If annot.pdf4net_symbol00001() IsNot Nothing AndAlso page.Document.pdf4net_symbol00004().IndexOf(annot.pdf4net_symbol00001().pdf4net_symbol00001()) <> -1 Then
+                            If annot.pdf4net_symbol00001() IsNot Nothing AndAlso page.Document.pdfFormObjects.IndexOf(annot.pdf4net_symbol00001().pdf4net_symbol00001()) <> -1 Then
                                 annot.pdf4net_symbol00001().pdf4net_symbol00001().pdf4net_symbol00001(CType(Nothing, PDFDocument))
-                                page.Document.pdf4net_symbol00004().Remove(annot.pdf4net_symbol00001().pdf4net_symbol00001())
+                                page.Document.pdfFormObjects.Remove(annot.pdf4net_symbol00001().pdf4net_symbol00001())
                             End If
                             ' A new appearance is built when there is none, or when its canvas has
                             ' no content object. Otherwise the existing one is only resized.
@@ -811,8 +818,8 @@ Namespace GARSALIX.Components.PDF4NET
 
                 If page.pdf4net_symbol000011() IsNot Nothing Then
                     For j As Integer = 0 To page.pdf4net_symbol000011().Count - 1
-                        If TypeOf page.pdf4net_symbol000011()(j) Is pdf4net_symbol00010.pdf4net_symbol00008 Then
-                            Dim better As pdf4net_symbol00010.pdf4net_symbol00008 = CType(page.pdf4net_symbol000011().Item(j), pdf4net_symbol00010.pdf4net_symbol00008)
+                        If TypeOf page.pdf4net_symbol000011()(j) Is pdf4net_symbol00010.PDFImportedAnnotation Then
+                            Dim better As pdf4net_symbol00010.PDFImportedAnnotation = CType(page.pdf4net_symbol000011().Item(j), pdf4net_symbol00010.PDFImportedAnnotation)
                             If better.pdf4net_symbol00001() IsNot Nothing Then
                                 Dim clouserObject3 As Long = CType(better, PDFBaseObject).pdf4net_symbol00001()
                                 ' The offset is the digit count of this object's own number plus

@@ -207,7 +207,7 @@ Namespace GARSALIX.Components.PDF4NET.Security
 
         Private encryptionKey As Byte()
         Private cfn As Integer
-        Private hasher As pdf4net_symbol000021.pdf4net_symbol000021
+        Private hasher As pdf4net_symbol000021.Md5Hash
 
 #End Region
 
@@ -234,7 +234,7 @@ Namespace GARSALIX.Components.PDF4NET.Security
         End Sub
 
         Friend Sub CreateRTO(ByVal o1 As Byte())
-            hasher = New pdf4net_symbol000021.pdf4net_symbol000021()
+            hasher = New pdf4net_symbol000021.Md5Hash()
             generateKey()
             CreateRTU(o1)
             CreateRTIDAndEFK()
@@ -291,16 +291,16 @@ Namespace GARSALIX.Components.PDF4NET.Security
                 ms.WriteByte(&HFF)
                 ms.WriteByte(&HFF)
             End If
-            Dim hash As Byte() = Me.hasher.pdf4net_symbol000011(ms.ToArray())
+            Dim hash As Byte() = Me.hasher.ComputeHash(ms.ToArray())
             Array.Copy(hash, 0, Me.encryptionKey, 0, Me.encryptionKey.Length)
 
             If fKeySize = EncryptionKeySize.Use128BitKey OrElse Revision = 3 Then
                 ' For 128-bit keys (or revision 3) hash the key 50 more times
-                Me.hasher.pdf4net_symbol00001()
+                Me.hasher.Initialize()
 
                 For i As Integer = 0 To 49
-                    Array.Copy(Me.hasher.pdf4net_symbol000011(Me.encryptionKey), 0, Me.encryptionKey, 0, Me.encryptionKey.Length)
-                    Me.hasher.pdf4net_symbol00001()
+                    Array.Copy(Me.hasher.ComputeHash(Me.encryptionKey), 0, Me.encryptionKey, 0, Me.encryptionKey.Length)
+                    Me.hasher.Initialize()
                 Next i
 
             End If
@@ -309,12 +309,12 @@ Namespace GARSALIX.Components.PDF4NET.Security
         Private Sub CreateRTU(ByVal o1 As Byte())
             If o1 Is Nothing Then
                 ' calculate the O value from the owner password
-                Dim m_RTOValue As Byte() = Me.hasher.pdf4net_symbol000011(Me.tmpO)
+                Dim m_RTOValue As Byte() = Me.hasher.ComputeHash(Me.tmpO)
 
                 If Me.fKeySize = EncryptionKeySize.Use128BitKey OrElse Revision = 3 Then
                     Dim i As Integer = 0
                     Do While i < 50
-                        m_RTOValue = Me.hasher.pdf4net_symbol000011(m_RTOValue)
+                        m_RTOValue = Me.hasher.ComputeHash(m_RTOValue)
                         i += 1
                     Loop
                 End If
@@ -352,7 +352,7 @@ Namespace GARSALIX.Components.PDF4NET.Security
                 helper.Write(Me.padBytes, 0, Me.padBytes.Length)
                 helper.Write(Me.RTID, 0, Me.RTID.Length)
 
-                Dim rtukey As Byte() = Me.hasher.pdf4net_symbol000011(helper.ToArray())
+                Dim rtukey As Byte() = Me.hasher.ComputeHash(helper.ToArray())
                 Array.Copy(rtukey, 0, Me.RTU, 0, 16)
 
                 ' Encrypt the U value using the encryption key
@@ -402,7 +402,7 @@ Namespace GARSALIX.Components.PDF4NET.Security
                 AesCompKey.Write(salt, 0, salt.Length)
             End If
 
-            Dim hash As Byte() = hasher.pdf4net_symbol000011(AesCompKey.ToArray())
+            Dim hash As Byte() = hasher.ComputeHash(AesCompKey.ToArray())
             Dim result As Byte() = New Byte((cfn) - 1) {}
             Array.Copy(hash, 0, result, 0, cfn)
 
@@ -461,14 +461,14 @@ Namespace GARSALIX.Components.PDF4NET.Security
         End Function
 
         Friend Function CompareOwnerPassword(ByVal inpOwnerPassword As Byte(), ByVal o1 As Byte()) As Boolean
-            Me.hasher = New pdf4net_symbol000021.pdf4net_symbol000021()
+            Me.hasher = New pdf4net_symbol000021.Md5Hash()
 
             generateKey()
-            Dim doPassDHash As Byte() = Me.hasher.pdf4net_symbol000011(Me.tmpO)
+            Dim doPassDHash As Byte() = Me.hasher.ComputeHash(Me.tmpO)
             Dim i As Integer
             If fKeySize = EncryptionKeySize.Use128BitKey OrElse Revision = 3 Then
                 For i = 0 To 49
-                    doPassDHash = hasher.pdf4net_symbol000011(doPassDHash)
+                    doPassDHash = hasher.ComputeHash(doPassDHash)
                 Next
             End If
 
@@ -532,11 +532,11 @@ Namespace GARSALIX.Components.PDF4NET.Security
                 iv(14) = CByte((ticksMiliSec >> 1) And &HFFL)
                 iv(15) = CByte((ticksMiliSec) And &HFFL)
 
-                iv = hasher.pdf4net_symbol000011(iv)
+                iv = hasher.ComputeHash(iv)
 
                 Dim objKey As Byte() = createCurrentKey(objId, objRevision)
-                Dim cipher As New pdf4net_symbol000031.pdf4net_symbol000031(True, objKey, iv)
-                res = cipher.pdf4net_symbol00001(data)
+                Dim cipher As New pdf4net_symbol000031.BufferedCipher(True, objKey, iv)
+                res = cipher.Process(data)
             End If
             Return res
         End Function
@@ -561,15 +561,33 @@ Namespace GARSALIX.Components.PDF4NET.Security
                 Array.Copy(data, iv.Length, content, 0, content.Length)
                 Dim objKey As Byte() = createCurrentKey(objId, objRevision)
 
-                Dim cipher As New pdf4net_symbol000031.pdf4net_symbol000031(False, objKey, iv)
+                Dim cipher As New pdf4net_symbol000031.BufferedCipher(False, objKey, iv)
 
                 Try
-                    res = cipher.pdf4net_symbol00001(content)
+                    res = cipher.Process(content)
                 Catch
                 End Try
             End If
 
             Return res
+        End Function
+
+        ''' <summary>
+        ''' Encrypts (RC4: also decrypts) data for the object objId of generation objRevision.
+        ''' </summary>
+        Friend Function EncryptDecrypt(ByVal data As Byte(), ByVal objId As Integer, ByVal objRevision As Integer) As Byte()
+            Return encryptData(data, objId, objRevision)
+        End Function
+
+        Friend Function DecryptStateInfo(ByVal data As Byte(), ByVal objId As Integer, ByVal objRevision As Integer) As Byte()
+            Return decryptData(data, objId, objRevision)
+        End Function
+
+        ''' <summary>
+        ''' The data encrypted for the object, as a hexadecimal PDF string.
+        ''' </summary>
+        Friend Function DoCrypt(ByVal objId As Integer, ByVal objRevision As Integer, ByVal data As Byte()) As String
+            Return GARSALIX.Components.PDF4NET.PdfUtils.EncryptString(Me, objId, objRevision, data)
         End Function
 
         Friend Overrides Sub pdf4net_symbol00003(ByVal outStream As Stream, ByRef len As Integer)
