@@ -293,7 +293,7 @@ Namespace GARSALIX.Components.PDF4NET
 		''' the cross-reference entry (_SaveXReference), numbers (_AssignObjectCodes) or counts
 		''' (_CountRefs).
 		''' </summary>
-		Friend Overridable Function pdf4net_symbol00001(countingSessionID As Guid) As Integer
+		Friend Overridable Overloads Function pdf4net_symbol00001(countingSessionID As Guid) As Integer
 			Return _CountRefs(countingSessionID)
 		End Function
 
