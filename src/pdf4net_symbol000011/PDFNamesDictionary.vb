@@ -83,9 +83,9 @@ Friend Class PDFNamesDictionary
     End If
 
     Dim i As Integer
-    Dim dest As Global.pdf4net_symbol000031.pdf4net_symbol000011
+    Dim dest As Global.pdf4net_symbol000031.ImportedDestination
     For i = 0 To _dests.Count - 1
-      dest = CType(_dests(i), Global.pdf4net_symbol000031.pdf4net_symbol000011)
+      dest = CType(_dests(i), Global.pdf4net_symbol000031.ImportedDestination)
       ' The destination gets this document only for the duration of its own write, and is cleared
       ' afterwards.
       dest.pdf4net_symbol00006(Me.doc)
@@ -106,9 +106,9 @@ Friend Class PDFNamesDictionary
     resultBuilder.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf & "/Names [", Me.destinationsReference)
 
     For i = 0 To _dests.Count - 1
-      Dim result As Global.pdf4net_symbol000031.pdf4net_symbol000011 = CType(_dests(i), Global.pdf4net_symbol000031.pdf4net_symbol000011)
+      Dim result As Global.pdf4net_symbol000031.ImportedDestination = CType(_dests(i), Global.pdf4net_symbol000031.ImportedDestination)
       destString = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwd(Me.doc.SecurityManager, destinationsReference, 0, _
-        Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(result.pdf4net_symbol00001()))
+        Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(result.DestinationName))
       ' Line feeds are removed from each key, so breaks come only from the rule below: after the
       ' entries at indices 2, 4, 6 and so on.
       destString = destString.Replace(vbLf, "")
@@ -130,10 +130,10 @@ Friend Class PDFNamesDictionary
     End If
 
     Dim i As Integer
-    Dim dest As Global.pdf4net_symbol000031.pdf4net_symbol000011
+    Dim dest As Global.pdf4net_symbol000031.ImportedDestination
     For i = 0 To _dests.Count - 1
       dest = CType( _
-        _dests(i), Global.pdf4net_symbol000031.pdf4net_symbol000011)
+        _dests(i), Global.pdf4net_symbol000031.ImportedDestination)
       dest.SaveObject(doc, stream)
     Next
 
@@ -144,12 +144,12 @@ Friend Class PDFNamesDictionary
     resultBuilder.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf & "/Names [", destinationsReference)
 
     For i = 0 To _dests.Count - 1
-      Dim result As Global.pdf4net_symbol000031.pdf4net_symbol000011 = _
-        CType(_dests(i), Global.pdf4net_symbol000031.pdf4net_symbol000011)
+      Dim result As Global.pdf4net_symbol000031.ImportedDestination = _
+        CType(_dests(i), Global.pdf4net_symbol000031.ImportedDestination)
       destString = Global.pdf4net_symbol00001.pdf4net_symbol00009. _
           dwd(doc.SecurityManager, destinationsReference, 0, _
       Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(result. _
-        pdf4net_symbol00001()))
+        DestinationName))
 
       destString = destString.Replace(vbLf, "")
       resultBuilder.AppendFormat("{0} {1} 0 R ", destString, DirectCast(result, PDFBaseObject).pdf4net_symbol00001())
@@ -217,9 +217,9 @@ Friend Class PDFNamesDictionary
     End If
 
     Dim i As Integer
-    Dim obj As Global.pdf4net_symbol000031.pdf4net_symbol000011
+    Dim obj As Global.pdf4net_symbol000031.ImportedDestination
     For i = 0 To _dests.Count - 1
-      obj = CType(_dests(i), Global.pdf4net_symbol000031.pdf4net_symbol000011)
+      obj = CType(_dests(i), Global.pdf4net_symbol000031.ImportedDestination)
       obj.pdf4net_symbol00004(stream)
     Next
     ' write this object byte offset into the cross reference table 
@@ -323,9 +323,9 @@ Friend Class PDFNamesDictionary
 
     If Not _dests Is Nothing AndAlso _dests.Count > 0 Then
       Dim i As Integer
-      Dim obj As Global.pdf4net_symbol000031.pdf4net_symbol000011
+      Dim obj As Global.pdf4net_symbol000031.ImportedDestination
       For i = 0 To _dests.Count - 1
-        obj = CType(_dests(i), Global.pdf4net_symbol000031.pdf4net_symbol000011)
+        obj = CType(_dests(i), Global.pdf4net_symbol000031.ImportedDestination)
         obj.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
       Next
       ' The name tree is numbered after its destinations, the same order as in write mode. CInt

@@ -164,6 +164,13 @@ Namespace GARSALIX.Components.PDF4NET
 		''' The embedded stream object is written first. This file specification points to it by
 		''' object number in its /EF entry.
 		''' </summary>
+		''' <summary>
+		''' Sets Document (the name the names dictionary calls it by).
+		''' </summary>
+		Friend Overloads Sub pdf4net_symbol00001(ByVal document As PDFDocument)
+			Me.Document = document
+		End Sub
+
 		Friend Overrides Sub pdf4net_symbol00003(ByVal s As Stream, ByRef bytesWritten As Integer)
 			' The embedded file is refreshed from the current properties on every write, so edits
 			' made after an earlier save are picked up.

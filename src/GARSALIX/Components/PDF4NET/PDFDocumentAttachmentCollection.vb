@@ -195,6 +195,17 @@ Namespace GARSALIX.Components.PDF4NET
 		''' pdfObjectID is passed ByRef through every attachment before it reaches the collection
 		''' itself.
 		''' </summary>
+		''' <summary>
+		''' WriteObject and WriteObjectImage under the names the names dictionary calls.
+		''' </summary>
+		Friend Overloads Sub pdf4net_symbol00001(ByVal s As Stream, ByRef bytesWritten As Integer)
+			WriteObject(s, bytesWritten)
+		End Sub
+
+		Friend Overloads Sub pdf4net_symbol00001(ByVal s As Stream)
+			WriteObjectImage(s)
+		End Sub
+
 		Protected Friend Overrides Sub AssignObjectID(ByVal saveSessionID As Integer, ByRef pdfObjectID As Int64, ByVal assignMode As Integer)
 			Dim i As Integer
 

@@ -23,7 +23,7 @@ Namespace GARSALIX.Components.PDF4NET
 		Public Sub New()
 			' objString is created here, and the other constructors chain to this one, so
 			' AssignObjectID and SaveObject never find it Nothing.
-			objString = New Global.pdf4net_symbol00003.pdf4net_symbol000061()
+			objString = New Global.pdf4net_symbol00003.RawContentStreamObject()
 		End Sub
 
 		''' <summary>
@@ -149,7 +149,7 @@ Namespace GARSALIX.Components.PDF4NET
 
 		#Region " PDFBaseObject overrides "
 
-		Private objString As Global.pdf4net_symbol00003.pdf4net_symbol000061
+		Private objString As Global.pdf4net_symbol00003.RawContentStreamObject
 		Protected Friend Overrides Sub AssignObjectID(ByVal saveSessionID As Integer, ByRef pdfObjectID As Long, ByVal assignMode As Integer)
 			' The string object is numbered before the block itself.
 			objString.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
@@ -163,7 +163,7 @@ Namespace GARSALIX.Components.PDF4NET
 			If Not IsSaved(doc.pdf4net_symbol00001()) Then
 				' These are the same BOM-prefixed UTF-16BE bytes as in write mode, taken from
 				' _script at save time.
-				objString.pdf4net_symbol00001(Encoding.BigEndianUnicode.GetBytes(String.Concat(ChrW(&HFEFF), _script)))
+				objString.Content = Encoding.BigEndianUnicode.GetBytes(String.Concat(ChrW(&HFEFF), _script))
 				objString.SaveObject(doc, pdfStream)
 
 				MyBase.SaveObject(doc, pdfStream)
