@@ -1,6 +1,6 @@
 Imports System.Text
 Imports System.Globalization
-Imports PDFTokenType = pdf4net_symbol00006.pdf4net_symbol00002
+Imports PDFTokenType = pdf4net_symbol00006.PdfTokenType
 Imports PDFDictionary = pdf4net_symbol000041.pdf4net_symbol00005
 Imports PDFStringHelper = pdf4net_symbol00004.pdf4net_symbol000061
 

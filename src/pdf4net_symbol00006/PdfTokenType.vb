@@ -18,5 +18,6 @@ Namespace pdf4net_symbol00006
 		ObjectEnd
 		Trailer
 		Comment
+		ArrayEnd
 	End Enum
 End Namespace

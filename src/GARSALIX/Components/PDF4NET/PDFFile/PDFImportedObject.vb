@@ -151,7 +151,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 		End Function
 
 		Friend Overridable Sub saveToStream(ByVal stream As System.IO.Stream, ByRef objectID As Int32)
-			Me.pdf4net_symbol00001(CLng(objectID))
+			Me.objectID = objectID
 			objectID = objectID + 1
 			' CInt throws OverflowException for positions beyond Integer.MaxValue. The offset is
 			' later written into the cross-reference entry.
@@ -169,7 +169,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 			Dim sb As StringBuilder = New StringBuilder(20)
 			' Ten-digit offset, generation 00000 and "n", then space and LF, for exactly 20
 			' characters. Offset 1234 gives "0000001234 00000 n " plus LF.
-			sb.AppendFormat("{0:0000000000} 00000 n " & ControlChars.LineFeed, Me.StreamOffset)
+			sb.AppendFormat("{0:0000000000} 00000 n " & ControlChars.Lf, Me.StreamOffset)
 			Me.writeStringToStream(stream, sb.ToString())
 			lastSaveXrefStream = stream
 			isXrefSaved = True
@@ -190,6 +190,82 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 			outputStream.Write(System.Text.Encoding.UTF8.GetBytes(stringData), 0, stringData.Length)
 
 		End Sub
+
+#End Region
+
+#Region " Names the import classes use "
+
+		' The import classes of the library call the four save steps under these names too: the
+		' numbering, the write, the cross-reference entry and the count. Each name leads to the
+		' same step, so an override of any of them is reached through MyBase.
+
+		Friend Overridable Overloads Sub pdf4net_symbol00001(ByRef objectID As Int32)
+			Me.generateReference(objectID)
+		End Sub
+
+		Friend Overridable Sub pdf4net_symbol00003(ByVal stream As System.IO.Stream, ByRef objectID As Int32)
+			Me.saveToStream(stream, objectID)
+		End Sub
+
+		Friend Overridable Sub SaveObjectToStream(ByVal stream As System.IO.Stream, ByRef objectID As Int32)
+			Me.saveToStream(stream, objectID)
+		End Sub
+
+		Friend Overridable Sub WriteToStream(ByVal stream As System.IO.Stream, ByRef objectID As Int32)
+			Me.saveToStream(stream, objectID)
+		End Sub
+
+		Friend Overridable Sub pdf4net_symbol00004(ByVal stream As System.IO.Stream)
+			Me.saveToXrefStream(stream)
+		End Sub
+
+		Friend Overridable Sub WriteProperties(ByVal stream As System.IO.Stream)
+			Me.saveToXrefStream(stream)
+		End Sub
+
+		Friend Overridable Sub ClearSaveState(ByVal stream As System.IO.Stream)
+			Me.saveToXrefStream(stream)
+		End Sub
+
+		Friend Overridable Sub RaiseFinished(ByVal stream As System.IO.Stream)
+			Me.saveToXrefStream(stream)
+		End Sub
+
+		Friend Overridable Function pdf4net_symbol00005(ByVal sessionID As Guid) As Int32
+			Return Me.countObjects(sessionID)
+		End Function
+
+		Friend Overridable Function CountPDFObjects(ByVal sessionID As Guid) As Int32
+			Return Me.countObjects(sessionID)
+		End Function
+
+		Friend Overridable Function CountObject(ByVal sessionID As Guid) As Int32
+			Return Me.countObjects(sessionID)
+		End Function
+
+		Friend Function dua(ByVal sessionID As Guid) As Boolean
+			Return Me.isObjectSavedToStream(sessionID)
+		End Function
+
+		''' <summary>
+		''' Sets the document the object is written for; Nothing once the write is done.
+		''' </summary>
+		Friend Sub pdf4net_symbol00006(ByVal value As PDFDocument)
+			Me.document = value
+		End Sub
+
+		Friend Function pdf4net_symbol00006() As PDFDocument
+			Return Me.document
+		End Function
+
+		''' <summary>
+		''' The object number in the output file.
+		''' </summary>
+		Friend ReadOnly Property Number() As Long
+			Get
+				Return Me.objectID
+			End Get
+		End Property
 
 #End Region
 

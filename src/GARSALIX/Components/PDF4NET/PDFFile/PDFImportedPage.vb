@@ -428,7 +428,7 @@ Public Class PDFImportedPage
     If Not Me.m_rawResources Is Nothing AndAlso Not Me.m_rawResources.XObjectsReferences Is Nothing Then
       For i As Integer = 0 To Me.m_rawResources.XObjectsReferences.Count - 1
         Dim currentObject As PDFImportedReference = TryCast(Me.m_rawResources.XObjectsReferences(i), PDFImportedReference)
-        Dim xObject As PDFStream = TryCast(currentObject.ReferedObject, PDFStream)
+        Dim xObject As PDFXObjectStream = TryCast(currentObject.ReferedObject, PDFXObjectStream)
         If xObject.Subtype <> "/Form" Then
           Dim imageData As PDFImageData = xObject.GetImageData()
           Dim imageProps As ImageProperties = New ImageProperties(imageData)
@@ -994,7 +994,7 @@ Public Class PDFImportedPage
       xObjectReferences.Append("/XObject <<" & vbLf)
       For i As Integer = 0 To Me.m_rawResources.XObjectsReferences.Count - 1
         Dim currentObject As PDFImportedReference = CType(Me.m_rawResources.XObjectsReferences(i), PDFImportedReference)
-        Dim xObject As PDFStream = CType(currentObject.ReferedObject, PDFStream)
+        Dim xObject As PDFXObjectStream = CType(currentObject.ReferedObject, PDFXObjectStream)
 
         xObjectReferences.AppendFormat("{0} {1} 0 R" & vbLf, currentObject.ReferenceName, xObject.ObjectID)
       Next
@@ -1022,9 +1022,9 @@ Public Class PDFImportedPage
       For i As Integer = 0 To Me.m_rawResources.ColorSpacesReferences.Count - 1
 
         Dim currentObject As PDFImportedReference = CType(Me.m_rawResources.ColorSpacesReferences(i), PDFImportedReference)
-        ' Every colour space reference must hold a PDFICCColorSpace, and every property reference
+        ' Every colour space reference must hold a PDFImportedColorSpace, and every property reference
         ' a PDFImportedObject, or these casts throw.
-        Dim cs As PDFICCColorSpace = CType(currentObject.ReferedObject, PDFICCColorSpace)
+        Dim cs As PDFImportedColorSpace = CType(currentObject.ReferedObject, PDFImportedColorSpace)
 
         colorSpaceReferences.AppendFormat("{0} {1} 0 R" & vbLf, currentObject.ReferenceName, cs.ObjectID)
 
@@ -1130,7 +1130,7 @@ Public Class PDFImportedPage
 
     If Me.imagesData.Count > 0 Then
       For i As Integer = 0 To imagesData.Count - 1
-        Dim currentImage As PDFImageXObject = CType(Me.imagesData(i), PDFImageXObject)
+        Dim currentImage As PDFImageData = CType(Me.imagesData(i), PDFImageData)
         ' Image names get the "/Image_" prefix here, so content streams must refer to them with
         ' that prefix.
         xObjectReferences.AppendFormat("/Image_{0} {1} 0 R" & vbLf, currentImage.ReferenceName, currentImage.ObjectID)
@@ -1149,9 +1149,9 @@ Public Class PDFImportedPage
   Protected Overrides Function getFontsReferences() As String
     Dim fontsReferences As StringBuilder = New StringBuilder("")
 
-    If Me.m_canvas.FontDictionary.Count <> 0 OrElse Me.m_canvas.Layers.FontsCount <> 0 OrElse _
-      Me.canvas.FontDictionary.Count <> 0 OrElse Me.canvas.Layers.FontsCount <> 0 OrElse _
-      (Me.ApplyTemplate AndAlso Not Me.Template Is Nothing AndAlso Me.Template.Canvas.FontDictionary.Count <> 0) Then
+    If Me.m_canvas.Fonts.Count <> 0 OrElse Me.m_canvas.Layers.FontsCount <> 0 OrElse _
+      Me.canvas.Fonts.Count <> 0 OrElse Me.canvas.Layers.FontsCount <> 0 OrElse _
+      (Me.ApplyTemplate AndAlso Not Me.Template Is Nothing AndAlso Me.Template.Canvas.Fonts.Count <> 0) Then
       fontsReferences.Append("/Font << ")
       fontsReferences.Append(Me.m_canvas.GetFontsReferences())
       fontsReferences.Append(Me.m_canvas.Layers.GetFontsReferences())
@@ -1169,9 +1169,9 @@ Public Class PDFImportedPage
 
   Protected Overrides Function getPatternsReferences() As String
     Dim patternsReferences As StringBuilder = New StringBuilder("")
-    If Me.m_canvas.BrushFontList.Count <> 0 OrElse Me.m_canvas.Layers.PatternsCount <> 0 OrElse _
-      Me.canvas.BrushFontList.Count <> 0 OrElse Me.canvas.Layers.PatternsCount <> 0 OrElse _
-      (Me.ApplyTemplate AndAlso Not Me.Template Is Nothing AndAlso Me.Template.Canvas.BrushFontList.Count <> 0) Then
+    If Me.m_canvas.Patterns.Count <> 0 OrElse Me.m_canvas.Layers.PatternsCount <> 0 OrElse _
+      Me.canvas.Patterns.Count <> 0 OrElse Me.canvas.Layers.PatternsCount <> 0 OrElse _
+      (Me.ApplyTemplate AndAlso Not Me.Template Is Nothing AndAlso Me.Template.Canvas.Patterns.Count <> 0) Then
       patternsReferences.Append("/Pattern << ")
       patternsReferences.Append(Me.m_canvas.GetPatternsReferences())
       patternsReferences.Append(Me.m_canvas.Layers.GetPatternsReferences())
@@ -1190,9 +1190,9 @@ Public Class PDFImportedPage
   Protected Overrides Function getGraphicStatesReferences() As String
     Dim graphicStateReferences As StringBuilder = New StringBuilder("")
 
-    If Me.m_canvas.ExtGStateFontList.Count <> 0 OrElse Me.m_canvas.Layers.GraphicsStateCount <> 0 OrElse _
-   Me.canvas.ExtGStateFontList.Count <> 0 OrElse Me.canvas.Layers.GraphicsStateCount <> 0 OrElse _
-      (Me.ApplyTemplate AndAlso Not Me.Template Is Nothing AndAlso Me.Template.Canvas.ExtGStateFontList.Count <> 0) Then
+    If Me.m_canvas.GraphicStates.Count <> 0 OrElse Me.m_canvas.Layers.GraphicsStateCount <> 0 OrElse _
+   Me.canvas.GraphicStates.Count <> 0 OrElse Me.canvas.Layers.GraphicsStateCount <> 0 OrElse _
+      (Me.ApplyTemplate AndAlso Not Me.Template Is Nothing AndAlso Me.Template.Canvas.GraphicStates.Count <> 0) Then
       graphicStateReferences.Append("/ExtGState << ")
       graphicStateReferences.Append(Me.m_canvas.GetGraphicStatesReferences())
       graphicStateReferences.Append(Me.m_canvas.Layers.GetGraphicStatesReferences())
@@ -1213,9 +1213,9 @@ Public Class PDFImportedPage
     Dim colorSpaceReferences As StringBuilder = New StringBuilder("")
 
 
-    If Me.m_canvas.ColorSpaceFontList.Count <> 0 OrElse Me.m_canvas.Layers.ColorspaceCount <> 0 OrElse _
-      Me.canvas.ColorSpaceFontList.Count <> 0 OrElse Me.canvas.Layers.ColorspaceCount <> 0 OrElse _
-      (Me.ApplyTemplate AndAlso Not Me.Template Is Nothing AndAlso Me.Template.Canvas.ColorSpaceFontList.Count <> 0) Then
+    If Me.m_canvas.ColorSpaces.Count <> 0 OrElse Me.m_canvas.Layers.ColorspaceCount <> 0 OrElse _
+      Me.canvas.ColorSpaces.Count <> 0 OrElse Me.canvas.Layers.ColorspaceCount <> 0 OrElse _
+      (Me.ApplyTemplate AndAlso Not Me.Template Is Nothing AndAlso Me.Template.Canvas.ColorSpaces.Count <> 0) Then
       colorSpaceReferences.Append("/ColorSpace << ")
       colorSpaceReferences.Append(Me.m_canvas.GetColorSpacesReferences())
       colorSpaceReferences.Append(Me.m_canvas.Layers.GetColorSpaceReferences())
@@ -1319,7 +1319,7 @@ Public Class PDFImportedPage
       If Not Me.m_rawResources.XObjectsReferences Is Nothing Then
         For i As Integer = 0 To Me.m_rawResources.XObjectsReferences.Count - 1
           Dim item As PDFImportedReference = CType(Me.m_rawResources.XObjectsReferences(i), PDFImportedReference)
-          Dim cStream As PDFStream = CType(item.ReferedObject, PDFStream)
+          Dim cStream As PDFXObjectStream = CType(item.ReferedObject, PDFXObjectStream)
 
           totalBytes += cStream.Contents.Length
 
@@ -1367,7 +1367,7 @@ Public Class PDFImportedPage
       If Not Me.m_rawResources.ColorSpacesReferences Is Nothing Then
         For i As Integer = 0 To Me.m_rawResources.ColorSpacesReferences.Count - 1
           Dim item As PDFImportedReference = CType(Me.m_rawResources.ColorSpacesReferences(i), PDFImportedReference)
-          Dim icc As PDFICCColorSpace = CType(item.ReferedObject, PDFICCColorSpace)
+          Dim icc As PDFImportedColorSpace = CType(item.ReferedObject, PDFImportedColorSpace)
 
           If Not icc.AlternativeColorSpace Is Nothing Then
             totalBytes += icc.AlternativeColorSpace.Buffer.Length
@@ -1522,7 +1522,7 @@ Public Class PDFImportedPage
             If Not m_rawResources.XObjectsReferences Is Nothing Then
                 For i As Integer = 0 To Me.m_rawResources.XObjectsReferences.Count - 1
                     Dim currInfoObj As PDFImportedReference = CType(Me.m_rawResources.XObjectsReferences(i), PDFImportedReference)
-                    Dim currItem As PDFStream = CType(currInfoObj.ReferedObject, PDFStream)
+                    Dim currItem As PDFXObjectStream = CType(currInfoObj.ReferedObject, PDFXObjectStream)
                     currItem.AssignObjectToFirstPage(firstPageID)
                 Next
             End If
@@ -1538,7 +1538,7 @@ Public Class PDFImportedPage
             If Not m_rawResources.ColorSpacesReferences Is Nothing Then
                 For i As Integer = 0 To Me.m_rawResources.ColorSpacesReferences.Count - 1
                     Dim currInfoObj As PDFImportedReference = CType(Me.m_rawResources.ColorSpacesReferences(i), PDFImportedReference)
-                    Dim currItem As PDFICCColorSpace = CType(currInfoObj.ReferedObject, PDFICCColorSpace)
+                    Dim currItem As PDFImportedColorSpace = CType(currInfoObj.ReferedObject, PDFImportedColorSpace)
                     currItem.AssignObjectToFirstPage(firstPageID)
                 Next
             End If
@@ -1569,36 +1569,36 @@ Public Class PDFImportedPage
 
         End If
 
-        For Each fontentry As DictionaryEntry In canvas.FontDictionary
+        For Each fontentry As DictionaryEntry In canvas.Fonts
             Dim currPDFFont As PDFFontResource = TryCast(fontentry.Value, PDFFontResource)
             currPDFFont.AssignObjectToFirstPage(firstPageID)
         Next
 
-        For i As Integer = 0 To Me.m_canvas.ImageFontList.Count - 1
-            TryCast(Me.m_canvas.ImageFontList(i), PDFImageXObject).AssignObjectToFirstPage(firstPageID)
+        For i As Integer = 0 To Me.m_canvas.Images.Count - 1
+            TryCast(Me.m_canvas.Images(i), PDFImageData).AssignObjectToFirstPage(firstPageID)
         Next
 
         For i As Integer = 0 To blocksData.Count - 1
             TryCast(Me.blocksData(i), PDFBlock).AssignObjectToFirstPage(firstPageID)
         Next
 
-        For i As Integer = 0 To Me.m_canvas.BrushFontList.Count - 1
-            Dim currBrush As PDFCustomBrush = CType(Me.m_canvas.BrushFontList(i), PDFCustomBrush)
-            currBrush.WritePattern.AssignObjectToFirstPage(firstPageID)
+        For i As Integer = 0 To Me.m_canvas.Patterns.Count - 1
+            Dim currBrush As PDFCustomBrush = CType(Me.m_canvas.Patterns(i), PDFCustomBrush)
+            currBrush.Pattern.AssignObjectToFirstPage(firstPageID)
         Next
 
-        For i As Integer = 0 To Me.m_canvas.ExtGStateFontList.Count - 1
-            Dim currGState As PDFExtGState = CType(Me.m_canvas.ExtGStateFontList(i), PDFExtGState)
+        For i As Integer = 0 To Me.m_canvas.GraphicStates.Count - 1
+            Dim currGState As PDFGraphicState = CType(Me.m_canvas.GraphicStates(i), PDFGraphicState)
             currGState.AssignObjectToFirstPage(firstPageID)
         Next
 
-        For i As Integer = 0 To Me.m_canvas.ColorSpaceFontList.Count - 1
-            Dim currCSpace As PDFColorSpace = CType(Me.m_canvas.ColorSpaceFontList(i), PDFColorSpace)
+        For i As Integer = 0 To Me.m_canvas.ColorSpaces.Count - 1
+            Dim currCSpace As PDFColorSpace = CType(Me.m_canvas.ColorSpaces(i), PDFColorSpace)
             ' For imported separation colour spaces, the wrapped separation object is the one that
             ' gets tied to the page.
             Dim importedCspace As PDFImportedSeparationColorSpace = TryCast(currCSpace, PDFImportedSeparationColorSpace)
             If Not importedCspace Is Nothing Then
-                importedCspace.SeparationObject.AssignObjectToFirstPage(firstPageID)
+                importedCspace.ImportedObject.AssignObjectToFirstPage(firstPageID)
             Else
                 currCSpace.AssignObjectToFirstPage(firstPageID)
             End If
@@ -1625,7 +1625,7 @@ Public Class PDFImportedPage
             If Not impContent.Resources.XObjectsReferences Is Nothing Then
                 For j As Integer = 0 To impContent.Resources.XObjectsReferences.Count - 1
                     Dim currInfoObj As PDFImportedReference = CType(impContent.Resources.XObjectsReferences(j), PDFImportedReference)
-                    Dim currItem As PDFStream = CType(currInfoObj.ReferedObject, PDFStream)
+                    Dim currItem As PDFXObjectStream = CType(currInfoObj.ReferedObject, PDFXObjectStream)
                     currItem.AssignObjectToFirstPage(firstPageID)
                 Next
             End If
@@ -1641,7 +1641,7 @@ Public Class PDFImportedPage
             If Not impContent.Resources.ColorSpacesReferences Is Nothing Then
                 For j As Integer = 0 To impContent.Resources.ColorSpacesReferences.Count - 1
                     Dim currInfoObj As PDFImportedReference = CType(impContent.Resources.ColorSpacesReferences(j), PDFImportedReference)
-                    Dim currItem As PDFICCColorSpace = CType(currInfoObj.ReferedObject, PDFICCColorSpace)
+                    Dim currItem As PDFImportedColorSpace = CType(currInfoObj.ReferedObject, PDFImportedColorSpace)
                     currItem.AssignObjectToFirstPage(firstPageID)
                 Next
             End If
@@ -1684,11 +1684,11 @@ Public Class PDFImportedPage
 
     ''' <summary>
     ''' Numbers the resources this page writes, in the same walk order SaveObjects uses. Each object
-    ''' is numbered only when IsNewObject(objectMode) is True, and SaveObjects applies the same test
+    ''' is numbered only when MatchesSaveMode(objectMode) is True, and SaveObjects applies the same test
     ''' with the same mode. Keep the two walks in step, so every object numbered here is also
     ''' written there. pdfObjectID is ByRef and advances as numbers are taken.
     ''' </summary>
-    Friend Overrides Sub AssignIDToResourceObjects(ByVal saveSessionID As Integer, ByRef pdfObjectID As Long, ByVal assignMode As Integer, ByVal objectMode As ObjectAssignMode)
+    Friend Overrides Sub AssignIDToResourceObjects(ByVal saveSessionID As Integer, ByRef pdfObjectID As Long, ByVal assignMode As Integer, ByVal objectMode As PDFSaveMode)
 
         If Not Me.m_rawResources Is Nothing Then
 
@@ -1696,7 +1696,7 @@ Public Class PDFImportedPage
                 For i As Integer = 0 To Me.m_rawResources.FontsReferences.Count - 1
                     Dim currInfoObj As PDFImportedReference = CType(Me.m_rawResources.FontsReferences(i), PDFImportedReference)
                     Dim currItem As PDFFontObject = CType(currInfoObj.ReferedObject, PDFFontObject)
-                    If currItem.IsNewObject(objectMode) Then
+                    If currItem.MatchesSaveMode(objectMode) Then
                         currItem.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
                     End If
                 Next
@@ -1705,8 +1705,8 @@ Public Class PDFImportedPage
             If Not m_rawResources.XObjectsReferences Is Nothing Then
                 For i As Integer = 0 To Me.m_rawResources.XObjectsReferences.Count - 1
                     Dim currInfoObj As PDFImportedReference = CType(Me.m_rawResources.XObjectsReferences(i), PDFImportedReference)
-                    Dim currItem As PDFStream = CType(currInfoObj.ReferedObject, PDFStream)
-                    If currItem.IsNewObject(objectMode) Then
+                    Dim currItem As PDFXObjectStream = CType(currInfoObj.ReferedObject, PDFXObjectStream)
+                    If currItem.MatchesSaveMode(objectMode) Then
                         currItem.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
                     End If
                 Next
@@ -1716,7 +1716,7 @@ Public Class PDFImportedPage
                 For i As Integer = 0 To Me.m_rawResources.GraphicsStatesReferences.Count - 1
                     Dim currInfoObj As PDFImportedReference = CType(Me.m_rawResources.GraphicsStatesReferences(i), PDFImportedReference)
                     Dim currItem As PDFGraphicsState = CType(currInfoObj.ReferedObject, PDFGraphicsState)
-                    If currItem.IsNewObject(objectMode) Then
+                    If currItem.MatchesSaveMode(objectMode) Then
                         currItem.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
                     End If
                 Next
@@ -1725,8 +1725,8 @@ Public Class PDFImportedPage
             If Not m_rawResources.ColorSpacesReferences Is Nothing Then
                 For i As Integer = 0 To Me.m_rawResources.ColorSpacesReferences.Count - 1
                     Dim currInfoObj As PDFImportedReference = CType(Me.m_rawResources.ColorSpacesReferences(i), PDFImportedReference)
-                    Dim currItem As PDFICCColorSpace = CType(currInfoObj.ReferedObject, PDFICCColorSpace)
-                    If currItem.IsNewObject(objectMode) Then
+                    Dim currItem As PDFImportedColorSpace = CType(currInfoObj.ReferedObject, PDFImportedColorSpace)
+                    If currItem.MatchesSaveMode(objectMode) Then
                         currItem.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
                     End If
                 Next
@@ -1736,7 +1736,7 @@ Public Class PDFImportedPage
                 For i As Integer = 0 To Me.m_rawResources.PatternsReferences.Count - 1
                     Dim currInfoObj As PDFImportedReference = CType(Me.m_rawResources.PatternsReferences(i), PDFImportedReference)
                     Dim currItem As PDFArtificialTiling = CType(currInfoObj.ReferedObject, PDFArtificialTiling)
-                    If currItem.IsNewObject(objectMode) Then
+                    If currItem.MatchesSaveMode(objectMode) Then
                         currItem.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
                     End If
                 Next
@@ -1746,7 +1746,7 @@ Public Class PDFImportedPage
                 For i As Integer = 0 To Me.m_rawResources.ShadingsReferences.Count - 1
                     Dim currInfoObj As PDFImportedReference = CType(Me.m_rawResources.ShadingsReferences(i), PDFImportedReference)
                     Dim currItem As PDFShading = CType(currInfoObj.ReferedObject, PDFShading)
-                    If currItem.IsNewObject(objectMode) Then
+                    If currItem.MatchesSaveMode(objectMode) Then
                         currItem.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
                     End If
                 Next
@@ -1756,7 +1756,7 @@ Public Class PDFImportedPage
                 For i As Integer = 0 To Me.m_rawResources.PropertiesReferences.Count - 1
                     Dim currInfoObj As PDFImportedReference = CType(Me.m_rawResources.PropertiesReferences(i), PDFImportedReference)
                     Dim currItem As PDFImportedObject = CType(currInfoObj.ReferedObject, PDFImportedObject)
-                    If currItem.IsNewObject(objectMode) Then
+                    If currItem.MatchesSaveMode(objectMode) Then
                         currItem.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
                     End If
                 Next
@@ -1764,44 +1764,44 @@ Public Class PDFImportedPage
 
         End If
 
-        For Each fontentry As DictionaryEntry In canvas.FontDictionary
+        For Each fontentry As DictionaryEntry In canvas.Fonts
             Dim currPDFFont As PDFFontResource = TryCast(fontentry.Value, PDFFontResource)
-            If currPDFFont.IsNewObject(objectMode) Then
+            If currPDFFont.MatchesSaveMode(objectMode) Then
                 currPDFFont.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
             End If
         Next
 
-        For i As Integer = 0 To Me.m_canvas.ImageFontList.Count - 1
-            Dim currImage As PDFImageXObject = TryCast(Me.m_canvas.ImageFontList(i), PDFImageXObject)
-            If currImage.IsNewObject(objectMode) Then
+        For i As Integer = 0 To Me.m_canvas.Images.Count - 1
+            Dim currImage As PDFImageData = TryCast(Me.m_canvas.Images(i), PDFImageData)
+            If currImage.MatchesSaveMode(objectMode) Then
                 currImage.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
             End If
         Next
 
-        For i As Integer = 0 To Me.m_canvas.BrushFontList.Count - 1
-            Dim currBrush As PDFCustomBrush = CType(Me.m_canvas.BrushFontList(i), PDFCustomBrush)
-            If currBrush.WritePattern.IsNewObject(objectMode) Then
-                currBrush.WritePattern.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
+        For i As Integer = 0 To Me.m_canvas.Patterns.Count - 1
+            Dim currBrush As PDFCustomBrush = CType(Me.m_canvas.Patterns(i), PDFCustomBrush)
+            If currBrush.Pattern.MatchesSaveMode(objectMode) Then
+                currBrush.Pattern.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
             End If
         Next
 
-        For i As Integer = 0 To Me.m_canvas.ExtGStateFontList.Count - 1
-            Dim currGState As PDFExtGState = CType(Me.m_canvas.ExtGStateFontList(i), PDFExtGState)
-            If currGState.IsNewObject(objectMode) Then
+        For i As Integer = 0 To Me.m_canvas.GraphicStates.Count - 1
+            Dim currGState As PDFGraphicState = CType(Me.m_canvas.GraphicStates(i), PDFGraphicState)
+            If currGState.MatchesSaveMode(objectMode) Then
                 currGState.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
             End If
         Next
 
-        For i As Integer = 0 To Me.m_canvas.ColorSpaceFontList.Count - 1
-            Dim currCSpace As PDFColorSpace = CType(Me.m_canvas.ColorSpaceFontList(i), PDFColorSpace)
+        For i As Integer = 0 To Me.m_canvas.ColorSpaces.Count - 1
+            Dim currCSpace As PDFColorSpace = CType(Me.m_canvas.ColorSpaces(i), PDFColorSpace)
             Dim importedCspace As PDFImportedSeparationColorSpace = TryCast(currCSpace, PDFImportedSeparationColorSpace)
             If Not importedCspace Is Nothing Then
                 ' The test is made on the wrapper, but the number goes to its separation object.
                 ' SaveObjects writes that same separation object.
-                If importedCspace.IsNewObject(objectMode) Then
-                    importedCspace.SeparationObject.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
+                If importedCspace.MatchesSaveMode(objectMode) Then
+                    importedCspace.ImportedObject.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
                 End If
-            ElseIf currCSpace.IsNewObject(objectMode) Then
+            ElseIf currCSpace.MatchesSaveMode(objectMode) Then
                 currCSpace.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
             End If
         Next
@@ -1818,7 +1818,7 @@ Public Class PDFImportedPage
                 For j As Integer = 0 To impContent.Resources.FontsReferences.Count - 1
                     Dim currInfoObj As PDFImportedReference = CType(impContent.Resources.FontsReferences(j), PDFImportedReference)
                     Dim currItem As PDFFontObject = CType(currInfoObj.ReferedObject, PDFFontObject)
-                    If currItem.IsNewObject(objectMode) Then
+                    If currItem.MatchesSaveMode(objectMode) Then
                         currItem.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
                     End If
                 Next
@@ -1827,8 +1827,8 @@ Public Class PDFImportedPage
             If Not impContent.Resources.XObjectsReferences Is Nothing Then
                 For j As Integer = 0 To impContent.Resources.XObjectsReferences.Count - 1
                     Dim currInfoObj As PDFImportedReference = CType(impContent.Resources.XObjectsReferences(j), PDFImportedReference)
-                    Dim currItem As PDFStream = CType(currInfoObj.ReferedObject, PDFStream)
-                    If currItem.IsNewObject(objectMode) Then
+                    Dim currItem As PDFXObjectStream = CType(currInfoObj.ReferedObject, PDFXObjectStream)
+                    If currItem.MatchesSaveMode(objectMode) Then
                         currItem.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
                     End If
                 Next
@@ -1838,7 +1838,7 @@ Public Class PDFImportedPage
                 For j As Integer = 0 To impContent.Resources.GraphicsStatesReferences.Count - 1
                     Dim currInfoObj As PDFImportedReference = CType(impContent.Resources.GraphicsStatesReferences(j), PDFImportedReference)
                     Dim currItem As PDFGraphicsState = CType(currInfoObj.ReferedObject, PDFGraphicsState)
-                    If currItem.IsNewObject(objectMode) Then
+                    If currItem.MatchesSaveMode(objectMode) Then
                         currItem.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
                     End If
                 Next
@@ -1847,8 +1847,8 @@ Public Class PDFImportedPage
             If Not impContent.Resources.ColorSpacesReferences Is Nothing Then
                 For j As Integer = 0 To impContent.Resources.ColorSpacesReferences.Count - 1
                     Dim currInfoObj As PDFImportedReference = CType(impContent.Resources.ColorSpacesReferences(j), PDFImportedReference)
-                    Dim currItem As PDFICCColorSpace = CType(currInfoObj.ReferedObject, PDFICCColorSpace)
-                    If currItem.IsNewObject(objectMode) Then
+                    Dim currItem As PDFImportedColorSpace = CType(currInfoObj.ReferedObject, PDFImportedColorSpace)
+                    If currItem.MatchesSaveMode(objectMode) Then
                         currItem.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
                     End If
                 Next
@@ -1858,7 +1858,7 @@ Public Class PDFImportedPage
                 For j As Integer = 0 To impContent.Resources.PatternsReferences.Count - 1
                     Dim currInfoObj As PDFImportedReference = CType(impContent.Resources.PatternsReferences(j), PDFImportedReference)
                     Dim currItem As PDFArtificialTiling = CType(currInfoObj.ReferedObject, PDFArtificialTiling)
-                    If currItem.IsNewObject(objectMode) Then
+                    If currItem.MatchesSaveMode(objectMode) Then
                         currItem.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
                     End If
                 Next
@@ -1868,7 +1868,7 @@ Public Class PDFImportedPage
                 For j As Integer = 0 To impContent.Resources.ShadingsReferences.Count - 1
                     Dim currInfoObj As PDFImportedReference = CType(impContent.Resources.ShadingsReferences(j), PDFImportedReference)
                     Dim currItem As PDFShading = CType(currInfoObj.ReferedObject, PDFShading)
-                    If currItem.IsNewObject(objectMode) Then
+                    If currItem.MatchesSaveMode(objectMode) Then
                         currItem.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
                     End If
                 Next
@@ -1878,7 +1878,7 @@ Public Class PDFImportedPage
                 For j As Integer = 0 To impContent.Resources.PropertiesReferences.Count - 1
                     Dim currInfoObj As PDFImportedReference = CType(impContent.Resources.PropertiesReferences(j), PDFImportedReference)
                     Dim currItem As PDFImportedObject = CType(currInfoObj.ReferedObject, PDFImportedObject)
-                    If currItem.IsNewObject(objectMode) Then
+                    If currItem.MatchesSaveMode(objectMode) Then
                         currItem.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
                     End If
                 Next
@@ -1910,12 +1910,12 @@ Public Class PDFImportedPage
 
 
   ''' <summary>
-  ''' Writes every resource object that passes IsNewObject(saveID), in the order used by
+  ''' Writes every resource object that passes MatchesSaveMode(saveID), in the order used by
   ''' AssignIDToResourceObjects. The raw imported resources come first, then the under canvas lists
   ''' and layers, then content imported onto the under canvas, then the layers' imported resources,
   ''' and finally the base page.
   ''' </summary>
-  Friend Overrides Sub SaveObjects(ByVal doc As PDFDocument, ByVal pdfStream As Stream, ByVal saveID As ObjectAssignMode)
+  Friend Overrides Sub SaveObjects(ByVal doc As PDFDocument, ByVal pdfStream As Stream, ByVal saveID As PDFSaveMode)
 
     If Not Me.m_rawResources Is Nothing Then
 
@@ -1923,7 +1923,7 @@ Public Class PDFImportedPage
         For i As Integer = 0 To Me.m_rawResources.FontsReferences.Count - 1
           Dim currInfoObj As PDFImportedReference = CType(Me.m_rawResources.FontsReferences(i), PDFImportedReference)
           Dim currItem As PDFFontObject = CType(currInfoObj.ReferedObject, PDFFontObject)
-          If currItem.IsNewObject(saveID) Then
+          If currItem.MatchesSaveMode(saveID) Then
             currItem.SaveObject(doc, pdfStream)
           End If
         Next
@@ -1932,8 +1932,8 @@ Public Class PDFImportedPage
       If Not m_rawResources.XObjectsReferences Is Nothing Then
         For i As Integer = 0 To Me.m_rawResources.XObjectsReferences.Count - 1
           Dim currInfoObj As PDFImportedReference = CType(Me.m_rawResources.XObjectsReferences(i), PDFImportedReference)
-          Dim currItem As PDFStream = CType(currInfoObj.ReferedObject, PDFStream)
-          If currItem.IsNewObject(saveID) Then
+          Dim currItem As PDFXObjectStream = CType(currInfoObj.ReferedObject, PDFXObjectStream)
+          If currItem.MatchesSaveMode(saveID) Then
             currItem.SaveObject(doc, pdfStream)
           End If
         Next
@@ -1943,7 +1943,7 @@ Public Class PDFImportedPage
         For i As Integer = 0 To Me.m_rawResources.GraphicsStatesReferences.Count - 1
           Dim currInfoObj As PDFImportedReference = CType(Me.m_rawResources.GraphicsStatesReferences(i), PDFImportedReference)
           Dim currItem As PDFGraphicsState = CType(currInfoObj.ReferedObject, PDFGraphicsState)
-          If currItem.IsNewObject(saveID) Then
+          If currItem.MatchesSaveMode(saveID) Then
             currItem.SaveObject(doc, pdfStream)
           End If
         Next
@@ -1952,8 +1952,8 @@ Public Class PDFImportedPage
       If Not m_rawResources.ColorSpacesReferences Is Nothing Then
         For i As Integer = 0 To Me.m_rawResources.ColorSpacesReferences.Count - 1
           Dim currInfoObj As PDFImportedReference = CType(Me.m_rawResources.ColorSpacesReferences(i), PDFImportedReference)
-          Dim currItem As PDFICCColorSpace = CType(currInfoObj.ReferedObject, PDFICCColorSpace)
-          If currItem.IsNewObject(saveID) Then
+          Dim currItem As PDFImportedColorSpace = CType(currInfoObj.ReferedObject, PDFImportedColorSpace)
+          If currItem.MatchesSaveMode(saveID) Then
             currItem.SaveObject(doc, pdfStream)
           End If
         Next
@@ -1963,7 +1963,7 @@ Public Class PDFImportedPage
         For i As Integer = 0 To Me.m_rawResources.PatternsReferences.Count - 1
           Dim currInfoObj As PDFImportedReference = CType(Me.m_rawResources.PatternsReferences(i), PDFImportedReference)
           Dim currItem As PDFArtificialTiling = CType(currInfoObj.ReferedObject, PDFArtificialTiling)
-          If currItem.IsNewObject(saveID) Then
+          If currItem.MatchesSaveMode(saveID) Then
             currItem.SaveObject(doc, pdfStream)
           End If
         Next
@@ -1973,7 +1973,7 @@ Public Class PDFImportedPage
         For i As Integer = 0 To Me.m_rawResources.ShadingsReferences.Count - 1
           Dim currInfoObj As PDFImportedReference = CType(Me.m_rawResources.ShadingsReferences(i), PDFImportedReference)
           Dim currItem As PDFShading = CType(currInfoObj.ReferedObject, PDFShading)
-          If currItem.IsNewObject(saveID) Then
+          If currItem.MatchesSaveMode(saveID) Then
             currItem.SaveObject(doc, pdfStream)
           End If
         Next
@@ -1983,7 +1983,7 @@ Public Class PDFImportedPage
         For i As Integer = 0 To Me.m_rawResources.PropertiesReferences.Count - 1
           Dim currInfoObj As PDFImportedReference = CType(Me.m_rawResources.PropertiesReferences(i), PDFImportedReference)
           Dim currItem As PDFImportedObject = CType(currInfoObj.ReferedObject, PDFImportedObject)
-          If currItem.IsNewObject(saveID) Then
+          If currItem.MatchesSaveMode(saveID) Then
             currItem.SaveObject(doc, pdfStream)
           End If
         Next
@@ -1991,43 +1991,43 @@ Public Class PDFImportedPage
 
     End If
 
-    For Each fontentry As DictionaryEntry In m_canvas.FontDictionary
+    For Each fontentry As DictionaryEntry In m_canvas.Fonts
       Dim currPDFFont As PDFFontResource = TryCast(fontentry.Value, PDFFontResource)
-      If currPDFFont.IsNewObject(saveID) Then
+      If currPDFFont.MatchesSaveMode(saveID) Then
         currPDFFont.SaveObject(doc, pdfStream)
       End If
     Next
 
-    For i As Integer = 0 To Me.m_canvas.ImageFontList.Count - 1
-      Dim currImage As PDFImageXObject = TryCast(Me.m_canvas.ImageFontList(i), PDFImageXObject)
-      If currImage.IsNewObject(saveID) Then
+    For i As Integer = 0 To Me.m_canvas.Images.Count - 1
+      Dim currImage As PDFImageData = TryCast(Me.m_canvas.Images(i), PDFImageData)
+      If currImage.MatchesSaveMode(saveID) Then
         currImage.SaveObject(doc, pdfStream)
       End If
     Next
 
-    For i As Integer = 0 To Me.m_canvas.BrushFontList.Count - 1
-      Dim currBrush As PDFCustomBrush = CType(Me.m_canvas.BrushFontList(i), PDFCustomBrush)
-      If currBrush.WritePattern.IsNewObject(saveID) Then
-        currBrush.WritePattern.SaveObject(doc, pdfStream)
+    For i As Integer = 0 To Me.m_canvas.Patterns.Count - 1
+      Dim currBrush As PDFCustomBrush = CType(Me.m_canvas.Patterns(i), PDFCustomBrush)
+      If currBrush.Pattern.MatchesSaveMode(saveID) Then
+        currBrush.Pattern.SaveObject(doc, pdfStream)
       End If
     Next
 
-    For i As Integer = 0 To Me.m_canvas.ExtGStateFontList.Count - 1
-      Dim currGState As PDFExtGState = CType(Me.m_canvas.ExtGStateFontList(i), PDFExtGState)
-      If currGState.IsNewObject(saveID) Then
+    For i As Integer = 0 To Me.m_canvas.GraphicStates.Count - 1
+      Dim currGState As PDFGraphicState = CType(Me.m_canvas.GraphicStates(i), PDFGraphicState)
+      If currGState.MatchesSaveMode(saveID) Then
         currGState.SaveObject(doc, pdfStream)
       End If
     Next
 
-    For i As Integer = 0 To Me.m_canvas.ColorSpaceFontList.Count - 1
-      Dim currCSpace As PDFColorSpace = CType(Me.m_canvas.ColorSpaceFontList(i), PDFColorSpace)
+    For i As Integer = 0 To Me.m_canvas.ColorSpaces.Count - 1
+      Dim currCSpace As PDFColorSpace = CType(Me.m_canvas.ColorSpaces(i), PDFColorSpace)
       Dim impCspace As PDFImportedSeparationColorSpace = TryCast(currCSpace, PDFImportedSeparationColorSpace)
 
       If Not impCspace Is Nothing Then
-        If impCspace.IsNewObject(saveID) Then
-          impCspace.SeparationObject.SaveObject(doc, pdfStream)
+        If impCspace.MatchesSaveMode(saveID) Then
+          impCspace.ImportedObject.SaveObject(doc, pdfStream)
         End If
-      ElseIf currCSpace.IsNewObject(saveID) Then
+      ElseIf currCSpace.MatchesSaveMode(saveID) Then
         currCSpace.SaveObject(doc, pdfStream)
       End If
     Next
@@ -2044,7 +2044,7 @@ Public Class PDFImportedPage
         For j As Integer = 0 To impContent.Resources.FontsReferences.Count - 1
           Dim currInfoObj As PDFImportedReference = CType(impContent.Resources.FontsReferences(j), PDFImportedReference)
           Dim currItem As PDFFontObject = CType(currInfoObj.ReferedObject, PDFFontObject)
-          If currItem.IsNewObject(saveID) Then
+          If currItem.MatchesSaveMode(saveID) Then
             currItem.SaveObject(doc, pdfStream)
           End If
         Next
@@ -2053,8 +2053,8 @@ Public Class PDFImportedPage
       If Not impContent.Resources.XObjectsReferences Is Nothing Then
         For j As Integer = 0 To impContent.Resources.XObjectsReferences.Count - 1
           Dim currInfoObj As PDFImportedReference = CType(impContent.Resources.XObjectsReferences(j), PDFImportedReference)
-          Dim currItem As PDFStream = CType(currInfoObj.ReferedObject, PDFStream)
-          If currItem.IsNewObject(saveID) Then
+          Dim currItem As PDFXObjectStream = CType(currInfoObj.ReferedObject, PDFXObjectStream)
+          If currItem.MatchesSaveMode(saveID) Then
             currItem.SaveObject(doc, pdfStream)
           End If
         Next
@@ -2064,7 +2064,7 @@ Public Class PDFImportedPage
         For j As Integer = 0 To impContent.Resources.GraphicsStatesReferences.Count - 1
           Dim currInfoObj As PDFImportedReference = CType(impContent.Resources.GraphicsStatesReferences(j), PDFImportedReference)
           Dim currItem As PDFGraphicsState = CType(currInfoObj.ReferedObject, PDFGraphicsState)
-          If currItem.IsNewObject(saveID) Then
+          If currItem.MatchesSaveMode(saveID) Then
             currItem.SaveObject(doc, pdfStream)
           End If
         Next
@@ -2073,8 +2073,8 @@ Public Class PDFImportedPage
       If Not impContent.Resources.ColorSpacesReferences Is Nothing Then
         For j As Integer = 0 To impContent.Resources.ColorSpacesReferences.Count - 1
           Dim currInfoObj As PDFImportedReference = CType(impContent.Resources.ColorSpacesReferences(j), PDFImportedReference)
-          Dim currItem As PDFICCColorSpace = CType(currInfoObj.ReferedObject, PDFICCColorSpace)
-          If currItem.IsNewObject(saveID) Then
+          Dim currItem As PDFImportedColorSpace = CType(currInfoObj.ReferedObject, PDFImportedColorSpace)
+          If currItem.MatchesSaveMode(saveID) Then
             currItem.SaveObject(doc, pdfStream)
           End If
         Next
@@ -2084,7 +2084,7 @@ Public Class PDFImportedPage
         For j As Integer = 0 To impContent.Resources.PatternsReferences.Count - 1
           Dim currInfoObj As PDFImportedReference = CType(impContent.Resources.PatternsReferences(j), PDFImportedReference)
           Dim currItem As PDFArtificialTiling = CType(currInfoObj.ReferedObject, PDFArtificialTiling)
-          If currItem.IsNewObject(saveID) Then
+          If currItem.MatchesSaveMode(saveID) Then
             currItem.SaveObject(doc, pdfStream)
           End If
         Next
@@ -2094,7 +2094,7 @@ Public Class PDFImportedPage
         For j As Integer = 0 To impContent.Resources.ShadingsReferences.Count - 1
           Dim currInfoObj As PDFImportedReference = CType(impContent.Resources.ShadingsReferences(j), PDFImportedReference)
           Dim currItem As PDFShading = CType(currInfoObj.ReferedObject, PDFShading)
-          If currItem.IsNewObject(saveID) Then
+          If currItem.MatchesSaveMode(saveID) Then
             currItem.SaveObject(doc, pdfStream)
           End If
         Next
@@ -2104,7 +2104,7 @@ Public Class PDFImportedPage
         For j As Integer = 0 To impContent.Resources.PropertiesReferences.Count - 1
           Dim currInfoObj As PDFImportedReference = CType(impContent.Resources.PropertiesReferences(j), PDFImportedReference)
           Dim currItem As PDFImportedObject = CType(currInfoObj.ReferedObject, PDFImportedObject)
-          If currItem.IsNewObject(saveID) Then
+          If currItem.MatchesSaveMode(saveID) Then
             currItem.SaveObject(doc, pdfStream)
           End If
         Next

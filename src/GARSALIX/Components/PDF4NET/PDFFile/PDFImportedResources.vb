@@ -1,0 +1,178 @@
+Imports GARSALIX.Components.PDF4NET.Graphics.Shapes
+
+Namespace GARSALIX.Components.PDF4NET.PDFFile
+
+    ''' <summary>
+    ''' The resource dictionary of an imported page or content: one list of PDFImportedReference
+    ''' (name and copied object) per category. A list left Nothing means the page has no such
+    ''' category.
+    ''' </summary>
+    Friend Class PDFImportedResources
+
+        Private m_fonts As ArrayList
+        Private m_xObjects As ArrayList
+        Private m_graphicsStates As ArrayList
+        Private m_colorSpaces As ArrayList
+        Private m_patterns As ArrayList
+        Private m_shadings As ArrayList
+        Private m_properties As ArrayList
+
+        Friend Sub New()
+        End Sub
+
+#Region " Categories "
+
+        Friend Property FontsReferences() As ArrayList
+            Get
+                Return m_fonts
+            End Get
+            Set(ByVal value As ArrayList)
+                m_fonts = value
+            End Set
+        End Property
+
+        Friend Property XObjectsReferences() As ArrayList
+            Get
+                Return m_xObjects
+            End Get
+            Set(ByVal value As ArrayList)
+                m_xObjects = value
+            End Set
+        End Property
+
+        Friend Property GraphicsStatesReferences() As ArrayList
+            Get
+                Return m_graphicsStates
+            End Get
+            Set(ByVal value As ArrayList)
+                m_graphicsStates = value
+            End Set
+        End Property
+
+        Friend Property ColorSpacesReferences() As ArrayList
+            Get
+                Return m_colorSpaces
+            End Get
+            Set(ByVal value As ArrayList)
+                m_colorSpaces = value
+            End Set
+        End Property
+
+        Friend Property PatternsReferences() As ArrayList
+            Get
+                Return m_patterns
+            End Get
+            Set(ByVal value As ArrayList)
+                m_patterns = value
+            End Set
+        End Property
+
+        Friend Property ShadingsReferences() As ArrayList
+            Get
+                Return m_shadings
+            End Get
+            Set(ByVal value As ArrayList)
+                m_shadings = value
+            End Set
+        End Property
+
+        Friend Property PropertiesReferences() As ArrayList
+            Get
+                Return m_properties
+            End Get
+            Set(ByVal value As ArrayList)
+                m_properties = value
+            End Set
+        End Property
+
+#End Region
+
+#Region " Categories under the names the import classes use "
+
+        ' pdf4net_symbol00002 the XObjects, 00006 the fonts, 00007 the graphics states, 00008 the
+        ' patterns, 00009 the shadings, 00010 the color spaces and 000011 the properties.
+
+        Friend Function pdf4net_symbol00002() As ArrayList
+            Return m_xObjects
+        End Function
+
+        Friend Sub pdf4net_symbol00002(ByVal value As ArrayList)
+            m_xObjects = value
+        End Sub
+
+        Friend Function pdf4net_symbol00006() As ArrayList
+            Return m_fonts
+        End Function
+
+        Friend Function pdf4net_symbol00007() As ArrayList
+            Return m_graphicsStates
+        End Function
+
+        Friend Function pdf4net_symbol00008() As ArrayList
+            Return m_patterns
+        End Function
+
+        Friend Function pdf4net_symbol00009() As ArrayList
+            Return m_shadings
+        End Function
+
+        Friend Function pdf4net_symbol00010() As ArrayList
+            Return m_colorSpaces
+        End Function
+
+        Friend Function pdf4net_symbol000011() As ArrayList
+            Return m_properties
+        End Function
+
+#End Region
+
+#Region " Images "
+
+        ''' <summary>
+        ''' Puts a new image in place of the image XObject of that name ("Im1", without slash).
+        ''' </summary>
+        Friend Sub ReplaceXObject(ByVal imageID As String, ByVal image As GARSALIX.Components.PDF4NET.Graphics.Shapes.PDFImage, ByVal colorSpace As ColorSpace)
+            If m_xObjects IsNot Nothing Then
+                For i As Integer = 0 To m_xObjects.Count - 1
+                    If CType(m_xObjects(i), PDFImportedReference).ReferenceName = "/" & imageID Then
+                        ReplaceXObject(i, image, colorSpace)
+                        Exit Sub
+                    End If
+                Next
+            End If
+            Throw New ArgumentOutOfRangeException("imageID", imageID, "Image can not be found in resources dictionary.")
+        End Sub
+
+        ''' <summary>
+        ''' Puts a new image in place of the XObject at that index of the list.
+        ''' </summary>
+        Friend Sub ReplaceXObject(ByVal imageIndex As Integer, ByVal image As GARSALIX.Components.PDF4NET.Graphics.Shapes.PDFImage, ByVal colorSpace As ColorSpace)
+            If m_xObjects Is Nothing OrElse imageIndex < 0 OrElse imageIndex >= m_xObjects.Count Then
+                Throw New ArgumentOutOfRangeException("imageIndex", imageIndex, "Image index is out of range.")
+            End If
+            Dim reference As PDFImportedReference = CType(m_xObjects(imageIndex), PDFImportedReference)
+            Dim replacement As New PDFXObjectStream()
+            replacement.LoadImage(image, colorSpace)
+            reference.ReferedObject = replacement
+        End Sub
+
+#End Region
+
+    End Class
+
+    ''' <summary>
+    ''' The resources of an imported page, as PDFImportedContent and PDFImportedPageInfo hold
+    ''' them.
+    ''' </summary>
+    Friend Class PDFPageResources
+        Inherits PDFImportedResources
+    End Class
+
+    ''' <summary>
+    ''' The resources of an imported page as the page keeps them.
+    ''' </summary>
+    Friend Class PDFImportedPageResources
+        Inherits PDFImportedResources
+    End Class
+
+End Namespace

@@ -1,0 +1,214 @@
+Imports System.Text
+Imports System.Globalization
+Imports GARSALIX.Components.PDF4NET.Security
+Imports GARSALIX.Components.PDF4NET.Util
+
+Namespace pdf4net_symbol00001
+    ''' <summary>
+    ''' Shared helpers the writers use for PDF strings, names and stream data: text to bytes, the
+    ''' string and hex string forms, encryption with the document's security manager, and the
+    ''' stream filters with their predictors (PDFUtil does the work).
+    ''' </summary>
+    Friend NotInheritable Class pdf4net_symbol00009
+
+        Private Sub New()
+        End Sub
+
+#Region "Text"
+
+        ''' <summary>
+        ''' Bytes of a PDF text string: one byte a character, or UTF-16BE behind FE FF when a
+        ''' character needs it.
+        ''' </summary>
+        Public Shared Function pdf4net_symbol00001(ByVal text As String) As Byte()
+            If text Is Nothing Then text = ""
+            Return PDFUtil.StringToUnicodeBytes(text)
+        End Function
+
+        ''' <summary>
+        ''' Bytes of a PDF text string, always UTF-16BE behind FE FF.
+        ''' </summary>
+        Public Shared Function pdf4net_symbol00002(ByVal text As String) As Byte()
+            If text Is Nothing Then text = ""
+            Dim chars As Byte() = Encoding.BigEndianUnicode.GetBytes(text)
+            Dim result(chars.Length + 1) As Byte
+            result(0) = &HFE
+            result(1) = &HFF
+            Array.Copy(chars, 0, result, 2, chars.Length)
+            Return result
+        End Function
+
+        ''' <summary>
+        ''' True when the name is empty, so the caller has to make one up.
+        ''' </summary>
+        Public Shared Function dwn(ByVal name As String) As Boolean
+            Return name Is Nothing OrElse name.Trim().Length = 0
+        End Function
+
+        ''' <summary>
+        ''' A PDF name for the text: "application/pdf" gives "/application#2Fpdf". Delimiters,
+        ''' whitespace, '#' and bytes outside 33..126 are written as #XX.
+        ''' </summary>
+        Public Shared Function dwh(ByVal text As String) As String
+            Dim sb As New StringBuilder("/")
+            If text Is Nothing Then Return sb.ToString()
+            For Each b As Byte In Encoding.UTF8.GetBytes(text)
+                If b < 33 OrElse b > 126 OrElse b = Asc("#"c) OrElse "()<>[]{}/%".IndexOf(ChrW(b)) >= 0 Then
+                    sb.AppendFormat("#{0:X2}", b)
+                Else
+                    sb.Append(ChrW(b))
+                End If
+            Next
+            Return sb.ToString()
+        End Function
+
+#End Region
+
+#Region "String objects"
+
+        ''' <summary>
+        ''' The literal string (...) of the bytes, encrypted for the object first. Only ASCII is
+        ''' written: ( ) \ get a backslash, other bytes below 32 or above 126 an octal escape.
+        ''' </summary>
+        Public Shared Function dwd(ByVal securityManager As PDFSecurityManager, ByVal objNum As Integer, ByVal genNum As Integer, ByVal data As Byte()) As String
+            If data Is Nothing Then data = New Byte() {}
+            data = PDFUtil.EncryptBytes(securityManager, objNum, genNum, data)
+            Dim sb As New StringBuilder(data.Length + 2)
+            sb.Append("("c)
+            For Each b As Byte In data
+                Select Case b
+                    Case Asc("("c), Asc(")"c), Asc("\"c)
+                        sb.Append("\"c).Append(ChrW(b))
+                    Case 10
+                        sb.Append("\n")
+                    Case 13
+                        sb.Append("\r")
+                    Case 9
+                        sb.Append("\t")
+                    Case 32 To 126
+                        sb.Append(ChrW(b))
+                    Case Else
+                        sb.Append("\"c).Append(Convert.ToString(b, 8).PadLeft(3, "0"c))
+                End Select
+            Next
+            sb.Append(")"c)
+            Return sb.ToString()
+        End Function
+
+        Public Shared Function dwd(ByVal securityManager As PDFSecurityManager, ByVal objNum As Long, ByVal genNum As Integer, ByVal data As Byte()) As String
+            Return dwd(securityManager, CInt(objNum), genNum, data)
+        End Function
+
+        Public Shared Function EncryptString(ByVal securityManager As PDFSecurityManager, ByVal objNum As Integer, ByVal genNum As Integer, ByVal data As Byte()) As String
+            Return dwd(securityManager, objNum, genNum, data)
+        End Function
+
+        ''' <summary>
+        ''' The hex string &lt;...&gt; of the bytes, encrypted for the object first.
+        ''' </summary>
+        Public Shared Function dwe(ByVal securityManager As PDFSecurityManager, ByVal objNum As Integer, ByVal genNum As Integer, ByVal data As Byte()) As String
+            If data Is Nothing Then data = New Byte() {}
+            Return pdf4net_symbol00001(PDFUtil.EncryptBytes(securityManager, objNum, genNum, data), False)
+        End Function
+
+        ''' <summary>
+        ''' The hex string &lt;...&gt; of the bytes as they are; with lineBreaks a line feed
+        ''' follows every 32 bytes.
+        ''' </summary>
+        Public Shared Function pdf4net_symbol00001(ByVal data As Byte(), ByVal lineBreaks As Boolean) As String
+            Dim sb As New StringBuilder(data.Length * 2 + 2)
+            sb.Append("<"c)
+            For i As Integer = 0 To data.Length - 1
+                sb.Append(data(i).ToString("X2", CultureInfo.InvariantCulture))
+                If lineBreaks AndAlso (i + 1) Mod 32 = 0 AndAlso i < data.Length - 1 Then
+                    sb.Append(ControlChars.Lf)
+                End If
+            Next
+            sb.Append(">"c)
+            Return sb.ToString()
+        End Function
+
+#End Region
+
+#Region "Stream data"
+
+        ''' <summary>
+        ''' Encrypts the bytes for the object, or returns them as they are when the document has
+        ''' no security manager.
+        ''' </summary>
+        Public Shared Function pdf4net_symbol00001(ByVal securityManager As PDFSecurityManager, ByVal objNum As Integer, ByVal genNum As Integer, ByVal data As Byte()) As Byte()
+            Return PDFUtil.EncryptBytes(securityManager, objNum, genNum, data)
+        End Function
+
+        Public Shared Function pdf4net_symbol00001(ByVal securityManager As PDFSecurityManager, ByVal objNum As Long, ByVal genNum As Integer, ByVal data As Byte()) As Byte()
+            Return PDFUtil.EncryptBytes(securityManager, CInt(objNum), genNum, data)
+        End Function
+
+        Public Shared Function pdf4net_symbol00002(ByVal securityManager As PDFSecurityManager, ByVal objNum As Integer, ByVal genNum As Integer, ByVal data As Byte()) As Byte()
+            Return PDFUtil.EncryptBytes(securityManager, objNum, genNum, data)
+        End Function
+
+        Public Shared Function encryptData(ByVal securityManager As PDFSecurityManager, ByVal objNum As Integer, ByVal genNum As Integer, ByVal data As Byte()) As Byte()
+            Return PDFUtil.EncryptBytes(securityManager, objNum, genNum, data)
+        End Function
+
+        Public Shared Function EncryptStream(ByVal securityManager As PDFSecurityManager, ByVal objNum As Integer, ByVal genNum As Integer, ByVal data As Byte()) As Byte()
+            Return PDFUtil.EncryptBytes(securityManager, objNum, genNum, data)
+        End Function
+
+        ''' <summary>
+        ''' Flate-compresses the bytes, then encrypts them for the object.
+        ''' </summary>
+        Public Shared Function pdf4net_symbol00001(ByVal data As Byte(), ByVal securityManager As PDFSecurityManager, ByVal objNum As Integer) As Byte()
+            Return PDFUtil.EncryptBytes(data, securityManager, objNum)
+        End Function
+
+        Public Shared Function EncryptStream(ByVal data As Byte(), ByVal securityManager As PDFSecurityManager, ByVal objNum As Integer) As Byte()
+            Return PDFUtil.EncryptBytes(data, securityManager, objNum)
+        End Function
+
+        ''' <summary>ASCII85Decode.</summary>
+        Public Shared Function pdf4net_symbol00001(ByVal data As Byte()) As Byte()
+            Return PDFUtil.DecodeASCII85(data)
+        End Function
+
+        ''' <summary>RunLengthDecode.</summary>
+        Public Shared Function pdf4net_symbol00002(ByVal data As Byte()) As Byte()
+            Return PDFUtil.DecodeRunLength(data)
+        End Function
+
+        ''' <summary>ASCIIHexDecode.</summary>
+        Public Shared Function pdf4net_symbol00003(ByVal data As Byte()) As Byte()
+            Return PDFUtil.DecodeHexString(data)
+        End Function
+
+        ''' <summary>FlateDecode.</summary>
+        Public Shared Function pdf4net_symbol00004(ByVal data As Byte()) As Byte()
+            Return PDFUtil.DecodeFlateDecode(data)
+        End Function
+
+        ''' <summary>LZWDecode.</summary>
+        Public Shared Function pdf4net_symbol00005(ByVal data As Byte()) As Byte()
+            Return PDFUtil.DecodeLZWDecode(data)
+        End Function
+
+        ''' <summary>
+        ''' Decodes the data through the filters named, as "/FlateDecode" or "[/A85 /Fl]".
+        ''' </summary>
+        Public Shared Function pdf4net_symbol00001(ByVal data As Byte(), ByVal filter As String) As Byte()
+            If filter Is Nothing Then Return data
+            Return PDFUtil.DecodeStream(data, filter)
+        End Function
+
+        ''' <summary>
+        ''' Undoes a TIFF (2) or PNG (10 and up) predictor after Flate or LZW decoding.
+        ''' </summary>
+        Public Shared Function pdf4net_symbol00001(ByVal data As Byte(), ByVal predictor As Integer, ByVal bitsPerComponent As Integer, ByVal height As Integer, ByVal columns As Integer, ByVal colors As Integer) As Byte()
+            If predictor <= 1 Then Return data
+            Return PDFUtil.ApplyPredictor(data, predictor, bitsPerComponent, height, columns, colors)
+        End Function
+
+#End Region
+
+    End Class
+End Namespace
