@@ -42,6 +42,7 @@ Namespace GARSALIX.Components.PDF4NET
         Private m_FormObjects As New ArrayList
         Private m_FontsTable As New Hashtable
         Private m_AppearanceFonts As New Hashtable
+        Private m_Signatures As New Hashtable
         Private m_DocumentID As String = ""
 
         ''' <summary>
@@ -260,6 +261,16 @@ Namespace GARSALIX.Components.PDF4NET
                     m_DocumentID = PdfCore.PdfUtils.ToHexString(NewFileID())
                 End If
                 Return m_DocumentID
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' The digital signatures written in the present save, keyed by object number; they are
+        ''' signed when the file is complete.
+        ''' </summary>
+        Friend ReadOnly Property Signatures() As Hashtable
+            Get
+                Return m_Signatures
             End Get
         End Property
 
@@ -676,6 +687,7 @@ Namespace GARSALIX.Components.PDF4NET
             m_SaveSessionID = System.Threading.Interlocked.Increment(s_LastSaveSessionID)
             m_SaveStream = stream
             m_Offsets.Clear()
+            m_Signatures.Clear()
             m_ProgressStep = 100.0F / Math.Max(1, pages.Length)
             Dim progress As Single = 0
 
@@ -749,6 +761,7 @@ Namespace GARSALIX.Components.PDF4NET
             If m_SecurityManager IsNot Nothing Then m_SecurityManager.SaveObject(Me, stream)
 
             SaveCrossReferenceAndTrailer(stream, nextID, catalogID)
+            SignSignatures(stream)
             stream.Flush()
             m_SaveStream = Nothing
         End Sub
@@ -834,6 +847,53 @@ Namespace GARSALIX.Components.PDF4NET
             End If
             sb.AppendFormat(">>" & vbLf & "startxref" & vbLf & "{0}" & vbLf & "%%EOF" & vbLf, xrefOffset)
             WriteText(stream, sb.ToString())
+        End Sub
+
+        ''' <summary>
+        ''' Fills each signature's byte range and contents: the SHA-1 digest of the file without the
+        ''' contents placeholder, signed as PKCS#7 (adbe.pkcs7.sha1) with the signature's certificate.
+        ''' The offsets the signature recorded are relative to the start of its object.
+        ''' </summary>
+        Private Sub SignSignatures(ByVal stream As System.IO.Stream)
+            For Each entry As DictionaryEntry In m_Signatures
+                Dim signature As Security.PDFDigitalSignature = CType(entry.Value, Security.PDFDigitalSignature)
+                Dim objectStart As Long = CLng(m_Offsets(CLng(entry.Key)))
+                Dim contentsStart As Long = objectStart + signature.ContentsStartOffset
+                Dim contentsEnd As Long = objectStart + signature.ContentsEndOffset
+                Dim fileLength As Long = stream.Length
+                Dim byteRange As String = String.Format(System.Globalization.CultureInfo.InvariantCulture, "0 {0} {1} {2}", contentsStart, contentsEnd, fileLength - contentsEnd)
+                stream.Position = objectStart + signature.ByteRangeOffset + "/ByteRange [".Length
+                WriteText(stream, byteRange)
+
+                Dim signedData(CInt(contentsStart + fileLength - contentsEnd) - 1) As Byte
+                stream.Position = 0
+                ReadFully(stream, signedData, 0, CInt(contentsStart))
+                stream.Position = contentsEnd
+                ReadFully(stream, signedData, CInt(contentsStart), CInt(fileLength - contentsEnd))
+                Dim digest As Byte()
+                Using sha1 As System.Security.Cryptography.SHA1 = System.Security.Cryptography.SHA1.Create()
+                    digest = sha1.ComputeHash(signedData)
+                End Using
+                Dim cms As New System.Security.Cryptography.Pkcs.SignedCms(New System.Security.Cryptography.Pkcs.ContentInfo(digest), False)
+                cms.ComputeSignature(New System.Security.Cryptography.Pkcs.CmsSigner(signature.Certificate))
+                Dim hex As String = PdfCore.PdfUtils.ToHexString(cms.Encode())
+                ' The placeholder is "<" and two hexadecimal zeros per byte and ">".
+                If hex.Length > contentsEnd - contentsStart - 2 Then
+                    Throw New PDFException("The signature does not fit in its placeholder.")
+                End If
+                stream.Position = contentsStart + 1
+                WriteText(stream, hex)
+            Next
+            stream.Position = stream.Length
+        End Sub
+
+        Private Shared Sub ReadFully(ByVal stream As System.IO.Stream, ByVal buffer As Byte(), ByVal offset As Integer, ByVal count As Integer)
+            While count > 0
+                Dim read As Integer = stream.Read(buffer, offset, count)
+                If read <= 0 Then Throw New System.IO.EndOfStreamException()
+                offset += read
+                count -= read
+            End While
         End Sub
 
         Private Shared Sub WriteText(ByVal stream As System.IO.Stream, ByVal text As String)
@@ -1115,6 +1175,7 @@ Namespace GARSALIX.Components.PDF4NET
             m_FormObjects.Clear()
             m_FontsTable.Clear()
             m_AppearanceFonts.Clear()
+            m_Signatures.Clear()
             m_Offsets.Clear()
             m_PageTree = Nothing
             m_NamesDictionary = Nothing

@@ -31,7 +31,7 @@ Namespace GARSALIX.Components.PDF4NET
 
         Private m_Action As PdfActions.PDFAction
 
-        Private m_JavaScriptAction As PDFActionJS
+        Private m_JavaScriptAction As PdfActions.PDFJavaScriptAction
 
         Public Sub New()
             MyBase.New()
@@ -218,11 +218,11 @@ Namespace GARSALIX.Components.PDF4NET
             End Set
         End Property
 
-        Friend Property JavaScriptAction() As PDFActionJS
+        Friend Property JavaScriptAction() As PdfActions.PDFJavaScriptAction
             Get
                 Return m_JavaScriptAction
             End Get
-            Set(ByVal value As PDFActionJS)
+            Set(ByVal value As PdfActions.PDFJavaScriptAction)
                 m_JavaScriptAction = value
                 ' A JavaScript action clears the page and name targets but keeps m_Action. On
                 ' save, m_Action takes precedence over it.
@@ -337,7 +337,7 @@ Namespace GARSALIX.Components.PDF4NET
             ElseIf m_DestinationName <> "" Then
                 ' The named destination goes through the same encoder as the title, keyed by this
                 ' object's number.
-                Dim name As String = PDFStringCoder.EncodeString(doc.SecurityManager, CInt(objectID), 0, PDFStringCoder.StringToBytes(m_DestinationName))
+                Dim name As String = PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, PdfUtils.ToBytes(m_DestinationName))
                 sb1.AppendFormat("/Dest {0}", name)
             ElseIf m_JavaScriptAction IsNot Nothing Then
                 sb1.AppendFormat("/A {0} 0 R", CStr(CType(m_JavaScriptAction, PDFBaseObject).ReferenceID))
@@ -346,7 +346,7 @@ Namespace GARSALIX.Components.PDF4NET
             ' The title is stored as UTF-16BE with a leading FEFF byte-order mark, so PDF readers
             ' treat it as Unicode. It is then passed through the document's string encoder using
             ' this object's number.
-            Dim t As String = PDFStringCoder.EncodeString(doc.SecurityManager, CInt(objectID), 0, System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) + m_Title))
+            Dim t As String = PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) + m_Title))
 
             ' /Count holds the number of direct children, negated when the bookmark is closed. For
             ' example, three children give /Count 3 when open and /Count -3 when closed.

@@ -193,7 +193,7 @@ Namespace GARSALIX.Components.PDF4NET.Security
             BuilderObject.Append(vbLf + ">>" + vbLf + "endobj" + vbLf)
             writeStringToStream(stream, BuilderObject.ToString)
 
-            document.pdf4net_symbol00001()(objectID) = Me
+            document.Signatures(objectID) = Me
         End Sub
 
         Friend Overrides Sub pdf4net_symbol00004(ByVal stream As Stream)
@@ -264,7 +264,7 @@ Namespace GARSALIX.Components.PDF4NET.Security
 
             Dim len As Long = pdfStream.Position
             doc.pdf4net_symbol00001(objectID, len - pos)
-            doc.pdf4net_symbol00001()(objectID) = Me
+            doc.Signatures(objectID) = Me
         End Sub
     End Class
 End Namespace

@@ -34,7 +34,7 @@ Friend Class PDFTransparencyGroup
 
     Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As System.IO.Stream)
         ' When IsSaved reports true, nothing is written and no cross-reference entry is added.
-        If IsSaved(doc.NextObjectID) Then Exit Sub
+        If IsSaved(doc.SaveSessionID) Then Exit Sub
 
         MyBase.SaveObject(doc, pdfStream)
 
