@@ -32,8 +32,8 @@ Namespace PdfPopups
             End Set
         End Property
 
-        Friend Overrides Sub WriteToStream(ByVal objectStream As Stream, ByRef xrefOffset As Integer)
-            MyBase.WriteToStream(objectStream, xrefOffset)
+        Friend Overrides Sub savePDFObjectToStream(ByVal objectStream As Stream, ByRef xrefOffset As Integer)
+            MyBase.savePDFObjectToStream(objectStream, xrefOffset)
 
             Dim sb As New Text.StringBuilder
             Dim r As PDFRect = Global.pdf4net.Helpers.TranslateRectangle(Me.Rectangle, Me.page, Me.rotate)

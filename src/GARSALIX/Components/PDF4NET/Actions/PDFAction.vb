@@ -365,7 +365,7 @@ Namespace GARSALIX.Components.PDF4NET.Actions
 		''' records where it starts. Each action overrides it to write its dictionary after this
 		''' call.
 		''' </summary>
-		Friend Overridable Sub Save(ByVal fs As Stream, ByRef eofPos As Integer)
+		Friend Overrides Sub Save(ByVal fs As Stream, ByRef eofPos As Integer)
 			For i As Integer = 0 To actionList.Count - 1
 				CType(actionList(i), PDFAction).ActionDocument = document
 				CType(actionList(i), PDFAction).Save(fs, eofPos)
@@ -399,15 +399,15 @@ Namespace GARSALIX.Components.PDF4NET.Actions
 			Save(fs, eofPos)
 		End Sub
 
-		Friend Sub Load(ByVal fs As Stream, ByRef eofPos As Integer)
+		Friend Overrides Sub Load(ByVal fs As Stream, ByRef eofPos As Integer)
 			Save(fs, eofPos)
 		End Sub
 
-		Friend Sub WriteToStream(ByVal fs As Stream, ByRef eofPos As Integer)
+		Friend Overrides Sub WriteToStream(ByVal fs As Stream, ByRef eofPos As Integer)
 			Save(fs, eofPos)
 		End Sub
 
-		Friend Sub ParseFilePosition(ByVal fs As Stream)
+		Friend Overrides Sub ParseFilePosition(ByVal fs As Stream)
 			SetPositionInFile(fs)
 		End Sub
 

@@ -1,4 +1,5 @@
 Imports PDF4NET.Core
+Imports DestinationReference = pdf4net_symbol000031.ImportedDestination
 
 Namespace GARSALIX.Components.PDF4NET.Actions
 

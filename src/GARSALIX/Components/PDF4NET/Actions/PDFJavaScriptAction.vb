@@ -1,5 +1,6 @@
 Imports PDF4NET.IO
 Imports System.IO
+Imports PDFDataObject = pdf4net_symbol00003.RawContentStreamObject
 
 Namespace GARSALIX.Components.PDF4NET.Actions
 
@@ -114,7 +115,7 @@ Namespace GARSALIX.Components.PDF4NET.Actions
             End If
 
             ' The raw data is rebuilt on every save so later changes to Script are included.
-            Me.JSObj.RawData = System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & m_script)
+            Me.JSObj.Content = System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & m_script)
             Me.JSObj.SaveObject(doc, pdfStream)
 
             MyBase.SaveObject(doc, pdfStream)

@@ -189,7 +189,7 @@ Namespace GARSALIX.Components.PDF4NET.Actions
 
             ' The file name is encrypted with this object's number and generation 0, so the key
             ' depends on the ID assigned before this point.
-            Dim strFile As String = RC4Encryptor.EncryptText(document.SecurityManager, Me.ID, 0, crypto.CryptoRC4.ToAnsi(m_remoteFile))
+            Dim strFile As String = RC4Encryptor.EncryptText(document.SecurityManager, Me.ID, 0, RC4Encryptor.ToAnsi(m_remoteFile))
             mySB.AppendFormat("/F <</Type /FileSpec /F {0}" & ControlChars.Lf & ">>" & ControlChars.Lf & _
                               "/NewWindow {1}" & ControlChars.Lf, strFile, IIf(m_newWindow, "true", "false"))
 

@@ -12,6 +12,8 @@ Imports PDFRenditions
 Imports PDFContentStreams
 Imports PDFParser
 Imports PDFArrays
+Imports PDFAppearanceDictionary = pdf4net_symbol00009.AppearanceDictionary
+Imports PDFUnparsedContent = pdf4net_symbol00003.RawContentStreamObject
 
 Namespace GARSALIX.Components.PDF4NET.Annotations
 	''' <summary>
@@ -321,12 +323,12 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 
 		End Sub
 
-		Friend Overrides Sub _AssignObjectCodes(ByRef r As Integer)
-			MyBase._AssignObjectCodes(r)
+		Friend Overrides Sub ReadFormatedContent(ByRef r As Integer)
+			MyBase.ReadFormatedContent(r)
 		End Sub
 
-		Friend Overrides Sub _SaveObjectInStream(ByVal stream As Global.System.IO.Stream, ByRef r As Integer)
-			savePDFObjectToStream(stream, r)
+		Friend Overrides Sub WriteFormatedContent(ByVal stream As Global.System.IO.Stream, ByRef r As Integer)
+			MyBase.WriteFormatedContent(stream, r)
 		End Sub
 
 		Friend Shared Function FromImported(ByVal importedAnnotation As PDFImportedAnnotation, ByVal dstPage As PDFPage) As PDFAnnotation
@@ -763,74 +765,69 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 		End Sub
 
 		''' <summary>
+		''' The object number of the annotation, as the annotations' writers name it.
+		''' </summary>
+		Friend ReadOnly Property PDFObjectID() As Long
+			Get
+				Return objectID
+			End Get
+		End Property
+
+		Friend Function GetObjID() As Long
+			Return objectID
+		End Function
+
+		''' <summary>
+		''' The page of the annotation, as the form fields reach it through a widget.
+		''' </summary>
+		Friend Overloads Function pdf4net_symbol00001() As PDFPage
+			Return page
+		End Function
+
+		''' <summary>
 		''' Takes the next object number from objectCount and records where the object starts.
-		''' Each annotation overrides it, or one of the names below, to write its dictionary after
-		''' this call and its popup or action before it.
+		''' Each annotation overrides it to write its popup or action before this call and its
+		''' dictionary after it.
 		''' </summary>
 		Friend Overridable Sub savePDFObjectToStream(ByVal fileStream As Global.System.IO.Stream, ByRef objectCount As Integer)
 			MyBase._SaveObjectInStream(fileStream, objectCount)
 		End Sub
 
 		''' <summary>
-		''' Writes the cross-reference entry of the annotation.
+		''' Writes the cross-reference entries of the annotation, in the order savePDFObjectToStream
+		''' wrote the objects.
 		''' </summary>
 		Friend Overridable Sub saveOffsetsToFile(ByVal fileStream As Global.System.IO.Stream)
 			MyBase._SaveXReference(fileStream)
 		End Sub
 
 		''' <summary>
-		''' Adds the objects that the annotation writes to count: one for itself.
+		''' Adds the objects that savePDFObjectToStream writes to count: one for the annotation.
 		''' </summary>
 		Friend Overridable Sub IncrementObjectCount(ByRef count As Integer)
 			count += 1
 		End Sub
 
-		Friend Overridable Sub writeAnnotationToStream(ByVal pdfStream As Global.System.IO.Stream, ByRef objCount As Integer)
-			savePDFObjectToStream(pdfStream, objCount)
+		''' <summary>
+		''' The page collection's writer saves each annotation through this name.
+		''' </summary>
+		Friend Overrides Sub pdf4net_symbol00003(ByVal outStream As Global.System.IO.Stream, ByRef objectNumber As Integer)
+			savePDFObjectToStream(outStream, objectNumber)
 		End Sub
 
-		Friend Overridable Sub WriteObjectToPageContent(ByVal outputStream As Global.System.IO.Stream, ByRef objID As Integer)
-			savePDFObjectToStream(outputStream, objID)
+		Friend Overrides Sub pdf4net_symbol00004(ByVal outStream As Global.System.IO.Stream)
+			saveOffsetsToFile(outStream)
 		End Sub
 
-		Friend Overridable Sub ConstructObject(ByVal stream As Global.System.IO.Stream, ByRef annotationObjectsCount As Integer)
-			savePDFObjectToStream(stream, annotationObjectsCount)
-		End Sub
-
-		Friend Overridable Sub WriteToStream(ByVal objectStream As Global.System.IO.Stream, ByRef xrefOffset As Integer)
-			savePDFObjectToStream(objectStream, xrefOffset)
-		End Sub
-
-		Friend Overridable Sub writeStream(ByVal outputStream As Global.System.IO.Stream, ByRef objID As Integer)
-			savePDFObjectToStream(outputStream, objID)
-		End Sub
-
+		''' <summary>
+		''' The widget annotation writes itself for an FDF file through these names.
+		''' </summary>
 		Friend Overridable Sub Serialize(ByVal stream As Global.System.IO.Stream, ByRef offset As Integer)
 			savePDFObjectToStream(stream, offset)
 		End Sub
 
 		Friend Overridable Sub Serialize(ByVal stream As Global.System.IO.Stream)
 			saveOffsetsToFile(stream)
-		End Sub
-
-		Friend Overridable Sub performCloseActions(ByVal pdfStream As Global.System.IO.Stream)
-			saveOffsetsToFile(pdfStream)
-		End Sub
-
-		Friend Overridable Sub UpdateStreamOffsets(ByVal objectStream As Global.System.IO.Stream)
-			saveOffsetsToFile(objectStream)
-		End Sub
-
-		Friend Overridable Sub assignObject(ByVal outputStream As Global.System.IO.Stream)
-			saveOffsetsToFile(outputStream)
-		End Sub
-
-		Friend Overridable Sub ModifyObject(ByRef objCount As Integer)
-			IncrementObjectCount(objCount)
-		End Sub
-
-		Friend Overridable Sub CalculateSize(ByRef length As Integer)
-			IncrementObjectCount(length)
 		End Sub
 
 #End Region

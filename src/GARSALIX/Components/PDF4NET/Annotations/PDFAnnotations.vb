@@ -48,7 +48,7 @@ Public NotInheritable Class PDFAnnotations
 #Region "Internal properties"
 
 
-	Friend Property OwnerPage() As PDFPage
+	Friend Property ParentPage() As PDFPage
 		Get
 			Return page
 		End Get
@@ -62,6 +62,13 @@ Public NotInheritable Class PDFAnnotations
 			Return arrayAnnots
 		End Get
 	End Property
+
+	''' <summary>
+	''' The annotations as a list, for the page collection's writer.
+	''' </summary>
+	Friend Function pdf4net_symbol00001() As ArrayList
+		Return arrayAnnots
+	End Function
 
 
 #End Region

@@ -23,7 +23,7 @@ Public MustInherit Class PDFBaseMarkupAnnotation
 
 	Protected replyType As String
 
-	Protected replyToSrcObjectID As Integer
+	Protected replyToSrcObjectID As Integer = -1
 
 	Protected inReplyTo As PDFBaseMarkupAnnotation
 
@@ -73,6 +73,31 @@ Public MustInherit Class PDFBaseMarkupAnnotation
 			inReplyTo = value
 		End Set
 	End Property
+
+	''' <summary>
+	''' The object number the annotation had in its source document; -1 for a new one.
+	''' </summary>
+	Friend ReadOnly Property IDNumber() As Integer
+		Get
+			Return srcObjectID
+		End Get
+	End Property
+
+	''' <summary>
+	''' The source object number of the annotation this one replies to (/IRT); -1 for none.
+	''' </summary>
+	Friend ReadOnly Property ParentAnnotationID() As Integer
+		Get
+			Return replyToSrcObjectID
+		End Get
+	End Property
+
+	''' <summary>
+	''' Links the reply to the annotation it answers, once both are on the page.
+	''' </summary>
+	Friend Sub SetParentAnnotation(ByVal parent As PDFBaseMarkupAnnotation)
+		inReplyTo = parent
+	End Sub
 
 	Friend Property Popup() As PDFPopupAnnotation
 		Get

@@ -4,6 +4,7 @@ Imports GARSALIX.Components.PDF4NET.Actions
 Imports System.Text
 Imports System.Runtime.InteropServices
 Imports System.IO
+Imports PDFFileStream = pdf4net_symbol00010.PDFEmbeddedFile
 
 
 Namespace GARSALIX.Components.PDF4NET.Annotations
@@ -206,14 +207,14 @@ Public Class PDFFileAttachmentAnnotation
 	Friend Overrides Sub savePDFObjectToStream(ByVal fileStream As Stream, ByRef objectCount As Integer)
 		' The file stream is built and written before the annotation, because the annotation's /FS
 		' entry refers to its object number. This path needs page and page.Document.
-		pdfFileStream.ComputeFileStream(GetFileData())
-		pdfFileStream.Compress = pCompress
+		pdfFileStream.FileData = GetFileData()
+		pdfFileStream.DataIsEncrypted = pCompress
 		' The MIME type is written as a PDF name, hence the name encoding.
-		pdfFileStream.MimeType = UtilMethods.EncodeName(pMimeType)
+		pdfFileStream.Subtype = UtilMethods.EncodeName(pMimeType)
 		pdfFileStream.CreationDate = pCreationDate
-		pdfFileStream.LastModified = lastModified
-		pdfFileStream.assignPage(page.Document)
-		pdfFileStream.savePDFObjectToStream(fileStream, objectCount)
+		pdfFileStream.ModifyDate = lastModified
+		pdfFileStream.Document = page.Document
+		pdfFileStream.pdf4net_symbol00003(fileStream, objectCount)
 
 		MyBase.savePDFObjectToStream(fileStream, objectCount)
 
@@ -232,7 +233,7 @@ Public Class PDFFileAttachmentAnnotation
 		objectData.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /Annot" & vbLf & "/Subtype /FileAttachment" & vbLf & _
 		"/F {5}" & vbLf & "/Rect [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" & vbLf & _
 		"/Name /{6}" & vbLf & "/FS <</Type /Filespec /F {7} /EF <</F {8} 0 R>> >>" & vbLf & _
-		"/CA {9:0.###}" & vbLf, Me.objectID, rect.LLX, rect.LLY, rect.URX, rect.URY, CInt(flags), Me.pIcon.ToString(), nameString, pdfFileStream.PDFObjectID, opacity / 100)
+		"/CA {9:0.###}" & vbLf, Me.objectID, rect.LLX, rect.LLY, rect.URX, rect.URY, CInt(flags), Me.pIcon.ToString(), nameString, pdfFileStream.ObjectNumber, opacity / 100)
 
 		' This annotation is associated to a page
 		If page IsNot Nothing Then
@@ -280,7 +281,7 @@ Public Class PDFFileAttachmentAnnotation
 	''' <exclude/>
 	Friend Overrides Sub saveOffsetsToFile(ByVal fileStream As Stream)
 		' Offsets are saved in write order: the file stream first, then the annotation.
-		pdfFileStream.saveOffsetsToFile(fileStream)
+		pdfFileStream.pdf4net_symbol00004(fileStream)
 		MyBase.saveOffsetsToFile(fileStream)
 	End Sub
 
@@ -305,11 +306,11 @@ Public Class PDFFileAttachmentAnnotation
 			Exit Sub
 		End If
 
-		pdfFileStream.ComputeFileStream(GetFileData())
-		pdfFileStream.Compress = pCompress
-		pdfFileStream.MimeType = UtilMethods.EncodeName(pMimeType)
+		pdfFileStream.FileData = GetFileData()
+		pdfFileStream.DataIsEncrypted = pCompress
+		pdfFileStream.Subtype = UtilMethods.EncodeName(pMimeType)
 		pdfFileStream.CreationDate = pCreationDate
-		pdfFileStream.LastModified = lastModified
+		pdfFileStream.ModifyDate = lastModified
 
 		' The stream is written through the document passed in. Unlike the older path, assignPage
 		' is not called here.
@@ -328,7 +329,7 @@ Public Class PDFFileAttachmentAnnotation
 		objectData.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /Annot" & vbLf & "/Subtype /FileAttachment" & vbLf & _
 			"/F {5}" & vbLf & "/Rect [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" & vbLf & _
 			"/Name /{6}" & vbLf & "/FS <</Type /Filespec /F {7} /EF <</F {8} 0 R>> >>" & vbLf & _
-			"/CA {9:0.###}" & vbLf, Me.objectID, rect.LLX, rect.LLY, rect.URX, rect.URY, CInt(flags), Me.pIcon.ToString(), fileNameString, pdfFileStream.PDFObjectID, opacity / 100)
+			"/CA {9:0.###}" & vbLf, Me.objectID, rect.LLX, rect.LLY, rect.URX, rect.URY, CInt(flags), Me.pIcon.ToString(), fileNameString, pdfFileStream.ObjectNumber, opacity / 100)
 
 		' This annotation is associated to a page
 		If page IsNot Nothing Then

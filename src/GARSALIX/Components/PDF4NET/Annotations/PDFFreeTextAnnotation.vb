@@ -1,4 +1,5 @@
 #Region "Imports"
+Imports GARSALIX.Components.PDF4NET.Util
 Imports System.Text
 Imports System.IO
 
@@ -245,12 +246,12 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
         ''' <param name="annotationObjectsCount"></param>
         ''' <remarks></remarks>
         '''-----------------------------------------------------------------------------
-        Friend Overrides Sub ConstructObject(ByVal stream As Stream, ByRef annotationObjectsCount As Integer)
+        Friend Overrides Sub savePDFObjectToStream(ByVal stream As Stream, ByRef annotationObjectsCount As Integer)
 
             ' Builds this annotation's FreeText dictionary as text and writes it to stream after
             ' the base part. Keep the entries in step with SaveObject, which writes the same
             ' dictionary.
-            MyBase.ConstructObject(stream, annotationObjectsCount)
+            MyBase.savePDFObjectToStream(stream, annotationObjectsCount)
 
             Dim sb As New StringBuilder()
 

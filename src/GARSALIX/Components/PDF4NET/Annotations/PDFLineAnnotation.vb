@@ -1,4 +1,5 @@
 #Region "Imports"
+Imports GARSALIX.Components.PDF4NET.Util
 Imports System.IO
 Imports System.Text
 
@@ -121,12 +122,12 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
         ''' <param name="annotationObjectsCount"></param>
         ''' <remarks></remarks>
         '''-----------------------------------------------------------------------------
-        Friend Overrides Sub ConstructObject(ByVal stream As Stream, ByRef annotationObjectsCount As Integer)
+        Friend Overrides Sub savePDFObjectToStream(ByVal stream As Stream, ByRef annotationObjectsCount As Integer)
 
             ' Builds this annotation's Line dictionary as text and writes it to stream after the
             ' base part. SaveObject writes the same entries, so the two bodies must be kept in
             ' step.
-            MyBase.ConstructObject(stream, annotationObjectsCount)
+            MyBase.savePDFObjectToStream(stream, annotationObjectsCount)
 
             Dim sb As New StringBuilder()
 

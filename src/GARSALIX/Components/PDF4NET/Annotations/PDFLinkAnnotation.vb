@@ -1,3 +1,4 @@
+Imports GARSALIX.Components.PDF4NET.Util
 Imports GARSALIX.Components.PDF4NET.Actions
 Imports GARSALIX.Components.PDF4NET.Graphics.Shapes
 Imports System.Text
@@ -60,18 +61,18 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
         ''' The action's ModifyObject runs before the base call, so the action sees the shared
         ''' objCount first.
         ''' </summary>
-        Friend Overrides Sub ModifyObject(ByRef objCount As Integer)
+        Friend Overrides Sub IncrementObjectCount(ByRef objCount As Integer)
             If action IsNot Nothing Then
                 action.ModifyObject(objCount)
             End If
-            MyBase.ModifyObject(objCount)
+            MyBase.IncrementObjectCount(objCount)
         End Sub
 
         ''' <summary>
         ''' The action object is written before the annotation because the annotation's /A entry
         ''' refers to action.objectID.
         ''' </summary>
-        Friend Overrides Sub writeAnnotationToStream(ByVal pdfStream As Stream, ByRef objCount As Integer)
+        Friend Overrides Sub savePDFObjectToStream(ByVal pdfStream As Stream, ByRef objCount As Integer)
             If Not Me.action Is Nothing Then
                 ' RelatedDocument is set only while the action writes itself and is reset to
                 ' Nothing right after, so the action holds no document reference between saves.
@@ -82,7 +83,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
                 action.writeActionToStream(pdfStream, objCount)
                 action.ActionDocument = Nothing
             End If
-            MyBase.writeAnnotationToStream(pdfStream, objCount)
+            MyBase.savePDFObjectToStream(pdfStream, objCount)
 
             Dim content As New StringBuilder
             Dim annotRect As PDFRect = PDFUtils.MapRectToAnnotation(Rectangle, page, rotate)
@@ -188,11 +189,11 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
         ''' <summary>
         ''' The action's close steps run before the annotation's own.
         ''' </summary>
-        Friend Overrides Sub performCloseActions(ByVal pdfStream As Stream)
+        Friend Overrides Sub saveOffsetsToFile(ByVal pdfStream As Stream)
             If Not Me.action Is Nothing Then
                 action.performCloseActions(pdfStream)
             End If
-            MyBase.performCloseActions(pdfStream)
+            MyBase.saveOffsetsToFile(pdfStream)
         End Sub
 
         ''' <exclude />

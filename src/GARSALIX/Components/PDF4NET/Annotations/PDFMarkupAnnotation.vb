@@ -1,3 +1,4 @@
+Imports GARSALIX.Components.PDF4NET.Util
 Imports System.Text
 Imports GARSALIX.Components.PDF4NET.Graphics.Shapes
 Imports GARSALIX.Components.PDF4NET.PDFFile
@@ -76,15 +77,15 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
         ''' The base annotation is written first. If the QuadPoints check below fails, that output
         ''' has already gone to the stream.
         ''' </summary>
-        Friend Overrides Sub writeAnnotationToStream(ByVal pdfStream As Stream, ByRef objCount As Integer)
-            MyBase.writeAnnotationToStream(pdfStream, objCount)
+        Friend Overrides Sub savePDFObjectToStream(ByVal pdfStream As Stream, ByRef objCount As Integer)
+            MyBase.savePDFObjectToStream(pdfStream, objCount)
 
             Dim ip As PDFImportedPage = TryCast(page, PDFImportedPage)
             If ip IsNot Nothing Then
-                Dim lx As Single = ip.oPdfPage.m_aMediaBox.LLX
-                Dim ly As Single = ip.oPdfPage.m_aMediaBox.LLY
-                Dim ux As Single = ip.oPdfPage.m_aMediaBox.URX
-                Dim uy As Single = ip.oPdfPage.m_aMediaBox.URY
+                Dim lx As Single = ip.Mediabox.LLX
+                Dim ly As Single = ip.Mediabox.LLY
+                Dim ux As Single = ip.Mediabox.URX
+                Dim uy As Single = ip.Mediabox.URY
             End If
 
             Dim content As New StringBuilder
@@ -200,10 +201,10 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 
             Dim ip As PDFImportedPage = TryCast(page, PDFImportedPage)
             If ip IsNot Nothing Then
-                Dim lx As Single = ip.oPdfPage.m_aMediaBox.LLX
-                Dim ly As Single = ip.oPdfPage.m_aMediaBox.LLY
-                Dim ux As Single = ip.oPdfPage.m_aMediaBox.URX
-                Dim uy As Single = ip.oPdfPage.m_aMediaBox.URY
+                Dim lx As Single = ip.Mediabox.LLX
+                Dim ly As Single = ip.Mediabox.LLY
+                Dim ux As Single = ip.Mediabox.URX
+                Dim uy As Single = ip.Mediabox.URY
             End If
 
             Dim content As New StringBuilder

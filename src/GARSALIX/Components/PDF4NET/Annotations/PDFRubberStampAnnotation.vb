@@ -65,10 +65,10 @@ Public Class PDFRubberStampAnnotation
     ''' <param name="outputStream">Stream to write to</param>
     ''' <param name="objID">Object number passed on to the base class</param>
     ''' <remarks>Writes object definition to the pages content stream, without corresponding changes in document's xref table</remarks>
-    Friend Overrides Sub WriteObjectToPageContent(ByVal outputStream As System.IO.Stream, ByRef objID As Integer)
+    Friend Overrides Sub savePDFObjectToStream(ByVal outputStream As System.IO.Stream, ByRef objID As Integer)
         ' The base class writes first, so its output comes before this object in the stream. The
         ' header below uses the objectID field, not the objID argument.
-        MyBase.WriteObjectToPageContent(outputStream, objID)
+        MyBase.savePDFObjectToStream(outputStream, objID)
 
         Dim sb As New StringBuilder
         Dim adjustedRect As PDFRect = PDFCommon.AdjustRotation(Rectangle, Page, rotate)
@@ -87,8 +87,8 @@ Public Class PDFRubberStampAnnotation
         Dim import_page As PDFImportedPage = TryCast(Page, PDFImportedPage)
         If import_page IsNot Nothing Then
             ' A zero rotation is left out, and only imported pages contribute this entry.
-            If import_page.DictionaryRotateValue <> 0 Then
-                sb.AppendFormat("/Rotate {0}" & (ChrW(10)), import_page.DictionaryRotateValue)
+            If import_page.RotationDegree <> 0 Then
+                sb.AppendFormat("/Rotate {0}" & (ChrW(10)), import_page.RotationDegree)
             End If
         End If
 
@@ -190,8 +190,8 @@ Public Class PDFRubberStampAnnotation
 
         Dim import_page As PDFImportedPage = TryCast(Page, PDFImportedPage)
         If import_page IsNot Nothing Then
-            If import_page.DictionaryRotateValue <> 0 Then
-                sb.AppendFormat("/Rotate {0}" & (ChrW(10)), import_page.DictionaryRotateValue)
+            If import_page.RotationDegree <> 0 Then
+                sb.AppendFormat("/Rotate {0}" & (ChrW(10)), import_page.RotationDegree)
             End If
         End If
 

@@ -58,10 +58,10 @@ Public Class PDFSquareAnnotation
     ''' <param name="outputStream">Stream to write to</param>
     ''' <param name="objID">Object number passed on to the base class</param>
     ''' <remarks>Writes object definition to the pages content stream, without corresponding changes in document's xref table</remarks>
-    Friend Overrides Sub WriteObjectToPageContent(ByVal outputStream As System.IO.Stream, ByRef objID As Integer)
+    Friend Overrides Sub savePDFObjectToStream(ByVal outputStream As System.IO.Stream, ByRef objID As Integer)
         ' The base class writes first, so its output precedes this object. The header uses the
         ' objectID field, not objID.
-        MyBase.WriteObjectToPageContent(outputStream, objID)
+        MyBase.savePDFObjectToStream(outputStream, objID)
 
 
         Dim sb As New StringBuilder
