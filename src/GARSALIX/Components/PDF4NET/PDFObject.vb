@@ -428,6 +428,21 @@ Namespace GARSALIX.Components.PDF4NET
 		End Sub
 
 
+		''' <summary>
+		''' The data Flate-compressed, then encrypted for the object when a security manager is given.
+		''' </summary>
+		Friend Shared Function CompressStream(data As Byte(), securityManager As Security.PDFSecurityManager, objectNumber As Integer) As Byte()
+			Return EncryptStream(securityManager, objectNumber, 0, PDFDocument.Compress(data))
+		End Function
+
+		''' <summary>
+		''' The data encrypted for the object, or the data itself without a security manager.
+		''' </summary>
+		Friend Shared Function EncryptStream(securityManager As Security.PDFSecurityManager, objectNumber As Integer, generation As Integer, data As Byte()) As Byte()
+			If securityManager Is Nothing Then Return data
+			Return securityManager.encryptData(data, objectNumber, generation)
+		End Function
+
 		Protected Sub writeStringToStream(outputStream As Stream, stringData As String)
 			Dim data As Byte() = UTF8Encoding.UTF8.GetBytes(stringData)
 			outputStream.Write(data, 0, stringData.Length)

@@ -1,6 +1,5 @@
 Imports GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
 Imports System.Text
-Imports Helpers
 
 Namespace GARSALIX.Components.PDF4NET.Resources
 	''' <summary>
@@ -31,7 +30,7 @@ Namespace GARSALIX.Components.PDF4NET.Resources
 			End Get
 		End Property
 
-		Friend Overrides Sub SaveObjectToMemoryInternal(pdfMemoryStream As IO.Stream, ByRef streamOffset As Integer)
+		Friend Overrides Sub SaveObjectToMemoryInternal(pdfMemoryStream As System.IO.Stream, ByRef streamOffset As Integer)
 			Dim i = 0
 			' Children are written before the dictionary that refers to them. Document is set only
 			' while a child saves and is reset to Nothing afterwards.
@@ -50,7 +49,7 @@ Namespace GARSALIX.Components.PDF4NET.Resources
 
 			For i = 0 To m_separationColorSpaceCollection.Count - 1
 				' Colorant names are escaped before being used as name keys.
-				sb.AppendFormat("/{0} {1} 0 R" & ControlChars.Lf, StrUtil.EscapeNameString(m_separationColorSpaceCollection(i).Colorant), DirectCast(m_separationColorSpaceCollection(i), PDFBaseObject).GetObjectID())
+				sb.AppendFormat("/{0} {1} 0 R" & ControlChars.Lf, PdfUtils.PdfStringUtil.ConvertName(m_separationColorSpaceCollection(i).Colorant), DirectCast(m_separationColorSpaceCollection(i), PDFBaseObject).GetObjectID())
 			Next
 
 			sb.Append(">>" & ControlChars.Lf & "endobj" & ControlChars.Lf)
@@ -59,7 +58,7 @@ Namespace GARSALIX.Components.PDF4NET.Resources
 			writeStringToStream(pdfMemoryStream, sb.ToString())
 		End Sub
 
-		Friend Overrides Sub SaveObjectToStreamInternal(pdfStream As IO.Stream)
+		Friend Overrides Sub SaveObjectToStreamInternal(pdfStream As System.IO.Stream)
 			For i = 0 To m_separationColorSpaceCollection.Count - 1
 				m_separationColorSpaceCollection(i).SaveObjectToStreamInternal(pdfStream)
 			Next
@@ -93,9 +92,9 @@ Namespace GARSALIX.Components.PDF4NET.Resources
 			MyBase.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
 		End Sub
 
-		Protected Friend Overrides Sub SaveObject(doc As PDFDocument, pdfStream As IO.Stream)
+		Protected Friend Overrides Sub SaveObject(doc As PDFDocument, pdfStream As System.IO.Stream)
 			' The container writes at most once per document ID.
-			If IsSaved(doc.DocumentID()) Then
+			If IsSaved(doc.SaveSessionID) Then
 				Return
 			End If
 
@@ -112,7 +111,7 @@ Namespace GARSALIX.Components.PDF4NET.Resources
 			sb.AppendFormat("{0} 0 obj" & ControlChars.Lf & "<<", objectID)
 
 			For i = 0 To m_separationColorSpaceCollection.Count - 1
-				sb.AppendFormat("/{0} {1} 0 R" & ControlChars.Lf, StrUtil.EscapeNameString(m_separationColorSpaceCollection(i).Colorant), DirectCast(m_separationColorSpaceCollection(i), PDFBaseObject).GetObjectID())
+				sb.AppendFormat("/{0} {1} 0 R" & ControlChars.Lf, PdfUtils.PdfStringUtil.ConvertName(m_separationColorSpaceCollection(i).Colorant), DirectCast(m_separationColorSpaceCollection(i), PDFBaseObject).GetObjectID())
 			Next
 
 			sb.Append(">>" & ControlChars.Lf & "endobj" & ControlChars.Lf)
