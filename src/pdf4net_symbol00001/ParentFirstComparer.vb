@@ -8,10 +8,10 @@ Friend Class ParentFirstComparer
 
 
     Public Function Compare(ByVal x As Object, ByVal y As Object) As Integer Implements System.Collections.IComparer.Compare
-        Dim c1 As Global.pdf4net_symbol00010.PDFNode
-        Dim c2 As Global.pdf4net_symbol00010.PDFNode
-        c1 = TryCast(x, Global.pdf4net_symbol00010.PDFNode)
-        c2 = TryCast(y, Global.pdf4net_symbol00010.PDFNode)
+        Dim c1 As Global.GARSALIX.Components.PDF4NET.PDFFile.PDFImportedStream
+        Dim c2 As Global.GARSALIX.Components.PDF4NET.PDFFile.PDFImportedStream
+        c1 = TryCast(x, Global.GARSALIX.Components.PDF4NET.PDFFile.PDFImportedStream)
+        c2 = TryCast(y, Global.GARSALIX.Components.PDF4NET.PDFFile.PDFImportedStream)
         If c1 IsNot Nothing AndAlso c2 IsNot Nothing Then
             ' Classes are same.
             If c1.Parent Is Nothing AndAlso c2.Parent Is Nothing Then

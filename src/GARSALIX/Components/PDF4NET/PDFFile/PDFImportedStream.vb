@@ -105,6 +105,16 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
             End Get
         End Property
 
+        ''' <summary>
+        ''' The copied object /Parent refers to (the field or outline item above this one), or
+        ''' Nothing.
+        ''' </summary>
+        Friend ReadOnly Property Parent() As PDFImportedStream
+            Get
+                Return TryCast(Me.GetChild("/Parent"), PDFImportedStream)
+            End Get
+        End Property
+
         Friend ReadOnly Property SourceFile() As PDFFile
             Get
                 Return m_file
