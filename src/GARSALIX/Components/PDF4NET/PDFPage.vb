@@ -2040,6 +2040,13 @@ Namespace GARSALIX.Components.PDF4NET
             ReleaseResources()
         End Sub
 
+        ''' <summary>
+        ''' Commits the content of the forms drawn on the canvas, in the stream-order writer.
+        ''' </summary>
+        Friend Overridable Sub CommitFormContentToFile(ByVal pdfStream As Stream)
+            m_Canvas.CommitFormContentToFile(pdfStream)
+        End Sub
+
         Friend Overridable Function CombinePDFDictionaryEntries(ByVal entries As String, ByVal resourceKey As String) As String
             Return MergeResources(entries, resourceKey)
         End Function

@@ -69,6 +69,18 @@ Public Class PDFPageTemplate
     ''' These base members do not apply to a template. They are hidden, return fixed values and
     ''' ignore what is assigned.
     ''' </summary>
+    ''' <summary>
+    ''' The page the template is applied to (Page, under the name PDFPage uses).
+    ''' </summary>
+    Friend Property ParentPage() As PDFPage
+        Get
+            Return Page
+        End Get
+        Set(ByVal Value As PDFPage)
+            Page = Value
+        End Set
+    End Property
+
     Private Shadows Property PageNumber() As PageNumber
         Get
             Return Nothing
