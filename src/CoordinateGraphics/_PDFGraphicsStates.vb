@@ -17,8 +17,8 @@ Namespace CoordinateGraphics
         ''' instead.
         ''' </summary>
         Friend Overrides Sub pdf4net_symbol00003(outputStream As System.IO.Stream, ByRef objectId As Integer)
-            ownerCanvas.pdf4net_symbol00004(xAxisDirection)
-            ownerCanvas.pdf4net_symbol00007(yAxisDirection)
+            ownerCanvas.CurrentXAxisDirection = xAxisDirection
+            ownerCanvas.CurrentYAxisDirection = yAxisDirection
         End Sub
     End Class
 End Namespace
@@ -51,7 +51,7 @@ Namespace UnitGraphics
 
         Friend Overrides Sub pdf4net_symbol00003(outputStream As System.IO.Stream, ByRef objectId As Integer)
             ' The unit is handed to the owning canvas rather than written as content.
-            ownerCanvas.pdf4net_symbol00001(Me.logicalUnit)
+            ownerCanvas.LogicalUnit = Me.logicalUnit
         End Sub
     End Class
 End Namespace

@@ -17,9 +17,9 @@ Friend Class PDFGraphicStateOperator
         End Set
     End Property
 
-    Friend Overrides Sub SaveGraphic(ByVal pdfStream As IO.Stream, ByRef graphicCount As Integer)
+    Friend Overrides Sub pdf4net_symbol00003(ByVal pdfStream As IO.Stream, ByRef graphicCount As Integer)
         ' GraphicState must be set before saving, because both lines read it.
-        ownerCanvas.SetFillAlpha(mGraphicState.FillAlpha)
+        ownerCanvas.CurrentTransparency = mGraphicState.FillAlpha
 
         writeStringToStream(pdfStream, String.Format("/{0} gs" & Chr(10), mGraphicState.Name))
     End Sub
@@ -111,9 +111,9 @@ Friend Class PDFExtGState
         End Set
     End Property
 
-    Friend Overrides Sub SaveGraphic(ByVal pdfStream As IO.Stream, ByRef graphicCount As Integer)
+    Friend Overrides Sub pdf4net_symbol00003(ByVal pdfStream As IO.Stream, ByRef graphicCount As Integer)
         If isObjectSaved Then Return
-        Call MyBase.SaveGraphic(pdfStream, graphicCount)
+        Call MyBase.pdf4net_symbol00003(pdfStream, graphicCount)
         Dim g As New System.Text.StringBuilder()
         g.AppendFormat("{0} 0 obj" & Chr(10) & "<<" & Chr(10) & "/Type /ExtGState" & Chr(10), objectID)
         ' Alphas are written with up to four decimals, so 0.5 gives "/CA 0.5" and 0.33333 gives

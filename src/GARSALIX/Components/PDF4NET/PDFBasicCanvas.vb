@@ -455,7 +455,7 @@ Namespace GARSALIX.Components.PDF4NET
                     Dim pnBrush As PDFGradientBrush = New PDFGradientBrush(imgBrush)
 
                     'The brush graphic is this object
-                    pnBrush.BrushGraphic = graphic
+                    pnBrush.FilledGraphic = graphic
 
                     'Sets the initial graphic no.
                     CType(pnBrush.Pattern, PatternData).GraphicNumber = CType(imgBrush.Pattern, PatternData).GraphicNumber
@@ -482,7 +482,7 @@ Namespace GARSALIX.Components.PDF4NET
             ' resource. Only a state that has no match is appended.
             Dim added As Boolean = False
             For i As Integer = 0 To graphicStates.Count - 1
-                Dim gs As GraphicState = graphicStates.Item(i)
+                Dim gs As PDFGraphicState = graphicStates.Item(i)
                 If gs.IsEqualTo(graphicsState.Value) Then
                     graphicsState.Value = gs
                     added = True
@@ -510,7 +510,7 @@ Namespace GARSALIX.Components.PDF4NET
                         'Add the color space to the list.
                         colorSpaces.Add(extColor.ColorSpace)
                     Else
-                        extColor.pInternalColorSpace = CType(colorSpaces.Item(index), PDFColorSpace)
+                        extColor.InnerColorSpace = CType(colorSpaces.Item(index), Graphics.ColorSpaces.PDFColorSpace)
                     End If
                 End If
             End If
@@ -528,7 +528,7 @@ Namespace GARSALIX.Components.PDF4NET
                         'Add the color space to the list.
                         colorSpaces.Add(extColor.ColorSpace)
                     Else
-                        extColor.pInternalColorSpace = CType(colorSpaces.Item(index), PDFColorSpace)
+                        extColor.InnerColorSpace = CType(colorSpaces.Item(index), Graphics.ColorSpaces.PDFColorSpace)
                     End If
                 End If
 
@@ -564,7 +564,7 @@ Namespace GARSALIX.Components.PDF4NET
                             'If the	font is a standard Adobe font
                             If f.FontSource = "BuiltIn" Then
                                 'If an identical	font is already	present	in	the	list
-                                If CType(f.UnderlyingFont, BuiltInFont).CollectionFontKey = CType(cachedFont.UnderlyingFont, BuiltInFont).CollectionFontKey Then
+                                If f.UnderlyingFont.FontKey = cachedFont.UnderlyingFont.FontKey Then
                                     cachedFont.UnderlyingFont = f
                                 End If
                             End If
@@ -664,7 +664,7 @@ Namespace GARSALIX.Components.PDF4NET
             'Save the other	graphics	to stream
             For i As Integer = 0 To graphics.Count - 1
                 Dim gr As PDFGraphic = graphics.Item(i)
-                gr.Save(pdfStream, objectBase)
+                gr.SaveObject(pdfStream, objectBase)
             Next
 
             If Not Me.isFieldWidget Then
@@ -777,7 +777,7 @@ Namespace GARSALIX.Components.PDF4NET
         Friend Function GetGraphicStateDictionaryEntries() As StringBuilder
             Dim retval As New StringBuilder("")
             For i As Integer = 0 To graphicStates.Count - 1
-                Dim graphicState As GraphicState = CType(graphicStates.Item(i), GraphicState)
+                Dim graphicState As PDFGraphicState = CType(graphicStates.Item(i), PDFGraphicState)
                 retval.AppendFormat("/{0} {1} 0 R" & vbLf, graphicState.Name, graphicState.ObjectBase)
             Next
 
@@ -795,7 +795,7 @@ Namespace GARSALIX.Components.PDF4NET
         Friend Function GetColorSpaceDictionaryEntries() As StringBuilder
             Dim retval As New StringBuilder("")
             For i As Integer = 0 To colorSpaces.Count - 1
-                Dim cs As PDFColorSpace = CType(colorSpaces.Item(i), PDFColorSpace)
+                Dim cs As Graphics.ColorSpaces.PDFColorSpace = CType(colorSpaces.Item(i), Graphics.ColorSpaces.PDFColorSpace)
                 ' An imported separation refers to the object number of its imported resource, not
                 ' to its own.
                 If TypeOf cs Is PDFImportedSeparationColorSpace Then
@@ -866,7 +866,7 @@ Namespace GARSALIX.Components.PDF4NET
             ' an object number. It is separate from the transformCount field.
             For i As Integer = 0 To graphics.Count - 1
                 Dim gr As PDFGraphic = graphics.Item(i)
-                gr.Save(pdfStream, transformCount)
+                gr.SaveObject(pdfStream, transformCount)
             Next
 
             If Not Me.isFieldWidget Then
@@ -2009,12 +2009,12 @@ Namespace GARSALIX.Components.PDF4NET
             ' reset and the transform count for a transform reset.
             Dim clipGraph As PDFClippingRegion = New PDFClippingRegion(Nothing)
 
-            clipGraph.SetIndex = setIndex
+            clipGraph.Shift = setIndex
             AddDictionarySources(clipGraph)
         End Sub
 
         Friend Sub SetStrokeOverprint(ByVal strokeOverprint As Boolean, ByVal fillOverprint As Boolean)
-            Dim gs As GraphicState = New GraphicState
+            Dim gs As PDFGraphicState = New PDFGraphicState
             ' The stroke and fill flags are set separately, so one can be on while the other is
             ' off.
             gs.StrokeOverprint = strokeOverprint
@@ -2042,7 +2042,7 @@ Namespace GARSALIX.Components.PDF4NET
                 transparency = 0.0F
             End If
 
-            Dim gs As GraphicState = New GraphicState
+            Dim gs As PDFGraphicState = New PDFGraphicState
             ' Alpha is (100 - transparency) / 100. So 25 gives 0.75, 150 is clamped to 100 and
             ' gives 0, and -5 is clamped to 0 and gives 1.
             gs.StrokeAlpha = (100.0F - transparency) / 100.0F
@@ -2056,7 +2056,7 @@ Namespace GARSALIX.Components.PDF4NET
         End Sub
 
         Public Sub SetBlendMode(ByVal blendMode As BlendMode)
-            Dim gs As GraphicState = New GraphicState
+            Dim gs As PDFGraphicState = New PDFGraphicState
             gs.BlendMode = blendMode
 
             Dim gso As GraphicStateObject = New GraphicStateObject
@@ -2089,13 +2089,13 @@ Namespace GARSALIX.Components.PDF4NET
             ' The count grows by one for each transform, until ResetTransform uses it and sets it
             ' back to zero.
             transformCount += 1
-            Dim tx As transform = New transform(m11, m12, m21, m22, right, bottom, isNew)
+            Dim tx As pdf4net_symbol00006.PDFConcatMatrix = New pdf4net_symbol00006.PDFConcatMatrix(m11, m12, m21, m22, right, bottom, isNew)
             AddDictionarySources(tx)
         End Sub
 
         Friend Sub Translate(ByVal m11 As Single, ByVal m12 As Single, ByVal m21 As Single, ByVal m22 As Single, ByVal right As Single, ByVal bottom As Single)
             transformCount += 1
-            Dim tx As transform = New transform(m11, m12, m21, m22, right, bottom, False)
+            Dim tx As pdf4net_symbol00006.PDFConcatMatrix = New pdf4net_symbol00006.PDFConcatMatrix(m11, m12, m21, m22, right, bottom, False)
             AddDictionarySources(tx)
         End Sub
 
@@ -2133,7 +2133,7 @@ Namespace GARSALIX.Components.PDF4NET
         Public Sub SetLogicalUnit(ByVal logicalUnit As PDFLogicalUnitBase)
             ' The logical unit takes effect from this point in drawing order. It does not change
             ' the lub field.
-            Dim lu As PDFLogicalUnit = New PDFLogicalUnit(logicalUnit)
+            Dim lu As UnitGraphics.LogicalUnitGraphic = New UnitGraphics.LogicalUnitGraphic(logicalUnit)
             AddDictionarySources(lu)
         End Sub
 
@@ -2166,21 +2166,21 @@ Namespace GARSALIX.Components.PDF4NET
         ''' direction fields.
         ''' </summary>
         Public Sub SetAxesDirection(ByVal xAxisDirection As XAxisDirection, ByVal yAxisDirection As YAxisDirection)
-            Dim ad As AxisDirection = New AxisDirection(xAxisDirection, yAxisDirection)
+            Dim ad As CoordinateGraphics.AxisDirectionGraphic = New CoordinateGraphics.AxisDirectionGraphic(xAxisDirection, yAxisDirection)
             AddDictionarySources(ad)
         End Sub
 
 
         Public Sub DrawBarcode(ByVal barcode As PDFBarcode)
             ' Canvas is set before Render, which takes no canvas argument.
-            barcode.Canvas = Me
+            barcode.BasicCanvas = Me
             barcode.Render()
         End Sub
 
         Public Sub DrawBarcode(ByVal barcode As PDFBarcode, ByVal left As Single, ByVal top As Single)
             barcode.Left = left
             barcode.Top = top
-            barcode.Canvas = Me
+            barcode.BasicCanvas = Me
             barcode.Render()
         End Sub
 

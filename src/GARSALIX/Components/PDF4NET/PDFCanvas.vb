@@ -37,7 +37,7 @@ Partial Public NotInheritable Class PDFCanvas
 #Region "Class Constructors"
     Friend Sub New(ByVal page As PDFPage)
         Me.ownerPage = page
-        Me.pageLogicalUnit = page.LogicalUnit
+        Me.lub = page.LogicalUnit
         links = New ArrayList(8)
         contentLayers = New ArrayList
         isTemplateOverlay = False
@@ -586,7 +586,7 @@ Partial Public NotInheritable Class PDFCanvas
                     form.DisplayWidth = loc.Width
                     form.DisplayHeight = loc.Height
 
-                    form.OwnerCanvas = Me
+                    form.Canvas = Me
                     form.SaveObject(Nothing, streamContents)
                     WriteObjectToStream(streamContents, " Q " & ControlChars.Lf)
                 End If
@@ -799,7 +799,7 @@ Partial Public NotInheritable Class PDFCanvas
                     form.DisplayWidth = loc.Width
                     form.DisplayHeight = loc.Height
 
-                    form.OwnerCanvas = Me
+                    form.Canvas = Me
                     form.SaveObject(streamContents, gen)
                     writeStringToStream(streamContents, " Q " & ControlChars.Lf)
                 End If
@@ -1031,7 +1031,7 @@ Partial Public NotInheritable Class PDFCanvas
 
     Friend Overloads Sub SaveGraphics(ByVal pos As Integer, ByVal graphic As PDFGraphic)
         'mark owner canvas for object
-        graphic.OwnerCanvas = Me
+        graphic.Canvas = Me
         ' Links are kept apart from graphics, so they are written as annotations and are not drawn
         ' into the content stream.
         If Not TypeOf graphic Is PDFLink Then
@@ -1087,7 +1087,7 @@ Partial Public NotInheritable Class PDFCanvas
         If graphic.GetType.Equals(GetType(PDFClippingRegion)) Then
             Dim pdfClip As PDFClippingRegion = CType(graphic, PDFClippingRegion)
             'Mark owner canvas of clip graphic
-            If pdfClip.ClipGraphic IsNot Nothing Then pdfClip.ClipGraphic.OwnerCanvas = Me
+            If pdfClip.ClipGraphic IsNot Nothing Then pdfClip.ClipGraphic.Canvas = Me
         End If
 
         If graphic.GetType.Equals(GetType(PDFTextWebLink)) Then

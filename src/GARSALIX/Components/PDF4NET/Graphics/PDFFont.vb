@@ -27,10 +27,10 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
             ' After the chained call the definition is already set, so this branch builds the
             ' metrics again from that same definition.
             If Me.FontDefinition IsNot Nothing Then
-                fontProperties = Me.FontDefinition.pdf4net_symbol00001()
+                fontProperties = Me.FontDefinition.FontDescriptor
             Else
                 definition = Me.CreateFontData(Me.FontIndex)
-                fontProperties = definition.pdf4net_symbol00001()
+                fontProperties = definition.FontDescriptor
             End If
 
             Me.fontMetrics = New Fonts.PDFFontMetrics( _
@@ -42,9 +42,9 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 fontProperties.pdf4net_symbol00009(), _
                 fontProperties.pdf4net_symbol00010(), _
                 fontProperties.pdf4net_symbol000011(), _
-                fontProperties.pdf4net_symbol00006(), _
+                fontProperties.AverageWidth, _
                 fontProperties.pdf4net_symbol00007(), _
-                fontProperties.pdf4net_symbol00005() _
+                fontProperties.FontBBox _
             )
         End Sub
 
@@ -68,11 +68,11 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
             ' CreateFontData runs. A derived class that overrides FontDefinition supplies its own
             ' value.
             If Me.FontDefinition IsNot Nothing Then
-                fontProperties = Me.FontDefinition.pdf4net_symbol00001()
+                fontProperties = Me.FontDefinition.FontDescriptor
             Else
                 ' This assigns the field, not the property, so a derived setter is not involved.
                 definition = Me.CreateFontData(Me.FontIndex)
-                fontProperties = definition.pdf4net_symbol00001()
+                fontProperties = definition.FontDescriptor
             End If
 
             ' The argument list is the same in every place metrics are built: the constructors,
@@ -86,9 +86,9 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 fontProperties.pdf4net_symbol00009(), _
                 fontProperties.pdf4net_symbol00010(), _
                 fontProperties.pdf4net_symbol000011(), _
-                fontProperties.pdf4net_symbol00006(), _
+                fontProperties.AverageWidth, _
                 fontProperties.pdf4net_symbol00007(), _
-                fontProperties.pdf4net_symbol00005() _
+                fontProperties.FontBBox _
             )
         End Sub
 
@@ -143,7 +143,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
             ' This must come after the face, bold and italic fields are set, because FontIndex
             ' reads all three.
             Me.definition = Me.CreateFontData(Me.FontIndex)
-            Dim fontProperties As pdf4net_symbol00005.pdf4net_symbol000041 = Me.FontDefinition.pdf4net_symbol00001()
+            Dim fontProperties As pdf4net_symbol00005.pdf4net_symbol000041 = Me.FontDefinition.FontDescriptor
 
             Me.fontMetrics = New Fonts.PDFFontMetrics( _
                 fontProperties.pdf4net_symbol00006(), _
@@ -154,9 +154,9 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 fontProperties.pdf4net_symbol00009(), _
                 fontProperties.pdf4net_symbol00010(), _
                 fontProperties.pdf4net_symbol000011(), _
-                fontProperties.pdf4net_symbol00006(), _
+                fontProperties.AverageWidth, _
                 fontProperties.pdf4net_symbol00007(), _
-                fontProperties.pdf4net_symbol00005() _
+                fontProperties.FontBBox _
             )
         End Sub
 
@@ -179,7 +179,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
             ' rebuilds the metrics from it. A Nothing source throws at the first line of the
             ' constructor.
             Me.definition = font.FontDefinition
-            Dim fontProperties As pdf4net_symbol00005.pdf4net_symbol000041 = Me.FontDefinition.pdf4net_symbol00001()
+            Dim fontProperties As pdf4net_symbol00005.pdf4net_symbol000041 = Me.FontDefinition.FontDescriptor
             Me.fontMetrics = New Fonts.PDFFontMetrics( _
                 fontProperties.pdf4net_symbol00006(), _
                 fontProperties.pdf4net_symbol00001(), _
@@ -189,9 +189,9 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 fontProperties.pdf4net_symbol00009(), _
                 fontProperties.pdf4net_symbol00010(), _
                 fontProperties.pdf4net_symbol000011(), _
-                fontProperties.pdf4net_symbol00006(), _
+                fontProperties.AverageWidth, _
                 fontProperties.pdf4net_symbol00007(), _
-                fontProperties.pdf4net_symbol00005() _
+                fontProperties.FontBBox _
             )
         End Sub
 
@@ -295,7 +295,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 If (value <> bold_Renamed) Then
                     bold_Renamed = value
                     Me.definition = Me.CreateFontData(Me.FontIndex)
-                    Dim fontProperties As pdf4net_symbol00005.pdf4net_symbol000041 = Me.definition.pdf4net_symbol00001()
+                    Dim fontProperties As pdf4net_symbol00005.pdf4net_symbol000041 = Me.definition.FontDescriptor
                     Me.fontMetrics = New Fonts.PDFFontMetrics( _
                         fontProperties.pdf4net_symbol00006(), _
                         fontProperties.pdf4net_symbol00001(), _
@@ -305,9 +305,9 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                         fontProperties.pdf4net_symbol00009(), _
                         fontProperties.pdf4net_symbol00010(), _
                         fontProperties.pdf4net_symbol000011(), _
-                        fontProperties.pdf4net_symbol00006(), _
+                        fontProperties.AverageWidth, _
                         fontProperties.pdf4net_symbol00007(), _
-                        fontProperties.pdf4net_symbol00005() _
+                        fontProperties.FontBBox _
                     )
                 End If
             End Set
@@ -328,7 +328,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 If (value <> italic_Renamed) Then
                     italic_Renamed = value
                     Me.definition = Me.CreateFontData(Me.FontIndex)
-                    Dim fontProperties As pdf4net_symbol00005.pdf4net_symbol000041 = Me.definition.pdf4net_symbol00001()
+                    Dim fontProperties As pdf4net_symbol00005.pdf4net_symbol000041 = Me.definition.FontDescriptor
                     Me.fontMetrics = New Fonts.PDFFontMetrics( _
                         fontProperties.pdf4net_symbol00006(), _
                         fontProperties.pdf4net_symbol00001(), _
@@ -338,9 +338,9 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                         fontProperties.pdf4net_symbol00009(), _
                         fontProperties.pdf4net_symbol00010(), _
                         fontProperties.pdf4net_symbol000011(), _
-                        fontProperties.pdf4net_symbol00006(), _
+                        fontProperties.AverageWidth, _
                         fontProperties.pdf4net_symbol00007(), _
-                        fontProperties.pdf4net_symbol00005() _
+                        fontProperties.FontBBox _
                     )
                 End If
             End Set
@@ -461,7 +461,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
         ''' </summary>
         Private Function CreateFontData(ByVal num As Integer) As pdf4net_symbol00004.pdf4net_symbol000021
             Dim sd As pdf4net_symbol00004.pdf4net_symbol000021 = pdf4net_symbol00010.pdf4net_symbol000061.rn(num)
-            Return New pdf4net_symbol00004.pdf4net_symbol000021(sd.pdf4net_symbol00002(), sd.pdf4net_symbol00005(), Byte.MinValue, Byte.MaxValue, "", sd.pdf4net_symbol00006(), sd.pdf4net_symbol00001(), sd.pdf4net_symbol00001())
+            Return New pdf4net_symbol00004.pdf4net_symbol000021(sd.FontType, sd.BaseFont, Byte.MinValue, Byte.MaxValue, "", sd.FontEncoding, sd.FontDescriptor, sd.FontID)
         End Function
 
 
@@ -471,7 +471,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
         ''' </summary>
         Friend Sub RefreshMetrics()
             Me.definition = Me.CreateFontData(Me.FontIndex)
-            Dim sd As pdf4net_symbol00005.pdf4net_symbol000041 = Me.definition.pdf4net_symbol00001()
+            Dim sd As pdf4net_symbol00005.pdf4net_symbol000041 = Me.definition.FontDescriptor
             Me.fontMetrics = New Fonts.PDFFontMetrics( _
                 sd.pdf4net_symbol00006(), _
                 sd.pdf4net_symbol00001(), _
@@ -481,9 +481,9 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 sd.pdf4net_symbol00009(), _
                 sd.pdf4net_symbol00010(), _
                 sd.pdf4net_symbol000011(), _
-                sd.pdf4net_symbol00006(), _
+                sd.AverageWidth, _
                 sd.pdf4net_symbol00007(), _
-                sd.pdf4net_symbol00005() _
+                sd.FontBBox _
             )
         End Sub
 
@@ -561,10 +561,10 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
 
             ' An empty encoding name leaves /Encoding out of the dictionary. The two formats
             ' differ only in that entry.
-            If Me.FontDefinition.pdf4net_symbol00006() = "" Then
-                objectToStream.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /Font" & vbLf & "/Subtype /{1}" & vbLf & "/BaseFont /{2}" & vbLf & "/Name /{3}" & vbLf & ">>" & vbLf & "endobj" & vbLf, objectID, "Type1", Me.FontDefinition.pdf4net_symbol00005(), Me.FontDefinition.pdf4net_symbol00001())
+            If Me.FontDefinition.FontEncoding = "" Then
+                objectToStream.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /Font" & vbLf & "/Subtype /{1}" & vbLf & "/BaseFont /{2}" & vbLf & "/Name /{3}" & vbLf & ">>" & vbLf & "endobj" & vbLf, objectID, "Type1", Me.FontDefinition.BaseFont, Me.FontDefinition.FontID)
             Else
-                objectToStream.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /Font" & vbLf & "/Subtype /{1}" & vbLf & "/BaseFont /{2}" & vbLf & "/Encoding /{3}" & vbLf & "/Name /{4}" & vbLf & ">>" & vbLf & "endobj" & vbLf, objectID, "Type1", Me.FontDefinition.pdf4net_symbol00005(), Me.FontDefinition.pdf4net_symbol00006(), Me.FontDefinition.pdf4net_symbol00001())
+                objectToStream.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /Font" & vbLf & "/Subtype /{1}" & vbLf & "/BaseFont /{2}" & vbLf & "/Encoding /{3}" & vbLf & "/Name /{4}" & vbLf & ">>" & vbLf & "endobj" & vbLf, objectID, "Type1", Me.FontDefinition.BaseFont, Me.FontDefinition.FontEncoding, Me.FontDefinition.FontID)
             End If
 
             ' The start position is taken after MyBase.SaveObject, so anything the base writes is
@@ -608,17 +608,17 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
             Dim fontProperties As pdf4net_symbol00004.pdf4net_symbol000021 = Me.FontDefinition
 
             Me.fontMetrics = New PDFFontMetrics( _
-                fontProperties.pdf4net_symbol00001().pdf4net_symbol00006(), _
-                fontProperties.pdf4net_symbol00001().pdf4net_symbol00001(), _
-                fontProperties.pdf4net_symbol00001().pdf4net_symbol00002(), _
-                fontProperties.pdf4net_symbol00001().pdf4net_symbol00005(), _
-                fontProperties.pdf4net_symbol00001().pdf4net_symbol00008(), _
-                fontProperties.pdf4net_symbol00001().pdf4net_symbol00009(), _
-                fontProperties.pdf4net_symbol00001().pdf4net_symbol00010(), _
-                fontProperties.pdf4net_symbol00001().pdf4net_symbol000011(), _
-                fontProperties.pdf4net_symbol00001().pdf4net_symbol00006(), _
-                fontProperties.pdf4net_symbol00001().pdf4net_symbol00007(), _
-                fontProperties.pdf4net_symbol00001().pdf4net_symbol00005() _
+                fontProperties.FontDescriptor.pdf4net_symbol00006(), _
+                fontProperties.FontDescriptor.pdf4net_symbol00001(), _
+                fontProperties.FontDescriptor.pdf4net_symbol00002(), _
+                fontProperties.FontDescriptor.pdf4net_symbol00005(), _
+                fontProperties.FontDescriptor.pdf4net_symbol00008(), _
+                fontProperties.FontDescriptor.pdf4net_symbol00009(), _
+                fontProperties.FontDescriptor.pdf4net_symbol00010(), _
+                fontProperties.FontDescriptor.pdf4net_symbol000011(), _
+                fontProperties.FontDescriptor.AverageWidth, _
+                fontProperties.FontDescriptor.pdf4net_symbol00007(), _
+                fontProperties.FontDescriptor.FontBBox _
             )
         End Sub
 
@@ -641,17 +641,17 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
             Dim fontProperties As pdf4net_symbol00004.pdf4net_symbol000021 = Me.FontDefinition
 
             Me.fontMetrics = New PDFFontMetrics( _
-                fontProperties.pdf4net_symbol00001().pdf4net_symbol00006(), _
-                fontProperties.pdf4net_symbol00001().pdf4net_symbol00001(), _
-                fontProperties.pdf4net_symbol00001().pdf4net_symbol00002(), _
-                fontProperties.pdf4net_symbol00001().pdf4net_symbol00005(), _
-                fontProperties.pdf4net_symbol00001().pdf4net_symbol00008(), _
-                fontProperties.pdf4net_symbol00001().pdf4net_symbol00009(), _
-                fontProperties.pdf4net_symbol00001().pdf4net_symbol00010(), _
-                fontProperties.pdf4net_symbol00001().pdf4net_symbol000011(), _
-                fontProperties.pdf4net_symbol00001().pdf4net_symbol00006(), _
-                fontProperties.pdf4net_symbol00001().pdf4net_symbol00007(), _
-                fontProperties.pdf4net_symbol00001().pdf4net_symbol00005() _
+                fontProperties.FontDescriptor.pdf4net_symbol00006(), _
+                fontProperties.FontDescriptor.pdf4net_symbol00001(), _
+                fontProperties.FontDescriptor.pdf4net_symbol00002(), _
+                fontProperties.FontDescriptor.pdf4net_symbol00005(), _
+                fontProperties.FontDescriptor.pdf4net_symbol00008(), _
+                fontProperties.FontDescriptor.pdf4net_symbol00009(), _
+                fontProperties.FontDescriptor.pdf4net_symbol00010(), _
+                fontProperties.FontDescriptor.pdf4net_symbol000011(), _
+                fontProperties.FontDescriptor.AverageWidth, _
+                fontProperties.FontDescriptor.pdf4net_symbol00007(), _
+                fontProperties.FontDescriptor.FontBBox _
             )
         End Sub
 

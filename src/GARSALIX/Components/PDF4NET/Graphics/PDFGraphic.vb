@@ -71,11 +71,33 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
         ''' <summary>
         ''' Gets points count
         ''' </summary>
-        Public ReadOnly Property PointsCount As Integer
+        Public Property PointsCount As Integer
             Get
                 Return mPointsCount
             End Get
+            Friend Set(ByVal value As Integer)
+                mPointsCount = value
+            End Set
         End Property
+
+        ''' <summary>
+        ''' The canvas the graphic is drawn on; setting it attaches the graphic.
+        ''' </summary>
+        Friend Property Canvas As PDFBasicCanvas
+            Get
+                Return ownerCanvas
+            End Get
+            Set(ByVal value As PDFBasicCanvas)
+                Me.attachCanvas(value)
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' Writes the graphic's content operators to the canvas content stream.
+        ''' </summary>
+        Friend Overrides Sub SaveObject(ByVal stream As Stream, ByRef index As Int32)
+            Me.pdf4net_symbol00003(stream, index)
+        End Sub
 
         ''' <summary>
         ''' returns the current pen
@@ -145,9 +167,9 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
             If TypeOf ownerCanvas Is PDFCanvas Then
                 ' Only a PDFCanvas supplies axis directions and a logical unit. Any other
                 ' PDFBasicCanvas owner keeps the constructor defaults.
-                xAxisDirection = TryCast(ownerCanvas, PDFCanvas).pdf4net_symbol00008()
-                yAxisDirection = TryCast(ownerCanvas, PDFCanvas).pdf4net_symbol00009()
-                logicalUnit = TryCast(ownerCanvas, PDFCanvas).pdf4net_symbol00001()
+                xAxisDirection = TryCast(ownerCanvas, PDFCanvas).CurrentXAxisDirection
+                yAxisDirection = TryCast(ownerCanvas, PDFCanvas).CurrentYAxisDirection
+                logicalUnit = TryCast(ownerCanvas, PDFCanvas).LogicalUnit
             End If
         End Sub
 
@@ -189,8 +211,8 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
 
             ' Both operators start as the canvas's recorded stroke and fill colour spaces. If
             ' neither pen nor brush changes them, no CS or cs operator is written.
-            Dim currentCS As String = ownerCanvas.pdf4net_symbol00002()
-            Dim currentCE As String = ownerCanvas.pdf4net_symbol00004()
+            Dim currentCS As String = ownerCanvas.StrokeColorspaceName
+            Dim currentCE As String = ownerCanvas.FillColorspaceName
             Dim strokeColorChanged As Boolean = False
             Dim fillColorChanged As Boolean = False
             Dim scstroke As String = ""
@@ -201,21 +223,21 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 ' regular colour follows the document colour space.
                 Dim ec As ColorSpaces.PDFExtendedColor = TryCast(Me.Pen.Color, ColorSpaces.PDFExtendedColor)
                 If ec IsNot Nothing Then
-                    scstroke = ec.pdf4net_symbol00001()
-                    currentCS = ec.ColorSpace.pdf4net_symbol00006()
+                    scstroke = ec.StrokeColorCommand()
+                    currentCS = ec.ColorSpace.StrokingColorSpaceOperator()
                 Else
                     ' use regular colors
-                    If ownerCanvas.pdf4net_symbol00001().Document.ColorSpace = ColorSpace.Grayscale Then
+                    If ownerCanvas.ContainerPage.Document.ColorSpace = ColorSpace.Grayscale Then
                         ' Grayscale is mapped by hand because its enum name is not the PDF name
                         ' DeviceGray. Every other value is written as "/Device" followed by its
                         ' enum name.
                         currentCS = "/DeviceGray CS"
                     Else
-                        currentCS = "/Device" & ownerCanvas.pdf4net_symbol00001().Document.ColorSpace.ToString() & " CS"
+                        currentCS = "/Device" & ownerCanvas.ContainerPage.Document.ColorSpace.ToString() & " CS"
                     End If
                     ' The last argument is True for the stroke colour here and False for the fill
                     ' colour below.
-                    scstroke = Global.pdf4net_symbol00004.pdf4net_symbol00002.pdf4net_symbol00001(TryCast(Me.Pen.Color, PDFColor), ownerCanvas.pdf4net_symbol00001().Document.ColorSpace, True).ToString()
+                    scstroke = Global.pdf4net_symbol00004.pdf4net_symbol00002.pdf4net_symbol00001(TryCast(Me.Pen.Color, PDFColor), ownerCanvas.ContainerPage.Document.ColorSpace, True).ToString()
                 End If
             End If
 
@@ -225,64 +247,64 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
             ElseIf Me.Brush IsNot Nothing AndAlso Me.Brush.Color IsNot Nothing Then
                 Dim ec As ColorSpaces.PDFExtendedColor = TryCast(Me.Brush.Color, ColorSpaces.PDFExtendedColor)
                 If ec IsNot Nothing Then
-                    scfill = ec.pdf4net_symbol00002()
-                    currentCE = ec.ColorSpace.pdf4net_symbol00007()
+                    scfill = ec.FillColorCommand()
+                    currentCE = ec.ColorSpace.NonStrokingColorSpaceOperator()
                 Else
                     ' use regular colors
-                    If ownerCanvas.pdf4net_symbol00001().Document.ColorSpace = ColorSpace.Grayscale Then
+                    If ownerCanvas.ContainerPage.Document.ColorSpace = ColorSpace.Grayscale Then
                         currentCE = "/DeviceGray cs"
                     Else
-                        currentCE = "/Device" & ownerCanvas.pdf4net_symbol00001().Document.ColorSpace.ToString() & " cs"
+                        currentCE = "/Device" & ownerCanvas.ContainerPage.Document.ColorSpace.ToString() & " cs"
                     End If
-                    scfill = Global.pdf4net_symbol00004.pdf4net_symbol00002.pdf4net_symbol00001(TryCast(Me.Brush.Color, PDFColor), ownerCanvas.pdf4net_symbol00001().Document.ColorSpace, False).ToString()
+                    scfill = Global.pdf4net_symbol00004.pdf4net_symbol00002.pdf4net_symbol00001(TryCast(Me.Brush.Color, PDFColor), ownerCanvas.ContainerPage.Document.ColorSpace, False).ToString()
                 End If
             End If
 
             ' In PDF, setting a colour space resets the current colour to that space's initial
             ' colour. The flag therefore forces the colour to be rewritten after CS or cs.
-            If currentCS <> ownerCanvas.pdf4net_symbol00002() Then
+            If currentCS <> ownerCanvas.StrokeColorspaceName Then
                 content.Append(currentCS & vbLf)
-                ownerCanvas.pdf4net_symbol00002(currentCS)
+                ownerCanvas.StrokeColorspaceName = currentCS
                 strokeColorChanged = True
             End If
 
-            If currentCE <> ownerCanvas.pdf4net_symbol00004() Then
+            If currentCE <> ownerCanvas.FillColorspaceName Then
                 content.Append(currentCE & vbLf)
-                ownerCanvas.pdf4net_symbol00004(currentCE)
+                ownerCanvas.FillColorspaceName = currentCE
                 fillColorChanged = True
             End If
 
             ' defines the stroke pen
             If Me.Pen IsNot Nothing Then
                 ' The width is also rewritten whenever the stroke colour space changed.
-                If Me.Pen.Width <> ownerCanvas.pdf4net_symbol00001().Width OrElse strokeColorChanged Then
+                If Me.Pen.Width <> ownerCanvas.DefaultPen.Width OrElse strokeColorChanged Then
                     content.AppendFormat("{0:0.####} w" & vbLf, Me.Pen.Width)
-                    ownerCanvas.pdf4net_symbol00001().Width = Me.Pen.Width
+                    ownerCanvas.DefaultPen.Width = Me.Pen.Width
                 End If
 
                 ' The colour comparison is by reference. A distinct colour object with equal
                 ' values is written again.
-                If Me.Pen.Color IsNot ownerCanvas.pdf4net_symbol00001().Color OrElse strokeColorChanged Then
+                If Me.Pen.Color IsNot ownerCanvas.DefaultPen.Color OrElse strokeColorChanged Then
                     content.AppendFormat(scstroke & vbLf)
-                    ownerCanvas.pdf4net_symbol00001().Color = Me.Pen.Color
+                    ownerCanvas.DefaultPen.Color = Me.Pen.Color
                 End If
 
-                If Me.Pen.LineJoin <> ownerCanvas.pdf4net_symbol00001().LineJoin Then
+                If Me.Pen.LineJoin <> ownerCanvas.DefaultPen.LineJoin Then
                     content.AppendFormat("{0} j" & vbLf, CInt(Me.Pen.LineJoin))
-                    ownerCanvas.pdf4net_symbol00001().LineJoin = Me.Pen.LineJoin
+                    ownerCanvas.DefaultPen.LineJoin = Me.Pen.LineJoin
                 End If
 
-                If Me.Pen.LineCap <> ownerCanvas.pdf4net_symbol00001().LineCap Then
+                If Me.Pen.LineCap <> ownerCanvas.DefaultPen.LineCap Then
                     content.AppendFormat("{0} J" & vbLf, CInt(Me.Pen.LineCap))
-                    ownerCanvas.pdf4net_symbol00001().LineCap = Me.Pen.LineCap
+                    ownerCanvas.DefaultPen.LineCap = Me.Pen.LineCap
                 End If
 
                 ' Custom dashes are always rewritten because two pens can both be Custom with
                 ' different arrays. The offset is printed with three decimals, for example Dash
                 ' gives "[3 1.5] 0.000 d".
-                If Me.Pen.DashStyle <> ownerCanvas.pdf4net_symbol00001().DashStyle OrElse Me.Pen.DashStyle = DashStyle.Custom Then
+                If Me.Pen.DashStyle <> ownerCanvas.DefaultPen.DashStyle OrElse Me.Pen.DashStyle = DashStyle.Custom Then
                     content.AppendFormat("[{0}] {1:0.000} d" & vbLf, Me.getDashPattern(Me.Pen.DashStyle), Me.Pen.DashOffset)
-                    ownerCanvas.pdf4net_symbol00001().DashStyle = Me.Pen.DashStyle
+                    ownerCanvas.DefaultPen.DashStyle = Me.Pen.DashStyle
                 End If
             End If
 
@@ -290,10 +312,10 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
             If Me.Brush IsNot Nothing Then
                 ' The pattern is selected by name with scn only when the brush the canvas recorded
                 ' is a different object. The brush is then recorded.
-                If currentCE.StartsWith("/Pattern") AndAlso ownerCanvas.pdf4net_symbol00001() IsNot Me.Brush Then
+                If currentCE.StartsWith("/Pattern") AndAlso ownerCanvas.DefaultBrush IsNot Me.Brush Then
                     Dim psb As PDFCustomBrush = CType(Me.Brush, PDFCustomBrush)
                     content.AppendFormat("/{0} scn" & vbLf, psb.Pattern.pdf4net_symbol00001()) ' name
-                    ownerCanvas.pdf4net_symbol00001(Me.Brush)
+                    ownerCanvas.DefaultBrush = Me.Brush
                 End If
 
                 ' The fill colour is written when the fill space changed, or when the colour
@@ -301,8 +323,8 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 ' brush is recorded.
                 If Not currentCE.StartsWith("/Pattern") Then
                     Dim c As PDFBaseColor = Nothing
-                    If ownerCanvas.pdf4net_symbol00001() IsNot Nothing Then
-                        c = ownerCanvas.pdf4net_symbol00001().Color
+                    If ownerCanvas.DefaultBrush IsNot Nothing Then
+                        c = ownerCanvas.DefaultBrush.Color
                     End If
 
 
@@ -310,11 +332,11 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                         content.AppendFormat(scfill & vbLf)
                     End If
 
-                    ownerCanvas.pdf4net_symbol00001(Me.Brush)
+                    ownerCanvas.DefaultBrush = Me.Brush
                 End If
             Else
                 ' A null brush is still recorded, so the next graphic compares against Nothing.
-                ownerCanvas.pdf4net_symbol00001(Me.Brush)
+                ownerCanvas.DefaultBrush = Me.Brush
             End If
 
             ' write the settings
@@ -389,17 +411,17 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
         ''' Computes the bounding rectangle in the coordinate system of the canvas.
         ''' </summary>
         Friend Function coordsGetMirror() As PDFPoint()
-            ' When the canvas Y direction is -1, each Y becomes ownerCanvas.pdf4net_symbol00004()
+            ' When the canvas Y direction is -1, each Y becomes ownerCanvas.PageHeight
             ' minus Y. For example, 800 with Y 5 gives 795.
             Dim rect As PDFPoint() = Me.coordsGet()
 
             ' flips the graphic object based on the chosen coordinate system
-            If Me.ownerCanvas.pdf4net_symbol00009() = -1 Then
+            If Me.ownerCanvas.CurrentYAxisDirection = -1 Then
                 'flips the y-axis 
-                rect(0).Y = Me.ownerCanvas.pdf4net_symbol00004() - rect(0).Y
+                rect(0).Y = Me.ownerCanvas.PageHeight - rect(0).Y
                 ' After the flip, rect(0).Y can be larger than rect(1).Y, so callers must not
                 ' assume rect(0) is the lower corner.
-                rect(1).Y = ownerCanvas.pdf4net_symbol00004() - rect(1).Y
+                rect(1).Y = ownerCanvas.PageHeight - rect(1).Y
             End If
             Return rect
         End Function

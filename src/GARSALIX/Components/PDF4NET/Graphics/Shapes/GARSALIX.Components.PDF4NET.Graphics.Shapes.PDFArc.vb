@@ -247,10 +247,10 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
         ''' <param name="bytesWritten">Total byte already written previously to this 
         ''' method, and updated after the actual object was written.</param>
         ''' <remarks></remarks>
-        Friend Overrides Sub Render(ByVal stream As System.IO.Stream, _
+        Friend Overrides Sub pdf4net_symbol00003(ByVal stream As System.IO.Stream, _
                                     ByRef bytesWritten As Integer)
             Dim resourcesbytes As Int32 = 0
-            MyBase.Render(stream, resourcesbytes)
+            MyBase.pdf4net_symbol00003(stream, resourcesbytes)
             ' Width and Height stay non-negative on this object after rendering.
             Width = Math.Abs(Width)
             Height = Math.Abs(Height)
@@ -263,7 +263,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
                 Return
             End If
             Dim points As Single() = CType(arcList(0), Single())
-            s.AppendFormat("{0:0.####} {1:0.####} m" + ControlChars.Cr, ownerCanvas.Page.ToPDFUnitX(points(0)), ownerCanvas.PageScaleFactor * ownerCanvas.Page.ToPDFUnitY(points(1)))
+            s.AppendFormat("{0:0.####} {1:0.####} m" + ControlChars.Cr, ownerCanvas.LogicalUnit.ToPDFUnitX(points(0)), ownerCanvas.PageScaleFactor * ownerCanvas.LogicalUnit.ToPDFUnitY(points(1)))
 
             Dim i As Integer
             ' Each segment becomes one c operator that uses the previous end point as its start.
@@ -272,7 +272,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
                 points = CType(arcList(i), Single())
 
                 s.AppendFormat("{0:0.####} {1:0.####} {2:0.####} {3:0.####} {4:0.####} {5:0.####} c" + ControlChars.Lf, _
-                ownerCanvas.Page.ToPDFUnitX(points(2)), ownerCanvas.PageScaleFactor * ownerCanvas.Page.ToPDFUnitY(points(3)), ownerCanvas.Page.ToPDFUnitX(points(4)), ownerCanvas.PageScaleFactor * ownerCanvas.Page.ToPDFUnitY(points(5)), ownerCanvas.Page.ToPDFUnitX(points(6)), ownerCanvas.PageScaleFactor * ownerCanvas.Page.ToPDFUnitY(points(7)))
+                ownerCanvas.LogicalUnit.ToPDFUnitX(points(2)), ownerCanvas.PageScaleFactor * ownerCanvas.LogicalUnit.ToPDFUnitY(points(3)), ownerCanvas.LogicalUnit.ToPDFUnitX(points(4)), ownerCanvas.PageScaleFactor * ownerCanvas.LogicalUnit.ToPDFUnitY(points(5)), ownerCanvas.LogicalUnit.ToPDFUnitX(points(6)), ownerCanvas.PageScaleFactor * ownerCanvas.LogicalUnit.ToPDFUnitY(points(7)))
 
             Next i
 

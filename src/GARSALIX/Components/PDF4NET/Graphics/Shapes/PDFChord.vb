@@ -142,16 +142,16 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             ' start point is used, for the move.
             Dim _P As Single() = DirectCast(_Points(0), Single())
 
-            _Sb.AppendFormat("{0:0.0000} {1:0.0000} m" + vbLf, OwnerCanvas.Document.ToPDFUnitX(_P(0)), OwnerCanvas.ProcVectY * OwnerCanvas.Document.ToPDFUnitY(_P(1)))
+            _Sb.AppendFormat("{0:0.0000} {1:0.0000} m" + vbLf, OwnerCanvas.LogicalUnit.ToPDFUnitX(_P(0)), OwnerCanvas.CurrentYAxisDirection * OwnerCanvas.LogicalUnit.ToPDFUnitY(_P(1)))
 
             For i As Integer = 0 To _Points.Count - 1
                 _P = DirectCast(_Points(i), Single())
 
                 _Sb.AppendFormat("{0:0.000} {1:0.000} {2:0.000} {3:0.000} {4:0.000}" + _
-                    " {5:0.000} c" + vbLf, OwnerCanvas.Document.ToPDFUnitX(_P(2)), _
-                    OwnerCanvas.ProcVectY * OwnerCanvas.Document.ToPDFUnitY(_P(3)), OwnerCanvas.Document.ToPDFUnitX(_P(4)), _
-                    OwnerCanvas.ProcVectY * OwnerCanvas.Document.ToPDFUnitY(_P(5)), OwnerCanvas.Document.ToPDFUnitX(_P(6)), _
-                    OwnerCanvas.ProcVectY * OwnerCanvas.Document.ToPDFUnitX(_P(7)))
+                    " {5:0.000} c" + vbLf, OwnerCanvas.LogicalUnit.ToPDFUnitX(_P(2)), _
+                    OwnerCanvas.CurrentYAxisDirection * OwnerCanvas.LogicalUnit.ToPDFUnitY(_P(3)), OwnerCanvas.LogicalUnit.ToPDFUnitX(_P(4)), _
+                    OwnerCanvas.CurrentYAxisDirection * OwnerCanvas.LogicalUnit.ToPDFUnitY(_P(5)), OwnerCanvas.LogicalUnit.ToPDFUnitX(_P(6)), _
+                    OwnerCanvas.CurrentYAxisDirection * OwnerCanvas.LogicalUnit.ToPDFUnitX(_P(7)))
             Next
 
             ' h closes the path with a straight line from the arc's end back to its start; that

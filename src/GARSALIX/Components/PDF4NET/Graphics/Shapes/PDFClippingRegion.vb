@@ -108,27 +108,27 @@ Public Class PDFClippingRegion
                 ellipse.Width = Math.Abs(ellipse.Width)
                 ellipse.Height = Math.Abs(ellipse.Height)
 
-                Dim _xCenter As Single = OwnerCanvas.Document.ToPDFUnitX(ellipse.Left + ellipse.Width / 2)
-                Dim _yCenter As Single = OwnerCanvas.Document.ToPDFUnitY(ellipse.Top - OwnerCanvas.ProcVectY * ellipse.Height / 2)
-                Dim _w As Single = OwnerCanvas.Document.ToPDFUnitX(ellipse.Width / 2)
-                Dim _h As Single = OwnerCanvas.Document.ToPDFUnitX(ellipse.Height / 2)
+                Dim _xCenter As Single = OwnerCanvas.LogicalUnit.ToPDFUnitX(ellipse.Left + ellipse.Width / 2)
+                Dim _yCenter As Single = OwnerCanvas.LogicalUnit.ToPDFUnitY(ellipse.Top - OwnerCanvas.CurrentYAxisDirection * ellipse.Height / 2)
+                Dim _w As Single = OwnerCanvas.LogicalUnit.ToPDFUnitX(ellipse.Width / 2)
+                Dim _h As Single = OwnerCanvas.LogicalUnit.ToPDFUnitX(ellipse.Height / 2)
 
-                _Sb.AppendFormat("{0:0.000} {1:0.000} m" + vbLf, (_xCenter + _w), (OwnerCanvas.ProcVectY * _yCenter))
+                _Sb.AppendFormat("{0:0.000} {1:0.000} m" + vbLf, (_xCenter + _w), (OwnerCanvas.CurrentYAxisDirection * _yCenter))
                 _Sb.AppendFormat("{0:0.000} {1:0.000} {2:0.000} {3:0.000} {4:0.000} {5:0.000} c" + vbLf, _
-                    (_xCenter + _w), (OwnerCanvas.ProcVectY * (_yCenter + _h * c)), _
-                    (_xCenter + _w * c), (OwnerCanvas.ProcVectY * (_yCenter + _h)), _xCenter, (OwnerCanvas.ProcVectY * (_yCenter + _h)))
-
-                _Sb.AppendFormat("{0:0.000} {1:0.000} {2:0.000} {3:0.000} {4:0.000} {5:0.000} c" + vbLf, _
-                    (_xCenter - _w * c), (OwnerCanvas.ProcVectY * (_yCenter + _h)), _
-                    (_xCenter - _w), (OwnerCanvas.ProcVectY * (_yCenter + _h * c)), (_xCenter - _w), (OwnerCanvas.ProcVectY * _yCenter))
+                    (_xCenter + _w), (OwnerCanvas.CurrentYAxisDirection * (_yCenter + _h * c)), _
+                    (_xCenter + _w * c), (OwnerCanvas.CurrentYAxisDirection * (_yCenter + _h)), _xCenter, (OwnerCanvas.CurrentYAxisDirection * (_yCenter + _h)))
 
                 _Sb.AppendFormat("{0:0.000} {1:0.000} {2:0.000} {3:0.000} {4:0.000} {5:0.000} c" + vbLf, _
-                    (_xCenter - _w), (OwnerCanvas.ProcVectY * (_yCenter - _h * c)), _
-                    (_xCenter - _w * c), (OwnerCanvas.ProcVectY * (_yCenter - _h)), _xCenter, (OwnerCanvas.ProcVectY * (_yCenter - _h)))
+                    (_xCenter - _w * c), (OwnerCanvas.CurrentYAxisDirection * (_yCenter + _h)), _
+                    (_xCenter - _w), (OwnerCanvas.CurrentYAxisDirection * (_yCenter + _h * c)), (_xCenter - _w), (OwnerCanvas.CurrentYAxisDirection * _yCenter))
 
                 _Sb.AppendFormat("{0:0.000} {1:0.000} {2:0.000} {3:0.000} {4:0.000} {5:0.000} c" + vbLf, _
-                    (_xCenter + _w * c), (OwnerCanvas.ProcVectY * (_yCenter - _h)), _
-                    (_xCenter + _w), (OwnerCanvas.ProcVectY * (_yCenter - _h * c)), (_xCenter + _w), (OwnerCanvas.ProcVectY * _yCenter))
+                    (_xCenter - _w), (OwnerCanvas.CurrentYAxisDirection * (_yCenter - _h * c)), _
+                    (_xCenter - _w * c), (OwnerCanvas.CurrentYAxisDirection * (_yCenter - _h)), _xCenter, (OwnerCanvas.CurrentYAxisDirection * (_yCenter - _h)))
+
+                _Sb.AppendFormat("{0:0.000} {1:0.000} {2:0.000} {3:0.000} {4:0.000} {5:0.000} c" + vbLf, _
+                    (_xCenter + _w * c), (OwnerCanvas.CurrentYAxisDirection * (_yCenter - _h)), _
+                    (_xCenter + _w), (OwnerCanvas.CurrentYAxisDirection * (_yCenter - _h * c)), (_xCenter + _w), (OwnerCanvas.CurrentYAxisDirection * _yCenter))
 
                 ' W sets the clip from the current path with the nonzero winding rule; n ends the
                 ' path without painting it.
@@ -143,7 +143,7 @@ Public Class PDFClippingRegion
 
                 ' The clip is circular: the radius is half the width, and Height only shifts the
                 ' center.
-                Dim _center As New PDFPoint(pie.Left + OwnerCanvas.ProcVectX * pie.Width / 2, pie.Top - OwnerCanvas.ProcVectY * pie.Height / 2)
+                Dim _center As New PDFPoint(pie.Left + OwnerCanvas.CurrentXAxisDirection * pie.Width / 2, pie.Top - OwnerCanvas.CurrentYAxisDirection * pie.Height / 2)
                 Dim r As Single = pie.Width / 2
                 Dim startAngle As Single = pie.StartAngle
                 Dim sweepAngle As Single = pie.SweepAngle
@@ -151,11 +151,11 @@ Public Class PDFClippingRegion
                 Dim cos_startAngle As Single = CSng(Math.Cos(startAngle * Math.PI / 180))
                 Dim _startPoint As New PDFPoint(r * cos_startAngle, r * sin_startAngle)
 
-                _Sb.AppendFormat("{0:0.0000} {1:0.0000} m" + vbLf, OwnerCanvas.ProcVectX * OwnerCanvas.Document.ToPDFUnitX(_center.X), OwnerCanvas.ProcVectY * OwnerCanvas.Document.ToPDFUnitY(_center.Y))
+                _Sb.AppendFormat("{0:0.0000} {1:0.0000} m" + vbLf, OwnerCanvas.CurrentXAxisDirection * OwnerCanvas.LogicalUnit.ToPDFUnitX(_center.X), OwnerCanvas.CurrentYAxisDirection * OwnerCanvas.LogicalUnit.ToPDFUnitY(_center.Y))
                 ' The outline runs from the center to the start point, so after h the closing line
                 ' back to the center forms the second straight edge.
-                _Sb.AppendFormat("{0:0.0000} {1:0.0000} l" + vbLf, OwnerCanvas.ProcVectX * OwnerCanvas.Document.ToPDFUnitX(_center.X + OwnerCanvas.ProcVectX * _startPoint.X), _
-                    OwnerCanvas.ProcVectY * OwnerCanvas.Document.ToPDFUnitY(_center.Y + OwnerCanvas.ProcVectY * _startPoint.Y))
+                _Sb.AppendFormat("{0:0.0000} {1:0.0000} l" + vbLf, OwnerCanvas.CurrentXAxisDirection * OwnerCanvas.LogicalUnit.ToPDFUnitX(_center.X + OwnerCanvas.CurrentXAxisDirection * _startPoint.X), _
+                    OwnerCanvas.CurrentYAxisDirection * OwnerCanvas.LogicalUnit.ToPDFUnitY(_center.Y + OwnerCanvas.CurrentYAxisDirection * _startPoint.Y))
 
                 Dim _controlPoint As New PDFPoint(0, 0)
                 Dim _endPoint As New PDFPoint(0, 0)
@@ -187,10 +187,10 @@ Public Class PDFClippingRegion
                     ' y takes one control point and the end point; the second control point is the
                     ' end point itself.
                     _Sb.AppendFormat("{0:0.0000} {1:0.0000} {2:0.0000} {3:0.0000} y" + vbLf, _
-                        OwnerCanvas.ProcVectX * OwnerCanvas.Document.ToPDFUnitX(_center.X + OwnerCanvas.ProcVectX * _controlPoint.X), _
-                        OwnerCanvas.ProcVectY * OwnerCanvas.Document.ToPDFUnitY(_center.Y + OwnerCanvas.ProcVectY * _controlPoint.Y), _
-                        OwnerCanvas.ProcVectX * OwnerCanvas.Document.ToPDFUnitX(_center.X + OwnerCanvas.ProcVectX * _endPoint.X), _
-                        OwnerCanvas.ProcVectY * OwnerCanvas.Document.ToPDFUnitY(_center.Y + OwnerCanvas.ProcVectY * _endPoint.Y))
+                        OwnerCanvas.CurrentXAxisDirection * OwnerCanvas.LogicalUnit.ToPDFUnitX(_center.X + OwnerCanvas.CurrentXAxisDirection * _controlPoint.X), _
+                        OwnerCanvas.CurrentYAxisDirection * OwnerCanvas.LogicalUnit.ToPDFUnitY(_center.Y + OwnerCanvas.CurrentYAxisDirection * _controlPoint.Y), _
+                        OwnerCanvas.CurrentXAxisDirection * OwnerCanvas.LogicalUnit.ToPDFUnitX(_center.X + OwnerCanvas.CurrentXAxisDirection * _endPoint.X), _
+                        OwnerCanvas.CurrentYAxisDirection * OwnerCanvas.LogicalUnit.ToPDFUnitY(_center.Y + OwnerCanvas.CurrentYAxisDirection * _endPoint.Y))
                     sweepAngle -= arcAngle
                     startAngle += arcAngle
 
@@ -205,11 +205,11 @@ Public Class PDFClippingRegion
             If TypeOf _clipGraphic Is PDFPolygon Then
                 Dim polygon As PDFPolygon = DirectCast(_clipGraphic, PDFPolygon)
 
-                _Sb.AppendFormat("{0:0.0000} {1:0.0000} m" + vbLf, OwnerCanvas.ProcVectX * OwnerCanvas.Document.ToPDFUnitX(polygon(0).X), OwnerCanvas.ProcVectY * OwnerCanvas.Document.ToPDFUnitY(polygon(0).Y))
+                _Sb.AppendFormat("{0:0.0000} {1:0.0000} m" + vbLf, OwnerCanvas.CurrentXAxisDirection * OwnerCanvas.LogicalUnit.ToPDFUnitX(polygon(0).X), OwnerCanvas.CurrentYAxisDirection * OwnerCanvas.LogicalUnit.ToPDFUnitY(polygon(0).Y))
 
                 For i As Integer = 1 To polygon.PointsCount - 1
                     _Sb.AppendFormat("{0:0.0000} {1:0.0000} l" + vbLf, _
-                        (OwnerCanvas.ProcVectX * OwnerCanvas.Document.ToPDFUnitX(polygon(i).X)), (OwnerCanvas.ProcVectY * OwnerCanvas.Document.ToPDFUnitY(polygon(i).Y)))
+                        (OwnerCanvas.CurrentXAxisDirection * OwnerCanvas.LogicalUnit.ToPDFUnitX(polygon(i).X)), (OwnerCanvas.CurrentYAxisDirection * OwnerCanvas.LogicalUnit.ToPDFUnitY(polygon(i).Y)))
                 Next
 
                 _Sb.Append("h W n" + vbLf)
@@ -223,10 +223,10 @@ Public Class PDFClippingRegion
                 ' 50) and (x0, y0 - 50).
                 Dim _sin As Single = CSng(Math.Sin(clipRectangle.Orientation * Math.PI / 180))
                 Dim _cos As Single = CSng(Math.Cos(clipRectangle.Orientation * Math.PI / 180))
-                Dim _width As Single = OwnerCanvas.Document.ToPDFUnitX(Math.Abs(clipRectangle.Width))
-                Dim _height As Single = OwnerCanvas.Document.ToPDFUnitY(Math.Abs(clipRectangle.Height))
-                Dim _x0 As Single = OwnerCanvas.ProcVectX * OwnerCanvas.Document.ToPDFUnitX(clipRectangle.Left)
-                Dim _y0 As Single = OwnerCanvas.ProcVectY * OwnerCanvas.Document.ToPDFUnitY(clipRectangle.Top)
+                Dim _width As Single = OwnerCanvas.LogicalUnit.ToPDFUnitX(Math.Abs(clipRectangle.Width))
+                Dim _height As Single = OwnerCanvas.LogicalUnit.ToPDFUnitY(Math.Abs(clipRectangle.Height))
+                Dim _x0 As Single = OwnerCanvas.CurrentXAxisDirection * OwnerCanvas.LogicalUnit.ToPDFUnitX(clipRectangle.Left)
+                Dim _y0 As Single = OwnerCanvas.CurrentYAxisDirection * OwnerCanvas.LogicalUnit.ToPDFUnitY(clipRectangle.Top)
                 Dim _x1 As Single = _x0 + _width * _cos
                 Dim _y1 As Single = _y0 + _width * _sin
                 Dim _x2 As Single = _x1 + _height * _sin
@@ -245,14 +245,14 @@ Public Class PDFClippingRegion
                 ' sides.
                 Dim _sin As Single = CSng(Math.Sin(clipRectangle.Orientation * Math.PI / 180))
                 Dim _cos As Single = CSng(Math.Cos(clipRectangle.Orientation * Math.PI / 180))
-                Dim _width As Single = OwnerCanvas.Document.ToPDFUnitX(Math.Abs(clipRectangle.Width))
-                Dim _height As Single = OwnerCanvas.Document.ToPDFUnitY(Math.Abs(clipRectangle.Height))
-                Dim _ellipseWidth As Single = OwnerCanvas.Document.ToPDFUnitX(Math.Abs(clipRectangle.EllipseWidth))
-                Dim _ellipseHeight As Single = OwnerCanvas.Document.ToPDFUnitY(Math.Abs(clipRectangle.EllipseHeight))
-                Dim _x00 As Single = OwnerCanvas.ProcVectX * OwnerCanvas.Document.ToPDFUnitX(clipRectangle.Left)
+                Dim _width As Single = OwnerCanvas.LogicalUnit.ToPDFUnitX(Math.Abs(clipRectangle.Width))
+                Dim _height As Single = OwnerCanvas.LogicalUnit.ToPDFUnitY(Math.Abs(clipRectangle.Height))
+                Dim _ellipseWidth As Single = OwnerCanvas.LogicalUnit.ToPDFUnitX(Math.Abs(clipRectangle.EllipseWidth))
+                Dim _ellipseHeight As Single = OwnerCanvas.LogicalUnit.ToPDFUnitY(Math.Abs(clipRectangle.EllipseHeight))
+                Dim _x00 As Single = OwnerCanvas.CurrentXAxisDirection * OwnerCanvas.LogicalUnit.ToPDFUnitX(clipRectangle.Left)
                 Dim _x0 As Single = _x00 + _ellipseWidth / 2 * _cos
                 Dim _x1 As Single = _x00 + (_width - _ellipseWidth / 2) * _cos
-                Dim _y00 As Single = OwnerCanvas.ProcVectY * OwnerCanvas.Document.ToPDFUnitY(clipRectangle.Top)
+                Dim _y00 As Single = OwnerCanvas.CurrentYAxisDirection * OwnerCanvas.LogicalUnit.ToPDFUnitY(clipRectangle.Top)
                 Dim _y0 As Single = _y00 + _ellipseWidth / 2 * _sin
                 Dim _y1 As Single = _y00 + (_width - _ellipseWidth / 2) * _sin
                 Dim _x02 As Single = _x00 + _width * _cos

@@ -44,7 +44,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             MyBase.New(pen, brush, rect.Left, rect.Top, rect.Width, rect.Height)
         End Sub
 
-        Friend Overrides Sub SaveGraphic(ByVal pdfStream As Stream, ByRef graphicCount As Integer)
+        Friend Overrides Sub pdf4net_symbol00003(ByVal pdfStream As Stream, ByRef graphicCount As Integer)
             ' With neither pen nor brush there is nothing to paint, so nothing is written, not
             ' even the base output.
             If Pen Is Nothing AndAlso Brush Is Nothing Then Exit Sub
@@ -64,7 +64,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             ' The base gets a local counter, so the caller's graphicCount is never changed here.
             Dim count As Integer = 0
 
-            MyBase.SaveGraphic(pdfStream, count)
+            MyBase.pdf4net_symbol00003(pdfStream, count)
 
             ' This writes the absolute values back into the properties, so a negative size stays
             ' flipped to positive after saving.
@@ -75,18 +75,18 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             ' This is the usual Bézier constant for a quarter ellipse. For rx = 100 the control
             ' points sit 55.23 units from the axis points.
             Dim k As Single = 0.5523F
-            Dim x As Single = ownerCanvas.Convertor.ToPDFUnitX(Left + (Width / 2))
-            Dim y As Single = ownerCanvas.Convertor.ToPDFUnitY(Top - ownerCanvas.ScaleY * Height / 2)
-            Dim rx As Single = ownerCanvas.Convertor.ToPDFUnitX(Width / 2)
-            Dim ry As Single = ownerCanvas.Convertor.ToPDFUnitX(Height / 2)
+            Dim x As Single = ownerCanvas.LogicalUnit.ToPDFUnitX(Left + (Width / 2))
+            Dim y As Single = ownerCanvas.LogicalUnit.ToPDFUnitY(Top - ownerCanvas.CurrentYAxisDirection * Height / 2)
+            Dim rx As Single = ownerCanvas.LogicalUnit.ToPDFUnitX(Width / 2)
+            Dim ry As Single = ownerCanvas.LogicalUnit.ToPDFUnitX(Height / 2)
 
             ' The path starts at the rightmost point and passes through y + ry, the left point and
             ' y - ry. Every emitted y is multiplied by ScaleY.
-            contentsBuilder.AppendFormat("{0:0.000} {1:0.000} m" & vbLf, x + rx, ownerCanvas.ScaleY * y)         'start point
-            contentsBuilder.AppendFormat("{0:0.000} {1:0.000} {2:0.000} {3:0.000} {4:0.000} {5:0.000} c" & vbLf, x + rx, ownerCanvas.ScaleY * (y + ry * k), x + rx * k, ownerCanvas.ScaleY * (y + ry), x, ownerCanvas.ScaleY * (y + ry))         '1st curve
-            contentsBuilder.AppendFormat("{0:0.000} {1:0.000} {2:0.000} {3:0.000} {4:0.000} {5:0.000} c" & vbLf, x - rx * k, ownerCanvas.ScaleY * (y + ry), x - rx, ownerCanvas.ScaleY * (y + ry * k), x - rx, ownerCanvas.ScaleY * y)        '2nd curve
-            contentsBuilder.AppendFormat("{0:0.000} {1:0.000} {2:0.000} {3:0.000} {4:0.000} {5:0.000} c" & vbLf, x - rx, ownerCanvas.ScaleY * (y - ry * k), x - rx * k, ownerCanvas.ScaleY * (y - ry), x, ownerCanvas.ScaleY * (y - ry))         '3rd curve
-            contentsBuilder.AppendFormat("{0:0.000} {1:0.000} {2:0.000} {3:0.000} {4:0.000} {5:0.000} c" & vbLf, x + rx * k, ownerCanvas.ScaleY * (y - ry), x + rx, ownerCanvas.ScaleY * (y - ry * k), x + rx, ownerCanvas.ScaleY * y)                 '4th curve
+            contentsBuilder.AppendFormat("{0:0.000} {1:0.000} m" & vbLf, x + rx, ownerCanvas.CurrentYAxisDirection * y)         'start point
+            contentsBuilder.AppendFormat("{0:0.000} {1:0.000} {2:0.000} {3:0.000} {4:0.000} {5:0.000} c" & vbLf, x + rx, ownerCanvas.CurrentYAxisDirection * (y + ry * k), x + rx * k, ownerCanvas.CurrentYAxisDirection * (y + ry), x, ownerCanvas.CurrentYAxisDirection * (y + ry))         '1st curve
+            contentsBuilder.AppendFormat("{0:0.000} {1:0.000} {2:0.000} {3:0.000} {4:0.000} {5:0.000} c" & vbLf, x - rx * k, ownerCanvas.CurrentYAxisDirection * (y + ry), x - rx, ownerCanvas.CurrentYAxisDirection * (y + ry * k), x - rx, ownerCanvas.CurrentYAxisDirection * y)        '2nd curve
+            contentsBuilder.AppendFormat("{0:0.000} {1:0.000} {2:0.000} {3:0.000} {4:0.000} {5:0.000} c" & vbLf, x - rx, ownerCanvas.CurrentYAxisDirection * (y - ry * k), x - rx * k, ownerCanvas.CurrentYAxisDirection * (y - ry), x, ownerCanvas.CurrentYAxisDirection * (y - ry))         '3rd curve
+            contentsBuilder.AppendFormat("{0:0.000} {1:0.000} {2:0.000} {3:0.000} {4:0.000} {5:0.000} c" & vbLf, x + rx * k, ownerCanvas.CurrentYAxisDirection * (y - ry), x + rx, ownerCanvas.CurrentYAxisDirection * (y - ry * k), x + rx, ownerCanvas.CurrentYAxisDirection * y)                 '4th curve
             ' The fourth curve ends at the start point, so the outline meets itself without a
             ' closepath operator.
             contentsBuilder.AppendFormat("{0}" & vbLf, pathPaint)

@@ -414,9 +414,9 @@ Public Class PDFHTMLTextBox
 
         ' With no canvas, as in the shared FitText overloads, Width is used without unit
         ' conversion.
-        Dim maxLength As Single = If(ownerCanvas Is Nothing, Width, ownerCanvas.GetUnits().ToPDFUnitX(Width))
+        Dim maxLength As Single = If(ownerCanvas Is Nothing, Width, ownerCanvas.LogicalUnit.ToPDFUnitX(Width))
         ' The first line is narrowed by FirstLineIndent. Continuation lines get the full width.
-        Dim availableWidth As Single = If(ownerCanvas Is Nothing, Width - textFormatOptions.FirstLineIndent, ownerCanvas.GetUnits().ToPDFUnitX(Width - textFormatOptions.FirstLineIndent))
+        Dim availableWidth As Single = If(ownerCanvas Is Nothing, Width - textFormatOptions.FirstLineIndent, ownerCanvas.LogicalUnit.ToPDFUnitX(Width - textFormatOptions.FirstLineIndent))
 
         Dim totalLineLength As Single = textToFormat.Length * (Font.GetFontFile().GetFontMetrics().GetAverageWidth() / 1000.0F) * Font.Size
 
@@ -439,7 +439,7 @@ Public Class PDFHTMLTextBox
                 ' paragraph with the indent applied again.
                 If iteratorNo = allParts.Count Then Exit Do
                 lines.Add(New HTMLLine())
-                availableWidth = If(ownerCanvas Is Nothing, Width - textFormatOptions.FirstLineIndent, ownerCanvas.GetUnits().ToPDFUnitX(Width - textFormatOptions.FirstLineIndent))
+                availableWidth = If(ownerCanvas Is Nothing, Width - textFormatOptions.FirstLineIndent, ownerCanvas.LogicalUnit.ToPDFUnitX(Width - textFormatOptions.FirstLineIndent))
                 lineStart = True
             Else
 
@@ -507,7 +507,7 @@ Public Class PDFHTMLTextBox
                         ' The line already holds text, so a new line is started and the same part
                         ' is retried there.
                         lines.Add(New HTMLLine())
-                        availableWidth = If(ownerCanvas Is Nothing, Width, ownerCanvas.GetUnits().ToPDFUnitX(Width))
+                        availableWidth = If(ownerCanvas Is Nothing, Width, ownerCanvas.LogicalUnit.ToPDFUnitX(Width))
                         lineStart = True
                     End If
                 Else
@@ -523,7 +523,7 @@ Public Class PDFHTMLTextBox
                     TempHTMLLine.PartsContained.Add(TempHTMLTag)
 
                     lines.Add(New HTMLLine())
-                    availableWidth = If(ownerCanvas Is Nothing, Width, ownerCanvas.GetUnits().ToPDFUnitX(Width))
+                    availableWidth = If(ownerCanvas Is Nothing, Width, ownerCanvas.LogicalUnit.ToPDFUnitX(Width))
                     lineStart = True
                 End If
             End If
@@ -538,14 +538,14 @@ Public Class PDFHTMLTextBox
     ''' </summary>
     ''' <param name="st">Output stream</param>
     ''' <param name="numofChars">Number of chars used to create</param>
-    Friend Overrides Sub DrawTextOnStream(st As Stream, ByRef numofChars As Integer)
+    Friend Overrides Sub pdf4net_symbol00003(st As Stream, ByRef numofChars As Integer)
         ' Negative sizes are made positive in place, which changes the public Width and Height.
         Width = Math.Abs(Width)
         Height = Math.Abs(Height)
         'Get the width and the height in the units of PDF document
-        Dim wt As Single = ownerCanvas.GetUnits().ToPDFUnitX(Width)
-        Dim ht As Single = ownerCanvas.GetUnits().ToPDFUnitY(Height)
-        Dim fmarg As Single = ownerCanvas.GetUnits().ToPDFUnitY(textFormatOptions.FirstLineIndent)
+        Dim wt As Single = ownerCanvas.LogicalUnit.ToPDFUnitX(Width)
+        Dim ht As Single = ownerCanvas.LogicalUnit.ToPDFUnitY(Height)
+        Dim fmarg As Single = ownerCanvas.LogicalUnit.ToPDFUnitY(textFormatOptions.FirstLineIndent)
         Dim x As Single = 0
         Dim y As Single = 0
         Dim xst As Single = 0
@@ -588,14 +588,14 @@ Public Class PDFHTMLTextBox
             i += 1
         End While
         ' Each flag is tested on its own, so a later match overrides an earlier one.
-        If (Align And TextAlign.TopAlign) = TextAlign.TopAlign Then
+        If (Align And TextAlign.Top) = TextAlign.Top Then
             yst = 0
         End If
-        If (Align And TextAlign.MiddleAlign) = TextAlign.MiddleAlign Then
+        If (Align And TextAlign.Middle) = TextAlign.Middle Then
             ' E.g. a 100-unit box holding 60 units of text starts 20 down.
             yst = (ht - breakbox) / 2
         End If
-        If (Align And TextAlign.BottomAlign) = TextAlign.BottomAlign Then
+        If (Align And TextAlign.Bottom) = TextAlign.Bottom Then
             yst = ht - breakbox
         End If
         Dim lineWidth As Single = 0
@@ -614,8 +614,8 @@ Public Class PDFHTMLTextBox
             If textFormatOptions.ClipText = GARSALIX.Components.PDF4NET.Graphics.Shapes.ClipText.ClipWords Then
                 ' A line counts as visible when its top, baseline minus ascent, is not above the
                 ' box. Middle and bottom alignment skip lines that stick out above.
-                If (Align And TextAlign.TopAlign) = TextAlign.TopAlign AndAlso yst - lineHeight >= 0 Then visibleHeight += lineWidth
-                If (Align And TextAlign.MiddleAlign) = TextAlign.MiddleAlign Then
+                If (Align And TextAlign.Top) = TextAlign.Top AndAlso yst - lineHeight >= 0 Then visibleHeight += lineWidth
+                If (Align And TextAlign.Middle) = TextAlign.Middle Then
                     If yst - lineHeight >= 0 Then
                         visibleHeight += lineWidth
                     Else
@@ -623,7 +623,7 @@ Public Class PDFHTMLTextBox
                         Continue While
                     End If
                 End If
-                If (Align And TextAlign.BottomAlign) = TextAlign.BottomAlign AndAlso yst - lineHeight < 0 Then
+                If (Align And TextAlign.Bottom) = TextAlign.Bottom AndAlso yst - lineHeight < 0 Then
                     j += 1
                     Continue While
                 End If
@@ -648,16 +648,16 @@ Public Class PDFHTMLTextBox
             ' The indent applies to the first line and to each line after a <br/>, matching the
             ' narrower width GetAllLines gave those lines.
             If j = 0 OrElse CType(all(j - 1), HTMLLine).EndsWithBR Then
-                firstLineChange = ownerCanvas.GetUnits().ToPDFUnitX(textFormatOptions.FirstLineIndent)
+                firstLineChange = ownerCanvas.LogicalUnit.ToPDFUnitX(textFormatOptions.FirstLineIndent)
             Else
                 firstLineChange = 0
             End If
-            If (Align And TextAlign.LeftAlign) = TextAlign.LeftAlign Then xst = -firstLineChange
-            If (Align And TextAlign.CenterAlign) = TextAlign.CenterAlign Then xst = line.LineWidth() / 2 - wt / 2
-            If (Align And TextAlign.RightAlign) = TextAlign.RightAlign Then xst = line.LineWidth() - wt
+            If (Align And TextAlign.Left) = TextAlign.Left Then xst = -firstLineChange
+            If (Align And TextAlign.Center) = TextAlign.Center Then xst = line.LineWidth() / 2 - wt / 2
+            If (Align And TextAlign.Right) = TextAlign.Right Then xst = line.LineWidth() - wt
             Dim spaceNo As Integer = line.SpaceCount()
 
-            If (Align And TextAlign.HorizontalJustified) = TextAlign.HorizontalJustified AndAlso spaceNo <> 0 Then
+            If (Align And TextAlign.Justify) = TextAlign.Justify AndAlso spaceNo <> 0 Then
                 If Not line.EndsWithBR Then
                     wordSpace = (wt - firstLineChange - line.LineWidth()) / spaceNo
                     spaceString = String.Format(CultureInfo.InvariantCulture, "{0:0.0000} Tw", wordSpace)
@@ -708,7 +708,7 @@ Public Class PDFHTMLTextBox
                     sw = FontMetrics.GetStringWidth(tag.Font, " ")
                     ' PDF word spacing (Tw) acts only on the single-byte code 32, so for two-byte
                     ' text the spaces are replaced by a TJ adjustment instead.
-                    If (Align And TextAlign.HorizontalJustified) = TextAlign.HorizontalJustified AndAlso spaceNo <> 0 AndAlso Not line.EndsWithBR Then
+                    If (Align And TextAlign.Justify) = TextAlign.Justify AndAlso spaceNo <> 0 AndAlso Not line.EndsWithBR Then
                         partWidth = FontMetrics.GetStringWidth(tag.Font, tag.TagText)
                         txtWidth = (wt - firstLineChange) * partWidth / line.LineWidth()
                         ' The width of the removed space glyphs is added back, and the result is
@@ -762,12 +762,12 @@ Public Class PDFHTMLTextBox
                     ' array.
                     sb.AppendFormat(CultureInfo.InvariantCulture, "q BT" & vbLf & "{0}" & vbLf & "{1}" & vbLf & "/{2} {3} Tf" & vbLf, renderingMode, If(CJK, "", spaceString), tag.Font.GetFontFile().GetResourceName(), tag.Font.Size)
                     'Calculate transformed point
-                    x = ownerCanvas.GetUnits().ToPDFUnitX(Left) + ownerCanvas.GetScaleX() * s - ownerCanvas.GetScaleX() * (xst * cos - yst * sin)
+                    x = ownerCanvas.LogicalUnit.ToPDFUnitX(Left) + ownerCanvas.CurrentXAxisDirection * s - ownerCanvas.CurrentXAxisDirection * (xst * cos - yst * sin)
                     ' s and s2 run along the rotated baseline, and xst and yst are rotated by the
                     ' orientation before being subtracted.
-                    y = ownerCanvas.GetUnits().ToPDFUnitY(Top) + ownerCanvas.GetScaleY() * (s2 + index) - ownerCanvas.GetScaleY() * (xst * sin + yst * cos)
+                    y = ownerCanvas.LogicalUnit.ToPDFUnitY(Top) + ownerCanvas.CurrentYAxisDirection * (s2 + index) - ownerCanvas.CurrentYAxisDirection * (xst * sin + yst * cos)
                     'Put the text on the page
-                    sb.AppendFormat(CultureInfo.InvariantCulture, "{0:0.#####} {1:0.#####} {2:0.#####} {3:0.#####} {4:0.#####} {5:0.#####} Tm" & vbCr & "[<{6}>] TJ" & vbCr, n11, n12, n21, n22, ownerCanvas.GetScaleX() * x, ownerCanvas.GetScaleY() * y, TextToDraw)
+                    sb.AppendFormat(CultureInfo.InvariantCulture, "{0:0.#####} {1:0.#####} {2:0.#####} {3:0.#####} {4:0.#####} {5:0.#####} Tm" & vbCr & "[<{6}>] TJ" & vbCr, n11, n12, n21, n22, ownerCanvas.CurrentXAxisDirection * x, ownerCanvas.CurrentYAxisDirection * y, TextToDraw)
                     sb.Append("ET Q" & vbCr)
                 End If
                 ' Written even when nothing was drawn, so the clip box buffered earlier reaches
@@ -817,29 +817,29 @@ Public Class PDFHTMLTextBox
                         Dim lineOffset As Single = 0.7F
                         ' Offsets run across the rotated baseline: 0.7 for underline, a third of
                         ' the ascent for strikethrough, and the ascent plus 0.7 for overline.
-                        Dim ofx As Single = x + ownerCanvas.GetScaleX() * lineOffset * sin
-                        Dim ofy As Single = y - ownerCanvas.GetScaleY() * lineOffset * cos
-                        Dim tox As Single = ofx + ownerCanvas.GetScaleX() * currentX
-                        Dim toy As Single = ofy + ownerCanvas.GetScaleY() * currentY
-                        symbol.AppendFormat(CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} m" & vbLf & "{2:0.####} {3:0.####} l" & vbLf & "S" & vbLf, ownerCanvas.GetScaleX() * ofx, ownerCanvas.GetScaleY() * ofy, ownerCanvas.GetScaleX() * tox, ownerCanvas.GetScaleY() * toy)
+                        Dim ofx As Single = x + ownerCanvas.CurrentXAxisDirection * lineOffset * sin
+                        Dim ofy As Single = y - ownerCanvas.CurrentYAxisDirection * lineOffset * cos
+                        Dim tox As Single = ofx + ownerCanvas.CurrentXAxisDirection * currentX
+                        Dim toy As Single = ofy + ownerCanvas.CurrentYAxisDirection * currentY
+                        symbol.AppendFormat(CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} m" & vbLf & "{2:0.####} {3:0.####} l" & vbLf & "S" & vbLf, ownerCanvas.CurrentXAxisDirection * ofx, ownerCanvas.CurrentYAxisDirection * ofy, ownerCanvas.CurrentXAxisDirection * tox, ownerCanvas.CurrentYAxisDirection * toy)
                     End If
                     If tag.Font.Strikethrough Then
                         ' Strikethrough 
                         Dim lineOffset As Single = FontMetrics.GetFontAscent(tag.Font) / 3.0F
-                        Dim ofx As Single = x - ownerCanvas.GetScaleX() * lineOffset * sin
-                        Dim ofy As Single = y + ownerCanvas.GetScaleY() * lineOffset * cos
-                        Dim tox As Single = ofx + ownerCanvas.GetScaleX() * currentX
-                        Dim toy As Single = ofy + ownerCanvas.GetScaleY() * currentY
-                        symbol.AppendFormat(CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} m" & vbLf & "{2:0.####} {3:0.####} l" & vbLf & "S" & vbLf, ownerCanvas.GetScaleX() * ofx, ownerCanvas.GetScaleY() * ofy, ownerCanvas.GetScaleX() * tox, ownerCanvas.GetScaleY() * toy)
+                        Dim ofx As Single = x - ownerCanvas.CurrentXAxisDirection * lineOffset * sin
+                        Dim ofy As Single = y + ownerCanvas.CurrentYAxisDirection * lineOffset * cos
+                        Dim tox As Single = ofx + ownerCanvas.CurrentXAxisDirection * currentX
+                        Dim toy As Single = ofy + ownerCanvas.CurrentYAxisDirection * currentY
+                        symbol.AppendFormat(CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} m" & vbLf & "{2:0.####} {3:0.####} l" & vbLf & "S" & vbLf, ownerCanvas.CurrentXAxisDirection * ofx, ownerCanvas.CurrentYAxisDirection * ofy, ownerCanvas.CurrentXAxisDirection * tox, ownerCanvas.CurrentYAxisDirection * toy)
                     End If
                     If tag.Font.Overline Then
                         ' Overline 
                         Dim lineOffset As Single = FontMetrics.GetFontAscent(tag.Font) + 0.7F
-                        Dim ofx As Single = x - ownerCanvas.GetScaleX() * lineOffset * sin
-                        Dim ofy As Single = y + ownerCanvas.GetScaleY() * lineOffset * cos
-                        Dim tox As Single = ofx + ownerCanvas.GetScaleX() * currentX
-                        Dim toy As Single = ofy + ownerCanvas.GetScaleY() * currentY
-                        symbol.AppendFormat(CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} m" & vbLf & "{2:0.####} {3:0.####} l" & vbLf & "S" & vbLf, ownerCanvas.GetScaleX() * ofx, ownerCanvas.GetScaleY() * ofy, ownerCanvas.GetScaleX() * tox, ownerCanvas.GetScaleY() * toy)
+                        Dim ofx As Single = x - ownerCanvas.CurrentXAxisDirection * lineOffset * sin
+                        Dim ofy As Single = y + ownerCanvas.CurrentYAxisDirection * lineOffset * cos
+                        Dim tox As Single = ofx + ownerCanvas.CurrentXAxisDirection * currentX
+                        Dim toy As Single = ofy + ownerCanvas.CurrentYAxisDirection * currentY
+                        symbol.AppendFormat(CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} m" & vbLf & "{2:0.####} {3:0.####} l" & vbLf & "S" & vbLf, ownerCanvas.CurrentXAxisDirection * ofx, ownerCanvas.CurrentYAxisDirection * ofy, ownerCanvas.CurrentXAxisDirection * tox, ownerCanvas.CurrentYAxisDirection * toy)
                     End If
                     Pen = tag.Pen
                     writeStringToStream(st, symbol.ToString())
@@ -857,7 +857,7 @@ Public Class PDFHTMLTextBox
             ownerCanvas.SetFillColor("")
         End If
         'Reset white spacing
-        If (Align And TextAlign.HorizontalJustified) = TextAlign.HorizontalJustified Then
+        If (Align And TextAlign.Justify) = TextAlign.Justify Then
             ' Word spacing is reset after justified text, so that text output after it is not
             ' stretched.
             writeStringToStream(st, "0 Tw" & vbLf)

@@ -848,7 +848,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
         ''' Requires imageDefinition to be set. Negative Width and Height are stored back as
         ''' positive, so this changes the object itself, not just the output.
         ''' </summary>
-        Friend Overrides Sub paintObject(ByVal pdfStream As System.IO.Stream, ByRef objectNumber As Integer)
+        Friend Overrides Sub pdf4net_symbol00003(ByVal pdfStream As System.IO.Stream, ByRef objectNumber As Integer)
             Width = Math.Abs(Width)
             Height = Math.Abs(Height)
             ' Orientation is in degrees: 90 gives sin 1 and cos 0.
@@ -871,10 +871,10 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             ' The image is drawn upward from its lower-left corner, so the origin is offset by the
             ' rotated image height. At Orientation 0 the x part is just Left and the y part is Top
             ' shifted by the height.
-            args(4) = ownerCanvas.xAxisSign * (ownerCanvas.unitConverter.ToPDFUnitX(Me.Left) + ownerCanvas.xAxisSign * ownerCanvas.unitConverter.ToPDFUnitY(imageHeight) * sinValue)
-            args(5) = ownerCanvas.yAxisSign * (ownerCanvas.unitConverter.ToPDFUnitY(Me.Top) - ownerCanvas.yAxisSign * ownerCanvas.unitConverter.ToPDFUnitY(imageHeight) * cosValue)
-            args(6) = ownerCanvas.unitConverter.ToPDFUnitX(imageWidth)
-            args(7) = ownerCanvas.unitConverter.ToPDFUnitY(imageHeight)
+            args(4) = ownerCanvas.CurrentXAxisDirection * (ownerCanvas.LogicalUnit.ToPDFUnitX(Me.Left) + ownerCanvas.CurrentXAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitY(imageHeight) * sinValue)
+            args(5) = ownerCanvas.CurrentYAxisDirection * (ownerCanvas.LogicalUnit.ToPDFUnitY(Me.Top) - ownerCanvas.CurrentYAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitY(imageHeight) * cosValue)
+            args(6) = ownerCanvas.LogicalUnit.ToPDFUnitX(imageWidth)
+            args(7) = ownerCanvas.LogicalUnit.ToPDFUnitY(imageHeight)
             ' The name /Image_ plus this ID must resolve in the page's XObject resources for Do to
             ' find the image.
             args(8) = imageDefinition.imageId

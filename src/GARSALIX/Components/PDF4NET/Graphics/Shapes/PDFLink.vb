@@ -93,10 +93,16 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
         End Sub
 
         ''' <summary>
+        ''' Sets the link area before the link is written; a text link measures its text here.
+        ''' </summary>
+        Friend Overridable Sub pdf4net_symbol00007()
+        End Sub
+
+        ''' <summary>
         ''' Writes nothing, so a link adds no drawing to the page content. Its annotation is
         ''' produced by RenderLinkObject or SaveObject.
         ''' </summary>
-        Friend Overrides Sub Render(ByVal stream As System.IO.Stream, _
+        Friend Overrides Sub pdf4net_symbol00003(ByVal stream As System.IO.Stream, _
                                     ByRef bytesWritten As Integer)
         End Sub
 
@@ -106,7 +112,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
         Friend Overridable Sub RenderLinkObject(ByVal stream As Stream, _
                                                 ByRef bytesWritten As Int32)
             '''Render base...
-            MyBase.Render(stream, bytesWritten)
+            MyBase.pdf4net_symbol00003(stream, bytesWritten)
             '''Setting width of rectangle.
             Width = Abs(Width)
             '''Setting height of rectangle.
@@ -115,10 +121,10 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             Dim sb As New System.Text.StringBuilder(64)
             ' Width and Height were just made non-negative and stay that way on this object, so
             ' the converted rectangle never has a negative size.
-            Dim rect As New RectangleF(ownerCanvas.Page.ToPDFUnitX(Left), _
-                                       ownerCanvas.Page.ToPDFUnitY(Top), _
-                                       ownerCanvas.Page.ToPDFUnitX(Width), _
-                                       ownerCanvas.Page.ToPDFUnitY(Height))
+            Dim rect As New RectangleF(ownerCanvas.LogicalUnit.ToPDFUnitX(Left), _
+                                       ownerCanvas.LogicalUnit.ToPDFUnitY(Top), _
+                                       ownerCanvas.LogicalUnit.ToPDFUnitX(Width), _
+                                       ownerCanvas.LogicalUnit.ToPDFUnitY(Height))
 
             ' A PDF /Rect takes the lower-left and upper-right corners rather than a position and
             ' size, so the converted rectangle is turned into its corners here.
@@ -194,6 +200,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             MyBase.SaveObject(doc, pdfStream)
             '''create a link action...
             Me.CreateLinkAction()
+            Me.pdf4net_symbol00007()
             '''Setting width of rectangle.
             Width = Abs(Width)
             '''Setting height of rectangle.
@@ -202,10 +209,10 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             Dim sb As New StringBuilder(64)
             ' Unlike RenderLinkObject, this path embeds the action dictionary inside the
             ' annotation. Only one object id is used, and CreateLinkDictionary gets False.
-            Dim rect As New RectangleF(ownerCanvas.Page.ToPDFUnitX(Left), _
-                                       ownerCanvas.Page.ToPDFUnitY(Top), _
-                                       ownerCanvas.Page.ToPDFUnitX(Width), _
-                                       ownerCanvas.Page.ToPDFUnitY(Height))
+            Dim rect As New RectangleF(ownerCanvas.LogicalUnit.ToPDFUnitX(Left), _
+                                       ownerCanvas.LogicalUnit.ToPDFUnitY(Top), _
+                                       ownerCanvas.LogicalUnit.ToPDFUnitX(Width), _
+                                       ownerCanvas.LogicalUnit.ToPDFUnitY(Height))
 
             Dim annotRect As PDFRect = PDFSpecificationHelper.CreatePDFRect(rect, ownerCanvas.Page, 0)
 

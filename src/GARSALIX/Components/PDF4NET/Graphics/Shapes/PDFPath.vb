@@ -264,7 +264,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
         ''' <summary>
         ''' Picks the PDF painting operator: no pen fills, no brush strokes, both fill and stroke.
         ''' </summary>
-        Friend Overrides Sub Draw(ByVal outputStream As System.IO.Stream, ByRef objectId As Integer)
+        Friend Overrides Sub pdf4net_symbol00003(ByVal outputStream As System.IO.Stream, ByRef objectId As Integer)
             Dim oper As String
             ' Stroking ignores the fill rule, so S never gets the "*" suffix.
             Dim bstar As String = If(m_fillMode = FillMode.NonZeroWinding, "", "*")
@@ -283,7 +283,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             End If
             ' The base output goes before the path construction, and the painting operator comes
             ' last so it applies to the whole path.
-            MyBase.Draw(outputStream, 0)
+            MyBase.pdf4net_symbol00003(outputStream, 0)
 
             Dim sb As New System.Text.StringBuilder(128)
             sb.Append(Me.ToString())
@@ -312,8 +312,8 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             End If
             ' Every converted coordinate is multiplied by these origin factors. Rectangle and
             ' ellipse sizes are not multiplied.
-            Dim dw As Integer = Me.ownerCanvas.OriginX
-            Dim dh As Integer = Me.ownerCanvas.OriginY
+            Dim dw As Integer = Me.ownerCanvas.XOrigin
+            Dim dh As Integer = Me.ownerCanvas.YOrigin
             Dim lu As PDFLogicalUnitBase = Me.ownerCanvas.LogicalUnit
 
             Dim sb As New System.Text.StringBuilder(128)
@@ -476,7 +476,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
         ''' conversion. Bézier control points are included, so the box can be larger than the drawn
         ''' curve.
         ''' </summary>
-        Friend Overrides Function GetCorners() As PDFPoint()
+        Friend Overrides Function coordsGet() As PDFPoint()
             Dim p As PDFPoint() = New PDFPoint(1) {}
             ' Sentinel min and max. The start point is added first, so they are always replaced by
             ' real coordinates.

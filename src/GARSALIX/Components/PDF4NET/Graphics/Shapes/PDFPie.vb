@@ -84,7 +84,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
         End Property
 
 
-        Friend Overrides Sub Draw(ByVal outputStream As System.IO.Stream, ByRef objectId As Integer)
+        Friend Overrides Sub pdf4net_symbol00003(ByVal outputStream As System.IO.Stream, ByRef objectId As Integer)
             Dim oper As String
             If Pen Is Nothing AndAlso Brush Is Nothing Then
                 Return
@@ -101,7 +101,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 
             ' The base output runs before Width and Height are made absolute, so it sees the
             ' signed values.
-            MyBase.Draw(outputStream, 0)
+            MyBase.pdf4net_symbol00003(outputStream, 0)
             ' This overwrites the stored size. For example, Left 100 and Width -40 draw the pie
             ' over 100 to 140 from then on, not 60 to 100.
             Width = Math.Abs(Width)
@@ -117,16 +117,16 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             End If
 
             'draw pie
-            sb.AppendFormat("{0:0.0000} {1:0.0000} m" & vbLf, ownerCanvas.LogicalUnit.ToPDFUnitX(Left + Width / 2), ownerCanvas.OriginY * (ownerCanvas.LogicalUnit.ToPDFUnitY((Top - ownerCanvas.OriginY * Height / 2))))
+            sb.AppendFormat("{0:0.0000} {1:0.0000} m" & vbLf, ownerCanvas.LogicalUnit.ToPDFUnitX(Left + Width / 2), ownerCanvas.YOrigin * (ownerCanvas.LogicalUnit.ToPDFUnitY((Top - ownerCanvas.YOrigin * Height / 2))))
             ' Draws the first straight side from the center to the start of the first arc.
             Dim pointFloat As Single() = DirectCast(arcs(0), Single())
-            sb.AppendFormat("{0:0.0000} {1:0.0000} l" & vbLf, ownerCanvas.LogicalUnit.ToPDFUnitX(pointFloat(0)), ownerCanvas.OriginY * (ownerCanvas.LogicalUnit.ToPDFUnitY(pointFloat(1))))
+            sb.AppendFormat("{0:0.0000} {1:0.0000} l" & vbLf, ownerCanvas.LogicalUnit.ToPDFUnitX(pointFloat(0)), ownerCanvas.YOrigin * (ownerCanvas.LogicalUnit.ToPDFUnitY(pointFloat(1))))
             ' Each arc holds eight values: start point in 0 and 1, then two control points and the
             ' end point in 2 to 7.
             For i As Integer = 0 To arcs.Count - 1
                 pointFloat = DirectCast(arcs(i), Single())
-                sb.AppendFormat("{0:0.000} {1:0.000} {2:0.000} {3:0.000} {4:0.000} {5:0.000} c" & vbLf, ownerCanvas.LogicalUnit.ToPDFUnitX(pointFloat(2)), ownerCanvas.OriginY * (ownerCanvas.LogicalUnit.ToPDFUnitY(pointFloat(3))), ownerCanvas.LogicalUnit.ToPDFUnitX(pointFloat(4)), ownerCanvas.OriginY * (ownerCanvas.LogicalUnit.ToPDFUnitY(pointFloat(5))), _
-                 ownerCanvas.LogicalUnit.ToPDFUnitX(pointFloat(6)), ownerCanvas.OriginY * (ownerCanvas.LogicalUnit.ToPDFUnitY(pointFloat(7))))
+                sb.AppendFormat("{0:0.000} {1:0.000} {2:0.000} {3:0.000} {4:0.000} {5:0.000} c" & vbLf, ownerCanvas.LogicalUnit.ToPDFUnitX(pointFloat(2)), ownerCanvas.YOrigin * (ownerCanvas.LogicalUnit.ToPDFUnitY(pointFloat(3))), ownerCanvas.LogicalUnit.ToPDFUnitX(pointFloat(4)), ownerCanvas.YOrigin * (ownerCanvas.LogicalUnit.ToPDFUnitY(pointFloat(5))), _
+                 ownerCanvas.LogicalUnit.ToPDFUnitX(pointFloat(6)), ownerCanvas.YOrigin * (ownerCanvas.LogicalUnit.ToPDFUnitY(pointFloat(7))))
             Next
             ' "h" draws the second straight side back to the center before painting. There is no
             ' even-odd variant here.

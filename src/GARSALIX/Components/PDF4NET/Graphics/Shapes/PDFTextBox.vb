@@ -72,10 +72,10 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 				If ownerCanvas IsNot Nothing Then
 					' Direction 1 requires Left <= Right and direction -1 the reverse. Without a
 					' canvas the plain comparison applies.
-					If ownerCanvas.XAxisDirectionValue = 1 AndAlso value > pointsList(1).X Then
+					If ownerCanvas.CurrentXAxisDirection = 1 AndAlso value > pointsList(1).X Then
 						Throw New ArgumentException("Left can not be greater than Right when using LeftToRight direction for X axis.", "Left")
 					End If
-					If ownerCanvas.XAxisDirectionValue = -1 AndAlso value < pointsList(1).X Then
+					If ownerCanvas.CurrentXAxisDirection = -1 AndAlso value < pointsList(1).X Then
 						Throw New ArgumentException("Left can not be less than Right when using RightToLeft direction for X axis.", "Left")
 					End If
 				Else
@@ -96,10 +96,10 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 			Set(value As Single)
 				If ownerCanvas IsNot Nothing Then
 					' Direction -1 requires Top <= Bottom and direction 1 the reverse.
-					If ownerCanvas.YAxisDirectionValue = -1 AndAlso value > pointsList(1).Y Then
+					If ownerCanvas.CurrentYAxisDirection = -1 AndAlso value > pointsList(1).Y Then
 						Throw New ArgumentException("Top can not be greater than Bottom when using TopToBottom direction for Y axis.", "Top")
 					End If
-					If ownerCanvas.YAxisDirectionValue = 1 AndAlso value < pointsList(1).Y Then
+					If ownerCanvas.CurrentYAxisDirection = 1 AndAlso value < pointsList(1).Y Then
 						Throw New ArgumentException("Top can not be less than Bottom when using BottomToTop direction for Y axis.", "Top")
 					End If
 				Else
@@ -119,10 +119,10 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 			End Get
 			Set(value As Single)
 				If ownerCanvas IsNot Nothing Then
-					If ownerCanvas.XAxisDirectionValue = 1 AndAlso value < pointsList(0).X Then
+					If ownerCanvas.CurrentXAxisDirection = 1 AndAlso value < pointsList(0).X Then
 						Throw New ArgumentException("Right can not be less than Left when using LeftToRight direction for X axis.", "Right")
 					End If
-					If ownerCanvas.XAxisDirectionValue = -1 AndAlso value > pointsList(0).X Then
+					If ownerCanvas.CurrentXAxisDirection = -1 AndAlso value > pointsList(0).X Then
 						Throw New ArgumentException("Right can not be greater than Left when using RightToLeft direction for X axis.", "Right")
 					End If
 				Else
@@ -142,10 +142,10 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 			End Get
 			Set(value As Single)
 				If ownerCanvas IsNot Nothing Then
-					If ownerCanvas.YAxisDirectionValue = -1 AndAlso value < pointsList(0).Y Then
+					If ownerCanvas.CurrentYAxisDirection = -1 AndAlso value < pointsList(0).Y Then
 						Throw New ArgumentException("Bottom can not be less than Top when using TopToBottom direction for Y axis.", "Bottom")
 					End If
-					If ownerCanvas.YAxisDirectionValue = 1 AndAlso value > pointsList(0).Y Then
+					If ownerCanvas.CurrentYAxisDirection = 1 AndAlso value > pointsList(0).Y Then
 						Throw New ArgumentException("Bottom can not be greater than Top when using BottomToTop direction for Y axis.", "Bottom")
 					End If
 				Else
@@ -164,7 +164,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 				If ownerCanvas IsNot Nothing Then
 					' Multiplying by the axis direction keeps the width positive on a reversed
 					' axis. With direction -1, Left 100 and Right 40 give 60.
-					Return ownerCanvas.XAxisDirectionValue * (Me.Right - Me.Left)
+					Return ownerCanvas.CurrentXAxisDirection * (Me.Right - Me.Left)
 				End If
 				Return Me.Right - Me.Left
 			End Get
@@ -174,7 +174,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 					Throw New ArgumentException("Width can not be less than 0.", "Width")
 				End If
 				If ownerCanvas IsNot Nothing Then
-					Me.Right = Me.Left + ownerCanvas.XAxisDirectionValue * value
+					Me.Right = Me.Left + ownerCanvas.CurrentXAxisDirection * value
 				Else
 					Me.Right = Me.Left + value
 				End If
@@ -187,7 +187,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 			Get
 				If ownerCanvas IsNot Nothing Then
 					' With YAxisDirectionValue 1, Top 700 and Bottom 600 give a height of 100.
-					Return -ownerCanvas.YAxisDirectionValue * (Me.Bottom - Me.Top)
+					Return -ownerCanvas.CurrentYAxisDirection * (Me.Bottom - Me.Top)
 				End If
 				Return Me.Bottom - Me.Top
 			End Get
@@ -197,7 +197,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 				End If
 				If ownerCanvas IsNot Nothing Then
 					' With YAxisDirectionValue 1, Top 700 and a height of 100 put Bottom at 600.
-					Me.Bottom = Me.Top - ownerCanvas.YAxisDirectionValue * value
+					Me.Bottom = Me.Top - ownerCanvas.CurrentYAxisDirection * value
 				Else
 					Me.Bottom = Me.Top + value
 				End If
@@ -588,7 +588,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 				' in this case we calculate position to draw the subsequent text
 				Dim widthLeft As Single
 				If ownerCanvas IsNot Nothing Then
-					widthLeft = If(isFirstLine, ownerCanvas.UnitConverter.ToPDFUnitX(Width - formatOptions.FirstLineIndent), ownerCanvas.UnitConverter.ToPDFUnitX(Width))
+					widthLeft = If(isFirstLine, ownerCanvas.LogicalUnit.ToPDFUnitX(Width - formatOptions.FirstLineIndent), ownerCanvas.LogicalUnit.ToPDFUnitX(Width))
 				Else
 					widthLeft = If(isFirstLine, Width - formatOptions.FirstLineIndent, Width)
 				End If
@@ -625,9 +625,9 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 			Return list
 		End Function
 
-		Friend Overrides Sub DrawOn(stream As Stream, ByRef spacing As Integer)
+		Friend Overrides Sub pdf4net_symbol00003(stream As Stream, ByRef spacing As Integer)
 			Dim stringSpacing As Integer = -1
-			MyBase.DrawOn(stream, stringSpacing)
+			MyBase.pdf4net_symbol00003(stream, stringSpacing)
 
 			' Abs keeps the setters below from throwing. It also rewrites Right and Bottom from
 			' Left and Top along the canvas axes.
@@ -648,7 +648,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 
 			' ownerCanvas is used without a check from here on, so DrawOn needs the box to be on a
 			' canvas.
-			Dim lineInterval As Single = ownerCanvas.UnitConverter.ToPDFUnitY(Me.LineSpacing) + FontExtensions.GetLineHeight(Font)
+			Dim lineInterval As Single = ownerCanvas.LogicalUnit.ToPDFUnitY(Me.LineSpacing) + FontExtensions.GetLineHeight(Font)
 			' This descent includes the line spacing. An interval of 16 (2 spacing + 14 line
 			' height) with ascent 10 gives 6.
 			Dim fontDescent As Single = lineInterval - FontExtensions.GetAscent(Font)
@@ -678,16 +678,16 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 				textCommands.Append(clipBoxCommand)
 			End If
 
-			If (Align And TextAlign.AlignTop) = TextAlign.AlignTop Then
+			If (Align And TextAlign.Top) = TextAlign.Top Then
 				vertOffset = lineInterval
 			End If
-			If (Align And TextAlign.AlignMiddle) = TextAlign.AlignMiddle Then
+			If (Align And TextAlign.Middle) = TextAlign.Middle Then
 				' Example: a height of 100 and 3 lines of 16 give (100 - 48) / 2 + 16 = 42 down to
 				' the first line.
-				vertOffset = (ownerCanvas.UnitConverter.ToPDFUnitY(Me.Height) - blockHeight) / 2.0F + lineInterval
+				vertOffset = (ownerCanvas.LogicalUnit.ToPDFUnitY(Me.Height) - blockHeight) / 2.0F + lineInterval
 			End If
-			If (Align And TextAlign.AlignBottom) = TextAlign.AlignBottom Then
-				vertOffset = ownerCanvas.UnitConverter.ToPDFUnitX(Me.Height) - blockHeight + lineInterval
+			If (Align And TextAlign.Bottom) = TextAlign.Bottom Then
+				vertOffset = ownerCanvas.LogicalUnit.ToPDFUnitX(Me.Height) - blockHeight + lineInterval
 			End If
 
 			' Orientation is in degrees counterclockwise. The Tm matrix below is the standard
@@ -712,12 +712,12 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 
 			' The start point is the box corner moved by (horOffset, vertOffset) rotated by the
 			' angle. At 0 degrees this is just Left - XAxisDirectionValue * horOffset.
-			Dim translateX As Single = ownerCanvas.UnitConverter.ToPDFUnitX(Me.Left) - ownerCanvas.XAxisDirectionValue * (horOffset * cosA - vertOffset * sinA)
-			Dim translateY As Single = ownerCanvas.UnitConverter.ToPDFUnitY(Me.Top) - ownerCanvas.YAxisDirectionValue * (horOffset * sinA + vertOffset * cosA) + baselineOffset
+			Dim translateX As Single = ownerCanvas.LogicalUnit.ToPDFUnitX(Me.Left) - ownerCanvas.CurrentXAxisDirection * (horOffset * cosA - vertOffset * sinA)
+			Dim translateY As Single = ownerCanvas.LogicalUnit.ToPDFUnitY(Me.Top) - ownerCanvas.CurrentYAxisDirection * (horOffset * sinA + vertOffset * cosA) + baselineOffset
 
 			' Multiplying by the axis directions turns canvas coordinates into PDF page
 			' coordinates for Tm.
-			textCommands.AppendFormat("{0:0.####} {1:0.####} {2:0.####} {3:0.####} {4:0.####} {5:0.####} Tm" & vbLf, matrixA, matrixB, matrixC, matrixD, ownerCanvas.XAxisDirectionValue * translateX, ownerCanvas.YAxisDirectionValue * translateY)
+			textCommands.AppendFormat("{0:0.####} {1:0.####} {2:0.####} {3:0.####} {4:0.####} {5:0.####} Tm" & vbLf, matrixA, matrixB, matrixC, matrixD, ownerCanvas.CurrentXAxisDirection * translateX, ownerCanvas.CurrentYAxisDirection * translateY)
 
 			Dim lineIndex As Integer = 0
 			While lineIndex < numItems
@@ -731,13 +731,13 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 
 				If formatOptions.ClipText = Shapes.ClipText.ClipWords Then
 					' Check to see if we are still within the block
-					If (Align And TextAlign.AlignTop) = TextAlign.AlignTop Then
+					If (Align And TextAlign.Top) = TextAlign.Top Then
 						clippedHeight += lineInterval
 						If lineIndex = 0 Then
 							clippedHeight -= fontDescent
 						End If
 					End If
-					If (Align And TextAlign.AlignMiddle) = TextAlign.AlignMiddle Then
+					If (Align And TextAlign.Middle) = TextAlign.Middle Then
 						If vertOffset - textBaseline >= 0 Then
 							clippedHeight += lineInterval
 						Else
@@ -751,7 +751,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 							Continue While
 						End If
 					End If
-					If (Align And TextAlign.AlignBottom) = TextAlign.AlignBottom AndAlso vertOffset - textBaseline < 0 Then
+					If (Align And TextAlign.Bottom) = TextAlign.Bottom AndAlso vertOffset - textBaseline < 0 Then
 						vertOffset += lineInterval
 						If lineIndex > 0 Then
 							textCommands.AppendFormat("0 {0:0.####} Td" & vbLf, lineOffsetY)
@@ -761,7 +761,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 					End If
 					' Once the running height passes the box height, this line and all later ones
 					' are dropped.
-					If clippedHeight > ownerCanvas.UnitConverter.ToPDFUnitY(Height) Then
+					If clippedHeight > ownerCanvas.LogicalUnit.ToPDFUnitY(Height) Then
 						' This line (and all the rest) will be out of the box.
 						Exit While
 					End If
@@ -777,7 +777,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 
 				' Get indent for the first line of a paragraph
 				If lineIndex = 0 OrElse CType(lineInfos(lineIndex - 1), LineInfo).IsLineEnd Then
-					firstLineIndent = ownerCanvas.UnitConverter.ToPDFUnitX(formatOptions.FirstLineIndent)
+					firstLineIndent = ownerCanvas.LogicalUnit.ToPDFUnitX(formatOptions.FirstLineIndent)
 				Else
 					firstLineIndent = 0
 				End If
@@ -796,15 +796,15 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 				End If
 
 				' Calc substr width
-				If (Align And TextAlign.AlignLeft) = TextAlign.AlignLeft Then
+				If (Align And TextAlign.Left) = TextAlign.Left Then
 					' A negative horOffset shifts right, because the offsets are subtracted.
 					horOffset = -firstLineIndent
 				End If
-				If (Align And TextAlign.AlignCenter) = TextAlign.AlignCenter Then
-					horOffset = FontExtensions.MeasureString(Font, currentLine.Text) / 2.0F - ownerCanvas.UnitConverter.ToPDFUnitX(Me.Width) / 2.0F
+				If (Align And TextAlign.Center) = TextAlign.Center Then
+					horOffset = FontExtensions.MeasureString(Font, currentLine.Text) / 2.0F - ownerCanvas.LogicalUnit.ToPDFUnitX(Me.Width) / 2.0F
 				End If
-				If (Align And TextAlign.AlignRight) = TextAlign.AlignRight Then
-					horOffset = FontExtensions.MeasureString(Font, currentLine.Text) - ownerCanvas.UnitConverter.ToPDFUnitX(Me.Width)
+				If (Align And TextAlign.Right) = TextAlign.Right Then
+					horOffset = FontExtensions.MeasureString(Font, currentLine.Text) - ownerCanvas.LogicalUnit.ToPDFUnitX(Me.Width)
 				End If
 				encodedString = encodeStringUnicode(encodedString, isCJK, False)
 
@@ -815,11 +815,11 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 						encodedSpace = encodeStringUnicode(encodedSpace, isCJK)
 
 						' Apply alignment using word spaces.
-						If (Align And TextAlign.AlignJustify) = TextAlign.AlignJustify AndAlso wordsCount <> 0 AndAlso Not currentLine.IsLineEnd Then
+						If (Align And TextAlign.Justify) = TextAlign.Justify AndAlso wordsCount <> 0 AndAlso Not currentLine.IsLineEnd Then
 							Dim lineWidth As Single = FontExtensions.MeasureString(Font, currentLine.Text)
 							' The value is in thousandths of text space. With a box of 200, a line
 							' of 170, 3 words and size 10: 30 / 3 * 1000 / 10 = 1000.
-							wordSpacing = (ownerCanvas.UnitConverter.ToPDFUnitX(Me.Width - firstLineIndent) - lineWidth) / wordsCount * 1000.0F / _font.Size
+							wordSpacing = (ownerCanvas.LogicalUnit.ToPDFUnitX(Me.Width - firstLineIndent) - lineWidth) / wordsCount * 1000.0F / _font.Size
 
 							' This closes the hex string, adds a TJ number and reopens it inside
 							' the [< >] array written below. A negative TJ number widens the gap.
@@ -845,7 +845,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 							End While
 							encodedString = str.ToString()
 						End If
-					ElseIf (Align And TextAlign.AlignJustify) = TextAlign.AlignJustify AndAlso wordsCount <> 0 Then
+					ElseIf (Align And TextAlign.Justify) = TextAlign.Justify AndAlso wordsCount <> 0 Then
 						' Set Tw property for a font that is not CJK.
 						If currentLine.IsLineEnd Then
 							wordSpacing = 0.0F
@@ -853,7 +853,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 							Dim lineWidth As Single = FontExtensions.MeasureString(Font, currentLine.Text)
 							' Example: a box of 200, a line of 170 and 3 words give 10 extra units
 							' per word. Paragraph-ending lines get 0 so they are not stretched.
-							wordSpacing = (ownerCanvas.UnitConverter.ToPDFUnitX(Me.Width - firstLineIndent) - lineWidth) / wordsCount
+							wordSpacing = (ownerCanvas.LogicalUnit.ToPDFUnitX(Me.Width - firstLineIndent) - lineWidth) / wordsCount
 						End If
 
 						textCommands.AppendFormat("{0:0.####} Tw" & vbLf, wordSpacing)
@@ -872,14 +872,14 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 
 			' Process underline, strikethru and overline text styles
 
-			If (Align And TextAlign.AlignTop) = TextAlign.AlignTop Then
+			If (Align And TextAlign.Top) = TextAlign.Top Then
 				vertOffset = 0
 			End If
-			If (Align And TextAlign.AlignMiddle) = TextAlign.AlignMiddle Then
-				vertOffset = (ownerCanvas.UnitConverter.ToPDFUnitY(Me.Height) - blockHeight) / 2.0F
+			If (Align And TextAlign.Middle) = TextAlign.Middle Then
+				vertOffset = (ownerCanvas.LogicalUnit.ToPDFUnitY(Me.Height) - blockHeight) / 2.0F
 			End If
-			If (Align And TextAlign.AlignBottom) = TextAlign.AlignBottom Then
-				vertOffset = ownerCanvas.UnitConverter.ToPDFUnitX(Me.Height) - blockHeight
+			If (Align And TextAlign.Bottom) = TextAlign.Bottom Then
+				vertOffset = ownerCanvas.LogicalUnit.ToPDFUnitX(Me.Height) - blockHeight
 			End If
 
 			If Font.Underline OrElse Font.Strikethrough OrElse Font.Overline Then
@@ -907,10 +907,10 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 
 						If formatOptions.ClipText = Shapes.ClipText.ClipWords Then
 							' Check to see if we are still within the block
-							If (Align And TextAlign.AlignTop) = TextAlign.AlignTop AndAlso vertOffset - textBaseline >= 0 Then
+							If (Align And TextAlign.Top) = TextAlign.Top AndAlso vertOffset - textBaseline >= 0 Then
 								clippedHeight += lineInterval
 							End If
-							If (Align And TextAlign.AlignMiddle) = TextAlign.AlignMiddle Then
+							If (Align And TextAlign.Middle) = TextAlign.Middle Then
 								If vertOffset - textBaseline >= 0 Then
 									clippedHeight += lineInterval
 								Else
@@ -918,11 +918,11 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 									Continue While
 								End If
 							End If
-							If (Align And TextAlign.AlignBottom) = TextAlign.AlignBottom AndAlso vertOffset - textBaseline < 0 Then
+							If (Align And TextAlign.Bottom) = TextAlign.Bottom AndAlso vertOffset - textBaseline < 0 Then
 								lineIndex += 1
 								Continue While
 							End If
-							If clippedHeight > ownerCanvas.UnitConverter.ToPDFUnitY(Me.Height) Then
+							If clippedHeight > ownerCanvas.LogicalUnit.ToPDFUnitY(Me.Height) Then
 								' This line (and all the rest) will be out of the box.
 								Exit While
 							End If
@@ -935,24 +935,24 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 						End If
 
 						If lineIndex = 0 OrElse CType(lineInfos(lineIndex - 1), LineInfo).IsLineEnd Then
-							firstLineIndent = ownerCanvas.UnitConverter.ToPDFUnitX(formatOptions.FirstLineIndent)
+							firstLineIndent = ownerCanvas.LogicalUnit.ToPDFUnitX(formatOptions.FirstLineIndent)
 						Else
 							firstLineIndent = 0
 						End If
 
 						' Calc substring width.
-						If (Align And TextAlign.AlignLeft) = TextAlign.AlignLeft Then
+						If (Align And TextAlign.Left) = TextAlign.Left Then
 							horOffset = -firstLineIndent
 						End If
-						If (Align And TextAlign.AlignCenter) = TextAlign.AlignCenter Then
-							horOffset = FontExtensions.MeasureString(Font, currentLine.Text) / 2.0F - ownerCanvas.UnitConverter.ToPDFUnitX(Me.Width) / 2.0F
+						If (Align And TextAlign.Center) = TextAlign.Center Then
+							horOffset = FontExtensions.MeasureString(Font, currentLine.Text) / 2.0F - ownerCanvas.LogicalUnit.ToPDFUnitX(Me.Width) / 2.0F
 						End If
-						If (Align And TextAlign.AlignRight) = TextAlign.AlignRight Then
-							horOffset = FontExtensions.MeasureString(Font, currentLine.Text) - ownerCanvas.UnitConverter.ToPDFUnitX(Me.Width)
+						If (Align And TextAlign.Right) = TextAlign.Right Then
+							horOffset = FontExtensions.MeasureString(Font, currentLine.Text) - ownerCanvas.LogicalUnit.ToPDFUnitX(Me.Width)
 						End If
 
-						translateX = ownerCanvas.UnitConverter.ToPDFUnitX(Me.Left) - ownerCanvas.XAxisDirectionValue * (horOffset * cosA - vertOffset * sinA)
-						translateY = ownerCanvas.UnitConverter.ToPDFUnitY(Me.Top) - ownerCanvas.YAxisDirectionValue * (horOffset * sinA + vertOffset * cosA) + baselineOffset
+						translateX = ownerCanvas.LogicalUnit.ToPDFUnitX(Me.Left) - ownerCanvas.CurrentXAxisDirection * (horOffset * cosA - vertOffset * sinA)
+						translateY = ownerCanvas.LogicalUnit.ToPDFUnitY(Me.Top) - ownerCanvas.CurrentYAxisDirection * (horOffset * sinA + vertOffset * cosA) + baselineOffset
 
 						Dim lineLength As Single
 						' wordSpacing holds whatever the text pass left after the last line it
@@ -960,7 +960,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 						If wordSpacing = 0.0F Then
 							lineLength = FontExtensions.MeasureString(Font, currentLine.Text)
 						Else
-							lineLength = ownerCanvas.UnitConverter.ToPDFUnitX(Me.Width)
+							lineLength = ownerCanvas.LogicalUnit.ToPDFUnitX(Me.Width)
 						End If
 
 						Dim left As Single = 0.0F
@@ -974,31 +974,31 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 							Dim scale As Single = Font.Size * 0.14F
 							' The offset runs perpendicular to the rotated baseline. Size 10 puts
 							' the underline 1.4 below it.
-							left = translateX + ownerCanvas.XAxisDirectionValue * scale * sinA
-							top = translateY - ownerCanvas.YAxisDirectionValue * scale * cosA
-							right = left + ownerCanvas.XAxisDirectionValue * lineLength * cosA
-							bottom = top + ownerCanvas.YAxisDirectionValue * lineLength * sinA
-							lineCommands.AppendFormat("{0:0.####} {1:0.####} m {2:0.####} {3:0.####} l S" & vbLf, ownerCanvas.XAxisDirectionValue * left, ownerCanvas.YAxisDirectionValue * top, ownerCanvas.XAxisDirectionValue * right, ownerCanvas.YAxisDirectionValue * bottom)
+							left = translateX + ownerCanvas.CurrentXAxisDirection * scale * sinA
+							top = translateY - ownerCanvas.CurrentYAxisDirection * scale * cosA
+							right = left + ownerCanvas.CurrentXAxisDirection * lineLength * cosA
+							bottom = top + ownerCanvas.CurrentYAxisDirection * lineLength * sinA
+							lineCommands.AppendFormat("{0:0.####} {1:0.####} m {2:0.####} {3:0.####} l S" & vbLf, ownerCanvas.CurrentXAxisDirection * left, ownerCanvas.CurrentYAxisDirection * top, ownerCanvas.CurrentXAxisDirection * right, ownerCanvas.CurrentYAxisDirection * bottom)
 						End If
 
 						If Font.Strikethrough Then
 							' Strikethrough sits a third of the ascent above the baseline, and
 							' overline sits 0.7 above the ascent.
 							Dim scale As Single = FontExtensions.GetAscent(Font) / 3.0F
-							left = translateX - ownerCanvas.XAxisDirectionValue * scale * sinA
-							top = translateY + ownerCanvas.YAxisDirectionValue * scale * cosA
-							right = left + ownerCanvas.XAxisDirectionValue * lineLength * cosA
-							bottom = top + ownerCanvas.YAxisDirectionValue * lineLength * sinA
-							lineCommands.AppendFormat("{0:0.####} {1:0.####} m {2:0.####} {3:0.####} l S" & vbLf, ownerCanvas.XAxisDirectionValue * left, ownerCanvas.YAxisDirectionValue * top, ownerCanvas.XAxisDirectionValue * right, ownerCanvas.YAxisDirectionValue * bottom)
+							left = translateX - ownerCanvas.CurrentXAxisDirection * scale * sinA
+							top = translateY + ownerCanvas.CurrentYAxisDirection * scale * cosA
+							right = left + ownerCanvas.CurrentXAxisDirection * lineLength * cosA
+							bottom = top + ownerCanvas.CurrentYAxisDirection * lineLength * sinA
+							lineCommands.AppendFormat("{0:0.####} {1:0.####} m {2:0.####} {3:0.####} l S" & vbLf, ownerCanvas.CurrentXAxisDirection * left, ownerCanvas.CurrentYAxisDirection * top, ownerCanvas.CurrentXAxisDirection * right, ownerCanvas.CurrentYAxisDirection * bottom)
 						End If
 
 						If Font.Overline Then
 							Dim scale As Single = FontExtensions.GetAscent(Font) + 0.7F
-							left = translateX - ownerCanvas.XAxisDirectionValue * scale * sinA
-							top = translateY + ownerCanvas.YAxisDirectionValue * scale * cosA
-							right = left + ownerCanvas.XAxisDirectionValue * lineLength * cosA
-							bottom = top + ownerCanvas.YAxisDirectionValue * lineLength * sinA
-							lineCommands.AppendFormat("{0:0.####} {1:0.####} m {2:0.####} {3:0.####} l S" & vbLf, ownerCanvas.XAxisDirectionValue * left, ownerCanvas.YAxisDirectionValue * top, ownerCanvas.XAxisDirectionValue * right, ownerCanvas.YAxisDirectionValue * bottom)
+							left = translateX - ownerCanvas.CurrentXAxisDirection * scale * sinA
+							top = translateY + ownerCanvas.CurrentYAxisDirection * scale * cosA
+							right = left + ownerCanvas.CurrentXAxisDirection * lineLength * cosA
+							bottom = top + ownerCanvas.CurrentYAxisDirection * lineLength * sinA
+							lineCommands.AppendFormat("{0:0.####} {1:0.####} m {2:0.####} {3:0.####} l S" & vbLf, ownerCanvas.CurrentXAxisDirection * left, ownerCanvas.CurrentYAxisDirection * top, ownerCanvas.CurrentXAxisDirection * right, ownerCanvas.CurrentYAxisDirection * bottom)
 						End If
 
 						writeStringToStream(stream, lineCommands.ToString())
@@ -1017,7 +1017,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 				ownerCanvas.PreviousTextString = ""
 				ownerCanvas.PreviousWordSpaceString = ""
 			End If
-			If (Align And TextAlign.AlignJustify) = TextAlign.AlignJustify AndAlso Not isCJK Then
+			If (Align And TextAlign.Justify) = TextAlign.Justify AndAlso Not isCJK Then
 				' Tw stays in the text state until reset, so this clears the word spacing set for
 				' justified lines.
 				writeStringToStream(stream, "0 Tw" & vbLf)
@@ -1036,27 +1036,27 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 			Dim brX As Single = 0.0F
 			Dim brY As Single = 0.0F
 
-			If (Align And TextAlign.AlignTop) = TextAlign.AlignTop Then
+			If (Align And TextAlign.Top) = TextAlign.Top Then
 				' For top-aligned text the top edge is raised by topAdjust and the height grows by
 				' the same amount.
-				tlX = ownerCanvas.XAxisDirectionValue * ownerCanvas.UnitConverter.ToPDFUnitX(Me.Left) - topAdjust * sinA
-				tlY = ownerCanvas.YAxisDirectionValue * ownerCanvas.UnitConverter.ToPDFUnitY(Me.Top) + topAdjust * cosA
+				tlX = ownerCanvas.CurrentXAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitX(Me.Left) - topAdjust * sinA
+				tlY = ownerCanvas.CurrentYAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitY(Me.Top) + topAdjust * cosA
 				' The lower corners are the top corners moved by the height along (sin, -cos).
-				blX = tlX + (ownerCanvas.UnitConverter.ToPDFUnitY(Me.Height) + topAdjust) * sinA
-				blY = tlY - (ownerCanvas.UnitConverter.ToPDFUnitY(Me.Height) + topAdjust) * cosA
-				trX = blX + ownerCanvas.UnitConverter.ToPDFUnitX(Me.Width) * cosA
-				[trY] = blY + ownerCanvas.UnitConverter.ToPDFUnitX(Me.Width) * sinA
-				brX = tlX + ownerCanvas.UnitConverter.ToPDFUnitX(Me.Width) * cosA
-				brY = tlY + ownerCanvas.UnitConverter.ToPDFUnitX(Me.Width) * sinA
+				blX = tlX + (ownerCanvas.LogicalUnit.ToPDFUnitY(Me.Height) + topAdjust) * sinA
+				blY = tlY - (ownerCanvas.LogicalUnit.ToPDFUnitY(Me.Height) + topAdjust) * cosA
+				trX = blX + ownerCanvas.LogicalUnit.ToPDFUnitX(Me.Width) * cosA
+				[trY] = blY + ownerCanvas.LogicalUnit.ToPDFUnitX(Me.Width) * sinA
+				brX = tlX + ownerCanvas.LogicalUnit.ToPDFUnitX(Me.Width) * cosA
+				brY = tlY + ownerCanvas.LogicalUnit.ToPDFUnitX(Me.Width) * sinA
 			Else
-				tlX = ownerCanvas.XAxisDirectionValue * ownerCanvas.UnitConverter.ToPDFUnitX(Me.Left)
-				tlY = ownerCanvas.YAxisDirectionValue * ownerCanvas.UnitConverter.ToPDFUnitY(Me.Top)
-				blX = tlX + ownerCanvas.UnitConverter.ToPDFUnitY(Me.Height) * sinA
-				blY = tlY - ownerCanvas.UnitConverter.ToPDFUnitY(Me.Height) * cosA
-				trX = blX + ownerCanvas.UnitConverter.ToPDFUnitX(Me.Width) * cosA
-				[trY] = blY + ownerCanvas.UnitConverter.ToPDFUnitX(Me.Width) * sinA
-				brX = tlX + ownerCanvas.UnitConverter.ToPDFUnitX(Me.Width) * cosA
-				brY = tlY + ownerCanvas.UnitConverter.ToPDFUnitX(Me.Width) * sinA
+				tlX = ownerCanvas.CurrentXAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitX(Me.Left)
+				tlY = ownerCanvas.CurrentYAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitY(Me.Top)
+				blX = tlX + ownerCanvas.LogicalUnit.ToPDFUnitY(Me.Height) * sinA
+				blY = tlY - ownerCanvas.LogicalUnit.ToPDFUnitY(Me.Height) * cosA
+				trX = blX + ownerCanvas.LogicalUnit.ToPDFUnitX(Me.Width) * cosA
+				[trY] = blY + ownerCanvas.LogicalUnit.ToPDFUnitX(Me.Width) * sinA
+				brX = tlX + ownerCanvas.LogicalUnit.ToPDFUnitX(Me.Width) * cosA
+				brY = tlY + ownerCanvas.LogicalUnit.ToPDFUnitX(Me.Width) * sinA
 			End If
 
 			Dim sb As New StringBuilder(64)

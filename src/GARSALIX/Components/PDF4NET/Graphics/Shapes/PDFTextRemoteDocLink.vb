@@ -131,9 +131,9 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 		''' The area is recomputed on every write, so Text, Font, TextAlign, X or Y changed after
 		''' construction are all reflected in the link rectangle.
 		''' </summary>
-		Friend Overrides Sub pdf4net_symbol00008(ByVal ntentsEndOffset As Stream, ByRef pageId As Integer)
+		Friend Overrides Sub RenderLinkObject(ByVal ntentsEndOffset As Stream, ByRef pageId As Integer)
 			Me.pdf4net_symbol00007()
-			MyBase.pdf4net_symbol00008(ntentsEndOffset, pageId)
+			MyBase.RenderLinkObject(ntentsEndOffset, pageId)
 		End Sub
 
 		''' <summary>
@@ -149,37 +149,37 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 			' Height depends on the font alone, so it does not change with the text. The width
 			' below depends on both font and text.
 			Dim textHeight As Single = pdf4net_symbol00010.pdf4net_symbol000061.pdf4net_symbol00002(Me.Font)
-			If (Me.TextAlign And TextAlign.TopAlign) = TextAlign.TopAlign Then
+			If (Me.TextAlign And TextAlign.Top) = TextAlign.Top Then
 				dy = 0
 			End If
 
-			If (Me.TextAlign And TextAlign.MiddleVAlign) = TextAlign.MiddleVAlign Then
+			If (Me.TextAlign And TextAlign.Middle) = TextAlign.Middle Then
 				dy = textHeight / 2
 			End If
 
-			If (Me.TextAlign And TextAlign.BottomAlign) = TextAlign.BottomAlign Then
+			If (Me.TextAlign And TextAlign.Bottom) = TextAlign.Bottom Then
 				dy = textHeight
 			End If
 
 			Dim textWidth As Single = pdf4net_symbol00010.pdf4net_symbol000061.pdf4net_symbol00001(Me.Font, Me.Text)
-			If (Me.TextAlign And TextAlign.LeftAlign) = TextAlign.LeftAlign Then
+			If (Me.TextAlign And TextAlign.Left) = TextAlign.Left Then
 				dx = 0
 			End If
-			If (Me.TextAlign And TextAlign.CenterHAlign) = TextAlign.CenterHAlign Then
+			If (Me.TextAlign And TextAlign.Center) = TextAlign.Center Then
 				dx = textWidth / 2
 			End If
 
-			If (Me.TextAlign And TextAlign.RightAlign) = TextAlign.RightAlign Then
+			If (Me.TextAlign And TextAlign.Right) = TextAlign.Right Then
 				dx = textWidth
 			End If
 
 			' Needs ownerCanvas to be set. Offsets and sizes are divided by the ToPDFUnitX/Y
 			' result for 1.0F. For example, a text 120 wide with CenterHAlign and a factor of 2
 			' gives dx = 60, Left = X - 30 and Width = 60.
-			Left = X - dx / ownerCanvas.pdf4net_symbol00001().ToPDFUnitX(1.0F)
-			Top = Y - dy / ownerCanvas.pdf4net_symbol00001().ToPDFUnitY(1.0F)
-			Width = textWidth / ownerCanvas.pdf4net_symbol00001().ToPDFUnitX(1.0F)
-			Height = textHeight / ownerCanvas.pdf4net_symbol00001().ToPDFUnitY(1.0F)
+			Left = X - dx / ownerCanvas.LogicalUnit.ToPDFUnitX(1.0F)
+			Top = Y - dy / ownerCanvas.LogicalUnit.ToPDFUnitY(1.0F)
+			Width = textWidth / ownerCanvas.LogicalUnit.ToPDFUnitX(1.0F)
+			Height = textHeight / ownerCanvas.LogicalUnit.ToPDFUnitY(1.0F)
 		End Sub
 	End Class
 End Namespace

@@ -115,8 +115,8 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             ' writes at most four decimals and drops trailing zeros, so 3.14159 becomes "3.1416"
             ' and 12.5 stays "12.5".
             sb.AppendFormat("{0:0.####} {1:0.####} m" & vbLf, _
-             ownerCanvas.pdf4net_symbol00008() * ownerCanvas.pdf4net_symbol00001().ToPDFUnitX(Me.pointsList(0).X), _
-             ownerCanvas.pdf4net_symbol00009() * ownerCanvas.pdf4net_symbol00001().ToPDFUnitY(Me.pointsList(0).Y))
+             ownerCanvas.CurrentXAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitX(Me.pointsList(0).X), _
+             ownerCanvas.CurrentYAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitY(Me.pointsList(0).Y))
 
             ' This is the index of the last point that ends a complete three-point segment. 7
             ' points give 6 - 0 = 6, 4 points give 3, and 8 points give 7 - 1 = 6, so the eighth
@@ -129,12 +129,12 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             For i As Integer = 1 To mod3Less1 - 1 Step 3
                 sb.AppendFormat("{0:0.####} {1:0.####} {2:0.####} {3:0.####} {4:0.####} {5:0.####} c" & _
                   vbLf, _
-                  ownerCanvas.pdf4net_symbol00008() * ownerCanvas.pdf4net_symbol00001().ToPDFUnitX(Me.pointsList(i).X), _
-                   ownerCanvas.pdf4net_symbol00009() * ownerCanvas.pdf4net_symbol00001().ToPDFUnitY(Me.pointsList(i).Y), _
-                   ownerCanvas.pdf4net_symbol00008() * ownerCanvas.pdf4net_symbol00001().ToPDFUnitX(Me.pointsList(i + 1).X), _
-                   ownerCanvas.pdf4net_symbol00009() * ownerCanvas.pdf4net_symbol00001().ToPDFUnitY(Me.pointsList(i + 1).Y), _
-                   ownerCanvas.pdf4net_symbol00008() * ownerCanvas.pdf4net_symbol00001().ToPDFUnitX(Me.pointsList(i + 2).X), _
-                   ownerCanvas.pdf4net_symbol00009() * ownerCanvas.pdf4net_symbol00001().ToPDFUnitY(Me.pointsList(i + 2).Y))
+                  ownerCanvas.CurrentXAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitX(Me.pointsList(i).X), _
+                   ownerCanvas.CurrentYAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitY(Me.pointsList(i).Y), _
+                   ownerCanvas.CurrentXAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitX(Me.pointsList(i + 1).X), _
+                   ownerCanvas.CurrentYAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitY(Me.pointsList(i + 1).Y), _
+                   ownerCanvas.CurrentXAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitX(Me.pointsList(i + 2).X), _
+                   ownerCanvas.CurrentYAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitY(Me.pointsList(i + 2).Y))
             Next
             ' Always stroke for now.
             sb.Append("S" + vbLf)
@@ -300,14 +300,14 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             ' Note that the current point is not part of the path until the next path construction operator is used to add 
             ' to the path. The current point is used when closing the path, see the h operator below.
             sb.AppendFormat("{0:0.####} {1:0.####} m" + vbLf, _
-            ownerCanvas.pdf4net_symbol00008() * ownerCanvas.pdf4net_symbol00001().ToPDFUnitX(Me.pointsList(0).X), _
-            ownerCanvas.pdf4net_symbol00009() * ownerCanvas.pdf4net_symbol00001().ToPDFUnitY(Me.pointsList(0).Y))
+            ownerCanvas.CurrentXAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitX(Me.pointsList(0).X), _
+            ownerCanvas.CurrentYAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitY(Me.pointsList(0).Y))
             ' One l operator is written per remaining point, in array order. The edge back to
             ' point 0 comes from h.
             For i As Integer = 1 To Me.pointsCount - 1
                 sb.AppendFormat("{0:0.####} {1:0.####} l" + vbLf, _
-                ownerCanvas.pdf4net_symbol00008() * ownerCanvas.pdf4net_symbol00001().ToPDFUnitX(Me.pointsList(i).X), _
-                ownerCanvas.pdf4net_symbol00009() * ownerCanvas.pdf4net_symbol00001().ToPDFUnitY(Me.pointsList(i).Y))
+                ownerCanvas.CurrentXAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitX(Me.pointsList(i).X), _
+                ownerCanvas.CurrentYAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitY(Me.pointsList(i).Y))
             Next
             ' h closes the subpath, so the stroke includes the final edge and gets a line join at
             ' the first point. The paint operator then consumes the whole path.
@@ -466,19 +466,19 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             ' nonzero winding it happens only when its points run opposite to the outer polygon's.
             For i As Integer = 0 To points.Length - 1
                 sb.AppendFormat("{0:0.####} {1:0.####} m" + vbLf, _
-                 ownerCanvas.pdf4net_symbol00008() * ownerCanvas.pdf4net_symbol00001().ToPDFUnitX(points(i)(0).X), _
-                 ownerCanvas.pdf4net_symbol00009() * ownerCanvas.pdf4net_symbol00001().ToPDFUnitY(points(i)(0).Y))
+                 ownerCanvas.CurrentXAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitX(points(i)(0).X), _
+                 ownerCanvas.CurrentYAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitY(points(i)(0).Y))
                 ' Every sub-array must hold at least one point, because points(i)(0) is read both
                 ' for the m and for the closing segment.
                 For j As Integer = 1 To points(i).Length - 1
                     sb.AppendFormat("{0:0.####} {1:0.####} l" + vbLf, _
-                     ownerCanvas.pdf4net_symbol00008() * ownerCanvas.pdf4net_symbol00001().ToPDFUnitX(points(i)(j).X), _
-                     ownerCanvas.pdf4net_symbol00009() * ownerCanvas.pdf4net_symbol00001().ToPDFUnitY(points(i)(j).Y))
+                     ownerCanvas.CurrentXAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitX(points(i)(j).X), _
+                     ownerCanvas.CurrentYAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitY(points(i)(j).Y))
                 Next
                 'Draw the line from the first point to the last.
                 sb.AppendFormat("{0:0.####} {1:0.####} l" + vbLf, _
-                              ownerCanvas.pdf4net_symbol00008() * ownerCanvas.pdf4net_symbol00001().ToPDFUnitX(points(i)(0).X), _
-                              ownerCanvas.pdf4net_symbol00009() * ownerCanvas.pdf4net_symbol00001().ToPDFUnitY(points(i)(0).Y))
+                              ownerCanvas.CurrentXAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitX(points(i)(0).X), _
+                              ownerCanvas.CurrentYAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitY(points(i)(0).Y))
             Next
             ' A single paint operator covers every subpath, so stroking and filling happen once
             ' for the whole set.

@@ -233,7 +233,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             ' The re operator takes one corner plus width and height, so the y origin is moved
             ' from Top by Height times the same canvas factor used for y. For example, Top 100,
             ' Height 20 and a factor of 1 give 80.
-            Dim newTop As Single = Me.Top - ownerCanvas.pdf4net_symbol00009() * Me.Height
+            Dim newTop As Single = Me.Top - ownerCanvas.CurrentYAxisDirection * Me.Height
 
 
             ' For a rotated rectangle, the corner coordinates stay fixed at the local origin and
@@ -257,17 +257,17 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
                 sb.AppendFormat("q" + vbLf + "{0:0.####} {1:0.####} {2:0.####} {3:0.####} {4:0.####} {5:0.####} cm" _
                   + vbLf, _
                    cos, sin, -sin, cos, _
-                   ownerCanvas.pdf4net_symbol00008() * ownerCanvas.pdf4net_symbol00001().ToPDFUnitX(Me.Left + ownerCanvas.pdf4net_symbol00008() * Me.Height * sin), _
-                   ownerCanvas.pdf4net_symbol00009() * ownerCanvas.pdf4net_symbol00001().ToPDFUnitY(Me.Top - ownerCanvas.pdf4net_symbol00009() * Me.Height * cos))
+                   ownerCanvas.CurrentXAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitX(Me.Left + ownerCanvas.CurrentXAxisDirection * Me.Height * sin), _
+                   ownerCanvas.CurrentYAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitY(Me.Top - ownerCanvas.CurrentYAxisDirection * Me.Height * cos))
             End If
 
             ' Width and height are only unit-converted. The canvas factors apply to the corner
             ' alone.
             sb.AppendFormat("{0:0.####} {1:0.####} {2:0.####} {3:0.####} re" + vbLf + _
               "{4}" + vbLf, _
-               ownerCanvas.pdf4net_symbol00008() * ownerCanvas.pdf4net_symbol00001().ToPDFUnitX(newLeft), _
-               ownerCanvas.pdf4net_symbol00009() * ownerCanvas.pdf4net_symbol00001().ToPDFUnitY(newTop), _
-             ownerCanvas.pdf4net_symbol00001().ToPDFUnitX(Me.Width), ownerCanvas.pdf4net_symbol00001().ToPDFUnitY(Me.Height), _
+               ownerCanvas.CurrentXAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitX(newLeft), _
+               ownerCanvas.CurrentYAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitY(newTop), _
+             ownerCanvas.LogicalUnit.ToPDFUnitX(Me.Width), ownerCanvas.LogicalUnit.ToPDFUnitY(Me.Height), _
              paintOperation)
 
             ' This must use the same test as the q above, so that every q is matched by exactly
@@ -414,14 +414,14 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 
             ' Rotate the rectangle points.
             ' g points form the rectnagle without rotation
-            Dim gX As Single = ownerCanvas.pdf4net_symbol00008() * ownerCanvas.pdf4net_symbol00001().ToPDFUnitX(Left)
-            Dim gY As Single = ownerCanvas.pdf4net_symbol00009() * ownerCanvas.pdf4net_symbol00001().ToPDFUnitY(Top)
+            Dim gX As Single = ownerCanvas.CurrentXAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitX(Left)
+            Dim gY As Single = ownerCanvas.CurrentYAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitY(Top)
             ' Sizes are also multiplied by the canvas factors here, unlike the re sizes in
             ' PDFRectangle, so all arithmetic below is in the same space as the corner.
-            Dim gWidth As Single = ownerCanvas.pdf4net_symbol00008() * ownerCanvas.pdf4net_symbol00001().ToPDFUnitX(Width)
-            Dim gHeight As Single = ownerCanvas.pdf4net_symbol00009() * ownerCanvas.pdf4net_symbol00001().ToPDFUnitY(Height)
-            Dim gEllipseWidth As Single = ownerCanvas.pdf4net_symbol00008() * ownerCanvas.pdf4net_symbol00001().ToPDFUnitX(Me.ellipseWidthValue)
-            Dim gEllipseHeight As Single = ownerCanvas.pdf4net_symbol00009() * ownerCanvas.pdf4net_symbol00001().ToPDFUnitY(Me.ellipseHeightValue)
+            Dim gWidth As Single = ownerCanvas.CurrentXAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitX(Width)
+            Dim gHeight As Single = ownerCanvas.CurrentYAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitY(Height)
+            Dim gEllipseWidth As Single = ownerCanvas.CurrentXAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitX(Me.ellipseWidthValue)
+            Dim gEllipseHeight As Single = ownerCanvas.CurrentYAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitY(Me.ellipseHeightValue)
 
             Dim sb As New StringBuilder(64)
 
@@ -437,7 +437,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
                 ' When we write this line, the current graphic state is preserved.
                 ' Its value is pushed on a stack and can be restored later by using the Q operator. 
                 sb.AppendFormat("q" + vbLf + "{0:0.####} {1:0.####} {2:0.####} {3:0.####} {4:0.####} {5:0.####} cm" + vbLf, _
-                                cos, sin, -sin, cos, ownerCanvas.pdf4net_symbol00008() * ownerCanvas.pdf4net_symbol00001().ToPDFUnitX(Me.Left), ownerCanvas.pdf4net_symbol00009() * ownerCanvas.pdf4net_symbol00001().ToPDFUnitY(Me.Top))
+                                cos, sin, -sin, cos, ownerCanvas.CurrentXAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitX(Me.Left), ownerCanvas.CurrentYAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitY(Me.Top))
             End If
 
             ' When we write this line, the current point becomes the first point of the rectangle.
@@ -593,9 +593,9 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
         ''' The area is recomputed first, so changes to Text, Font, X, Y or TextAlign since
         ''' construction are reflected in what the base writes.
         ''' </summary>
-        Friend Overrides Sub pdf4net_symbol00008(ByVal stream As IO.Stream, ByRef contentsEndOffset As Integer)
+        Friend Overrides Sub RenderLinkObject(ByVal stream As IO.Stream, ByRef contentsEndOffset As Integer)
             Me.pdf4net_symbol00007()
-            MyBase.pdf4net_symbol00008(stream, contentsEndOffset)
+            MyBase.RenderLinkObject(stream, contentsEndOffset)
         End Sub
 
         Friend Overrides Sub pdf4net_symbol00007()
@@ -635,10 +635,10 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
                 leftOffset = textWidth
             End If
             ' Convert to PDF units.
-            Me.Left = X - leftOffset / ownerCanvas.pdf4net_symbol00001().ToPDFUnitX(1)
-            Me.Top = Y - topOffset / ownerCanvas.pdf4net_symbol00001().ToPDFUnitY(1)
-            Me.Width = textWidth / ownerCanvas.pdf4net_symbol00001().ToPDFUnitX(1)
-            Me.Height = textHeight / ownerCanvas.pdf4net_symbol00001().ToPDFUnitY(1)
+            Me.Left = X - leftOffset / ownerCanvas.LogicalUnit.ToPDFUnitX(1)
+            Me.Top = Y - topOffset / ownerCanvas.LogicalUnit.ToPDFUnitY(1)
+            Me.Width = textWidth / ownerCanvas.LogicalUnit.ToPDFUnitX(1)
+            Me.Height = textHeight / ownerCanvas.LogicalUnit.ToPDFUnitY(1)
         End Sub
 
 #End Region
@@ -787,10 +787,10 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
         ''' <param name="stream">The stream, where the operations will be written.</param>
         ''' <remarks>The start and end offset are known only when the canvas is reeady to insert it 
         ''' to the stream.</remarks>
-        Friend Overrides Sub pdf4net_symbol00008(ByVal stream As IO.Stream, ByRef contentsEndOffset As Integer)
+        Friend Overrides Sub RenderLinkObject(ByVal stream As IO.Stream, ByRef contentsEndOffset As Integer)
             ' The area is recomputed from the current text before the base writes.
             Me.pdf4net_symbol00007()
-            MyBase.pdf4net_symbol00008(stream, contentsEndOffset)
+            MyBase.RenderLinkObject(stream, contentsEndOffset)
         End Sub
 
 #End Region
@@ -829,10 +829,10 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
                 leftOffset = textWidth
             End If
             ' Convert to PDF units.
-            Me.Left = X - leftOffset / ownerCanvas.pdf4net_symbol00001().ToPDFUnitX(1)
-            Me.Top = Y - topOffset / ownerCanvas.pdf4net_symbol00001().ToPDFUnitY(1)
-            Me.Width = textWidth / ownerCanvas.pdf4net_symbol00001().ToPDFUnitX(1)
-            Me.Height = textHeight / ownerCanvas.pdf4net_symbol00001().ToPDFUnitY(1)
+            Me.Left = X - leftOffset / ownerCanvas.LogicalUnit.ToPDFUnitX(1)
+            Me.Top = Y - topOffset / ownerCanvas.LogicalUnit.ToPDFUnitY(1)
+            Me.Width = textWidth / ownerCanvas.LogicalUnit.ToPDFUnitX(1)
+            Me.Height = textHeight / ownerCanvas.LogicalUnit.ToPDFUnitY(1)
         End Sub
 
     End Class

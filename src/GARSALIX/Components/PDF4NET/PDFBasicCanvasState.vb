@@ -1,0 +1,141 @@
+Imports System.IO
+Imports System.Text
+
+Imports GARSALIX.Components.PDF4NET.Graphics
+Imports GARSALIX.Components.PDF4NET.Graphics.Shapes
+
+Namespace GARSALIX.Components.PDF4NET
+    ''' <summary>
+    ''' The graphics state that the canvas carries from one graphic to the next while its content
+    ''' is written, and the members through which pages, forms and graphics reach the canvas.
+    ''' </summary>
+    Partial Public Class PDFBasicCanvas
+
+        ' Height of the page or form, in PDF points, recorded when writing starts.
+        Private m_pageHeight As Single
+        ' Counters kept by the writer for the colours written last.
+        Private m_strokeColorIndex As Integer
+        Private m_fillColorIndex As Integer
+
+#Region "Current graphics state"
+
+        ''' <summary>
+        ''' The page that owns the canvas (same as ContainerPage).
+        ''' </summary>
+        Friend Property Page() As PDFPage
+            Get
+                Return ownerPage
+            End Get
+            Set(ByVal value As PDFPage)
+                ownerPage = value
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' The document of the owner page, or Nothing when the canvas has no page.
+        ''' </summary>
+        Friend ReadOnly Property Document() As PDFDocument
+            Get
+                If ownerPage Is Nothing Then Return Nothing
+                Return ownerPage.Document
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' Height of the page or form in PDF points; graphics flip y against it.
+        ''' </summary>
+        Friend Property PageHeight() As Single
+            Get
+                Return m_pageHeight
+            End Get
+            Set(ByVal value As Single)
+                m_pageHeight = value
+            End Set
+        End Property
+
+        Friend Property StrokeColorIndex() As Integer
+            Get
+                Return m_strokeColorIndex
+            End Get
+            Set(ByVal value As Integer)
+                m_strokeColorIndex = value
+            End Set
+        End Property
+
+        Friend Property FillColorIndex() As Integer
+            Get
+                Return m_fillColorIndex
+            End Get
+            Set(ByVal value As Integer)
+                m_fillColorIndex = value
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' The fill state last written (same as DefaultBrush).
+        ''' </summary>
+        Friend Property DrawColor() As PDFBrush
+            Get
+                Return fillBrush
+            End Get
+            Set(ByVal value As PDFBrush)
+                fillBrush = value
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' Sets the line width of the stroke state, so the next graphic with another width
+        ''' writes its own.
+        ''' </summary>
+        Friend Sub SetLineWidth(ByVal width As Single)
+            If strokePen Is Nothing Then
+                strokePen = New PDFPen(New PDFColor(CByte(0), CByte(0), CByte(0)), width)
+            Else
+                strokePen.Width = width
+            End If
+        End Sub
+
+        Friend Sub SetOverprint(ByVal strokeOverprint As Boolean, ByVal fillOverprint As Boolean)
+            SetStrokeOverprint(strokeOverprint, fillOverprint)
+        End Sub
+
+#End Region
+
+#Region "Registration and writing"
+
+        ''' <summary>
+        ''' Registers the colour spaces and the graphic state a graphic uses; pattern, images and
+        ''' fonts are registered by the caller.
+        ''' </summary>
+        Friend Sub RegisterGraphic(ByVal graphic As PDFGraphic)
+            AddColorSpace(graphic)
+            If TypeOf graphic Is GraphicStateObject Then
+                AddGraphicsState(CType(graphic, GraphicStateObject))
+            End If
+        End Sub
+
+        ''' <summary>
+        ''' Adds a graphic to the canvas; a page canvas registers it with its page and document.
+        ''' </summary>
+        Friend Overridable Sub SaveGraphics(ByVal graphic As PDFGraphic)
+            AddDictionarySources(graphic)
+        End Sub
+
+        ''' <summary>
+        ''' Writes the graphics of the canvas as content to the stream.
+        ''' </summary>
+        Friend Overridable Sub SaveCanvas(ByVal outputStream As Stream, ByRef gen As Integer)
+            SaveObject(outputStream, gen)
+        End Sub
+
+        ''' <summary>
+        ''' Releases the fonts and lists of the canvas; it can not draw or save afterwards.
+        ''' </summary>
+        Friend Overridable Sub FinalizeCanvas()
+            DisposeCanvas()
+        End Sub
+
+#End Region
+
+    End Class
+End Namespace
