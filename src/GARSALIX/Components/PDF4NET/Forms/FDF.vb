@@ -27,10 +27,10 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 		Friend Sub New()
 		End Sub
 
-		Friend Property dictionary() As Global.pdf4net_symbol00008.pdf4net_symbol000031
+		Friend Property dictionary() As FDFDictionarySubsection
 		Friend Property dictionaryObjectID() As Integer
-		Friend Property parentField() As FDFField
-		Friend Property childFields() As FDFFieldCollection
+		Friend Property Parent() As FDFField
+		Friend Property Kids() As FDFFieldCollection
 		''' <summary>
 		''' Starts as an empty string, so Name is never Nothing unless a caller assigns it.
 		''' </summary>
@@ -63,6 +63,54 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 		Friend Property psWidgetObject() As Global.pdf4net_symbol00009.q
 		Friend Property parentDocument() As Global.pdf4net_symbol00002.p
 		Friend Property referencingArray() As Global.pdf4net_symbol00001.pdf4net_symbol000061
+
+		''' <summary>
+		''' Depth of the field in the /Fields tree: 0 for a field of the /Fields array, 1 for its
+		''' kids, and so on.
+		''' </summary>
+		Friend Property Level() As Integer
+
+		''' <summary>
+		''' The /Ff, /SetFf and /ClrFf entries, and the annotation flags /F, /SetF and /ClrF.
+		''' Long.MaxValue marks an entry the field does not hold.
+		''' </summary>
+		Friend Property FieldFlags() As Long = Long.MaxValue
+		Friend Property SetFieldFlags() As Long = Long.MaxValue
+		Friend Property ClearFieldFlags() As Long = Long.MaxValue
+		Friend Property WidgetFlags() As Long = Long.MaxValue
+		Friend Property SetWidgetFlags() As Long = Long.MaxValue
+		Friend Property ClearWidgetFlags() As Long = Long.MaxValue
+
+		''' <summary>
+		''' The /Opt entries of a choice field, as strings or as [export value, text] lists.
+		''' </summary>
+		Friend Property Options() As ArrayList
+		''' <summary>
+		''' The rich text value (/RV), "" when absent.
+		''' </summary>
+		Friend Property RichValue() As String = ""
+		Friend Property Action() As FDFAction
+		Friend Property AdditionalActions() As FDFAdditional
+
+		''' <summary>
+		''' The annotation flags of the field's own widget, Long.MaxValue when absent.
+		''' </summary>
+		Friend ReadOnly Property KidF() As Long
+			Get
+				Return WidgetFlags
+			End Get
+		End Property
+
+		''' <summary>
+		''' The annotation flags of the parent field, Long.MaxValue when there is no parent or it
+		''' holds none.
+		''' </summary>
+		Friend ReadOnly Property ParentF() As Long
+			Get
+				If Parent Is Nothing Then Return Long.MaxValue
+				Return Parent.WidgetFlags
+			End Get
+		End Property
 
 	End Class
 

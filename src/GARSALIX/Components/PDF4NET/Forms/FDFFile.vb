@@ -692,14 +692,14 @@ Public Class FDFFile
         Dim Result As New FDFField
         Result.Level = kidsLevel
         Dim FieldDic As PDFDictionary = GetDictionary(value, CType(Nothing, Hashtable))
-        Result.Dict = StorDic
+        Result.dictionary = StorDic
         Result.Parent = PDFFS
-        Result.FullyQualifiedName = GetValue(FieldDic.GetValue("/T"), "", 0, 0)
+        Result.fieldName = GetValue(FieldDic.GetValue("/T"), "", 0, 0)
         Dim objV As Byte()
         Dim Pd As PDFTokenType
 
         If PDFHelper.GetTypeOfToken(FieldDic.GetValue("/V")) = PDFTokenType.String Then
-            Result.StringValue = GetValue(FieldDic.GetValue("/V"), "", 0, 0)
+            Result.fieldValue = GetValue(FieldDic.GetValue("/V"), "", 0, 0)
         Else
             objV = FieldDic.GetValue("/V")
 
@@ -710,20 +710,20 @@ Public Class FDFFile
             End If
             Pd = PDFHelper.GetTypeOfToken(objV)
             If (Pd = PDFTokenType.String) Then
-                Result.StringValue = GetValue(objV, "", 0, 0)
+                Result.fieldValue = GetValue(objV, "", 0, 0)
             Else
-                Result.StringValue = GetValue(objV, "")
+                Result.fieldValue = GetValue(objV, "")
                 If (Pd = PDFTokenType.Name) Then
-                    Result.StringValue = PDFConvert.NameFromPDF(Result.StringValue)
+                    Result.fieldValue = PDFConvert.NameFromPDF(Result.fieldValue)
                 End If
             End If
         End If
-        Result.Ff = GetLong(FieldDic.GetValue("/Ff"), Long.MaxValue)
-        Result.SetFf = GetLong(FieldDic.GetValue("/SetFf"), Long.MaxValue)
-        Result.ClrFf = GetLong(FieldDic.GetValue("/ClrFf"), Long.MaxValue)
-        Result.F = GetLong(FieldDic.GetValue("/F"), Long.MaxValue)
-        Result.SetF = GetLong(FieldDic.GetValue("/SetF"), Long.MaxValue)
-        Result.ClrF = GetLong(FieldDic.GetValue("/ClrF"), Long.MaxValue)
+        Result.FieldFlags = GetLong(FieldDic.GetValue("/Ff"), Long.MaxValue)
+        Result.SetFieldFlags = GetLong(FieldDic.GetValue("/SetFf"), Long.MaxValue)
+        Result.ClearFieldFlags = GetLong(FieldDic.GetValue("/ClrFf"), Long.MaxValue)
+        Result.WidgetFlags = GetLong(FieldDic.GetValue("/F"), Long.MaxValue)
+        Result.SetWidgetFlags = GetLong(FieldDic.GetValue("/SetF"), Long.MaxValue)
+        Result.ClearWidgetFlags = GetLong(FieldDic.GetValue("/ClrF"), Long.MaxValue)
 
         Dim oFldOpt As Byte() = FieldDic.GetValue("/Opt")
 
@@ -734,11 +734,11 @@ Public Class FDFFile
             End If
 
             If (PDFHelper.GetTypeOfToken(oFldOpt) = PDFTokenType.Array) Then
-                Result.Opt = GetValuesInArray(oFldOpt, 0, 0)
+                Result.Options = GetValuesInArray(oFldOpt, 0, 0)
             End If
         End If
-        Result.A = GetFDFAction(FieldDic.GetValue("/A"), 0, 0)
-        Result.Aa = GetFDFAdditional(FieldDic.GetValue("/AA"))
+        Result.Action = GetFDFAction(FieldDic.GetValue("/A"), 0, 0)
+        Result.AdditionalActions = GetFDFAdditional(FieldDic.GetValue("/AA"))
 
         EnterObject(value)
         Try

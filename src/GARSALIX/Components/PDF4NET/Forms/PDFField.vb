@@ -916,7 +916,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             ' A field with field kids is written as a container even when its own value is empty.
             ' Its own value is then never written. This method does not check the field's own
             ' NoExport flag; only children are filtered.
-            If Not PDFUtils.StringIsEmpty(val) OrElse hasKids Then
+            If Not String.IsNullOrEmpty(val) OrElse hasKids Then
                 xmlWriter.WriteStartElement(Me.PartialName)
 
                 If hasKids Then
@@ -945,7 +945,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 
             Dim val As String = Me.Value
 
-            If Not PDFUtils.StringIsEmpty(val) OrElse hasKids Then
+            If Not String.IsNullOrEmpty(val) OrElse hasKids Then
                 ' The same rules as the XML export apply, but each node becomes a <field name="…">
                 ' element and a leaf value goes into a <value> child.
                 xmlWriter.WriteStartElement("field")
@@ -986,7 +986,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 
             Dim val As String = Me.Value
 
-            If Not PDFUtils.StringIsEmpty(val) OrElse hasKids Then
+            If Not String.IsNullOrEmpty(val) OrElse hasKids Then
                 ' Children are written first so that their FDF object numbers exist before the
                 ' parent lists them in /Kids. Numbering is post-order: with start 5, two leaves
                 ' get 5 and 6 and the group gets 7.
@@ -1002,7 +1002,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                     pdfObjectID = pdfObjectID + 1
 
                     Dim sb As StringBuilder = New StringBuilder()
-                    sb.AppendFormat("{0} 0 obj<</T <{1}> /Kids [", Me._fdfObjectID, PDFEnc.StrToHex(PDFUtils.ConvertUnicodeToPDFEncodedText(Me._partialName)))
+                    sb.AppendFormat("{0} 0 obj<</T <{1}> /Kids [", Me._fdfObjectID, PdfCore.PdfUtils.ToHexString(PdfCore.PdfUtils.EncodeText(Me._partialName)))
                     For i = 0 To Me._kids.Count - 1
                         Dim field As PDFField = TryCast(Me._kids(i), PDFField)
                         ' A child with an empty value writes nothing and keeps its FDFObjectID, so
@@ -1013,7 +1013,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                     Next
                     sb.Append("]>>endobj" & vbLf)
 
-                    Dim buff As Byte() = PDFUtils.ConvertUnicodeToPDFEncodedText(sb.ToString())
+                    Dim buff As Byte() = PdfCore.PdfUtils.EncodeText(sb.ToString())
                     pdfStream.Write(buff, 0, buff.Length)
                     Return
                 End If
@@ -1026,12 +1026,12 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                 If TypeOf Me Is PDFCheckBoxField OrElse TypeOf Me Is PDFRadioButtonListField Then
                     val = "/" & val
                 Else
-                    val = "<" & PDFEnc.StrToHex(PDFUtils.ConvertUnicodeToPDFEncodedText(val)) & ">"
+                    val = "<" & PdfCore.PdfUtils.ToHexString(PdfCore.PdfUtils.EncodeText(val)) & ">"
                 End If
 
                 Dim sb1 As StringBuilder = New StringBuilder()
-                sb1.AppendFormat("{0} 0 obj<</T <{1}> /V {2} >>endobj" & vbLf, Me._fdfObjectID, PDFEnc.StrToHex(PDFUtils.ConvertUnicodeToPDFEncodedText(Me._partialName)), val)
-                Dim buff1 As Byte() = PDFUtils.ConvertUnicodeToPDFEncodedText(sb1.ToString())
+                sb1.AppendFormat("{0} 0 obj<</T <{1}> /V {2} >>endobj" & vbLf, Me._fdfObjectID, PdfCore.PdfUtils.ToHexString(PdfCore.PdfUtils.EncodeText(Me._partialName)), val)
+                Dim buff1 As Byte() = PdfCore.PdfUtils.EncodeText(sb1.ToString())
                 pdfStream.Write(buff1, 0, buff1.Length)
             End If
         End Sub
@@ -1165,21 +1165,21 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             End If
 
             ' /T field name, encode it with user encryption keys if encryption is active
-            Dim fieldNameBuff As Byte() = PDFUtils.ConvertUnicodeToPDFEncodedText(Me._partialName)
+            Dim fieldNameBuff As Byte() = PdfCore.PdfUtils.EncodeText(Me._partialName)
             ' Needs _document to be set here, because names are encrypted with its security
             ' manager. /T is written even when the partial name is empty.
-            objBuilder.AppendFormat("/T {0}" & vbLf, PDFUtils.EncryptString(Me._document.SecurityManager, CInt(Me.objectID), 0, fieldNameBuff))
+            objBuilder.AppendFormat("/T {0}" & vbLf, PdfUtils.EncryptString(Me._document.SecurityManager, CInt(Me.objectID), 0, fieldNameBuff))
 
             ' /TM mapping name, encode it with user encryption keys if encryption is active
-            If Not PDFUtils.StringIsEmpty(Me._mappingName) Then
-                fieldNameBuff = PDFUtils.ConvertUnicodeToPDFEncodedText(Me._mappingName)
-                objBuilder.AppendFormat("/TM {0}" & vbLf, PDFUtils.EncryptString(Me._document.SecurityManager, CInt(Me.objectID), 0, fieldNameBuff))
+            If Not String.IsNullOrEmpty(Me._mappingName) Then
+                fieldNameBuff = PdfCore.PdfUtils.EncodeText(Me._mappingName)
+                objBuilder.AppendFormat("/TM {0}" & vbLf, PdfUtils.EncryptString(Me._document.SecurityManager, CInt(Me.objectID), 0, fieldNameBuff))
             End If
 
             ' /TU tooltip, encode it with user encryption keys if encryption is active
             If Not Me._tooltip Is Nothing AndAlso Me._tooltip <> "" Then
-                fieldNameBuff = PDFUtils.ConvertUnicodeToPDFEncodedText(Me._tooltip)
-                objBuilder.AppendFormat("/TU {0}" & vbLf, PDFUtils.EncryptString(Me._document.SecurityManager, CInt(Me.objectID), 0, fieldNameBuff))
+                fieldNameBuff = PdfCore.PdfUtils.EncodeText(Me._tooltip)
+                objBuilder.AppendFormat("/TU {0}" & vbLf, PdfUtils.EncryptString(Me._document.SecurityManager, CInt(Me.objectID), 0, fieldNameBuff))
             End If
 
             ' determine the default appearance - get it from the first kid's appearance
@@ -1224,8 +1224,8 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                     Dim font As PDFFont = firstWidget.Appearance.Font
                     Dim fieldAppearance As String = Me.GetFieldAppearance(firstWidget)
 
-                    fieldNameBuff = PDFUtils.ConvertUnicodeToPDFEncodedText(fieldAppearance)
-                    objBuilder.AppendFormat("/DA {0}" & vbLf, PDFUtils.EncryptString(Me._document.SecurityManager, CInt(Me.objectID), 0, fieldNameBuff))
+                    fieldNameBuff = PdfCore.PdfUtils.EncodeText(fieldAppearance)
+                    objBuilder.AppendFormat("/DA {0}" & vbLf, PdfUtils.EncryptString(Me._document.SecurityManager, CInt(Me.objectID), 0, fieldNameBuff))
 
                     ' /DR
                     Dim appFont As AppearanceFont = TryCast(Me._document.AppearanceFonts(font.Font.FontNameReference), AppearanceFont)
@@ -1374,19 +1374,19 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             End If
 
             ' /T field name, encode it with user encryption keys if encryption is active
-            Dim fieldNameBuff As Byte() = PDFUtils.ConvertUnicodeToPDFEncodedText(Me._partialName)
-            objBuilder.AppendFormat("/T {0}" & vbLf, PDFUtils.EncryptString(doc.SecurityManager, CInt(Me.objectID), 0, fieldNameBuff))
+            Dim fieldNameBuff As Byte() = PdfCore.PdfUtils.EncodeText(Me._partialName)
+            objBuilder.AppendFormat("/T {0}" & vbLf, PdfUtils.EncryptString(doc.SecurityManager, CInt(Me.objectID), 0, fieldNameBuff))
 
             ' /TM mapping name, encode it with user encryption keys if encryption is active
-            If Not PDFUtils.StringIsEmpty(Me._mappingName) Then
-                fieldNameBuff = PDFUtils.ConvertUnicodeToPDFEncodedText(Me._mappingName)
-                objBuilder.AppendFormat("/TM {0}" & vbLf, PDFUtils.EncryptString(doc.SecurityManager, CInt(Me.objectID), 0, fieldNameBuff))
+            If Not String.IsNullOrEmpty(Me._mappingName) Then
+                fieldNameBuff = PdfCore.PdfUtils.EncodeText(Me._mappingName)
+                objBuilder.AppendFormat("/TM {0}" & vbLf, PdfUtils.EncryptString(doc.SecurityManager, CInt(Me.objectID), 0, fieldNameBuff))
             End If
 
             ' /TU tooltip, encode it with user encryption keys if encryption is active
             If Not Me._tooltip Is Nothing AndAlso Me._tooltip <> "" Then
-                fieldNameBuff = PDFUtils.ConvertUnicodeToPDFEncodedText(Me._tooltip)
-                objBuilder.AppendFormat("/TU {0}" & vbLf, PDFUtils.EncryptString(doc.SecurityManager, CInt(Me.objectID), 0, fieldNameBuff))
+                fieldNameBuff = PdfCore.PdfUtils.EncodeText(Me._tooltip)
+                objBuilder.AppendFormat("/TU {0}" & vbLf, PdfUtils.EncryptString(doc.SecurityManager, CInt(Me.objectID), 0, fieldNameBuff))
             End If
 
             ' determine the default appearance - get it from the first kid's appearance
@@ -1427,8 +1427,8 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                     Dim font As PDFFont = firstWidget.Appearance.Font
                     Dim fieldAppearance As String = Me.GetFieldAppearance(firstWidget)
 
-                    fieldNameBuff = PDFUtils.ConvertUnicodeToPDFEncodedText(fieldAppearance)
-                    objBuilder.AppendFormat("/DA {0}" & vbLf, PDFUtils.EncryptString(doc.SecurityManager, CInt(Me.objectID), 0, fieldNameBuff))
+                    fieldNameBuff = PdfCore.PdfUtils.EncodeText(fieldAppearance)
+                    objBuilder.AppendFormat("/DA {0}" & vbLf, PdfUtils.EncryptString(doc.SecurityManager, CInt(Me.objectID), 0, fieldNameBuff))
 
                     ' /DR
                     Dim fontObjectID As Long = If(font.GetType() Is GetType(PDFFont), font.GetObjectID(), font.Font.GetObjectID())

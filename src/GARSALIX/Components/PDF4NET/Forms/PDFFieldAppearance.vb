@@ -23,7 +23,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         ''' property turns it off.
         ''' </summary>
         Protected _overrideExistingAppearance As Boolean
-        Protected appearance As GARSALIX.Components.PDF4NET.Graphics.Shapes.PDFFormXObject
+        Protected Friend appearance As GARSALIX.Components.PDF4NET.Graphics.Shapes.PDFFormXObject
 
         Protected _font As GARSALIX.Components.PDF4NET.Graphics.PDFFont
 #End Region
@@ -372,12 +372,12 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 #End Region
 
 #Region "Private Methods"
-        Friend Overrides Sub WriteObjectBody(ByVal body As System.IO.Stream, ByRef fileOffset As Integer)
+        Friend Overrides Sub _SaveObjectInStream(ByVal body As System.IO.Stream, ByRef fileOffset As Integer)
             ' The document is attached only for the write and detached afterwards, so the widget
             ' must be on a page of a document at this point.
             appearance.XObject.Document = _widgetAnnotation.Page.Document
 
-            appearance.XObject.WriteObjectBody(body, fileOffset)
+            appearance.XObject._SaveObjectInStream(body, fileOffset)
 
             appearance.XObject.Document = Nothing
         End Sub
@@ -385,8 +385,8 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         ''' <summary>
         ''' The cross-reference entry is written by the form XObject.
         ''' </summary>
-        Friend Overrides Sub WriteXRefEntry(ByVal body As System.IO.Stream)
-            appearance.XObject.WriteXRefEntry(body)
+        Friend Overrides Sub _SaveXReference(ByVal body As System.IO.Stream)
+            appearance.XObject._SaveXReference(body)
         End Sub
 
         ''' <summary>

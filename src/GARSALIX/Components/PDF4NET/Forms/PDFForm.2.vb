@@ -119,7 +119,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         End Function
 
         Private Function GenerateSignatureText() As String
-            Dim dateStr As String = PDFEncoder.ByteToHex(_signature.ByteRange)
+            Dim dateStr As String = PdfCore.PdfUtils.ToHexString(_signature.ByteRange)
             dateStr = dateStr.Substring(2)
 
             ' Inserting from the highest index down keeps the lower indices valid. For example,
@@ -284,17 +284,17 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                 sb.AppendFormat("/FT {0}" & vbLf, fieldType)
             End If
 
-            Dim binaryFormattedStr As Byte() = PDFUtils.GetBytes(partialName)
-            sb.AppendFormat("/T {0}" & vbLf, PDFUtils.EncryptString(document.SecurityManager, CInt(objectID), 0, binaryFormattedStr))
+            Dim binaryFormattedStr As Byte() = PdfCore.PdfUtils.EncodeText(partialName)
+            sb.AppendFormat("/T {0}" & vbLf, PdfUtils.EncryptString(document.SecurityManager, CInt(objectID), 0, binaryFormattedStr))
 
-            If Not PDFUtils.IsNullOrEmptyString(mappingName) Then
-                binaryFormattedStr = PDFUtils.GetBytes(mappingName)
-                sb.AppendFormat("/TM {0}" & vbLf, PDFUtils.EncryptString(document.SecurityManager, CInt(objectID), 0, binaryFormattedStr))
+            If Not String.IsNullOrEmpty(mappingName) Then
+                binaryFormattedStr = PdfCore.PdfUtils.EncodeText(mappingName)
+                sb.AppendFormat("/TM {0}" & vbLf, PdfUtils.EncryptString(document.SecurityManager, CInt(objectID), 0, binaryFormattedStr))
             End If
 
             If tooltip IsNot Nothing AndAlso tooltip <> "" Then
-                binaryFormattedStr = PDFUtils.GetBytes(tooltip)
-                sb.AppendFormat("/TU {0}" & vbLf, PDFUtils.EncryptString(document.SecurityManager, CInt(objectID), 0, binaryFormattedStr))
+                binaryFormattedStr = PdfCore.PdfUtils.EncodeText(tooltip)
+                sb.AppendFormat("/TU {0}" & vbLf, PdfUtils.EncryptString(document.SecurityManager, CInt(objectID), 0, binaryFormattedStr))
             End If
 
             If Not actions.IsEmpty Then
@@ -667,16 +667,16 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 
             ' /V is omitted for null or empty content, /DV for an empty default, and /MaxLen when
             ' it is 0.
-            If Not PDFUtils.IsNullOrEmptyString(formattedStr) Then
-                binaryFormattedStr = PDFEncoder.GetBytes(formattedStr)
-                sb.AppendFormat("/V {0}" & vbLf, PDFUtils.EncryptString(document.SecurityManager, CInt(objectID), 0, binaryFormattedStr))
+            If Not String.IsNullOrEmpty(formattedStr) Then
+                binaryFormattedStr = PdfCore.PdfUtils.EncodeText(formattedStr)
+                sb.AppendFormat("/V {0}" & vbLf, PdfUtils.EncryptString(document.SecurityManager, CInt(objectID), 0, binaryFormattedStr))
             End If
 
-            If Not PDFUtils.IsNullOrEmptyString(_defaultValue) Then
+            If Not String.IsNullOrEmpty(_defaultValue) Then
                 formattedStr = _defaultValue.Replace(vbCrLf, vbCr)
                 formattedStr = formattedStr.Replace(vbLf, vbCr)
-                binaryFormattedStr = PDFEncoder.GetBytes(formattedStr)
-                sb.AppendFormat("/DV {0}" & vbLf, PDFUtils.EncryptString(document.SecurityManager, CInt(objectID), 0, binaryFormattedStr))
+                binaryFormattedStr = PdfCore.PdfUtils.EncodeText(formattedStr)
+                sb.AppendFormat("/DV {0}" & vbLf, PdfUtils.EncryptString(document.SecurityManager, CInt(objectID), 0, binaryFormattedStr))
             End If
 
             If _maxLen <> 0 Then
@@ -742,7 +742,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                     ' The font is chosen from the script detected in the text. Western text in a
                     ' TrueType font gets a new TrueTypeFont built from whichever font data source
                     ' is available.
-                    If Not PDFUtils.IsNullOrEmptyString(text) Then
+                    If Not String.IsNullOrEmpty(text) Then
                         Select Case PDFUtils.GetStringCulture(text)
                             Case PDFStringCulture.Chinese
                                 font = New CJKFont(CJKFontFace.SinoTypeSongLight, font.Size)

@@ -463,7 +463,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 			' objectID + 1; e.g. with 5 the output holds "5 0 obj" for the catalog, "6 0
 			' obj<</Version /1.4 /FDF 5 0 R>>" and "/Root 6 0 R". /F is the PDF file name as a hex
 			' string, and both /ID entries are the document ID.
-			Dim catalog As String = String.Format("{0} 0 obj<</F <{1}> /ID [<{2}><{2}>] /Fields [", objectID, CryptoHelper.GetHexStringFromBytes(PdfUtils.ToBytes(pdfFilename)), m_document.DocumentID)
+			Dim catalog As String = String.Format("{0} 0 obj<</F <{1}> /ID [<{2}><{2}>] /Fields [", objectID, PdfCore.PdfUtils.ToHexString(PdfUtils.ToBytes(pdfFilename)), m_document.DocumentID)
 			For i As Integer = 0 To m_fields.Fields.Count - 1
 				Dim field As PDFField = DirectCast(m_fields.Fields(i), PDFField) ' m_fields.Fields contains top level fields only
 				' Fields whose ObjectID is still 0 are left out of /Fields.

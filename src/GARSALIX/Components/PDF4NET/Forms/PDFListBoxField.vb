@@ -138,7 +138,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 			' /V and /DV both hold the selected value, and /I holds its index. None of them is
 			' written when SelectedIndex is -1.
 			If SelectedIndex <> -1 Then
-				bytValue = CryptoHelper.GetBytesFromUnicodeString(SelectedItem.Value)
+				bytValue = PdfCore.PdfUtils.EncodeText(SelectedItem.Value)
 				tmpBuilder.AppendFormat("/V {0}" & vbLf & "/DV {0}" & vbLf, PdfUtils.EncryptString(document.SecurityManager, CType(objectID, Integer), 0, bytValue))
 				tmpBuilder.AppendFormat("/I [{0}]" & vbLf, SelectedIndex)
 			End If
@@ -148,8 +148,8 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 			If items.Count > 0 Then
 				tmpBuilder.Append("/Opt [")
 				For i As Integer = 0 To (items.Count) - 1
-					bytValue = CryptoHelper.GetBytesFromUnicodeString(items(i).Value)
-					bytText = CryptoHelper.GetBytesFromUnicodeString(items(i).Name)
+					bytValue = PdfCore.PdfUtils.EncodeText(items(i).Value)
+					bytText = PdfCore.PdfUtils.EncodeText(items(i).Name)
 
 					tmpBuilder.AppendFormat("[{0}{1}]" & vbLf, PdfUtils.EncryptString(document.SecurityManager, CType(objectID, Integer), 0, bytValue), PdfUtils.EncryptString(document.SecurityManager, CType(objectID, Integer), 0, bytText))
 				Next
@@ -239,7 +239,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 					' When the item text needs Unicode, a CJK font is chosen by character set. For
 					' Western text, an embedded TrueType font file is decrypted, reloaded as a new
 					' font and cached on the page canvas.
-					If (PdfUtils.HasUnicodeTextCode(lineText)) Then
+					If (PdfCore.PdfUtils.IsUnicode(lineText)) Then
 						Select Case PdfUtils.GetCharacterSet(lineText)
 							Case CharacterSet.Chinese
 								font = New CJKFont(CJKFontFace.SinoTypeSongLight, font.Size)

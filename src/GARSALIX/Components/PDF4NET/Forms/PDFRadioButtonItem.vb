@@ -718,7 +718,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                 keys.Append("/Opt [")
                 For i As Integer = 0 To exportValuesList.Count - 1
                     Dim value As Byte() = ObjectSerializer.DecodeValue(exportValuesList(i))
-                    keys.AppendFormat("{0} ", ObjectSerializer.SerializeEncryptionString(document.SecurityManager, CInt(objectID), 0, value))
+                    keys.AppendFormat("{0} ", PdfUtils.EncryptString(document.SecurityManager, CInt(objectID), 0, value))
                 Next i
                 keys.Append("]")
             End If

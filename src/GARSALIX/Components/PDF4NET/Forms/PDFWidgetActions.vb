@@ -177,39 +177,39 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         ''' <param name="pdfStream">The stream that receives the object data.</param>
         ''' <param name="startxref">The offset value passed on to the actions and the base object.</param>
         ''' <remarks></remarks>
-        Friend Overrides Sub Load(ByVal pdfStream As Stream, ByRef startxref As Integer)
+        Friend Overrides Sub _SaveObjectInStream(ByVal pdfStream As Stream, ByRef startxref As Integer)
             ' Each set action is written as its own object before this dictionary and gets the
             ' document first so its Load has it. startxref is passed by reference through every
             ' call, so any change an action makes carries into the next action and the base.
             If _mouseEnter IsNot Nothing Then
                 _mouseEnter.Document = _document
-                _mouseEnter.Load(pdfStream, startxref)
+                _mouseEnter._SaveObjectInStream(pdfStream, startxref)
             End If
             If _mouseExit IsNot Nothing Then
                 _mouseExit.Document = _document
-                _mouseExit.Load(pdfStream, startxref)
+                _mouseExit._SaveObjectInStream(pdfStream, startxref)
             End If
             If _mouseUp IsNot Nothing Then
                 _mouseUp.Document = _document
-                _mouseUp.Load(pdfStream, startxref)
+                _mouseUp._SaveObjectInStream(pdfStream, startxref)
             End If
             If _mouseDown IsNot Nothing Then
                 _mouseDown.Document = _document
-                _mouseDown.Load(pdfStream, startxref)
+                _mouseDown._SaveObjectInStream(pdfStream, startxref)
             End If
             If _focus IsNot Nothing Then
                 _focus.Document = _document
-                _focus.Load(pdfStream, startxref)
+                _focus._SaveObjectInStream(pdfStream, startxref)
             End If
             If _blur IsNot Nothing Then
                 _blur.Document = _document
-                _blur.Load(pdfStream, startxref)
+                _blur._SaveObjectInStream(pdfStream, startxref)
             End If
             Dim builder As StringBuilder = New StringBuilder()
 
             ' The base step runs after all actions and before the dictionary text is built and
             ' written.
-            MyBase.Load(pdfStream, startxref)
+            MyBase._SaveObjectInStream(pdfStream, startxref)
 
             ' Each action is referenced by its object number, e.g. an enter action numbered 12
             ' gives "/E 12 0 R". Keys follow the PDF additional-actions dictionary: E enter, X
@@ -245,28 +245,28 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         ''' </summary>
         ''' <param name="pdfStream">The stream pointing to PDF file.</param>
         ''' <remarks></remarks>
-        Friend Overrides Sub ParseFilePosition(ByVal pdfStream As Stream)
+        Friend Overrides Sub _SaveXReference(ByVal pdfStream As Stream)
             ' Actions are visited in the same order as in Load and SaveObject, then the base.
             If _mouseEnter IsNot Nothing Then
-                _mouseEnter.ParseFilePosition(pdfStream)
+                _mouseEnter._SaveXReference(pdfStream)
             End If
             If _mouseExit IsNot Nothing Then
-                _mouseExit.ParseFilePosition(pdfStream)
+                _mouseExit._SaveXReference(pdfStream)
             End If
             If _mouseUp IsNot Nothing Then
-                _mouseUp.ParseFilePosition(pdfStream)
+                _mouseUp._SaveXReference(pdfStream)
             End If
             If _mouseDown IsNot Nothing Then
-                _mouseDown.ParseFilePosition(pdfStream)
+                _mouseDown._SaveXReference(pdfStream)
             End If
             If _focus IsNot Nothing Then
-                _focus.ParseFilePosition(pdfStream)
+                _focus._SaveXReference(pdfStream)
             End If
             If _blur IsNot Nothing Then
-                _blur.ParseFilePosition(pdfStream)
+                _blur._SaveXReference(pdfStream)
             End If
 
-            MyBase.ParseFilePosition(pdfStream)
+            MyBase._SaveXReference(pdfStream)
         End Sub
 
 #End Region

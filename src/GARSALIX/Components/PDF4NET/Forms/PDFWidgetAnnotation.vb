@@ -22,22 +22,27 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 
 #Region "Variables"
 
-        Protected align As FieldTextAlign
-        Protected actions As PDFWidgetActions
-        Protected field As PDFField
+        Protected Friend align As FieldTextAlign
+        Protected Friend actions As PDFWidgetActions
+        Protected Friend field As PDFField
         Protected appearanceState As String
-        Protected appearances As New ArrayList
-        Protected rotation As Integer
-        Protected border As PDFFieldBorder
-        Protected backColor As PDFColor
-        Protected foreColor As PDFColor
+        Protected Friend appearances As New ArrayList
+        Protected Friend rotation As Integer
+        Protected Friend border As PDFFieldBorder
+        Protected Friend backColor As PDFColor
+        Protected Friend foreColor As PDFColor
 
         ''' <summary>
         ''' The states of visibility affecting both display and printing.
         ''' </summary>
-        Protected visibilityStatus As FieldVisibilityStatus = FieldVisibilityStatus.Visible
+        Protected Friend visibilityStatus As FieldVisibilityStatus = FieldVisibilityStatus.Visible
 
         Private keyValueArrays As ArrayList
+
+        ''' <summary>
+        ''' Index into appearances of the appearance that Appearance returns.
+        ''' </summary>
+        Protected m_activeAppearanceIndex As Integer = 0
 
 #End Region
 
@@ -97,11 +102,11 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 #Region "Overriden methods"
 
 
-        Friend Overrides Sub Serialize(ByVal fdfAnnotation As System.IO.Stream, ByRef offset As Integer)
+        Friend Overrides Sub _SaveObjectInStream(ByVal fdfAnnotation As System.IO.Stream, ByRef offset As Integer)
             ' The rectangle is recomputed from the field's rectangle, page and rotation on every
             ' write. Each appearance is resized to it before writing so its stream matches the
             ' widget bounds. Nothing slots are skipped.
-            Dim rect As PDFRect = Utils.CalculateRectangle(field.Rectangle, page, field.Rotation)
+            Dim rect As PDFRect = Util.PDFUtil.MapRectangle(field.Rectangle, page, field.Rotation)
 
             For i As Integer = 0 To appearances.Count - 1 Step 1
                 Dim appearance As PDFFieldAppearance = CType(appearances(i), PDFFieldAppearance)
@@ -109,20 +114,20 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                 If appearance IsNot Nothing Then
                     appearance.Appearance.Width = rect.Width
                     appearance.Appearance.Height = rect.Height
-                    appearance.Serialize(fdfAnnotation, offset)
+                    appearance._SaveObjectInStream(fdfAnnotation, offset)
                 End If
             Next
 
             ' actions.Document is set only for this call and cleared afterwards, so the actions
             ' hold no document reference between writes. This requires page to be set.
-            If Not actions.Empty Then
+            If Not actions.IsEmpty() Then
                 actions.Document = page.Document
-                actions.Serialize(fdfAnnotation, offset)
+                actions._SaveObjectInStream(fdfAnnotation, offset)
                 actions.Document = Nothing
             End If
 
             Dim sb As New StringBuilder()
-            MyBase.Serialize(fdfAnnotation, offset)
+            MyBase._SaveObjectInStream(fdfAnnotation, offset)
             sb.AppendFormat("{0} 0 obj" + ControlChars.Lf + _
                 "<<" + ControlChars.Lf + _
                 "/Type /Annot" + ControlChars.Lf + _
@@ -139,7 +144,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                 ' Strings get this object's number and generation 0, the pair PDF uses to key
                 ' per-object string encryption. A string moved into another object would need that
                 ' object's number.
-                sb.AppendFormat("/DA {0}" + ControlChars.Lf, Utils.String2PDFSyntax(Me.field.Document.SecurityManager, CInt(objectID), 0, Utils.GetBytes(s)))
+                sb.AppendFormat("/DA {0}" + ControlChars.Lf, PdfUtils.EncryptString(Me.field.Document.SecurityManager, CInt(objectID), 0, PdfCore.PdfUtils.EncodeText(s)))
             End If
 
             If TypeOf field Is PDFTextBoxField OrElse TypeOf Me.field Is PDFSignatureField Then
@@ -174,7 +179,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             ' out that /R or /D dictionary.
             If TypeOf Me.field Is PDFCheckBoxField Then
                 Dim cbField As PDFCheckBoxField = CType(Me.field, PDFCheckBoxField)
-                Dim name As String = Utils.String2PDFSyntax(CType(Me.appearances(0), PDFCheckBoxAppearance).ExportValue)
+                Dim name As String = Util.PDFUtil.ToPDFString(CType(Me.appearances(0), PDFCheckBoxAppearance).ExportValue)
                 sb.AppendFormat("/AP <</N <</{0} {1} 0 R /Off {2} 0 R>>" + ControlChars.Lf, name, CType(Me.appearances(0), PDFFieldAppearance).Appearance.XObject.ObjectID, CType(Me.appearances(1), PDFFieldAppearance).Appearance.XObject.ObjectID)
                 If (Me.appearances(2) IsNot Nothing) OrElse (Me.appearances(3) IsNot Nothing) Then
                     sb.Append("  /R <<")
@@ -199,7 +204,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                 sb.Append(">>" + ControlChars.Lf)
                 ' appearanceState starts as Off and must equal the export value or Off to select
                 ' one of the /N streams above.
-                sb.AppendFormat("/AS /{0}" + ControlChars.Lf, Utils.String2PDFSyntax(appearanceState))
+                sb.AppendFormat("/AS /{0}" + ControlChars.Lf, Util.PDFUtil.ToPDFString(appearanceState))
             End If
 
             ' Radio items use the same six-slot layout as checkboxes, with the on state named
@@ -207,7 +212,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             ' whenever its field is a radio list.
             If TypeOf Me.field Is PDFRadioButtonListField Then
                 Dim radioButton As PDFRadioButtonItem = CType(Me, PDFRadioButtonItem)
-                Dim name As String = Utils.String2PDFSyntax(radioButton.Value)
+                Dim name As String = Util.PDFUtil.ToPDFString(radioButton.Value)
                 sb.AppendFormat("/AP <</N <</{0} {1} 0 R /Off {2} 0 R>>" + ControlChars.Lf, name, CType(Me.appearances(0), PDFFieldAppearance).Appearance.XObject.ObjectID, CType(Me.appearances(1), PDFFieldAppearance).Appearance.XObject.ObjectID)
                 If (Me.appearances(2) IsNot Nothing) OrElse (Me.appearances(3) IsNot Nothing) Then
                     sb.Append("  /R <<")
@@ -260,11 +265,11 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 
             If TypeOf Me.field Is PDFPushbuttonField Then
                 Dim mainAp As PDFPushbuttonAppearance = CType(Me.appearances(0), PDFPushbuttonAppearance)
-                Dim captionBytes As Byte() = Utils.GetBytes(mainAp.Caption)
-                sb.AppendFormat("/CA {0}" + ControlChars.Lf, Utils.String2PDFSyntax(page.Document.SecurityManager, CInt(objectID), 0, captionBytes))
+                Dim captionBytes As Byte() = PdfCore.PdfUtils.EncodeText(mainAp.Caption)
+                sb.AppendFormat("/CA {0}" + ControlChars.Lf, PdfUtils.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, captionBytes))
                 ' /TP and the icon are written only when an icon layout is chosen. An icon whose
                 ' appearance has no XObject is referenced through the appearance's own ID.
-                If mainAp.IconLayout <> PushbuttonIconLayout.No_Icon Then
+                If mainAp.IconLayout <> IconLayoutMode.NoIcon Then
                     sb.AppendFormat("/TP {0}" + ControlChars.Lf, CInt(mainAp.IconLayout))
                     If mainAp.Icon IsNot Nothing Then
                         If mainAp.Icon.Appearance.XObject Is Nothing Then
@@ -281,9 +286,9 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                 If TryCast(Me.field, PDFPushbuttonField).HighlightMode = HighlightMode.Push Then
                     Dim pushedAp As PDFPushbuttonAppearance = TryCast(Me.appearances(1), PDFPushbuttonAppearance)
                     If pushedAp IsNot Nothing Then
-                        captionBytes = Utils.GetBytes(pushedAp.Caption)
-                        sb.AppendFormat("/RC {0}" + ControlChars.Lf, Utils.String2PDFSyntax(page.Document.SecurityManager, CInt(objectID), 0, captionBytes))
-                        If pushedAp.IconLayout <> PushbuttonIconLayout.No_Icon AndAlso pushedAp.Icon IsNot Nothing Then
+                        captionBytes = PdfCore.PdfUtils.EncodeText(pushedAp.Caption)
+                        sb.AppendFormat("/RC {0}" + ControlChars.Lf, PdfUtils.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, captionBytes))
+                        If pushedAp.IconLayout <> IconLayoutMode.NoIcon AndAlso pushedAp.Icon IsNot Nothing Then
                             If pushedAp.Icon.Appearance.XObject Is Nothing Then
                                 sb.AppendFormat("/RI {0} 0 R" + ControlChars.Lf, pushedAp.Icon.Appearance.ObjectID)
                             Else
@@ -293,9 +298,9 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                     End If
                     Dim rolloverAp As PDFPushbuttonAppearance = TryCast(Me.appearances(2), PDFPushbuttonAppearance)
                     If rolloverAp IsNot Nothing Then
-                        captionBytes = Utils.GetBytes(rolloverAp.Caption)
-                        sb.AppendFormat("/AC {0}" + ControlChars.Lf, Utils.String2PDFSyntax(page.Document.SecurityManager, CInt(objectID), 0, captionBytes))
-                        If rolloverAp.IconLayout <> PushbuttonIconLayout.No_Icon AndAlso rolloverAp.Icon IsNot Nothing Then
+                        captionBytes = PdfCore.PdfUtils.EncodeText(rolloverAp.Caption)
+                        sb.AppendFormat("/AC {0}" + ControlChars.Lf, PdfUtils.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, captionBytes))
+                        If rolloverAp.IconLayout <> IconLayoutMode.NoIcon AndAlso rolloverAp.Icon IsNot Nothing Then
                             If rolloverAp.Icon.Appearance.XObject Is Nothing Then
                                 sb.AppendFormat("/IX {0} 0 R" + ControlChars.Lf, rolloverAp.Icon.Appearance.ObjectID)
                             Else
@@ -311,16 +316,16 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                 Dim checkboxField As PDFCheckBoxField = CType(Me.field, PDFCheckBoxField)
                 Dim s As String = PDFCheckBoxField.GetSymbolForCheckBoxStyle(checkboxField.Style)
                 If s <> "" Then
-                    Dim symbolBytes As Byte() = Utils.GetBytes(s)
-                    sb.AppendFormat("/CA {0}" + ControlChars.Lf, Utils.String2PDFSyntax(page.Document.SecurityManager, CInt(objectID), 0, symbolBytes))
+                    Dim symbolBytes As Byte() = PdfCore.PdfUtils.EncodeText(s)
+                    sb.AppendFormat("/CA {0}" + ControlChars.Lf, PdfUtils.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, symbolBytes))
                 End If
             End If
             If TypeOf Me.field Is PDFRadioButtonListField Then
                 Dim radioField As PDFRadioButtonListField = CType(Me.field, PDFRadioButtonListField)
                 Dim s As String = PDFCheckBoxField.GetSymbolForCheckBoxStyle(radioField.Style)
                 If s <> "" Then
-                    Dim symbolBytes As Byte() = Utils.GetBytes(s)
-                    sb.AppendFormat("/CA {0}" + ControlChars.Lf, Utils.String2PDFSyntax(page.Document.SecurityManager, CInt(objectID), 0, symbolBytes))
+                    Dim symbolBytes As Byte() = PdfCore.PdfUtils.EncodeText(s)
+                    sb.AppendFormat("/CA {0}" + ControlChars.Lf, PdfUtils.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, symbolBytes))
                 End If
             End If
 
@@ -328,7 +333,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 
             ' /AA refers to the whole action set and /A only to the mouse-up action. Both use
             ' object IDs assigned in AssignObjectID.
-            If Not actions.Empty Then sb.AppendFormat("/AA {0} 0 R" + ControlChars.Lf, actions.ObjectID)
+            If Not actions.IsEmpty() Then sb.AppendFormat("/AA {0} 0 R" + ControlChars.Lf, actions.ObjectID)
             If actions.MouseUp IsNot Nothing Then sb.AppendFormat("/A {0} 0 R" + ControlChars.Lf, actions.MouseUp.ObjectID)
 
             ' Each inner list becomes a PDF array of strings. Values are ASCII-encoded, so
@@ -343,7 +348,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                     Dim vector As ArrayList = CType(keyValueArrays(i), ArrayList)
 
                     For j As Integer = 0 To vector.Count - 1 Step 1
-                        Dim strValue As String = Utils.String2PDFSyntax(page.Document.SecurityManager, CInt(objectID), 0, System.Text.Encoding.ASCII.GetBytes(CStr(vector(j))))
+                        Dim strValue As String = PdfUtils.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, System.Text.Encoding.ASCII.GetBytes(CStr(vector(j))))
                         sb.AppendFormat("{0}", strValue)
                     Next
 
@@ -362,15 +367,15 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         ''' Writes the appearances, the actions and the annotation itself.
         ''' </summary>
         ''' <param name="pdfStream">Stream to write Annotation</param>
-        Friend Overrides Sub Serialize(ByVal pdfStream As System.IO.Stream)
+        Friend Overrides Sub _SaveXReference(ByVal pdfStream As System.IO.Stream)
             ' Unlike the FDF and SaveObject paths, appearances are not resized to the widget
             ' rectangle here.
             For i As Integer = 0 To appearances.Count - 1 Step 1
                 Dim appearance As PDFFieldAppearance = CType(appearances(i), PDFFieldAppearance)
-                If appearance IsNot Nothing Then appearance.Serialize(pdfStream)
+                If appearance IsNot Nothing Then appearance._SaveXReference(pdfStream)
             Next
-            If Not actions.Empty Then actions.Serialize(pdfStream)
-            MyBase.Serialize(pdfStream)
+            If Not actions.IsEmpty() Then actions._SaveXReference(pdfStream)
+            MyBase._SaveXReference(pdfStream)
         End Sub
 
         ''' <summary>
@@ -381,7 +386,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         ''' stream while building it.
         ''' </summary>
         Friend Function SerializeWidgetEntries(ByVal fdfAnnotation As Stream, ByRef offset As Integer) As String
-            Dim rect As PDFRect = Utils.CalculateRectangle(field.Rectangle, page, field.Rotation)
+            Dim rect As PDFRect = Util.PDFUtil.MapRectangle(field.Rectangle, page, field.Rotation)
 
             For i As Integer = 0 To appearances.Count - 1 Step 1
                 Dim appearance As PDFFieldAppearance = CType(appearances(i), PDFFieldAppearance)
@@ -389,13 +394,13 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                 If appearance IsNot Nothing Then
                     appearance.Appearance.Width = rect.Width
                     appearance.Appearance.Height = rect.Height
-                    appearance.Serialize(fdfAnnotation, offset)
+                    appearance._SaveObjectInStream(fdfAnnotation, offset)
                 End If
             Next
 
-            If Not actions.Empty Then
+            If Not actions.IsEmpty() Then
                 actions.Document = page.Document
-                actions.Serialize(fdfAnnotation, offset)
+                actions._SaveObjectInStream(fdfAnnotation, offset)
                 actions.Document = Nothing
             End If
 
@@ -420,7 +425,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             ' written.
             sb.Append(">>" + ControlChars.Lf)
 
-            If Not actions.Empty Then sb.AppendFormat("/AA {0} 0 R" + ControlChars.Lf, actions.ObjectID)
+            If Not actions.IsEmpty() Then sb.AppendFormat("/AA {0} 0 R" + ControlChars.Lf, actions.ObjectID)
             If actions.MouseUp IsNot Nothing Then sb.AppendFormat("/A {0} 0 R" + ControlChars.Lf, actions.MouseUp.ObjectID)
 
             If keyValueArrays IsNot Nothing AndAlso keyValueArrays.Count > 0 Then
@@ -431,7 +436,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                     Dim vector As ArrayList = CType(keyValueArrays(i), ArrayList)
 
                     For j As Integer = 0 To vector.Count - 1 Step 1
-                        Dim strValue As String = Utils.String2PDFSyntax(page.Document.SecurityManager, CInt(objectID), 0, System.Text.Encoding.ASCII.GetBytes(CStr(vector(j))))
+                        Dim strValue As String = PdfUtils.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, System.Text.Encoding.ASCII.GetBytes(CStr(vector(j))))
                         sb.AppendFormat("{0}", strValue)
                     Next
 
@@ -449,10 +454,10 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         Friend Sub SerializeChildren(ByVal pdfStream As Stream)
             For i As Integer = 0 To appearances.Count - 1 Step 1
                 Dim appearance As PDFFieldAppearance = CType(appearances(i), PDFFieldAppearance)
-                If appearance IsNot Nothing Then appearance.Serialize(pdfStream)
+                If appearance IsNot Nothing Then appearance._SaveXReference(pdfStream)
             Next
 
-            If Not actions.Empty Then actions.Serialize(pdfStream)
+            If Not actions.IsEmpty() Then actions._SaveXReference(pdfStream)
         End Sub
 
         Protected Friend Overrides Sub AssignObjectToFirstPage(ByVal firstPageID As Integer)
@@ -461,7 +466,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                 Dim fieldApp As PDFFieldAppearance = TryCast(appearances(i), PDFFieldAppearance)
                 If fieldApp IsNot Nothing Then fieldApp.AssignObjectToFirstPage(firstPageID)
             Next
-            If Not actions.Empty Then actions.AssignObjectToFirstPage(firstPageID)
+            If Not actions.IsEmpty() Then actions.AssignObjectToFirstPage(firstPageID)
         End Sub
 
         Protected Friend Overrides Sub AssignObjectID(ByVal saveSessionID As Integer, ByRef pdfObjectID As Long, ByVal assignMode As Integer)
@@ -472,7 +477,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                 Dim fieldApp As PDFFieldAppearance = TryCast(appearances(i), PDFFieldAppearance)
                 If fieldApp IsNot Nothing Then fieldApp.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
             Next
-            If Not actions.Empty Then actions.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
+            If Not actions.IsEmpty() Then actions.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
             MyBase.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
         End Sub
 
@@ -480,7 +485,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             ' Each object is written at most once per save session.
             If IsSaved(doc.SessionID) Then Return
 
-            Dim rect As PDFRect = Utils.CalculateRectangle(field.Rectangle, page, field.Rotation)
+            Dim rect As PDFRect = Util.PDFUtil.MapRectangle(field.Rectangle, page, field.Rotation)
 
             For i As Integer = 0 To appearances.Count - 1 Step 1
                 Dim appearance As PDFFieldAppearance = CType(appearances(i), PDFFieldAppearance)
@@ -492,7 +497,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                 End If
             Next
 
-            If Not actions.Empty Then actions.SaveObject(doc, pdfStream)
+            If Not actions.IsEmpty() Then actions.SaveObject(doc, pdfStream)
 
             MyBase.SaveObject(doc, pdfStream)
 
@@ -512,7 +517,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 
             If TypeOf field IsNot PDFSignatureField Then
                 Dim s As String = Me.field.GetDefaultAppearanceString(Me)
-                sb.AppendFormat("/DA {0}" + ControlChars.Lf, Utils.String2PDFSyntax(doc.SecurityManager, CInt(objectID), 0, Utils.GetBytes(s)))
+                sb.AppendFormat("/DA {0}" + ControlChars.Lf, PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, PdfCore.PdfUtils.EncodeText(s)))
             End If
 
             If TypeOf Me.field Is PDFTextBoxField OrElse TypeOf Me.field Is PDFSignatureField Then
@@ -540,7 +545,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             ' present but optional.
             If TypeOf Me.field Is PDFCheckBoxField Then
                 Dim checkboxField As PDFCheckBoxField = CType(Me.field, PDFCheckBoxField)
-                Dim name As String = Utils.String2PDFSyntax(CType(Me.appearances(0), PDFCheckBoxAppearance).ExportValue)
+                Dim name As String = Util.PDFUtil.ToPDFString(CType(Me.appearances(0), PDFCheckBoxAppearance).ExportValue)
                 sb.AppendFormat("/AP <</N <</{0} {1} 0 R /Off {2} 0 R>>" + ControlChars.Lf, name, CType(Me.appearances(0), PDFFieldAppearance).Appearance.XObject.ObjectID, CType(Me.appearances(1), PDFFieldAppearance).Appearance.XObject.ObjectID)
                 If (Me.appearances(2) IsNot Nothing) OrElse (Me.appearances(3) IsNot Nothing) Then
                     sb.Append("  /R <<")
@@ -563,14 +568,14 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                     sb.Append(">>" + ControlChars.Lf)
                 End If
                 sb.Append(">>" + ControlChars.Lf)
-                sb.AppendFormat("/AS /{0}" + ControlChars.Lf, Utils.String2PDFSyntax(appearanceState))
+                sb.AppendFormat("/AS /{0}" + ControlChars.Lf, Util.PDFUtil.ToPDFString(appearanceState))
             End If
 
             ' Same layout as checkboxes. This widget must be a PDFRadioButtonItem, and /AS is the
             ' item's value or Off.
             If TypeOf Me.field Is PDFRadioButtonListField Then
                 Dim radioButton As PDFRadioButtonItem = CType(Me, PDFRadioButtonItem)
-                Dim name As String = Utils.String2PDFSyntax(radioButton.Value)
+                Dim name As String = Util.PDFUtil.ToPDFString(radioButton.Value)
                 sb.AppendFormat("/AP <</N <</{0} {1} 0 R /Off {2} 0 R>>" + ControlChars.Lf, name, CType(Me.appearances(0), PDFFieldAppearance).Appearance.XObject.ObjectID, CType(Me.appearances(1), PDFFieldAppearance).Appearance.XObject.ObjectID)
                 If (Me.appearances(2) IsNot Nothing) OrElse (Me.appearances(3) IsNot Nothing) Then
                     sb.Append("  /R <<")
@@ -594,7 +599,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                 End If
                 sb.Append(">>" + ControlChars.Lf)
                 Dim value As String = If(radioButton.Checked, name, "Off")
-                sb.AppendFormat("/AS /{0}" + ControlChars.Lf, Utils.String2PDFSyntax(value))
+                sb.AppendFormat("/AS /{0}" + ControlChars.Lf, Util.PDFUtil.ToPDFString(value))
             End If
 
             If border IsNot Nothing Then sb.AppendFormat("/BS <</Type /Border /W {0:0.###} /S /{1} /D [{2:0.###} {2:0.###}]>>" + ControlChars.Lf, border.Width, border.Style.ToString("g").Substring(0, 1), 3.0F * border.Width)
@@ -612,9 +617,9 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 
             If TypeOf Me.field Is PDFPushbuttonField Then
                 Dim mainAp As PDFPushbuttonAppearance = CType(Me.appearances(0), PDFPushbuttonAppearance)
-                Dim captionBytes As Byte() = Utils.GetBytes(mainAp.Caption)
-                sb.AppendFormat("/CA {0}" + ControlChars.Lf, Utils.String2PDFSyntax(doc.SecurityManager, CInt(objectID), 0, captionBytes))
-                If mainAp.IconLayout <> PushbuttonIconLayout.No_Icon Then
+                Dim captionBytes As Byte() = PdfCore.PdfUtils.EncodeText(mainAp.Caption)
+                sb.AppendFormat("/CA {0}" + ControlChars.Lf, PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, captionBytes))
+                If mainAp.IconLayout <> IconLayoutMode.NoIcon Then
                     sb.AppendFormat("/TP {0}" + ControlChars.Lf, CInt(mainAp.IconLayout))
                     If mainAp.Icon IsNot Nothing Then
                         If mainAp.Icon.Appearance.XObject Is Nothing Then
@@ -629,9 +634,9 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                 If TryCast(Me.field, PDFPushbuttonField).HighlightMode = HighlightMode.Push Then
                     Dim pushedAp As PDFPushbuttonAppearance = TryCast(Me.appearances(1), PDFPushbuttonAppearance)
                     If pushedAp IsNot Nothing Then
-                        captionBytes = Utils.GetBytes(pushedAp.Caption)
-                        sb.AppendFormat("/RC {0}" + ControlChars.Lf, Utils.String2PDFSyntax(doc.SecurityManager, CInt(objectID), 0, captionBytes))
-                        If pushedAp.IconLayout <> PushbuttonIconLayout.No_Icon AndAlso pushedAp.Icon IsNot Nothing Then
+                        captionBytes = PdfCore.PdfUtils.EncodeText(pushedAp.Caption)
+                        sb.AppendFormat("/RC {0}" + ControlChars.Lf, PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, captionBytes))
+                        If pushedAp.IconLayout <> IconLayoutMode.NoIcon AndAlso pushedAp.Icon IsNot Nothing Then
                             If pushedAp.Icon.Appearance.XObject Is Nothing Then
                                 sb.AppendFormat("/RI {0} 0 R" + ControlChars.Lf, pushedAp.Icon.Appearance.ObjectID)
                             Else
@@ -641,9 +646,9 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                     End If
                     Dim rolloverAp As PDFPushbuttonAppearance = TryCast(Me.appearances(2), PDFPushbuttonAppearance)
                     If rolloverAp IsNot Nothing Then
-                        captionBytes = Utils.GetBytes(rolloverAp.Caption)
-                        sb.AppendFormat("/AC {0}" + ControlChars.Lf, Utils.String2PDFSyntax(doc.SecurityManager, CInt(objectID), 0, captionBytes))
-                        If rolloverAp.IconLayout <> PushbuttonIconLayout.No_Icon AndAlso rolloverAp.Icon IsNot Nothing Then
+                        captionBytes = PdfCore.PdfUtils.EncodeText(rolloverAp.Caption)
+                        sb.AppendFormat("/AC {0}" + ControlChars.Lf, PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, captionBytes))
+                        If rolloverAp.IconLayout <> IconLayoutMode.NoIcon AndAlso rolloverAp.Icon IsNot Nothing Then
                             If rolloverAp.Icon.Appearance.XObject Is Nothing Then
                                 sb.AppendFormat("/IX {0} 0 R" + ControlChars.Lf, rolloverAp.Icon.Appearance.ObjectID)
                             Else
@@ -658,22 +663,22 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                 Dim checkboxField As PDFCheckBoxField = CType(Me.field, PDFCheckBoxField)
                 Dim s As String = PDFCheckBoxField.GetSymbolForCheckBoxStyle(checkboxField.Style)
                 If s <> "" Then
-                    Dim symbolBytes As Byte() = Utils.GetBytes(s)
-                    sb.AppendFormat("/CA {0}" + ControlChars.Lf, Utils.String2PDFSyntax(doc.SecurityManager, CInt(objectID), 0, symbolBytes))
+                    Dim symbolBytes As Byte() = PdfCore.PdfUtils.EncodeText(s)
+                    sb.AppendFormat("/CA {0}" + ControlChars.Lf, PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, symbolBytes))
                 End If
             End If
             If TypeOf Me.field Is PDFRadioButtonListField Then
                 Dim radioField As PDFRadioButtonListField = CType(Me.field, PDFRadioButtonListField)
                 Dim s As String = PDFCheckBoxField.GetSymbolForCheckBoxStyle(radioField.Style)
                 If s <> "" Then
-                    Dim symbolBytes As Byte() = Utils.GetBytes(s)
-                    sb.AppendFormat("/CA {0}" + ControlChars.Lf, Utils.String2PDFSyntax(doc.SecurityManager, CInt(objectID), 0, symbolBytes))
+                    Dim symbolBytes As Byte() = PdfCore.PdfUtils.EncodeText(s)
+                    sb.AppendFormat("/CA {0}" + ControlChars.Lf, PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, symbolBytes))
                 End If
             End If
 
             sb.Append(">>" + ControlChars.Lf)
 
-            If Not actions.Empty Then sb.AppendFormat("/AA {0} 0 R" + ControlChars.Lf, actions.ObjectID)
+            If Not actions.IsEmpty() Then sb.AppendFormat("/AA {0} 0 R" + ControlChars.Lf, actions.ObjectID)
             If actions.MouseUp IsNot Nothing Then sb.AppendFormat("/A {0} 0 R" + ControlChars.Lf, actions.MouseUp.ObjectID)
 
             If keyValueArrays IsNot Nothing AndAlso keyValueArrays.Count > 0 Then
@@ -684,7 +689,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                     Dim vector As ArrayList = CType(keyValueArrays(i), ArrayList)
 
                     For j As Integer = 0 To vector.Count - 1 Step 1
-                        Dim strValue As String = Utils.String2PDFSyntax(doc.SecurityManager, CInt(objectID), 0, System.Text.Encoding.ASCII.GetBytes(CStr(vector(j))))
+                        Dim strValue As String = PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, System.Text.Encoding.ASCII.GetBytes(CStr(vector(j))))
                         sb.AppendFormat("{0}", strValue)
                     Next
 
@@ -855,6 +860,69 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             End Set
         End Property
 
+        ''' <summary>
+        ''' Gets or sets the index into the appearance list of the appearance that Appearance
+        ''' returns. It starts at 0, the normal appearance.
+        ''' </summary>
+        Friend Property ActiveAppearanceIndex() As Integer
+            Get
+                Return Me.m_activeAppearanceIndex
+            End Get
+            Set(ByVal value As Integer)
+                Me.m_activeAppearanceIndex = value
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' Gets the active appearance of this annotation.
+        ''' </summary>
+        Friend ReadOnly Property Appearance() As PDFFieldAppearance
+            Get
+                Return CType(appearances(Me.m_activeAppearanceIndex), PDFFieldAppearance)
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' Gets or sets the appearance state: the export value of the on state, or "Off". It is
+        ''' the name written as /AS.
+        ''' </summary>
+        Friend Property Value() As String
+            Get
+                Return Me.appearanceState
+            End Get
+            Set(ByVal value As String)
+                Me.appearanceState = If(value Is Nothing, "", value)
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' Gets the page the annotation is placed on.
+        ''' </summary>
+        Friend ReadOnly Property OwnerPage() As PDFPage
+            Get
+                Return Me.page
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' Gets the page the annotation is placed on. Calculation order sorts widgets by the index
+        ''' of this page in its document.
+        ''' </summary>
+        Friend ReadOnly Property Parent() As PDFPage
+            Get
+                Return Me.page
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' Gets the calculation order index of the field this annotation belongs to.
+        ''' </summary>
+        Friend ReadOnly Property CalcOrderIndex() As Integer
+            Get
+                Return Me.field.CalcOrderIndex
+            End Get
+        End Property
+
 
 #End Region
 
@@ -863,7 +931,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         ''' <summary>
         ''' Stays -1 until set; the setter accepts any value.
         ''' </summary>
-        Protected tabOrderIndex As Integer = -1
+        Protected Friend tabOrderIndex As Integer = -1
 
         ''' <summary>
         ''' Gets or sets annotation 'tab' order index.
