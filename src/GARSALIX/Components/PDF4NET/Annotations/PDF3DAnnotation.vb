@@ -65,7 +65,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 		''' which refers to them by object ID. Each child is bound to the page's document only while
 		''' it writes.
 		''' </summary>
-		Friend Overrides Sub writeStream(ByVal outputStream As Stream, ByRef objID As Integer)
+		Friend Overrides Sub savePDFObjectToStream(ByVal outputStream As Stream, ByRef objID As Integer)
 			If Not appearanceFXO Is Nothing Then
 				' The appearance takes the annotation's size at write time, so resizing the
 				' annotation after setting Appearance still carries through.
@@ -87,7 +87,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 				pdfActivation.writeStream(outputStream, objID)
 				pdfActivation.setPDFPage(CType(Nothing, PDFDocument))
 			End If
-			MyBase.writeStream(outputStream, objID)
+			MyBase.savePDFObjectToStream(outputStream, objID)
 			Dim aOut As New System.Text.StringBuilder()
 			Dim r As PDFRect = PdfObjectsTool.GetRectangleValue(MyBase.Rectangle, MyBase.page, MyBase.rotate)
 			' /CA holds the opacity percent as a fraction, e.g. 75 becomes 0.75. /Rect comes from
@@ -171,7 +171,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 		''' Children receive their objects before the annotation itself, in the same order
 		''' writeStream writes them.
 		''' </summary>
-		Friend Overrides Sub assignObject(ByVal outputStream As Stream)
+		Friend Overrides Sub saveOffsetsToFile(ByVal outputStream As Stream)
 			If Not appearanceFXO Is Nothing Then
 				appearanceFXO.Stream.assignObject(outputStream)
 			End If
@@ -184,7 +184,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 				pdfActivation.assignObject(outputStream)
 			End If
 
-			MyBase.assignObject(outputStream)
+			MyBase.saveOffsetsToFile(outputStream)
 		End Sub
 
 		#Region "Save 3D Annotation"

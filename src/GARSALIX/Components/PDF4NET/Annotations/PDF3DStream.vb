@@ -86,7 +86,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
         ''' </summary>
         ''' <param name="ntentsEndOffset">Stream to write object to</param>
         ''' <param name="b">Current genereation number</param>
-        Friend Overrides Sub SaveObject(ByVal ntentsEndOffset As System.IO.Stream, ByRef b As Integer)
+        Friend Overrides Sub writeStream(ByVal ntentsEndOffset As System.IO.Stream, ByRef b As Integer)
 
             If Not String.IsNullOrEmpty(_onInstantiate) Then
                 ' The script is encoded as UTF-16BE with a leading U+FEFF mark, the form PDF uses
@@ -104,17 +104,17 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             Dim i As Integer
             For i = 0 To _viewCollection.Count - 1
                 _viewCollection(i).document = document
-                _viewCollection(i).SaveObject(ntentsEndOffset, b)
+                _viewCollection(i).writeStream(ntentsEndOffset, b)
                 _viewCollection(i).document = Nothing
             Next
 
             If Not _animation Is Nothing Then
                 _animation.document = document
-                _animation.SaveObject(ntentsEndOffset, b)
+                _animation.writeStream(ntentsEndOffset, b)
                 _animation.document = Nothing
             End If
 
-            MyBase.SaveObject(ntentsEndOffset, b)
+            MyBase.writeStream(ntentsEndOffset, b)
 
             Dim sb As New StringBuilder
             sb.AppendFormat("{0} 0 obj<<" & vbLf & "/Type /3D" & vbLf & "/Subtype /U3D" & vbLf, objectID)
@@ -146,7 +146,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 
             ' Encryption is keyed by this object's number, so the ID must already be assigned.
             ' /Length is the byte count after encryption, not the length of Content.
-            Dim encodedData As Byte() = Global.PDFInternalSecurity.PDFStreamEncryptor.EncryptData(_content, document.SecurityManager, CInt(objectID))
+            Dim encodedData As Byte() = Global.pdf4net_symbol00001.pdf4net_symbol00009.EncryptStream(_content, document.SecurityManager, CInt(objectID))
             sb.Append("/Filter /FlateDecode" & vbLf)
             ' When EncryptData yields Nothing, /Length is 0 and the stream body is empty.
             sb.AppendFormat("/Length {0}" & vbLf, If(encodedData IsNot Nothing, encodedData.Length, 0))
@@ -291,7 +291,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
                 sb.Append("]" & vbLf)
             End If
 
-            Dim encodedData As Byte() = Global.PDFInternalSecurity.PDFStreamEncryptor.EncryptData(_content, doc.SecurityManager, CInt(objectID))
+            Dim encodedData As Byte() = Global.pdf4net_symbol00001.pdf4net_symbol00009.EncryptStream(_content, doc.SecurityManager, CInt(objectID))
             sb.Append("/Filter /FlateDecode" & vbLf)
             sb.AppendFormat("/Length {0}" & vbLf, If(encodedData IsNot Nothing, encodedData.Length, 0))
             sb.Append(">>" & vbLf & "stream" & vbLf)
