@@ -54,7 +54,7 @@ Namespace GARSALIX.Components.PDF4NET
 
         Protected id As String
         Protected maxTabOrderIndex As Integer
-        Friend converter As PDFBaseObjectsConverter
+        Friend converter As PDFBaseObject
         Protected separationInfo As PDFFile.PDFSeparationInfo
         Protected m_Background As PDFPageBackground
         Protected blocksData As ArrayList
@@ -106,11 +106,11 @@ Namespace GARSALIX.Components.PDF4NET
             End Set
         End Property
 
-        Friend Property ObjectsConverter() As PDFBaseObjectsConverter
+        Friend Property ObjectsConverter() As PDFBaseObject
             Get
                 Return converter
             End Get
-            Set(ByVal Value As PDFBaseObjectsConverter)
+            Set(ByVal Value As PDFBaseObject)
                 converter = Value
             End Set
         End Property
@@ -788,17 +788,17 @@ Namespace GARSALIX.Components.PDF4NET
                 End If
                 Dim key As String = CStr(keyValue.Key)
                 Dim value As String = CStr(keyValue.Value)
-                If PDFStringHelper.IsReservedKey(key) Then
+                If Util.PDFUtil.IsPageKey("/" & key) Then
                     Continue For
                 End If
-                Dim buf() As Byte = PDFStringHelper.GetBytes(value)
+                Dim buf() As Byte = PdfCore.PdfUtils.EncodeText(value)
                 ' The string is formatted with the page's own object number and generation 0,
                 ' because PDF string encryption derives its key from the object that holds the
                 ' string. With a security manager present, any other number would make the value
                 ' unreadable.
-                Dim textValue As String = PDFStringHelper.FormatString(ownerDocument.SecurityManager, CInt(Me.ObjectNumber), 0, buf)
+                Dim textValue As String = PdfUtils.EncryptString(ownerDocument.SecurityManager, CInt(Me.ObjectNumber), 0, buf)
 
-                content.AppendFormat("/{0} {1}" & vbLf, PDFStringHelper.EscapeName(key), textValue)
+                content.AppendFormat("/{0} {1}" & vbLf, PdfUtils.PdfStringUtil.ConvertName(key), textValue)
             Next
 
             content.Append(">>" & vbLf & "endobj" & vbLf)
@@ -1289,7 +1289,7 @@ Namespace GARSALIX.Components.PDF4NET
 
             For i = 0 To m_Canvas.ColorSpaces.Count - 1
 
-                Dim colorSpace As PDFColorSpace = CType(m_Canvas.ColorSpaces(i), PDFColorSpace)
+                Dim colorSpace As Graphics.ColorSpaces.PDFColorSpace = CType(m_Canvas.ColorSpaces(i), Graphics.ColorSpaces.PDFColorSpace)
                 Dim separationColorSpace As PDFImportedSeparationColorSpace = TryCast(colorSpace, PDFImportedSeparationColorSpace)
                 If Not separationColorSpace Is Nothing Then
                     separationColorSpace.ImportedObject.AssignObjectToFirstPage(firstPageID)
@@ -1489,7 +1489,7 @@ Namespace GARSALIX.Components.PDF4NET
 
             For i = 0 To m_Canvas.ColorSpaces.Count - 1
 
-                Dim colorSpace As PDFColorSpace = CType(m_Canvas.ColorSpaces(i), PDFColorSpace)
+                Dim colorSpace As Graphics.ColorSpaces.PDFColorSpace = CType(m_Canvas.ColorSpaces(i), Graphics.ColorSpaces.PDFColorSpace)
                 Dim separationColorSpace As PDFImportedSeparationColorSpace = TryCast(colorSpace, PDFImportedSeparationColorSpace)
                 If Not separationColorSpace Is Nothing Then
                     If separationColorSpace.MatchesSaveMode(saveMode) Then
@@ -1718,15 +1718,15 @@ Namespace GARSALIX.Components.PDF4NET
                 End If
                 Dim key As String = CStr(keyValue.Key)
                 Dim value As String = CStr(keyValue.Value)
-                If PDFStringHelper.IsReservedKey(key) Then
+                If Util.PDFUtil.IsPageKey("/" & key) Then
                     Continue For
                 End If
-                Dim buf() As Byte = PDFStringHelper.GetBytes(value)
+                Dim buf() As Byte = PdfCore.PdfUtils.EncodeText(value)
                 ' Encrypted under the page's own object number, for the same reason as in
                 ' SavePDFObject.
-                Dim textValue As String = PDFStringHelper.FormatString(doc.SecurityManager, CInt(objectID), 0, buf)
+                Dim textValue As String = PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, buf)
 
-                content.AppendFormat("/{0} {1}" & vbLf, PDFStringHelper.EscapeName(key), textValue)
+                content.AppendFormat("/{0} {1}" & vbLf, PdfUtils.PdfStringUtil.ConvertName(key), textValue)
             Next
 
             content.Append(">>" & vbLf & "endobj" & vbLf)
@@ -1810,7 +1810,7 @@ Namespace GARSALIX.Components.PDF4NET
             Next
 
             For i As Integer = 0 To m_Canvas.ColorSpaces.Count - 1
-                Dim colorSpace As PDFColorSpace = CType(m_Canvas.ColorSpaces(i), PDFColorSpace)
+                Dim colorSpace As Graphics.ColorSpaces.PDFColorSpace = CType(m_Canvas.ColorSpaces(i), Graphics.ColorSpaces.PDFColorSpace)
                 Dim separationColorSpace As PDFImportedSeparationColorSpace = TryCast(colorSpace, PDFImportedSeparationColorSpace)
 
                 If Not separationColorSpace Is Nothing Then

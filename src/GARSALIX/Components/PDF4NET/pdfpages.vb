@@ -489,7 +489,7 @@ Namespace GARSALIX.Components.PDF4NET
                         ' Color spaces of type PDFImportedSeparationColorSpace are skipped here
                         ' and in the stream-only overload.
                         If Not TypeOf CType(clouserObject2.UnderCanvas, PDFBasicCanvas).pdf4net_symbol00007().Item(i) Is PDFImportedSeparationColorSpace Then
-                            Dim space As PDFColorSpace = CType(CType(clouserObject2.UnderCanvas, PDFBasicCanvas).pdf4net_symbol00007().Item(i), PDFColorSpace)
+                            Dim space As Graphics.ColorSpaces.PDFColorSpace = CType(CType(clouserObject2.UnderCanvas, PDFBasicCanvas).pdf4net_symbol00007().Item(i), Graphics.ColorSpaces.PDFColorSpace)
                             ' The document is attached only while the color space is written, and
                             ' is set back to Nothing right afterwards.
                             space.pdf4net_symbol00001(m_document)
@@ -504,7 +504,7 @@ Namespace GARSALIX.Components.PDF4NET
                 Dim j As Integer = 0
                 Do While (j < CType(clouserObject3.Canvas, PDFBasicCanvas).pdf4net_symbol00007().Count)
                     If Not TypeOf CType(clouserObject3.Canvas, PDFBasicCanvas).pdf4net_symbol00007().Item(j) Is PDFImportedSeparationColorSpace Then
-                        Dim clouserObject4 As PDFColorSpace = CType(CType(clouserObject3.Canvas, PDFBasicCanvas).pdf4net_symbol00007().Item(j), PDFColorSpace)
+                        Dim clouserObject4 As Graphics.ColorSpaces.PDFColorSpace = CType(CType(clouserObject3.Canvas, PDFBasicCanvas).pdf4net_symbol00007().Item(j), Graphics.ColorSpaces.PDFColorSpace)
                         clouserObject4.pdf4net_symbol00001(m_document)
                         clouserObject4.pdf4net_symbol00003(outputStream, objectId)
                         clouserObject4.pdf4net_symbol00001(CType(Nothing, PDFDocument))
@@ -523,7 +523,7 @@ Namespace GARSALIX.Components.PDF4NET
                     Dim j As Integer = 0
                     Do While j < CType(underpage.UnderCanvas, PDFBasicCanvas).pdf4net_symbol00007().Count
                         If Not TypeOf CType(underpage.UnderCanvas, PDFBasicCanvas).pdf4net_symbol00007().Item(j) Is PDFImportedSeparationColorSpace Then
-                            Dim space2 As PDFColorSpace = CType(CType(underpage.UnderCanvas, PDFBasicCanvas).pdf4net_symbol00007().Item(j), PDFColorSpace)
+                            Dim space2 As Graphics.ColorSpaces.PDFColorSpace = CType(CType(underpage.UnderCanvas, PDFBasicCanvas).pdf4net_symbol00007().Item(j), Graphics.ColorSpaces.PDFColorSpace)
                             space2.pdf4net_symbol00004(outputStream)
                         End If
                         j = j + 1
@@ -534,7 +534,7 @@ Namespace GARSALIX.Components.PDF4NET
                 Dim k As Integer = 0
                 Do While k < CType(page.Canvas, PDFBasicCanvas).pdf4net_symbol00007().Count
                     If Not TypeOf CType(page.Canvas, PDFBasicCanvas).pdf4net_symbol00007().Item(k) Is PDFImportedSeparationColorSpace Then
-                        Dim space3 As PDFColorSpace = CType(CType(page.Canvas, PDFBasicCanvas).pdf4net_symbol00007().Item(k), PDFColorSpace)
+                        Dim space3 As Graphics.ColorSpaces.PDFColorSpace = CType(CType(page.Canvas, PDFBasicCanvas).pdf4net_symbol00007().Item(k), Graphics.ColorSpaces.PDFColorSpace)
                         space3.pdf4net_symbol00004(outputStream)
                     End If
                     k = k + 1
