@@ -605,9 +605,15 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
             If category Is Nothing Then Return Nothing
             Dim entries As New ArrayList()
             For Each name As String In category.Keys
-                Dim imported As PDFImportedStream = ImportValue(category(name), kind)
+                Dim entryKind As Type = kind
+                If kind Is GetType(PDFImportedStream) Then
+                    ' A marked-content property that is an optional content group is a layer.
+                    Dim entry As PDFDictionary = GetDictionary(category(name))
+                    If entry IsNot Nothing AndAlso entry.GetText("/Type") = "/OCG" Then entryKind = GetType(PDFImportedLayer)
+                End If
+                Dim imported As PDFImportedStream = ImportValue(category(name), entryKind)
                 If imported IsNot Nothing Then
-                    entries.Add(New PDFImportedReference(name, imported))
+                    entries.Add(New NonModel_Items.PDFNameObject(name, imported))
                 End If
             Next
             Return entries

@@ -299,15 +299,15 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 			If _ImportedPageResources.ColorSpaces IsNot Nothing AndAlso _ImportedPageResources.ColorSpaces.Count > 0 Then
 				For i As Integer = 0 To _ImportedPageResources.ColorSpaces.Count - 1
 					Dim nameObject As GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject
-					Dim imported As GARSALIX.Components.PDF4NET.PDFTypes.PDFImportedObject
-					Dim obj As GARSALIX.Components.PDF4NET.PDFTypes.PDFBaseObject
+					Dim imported As PDFImportedColorSpace
+					Dim obj As Byte()
 					Dim separationColorSpace As PDFImportedSeparationColorSpace
 					nameObject = CType(_ImportedPageResources.ColorSpaces(i), GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject)
-					imported = CType(nameObject.ImportedObject, PDFImportedObject)
-					obj = imported.BaseObject
-					If CType(obj, PDFArray)(0).ObjString = "/Separation" Then
-						separationColorSpace = New PDFImportedSeparationColorSpace(CType(obj, PDFArray)._objects, nameObject.ObjString, CType(obj, PDFArray))
-						Me._ResourceManager.ColorSpaces.Add(separationColorSpace)
+					imported = TryCast(nameObject.ImportedObject, PDFImportedColorSpace)
+					obj = If(imported Is Nothing, Nothing, imported.GetElement(1))
+					If imported IsNot Nothing AndAlso imported.Family = "/Separation" AndAlso obj IsNot Nothing Then
+						separationColorSpace = New PDFImportedSeparationColorSpace(System.Text.Encoding.ASCII.GetString(obj).Trim().Substring(1), nameObject.ObjString, Nothing)
+						Me._ResourceManager.ColorSpaces.AddColorSpace(separationColorSpace)
 					End If
 				Next
 			End If
@@ -324,9 +324,9 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 			If type = "/Font" AndAlso _ImportedPageResources.Fonts IsNot Nothing Then
 				For i As Integer = 0 To _ImportedPageResources.Fonts.Count - 1
 					Dim nameObject As GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject
-					Dim obj As GARSALIX.Components.PDF4NET.PDFTypes.PDFComplexObject
+					Dim obj As PDFImportedObject
 					nameObject = CType(_ImportedPageResources.Fonts(i), GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject)
-					obj = CType(nameObject.ImportedObject, PDFComplexObject)
+					obj = nameObject.ImportedObject
 					stringBuilder.AppendFormat("{0} {1} 0 R" & vbLf, nameObject.ObjString, obj.ObjectNumber)
 				Next
 			End If
@@ -334,9 +334,9 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 			If type = "/XObject" AndAlso _ImportedPageResources.XObjects IsNot Nothing Then
 				For i As Integer = 0 To _ImportedPageResources.XObjects.Count - 1
 					Dim nameObject As GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject
-					Dim stream As GARSALIX.Components.PDF4NET.PDFFile.FileElements.ModelItems.PDFXObjectStream
+					Dim stream As PDFImportedObject
 					nameObject = CType(_ImportedPageResources.XObjects(i), GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject)
-					stream = CType(nameObject.ImportedObject, GARSALIX.Components.PDF4NET.PDFFile.FileElements.ModelItems.PDFXObjectStream)
+					stream = nameObject.ImportedObject
 					stringBuilder.AppendFormat("{0} {1} 0 R" & vbLf, nameObject.ObjString, stream.ObjectNumber)
 				Next
 			End If
@@ -344,9 +344,9 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 			If type = "/ExtGState" AndAlso _ImportedPageResources.ExtGStates IsNot Nothing Then
 				For i As Integer = 0 To _ImportedPageResources.ExtGStates.Count - 1
 					Dim nameObject As GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject
-					Dim extGState As GARSALIX.Components.PDF4NET.PDFFile.FileElements.ModelItems.PDFExtGState
+					Dim extGState As PDFImportedObject
 					nameObject = CType(_ImportedPageResources.ExtGStates(i), GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject)
-					extGState = CType(nameObject.ImportedObject, GARSALIX.Components.PDF4NET.PDFFile.FileElements.ModelItems.PDFExtGState)
+					extGState = nameObject.ImportedObject
 					stringBuilder.AppendFormat("{0} {1} 0 R" & vbLf, nameObject.ObjString, extGState.ObjectNumber)
 				Next
 			End If
@@ -354,9 +354,9 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 			If type = "/ColorSpace" AndAlso _ImportedPageResources.ColorSpaces IsNot Nothing Then
 				For i As Integer = 0 To _ImportedPageResources.ColorSpaces.Count - 1
 					Dim nameObject As GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject
-					Dim obj As PDFArray
+					Dim obj As PDFImportedObject
 					nameObject = CType(_ImportedPageResources.ColorSpaces(i), GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject)
-					obj = CType(nameObject.ImportedObject, PDFArray)
+					obj = nameObject.ImportedObject
 					stringBuilder.AppendFormat("{0} {1} 0 R" & vbLf, nameObject.ObjString, obj.ObjectNumber)
 				Next
 			End If
@@ -364,9 +364,9 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 			If type = "/Pattern" AndAlso _ImportedPageResources.Patterns IsNot Nothing Then
 				For i As Integer = 0 To _ImportedPageResources.Patterns.Count - 1
 					Dim nameObject As GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject
-					Dim stream As GARSALIX.Components.PDF4NET.PDFFile.FileElements.ModelItems.PDFPatternStream
+					Dim stream As PDFImportedObject
 					nameObject = CType(_ImportedPageResources.Patterns(i), GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject)
-					stream = CType(nameObject.ImportedObject, GARSALIX.Components.PDF4NET.PDFFile.FileElements.ModelItems.PDFPatternStream)
+					stream = nameObject.ImportedObject
 					stringBuilder.AppendFormat("{0} {1} 0 R" & vbLf, nameObject.ObjString, stream.ObjectNumber)
 				Next
 			End If
@@ -374,9 +374,9 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 			If type = "/Shading" AndAlso _ImportedPageResources.Shadings IsNot Nothing Then
 				For i As Integer = 0 To _ImportedPageResources.Shadings.Count - 1
 					Dim nameObject As GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject
-					Dim obj As GARSALIX.Components.PDF4NET.PDFFile.FileElements.ModelItems.PDFShadingStream
+					Dim obj As PDFImportedObject
 					nameObject = CType(_ImportedPageResources.Shadings(i), GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject)
-					obj = CType(nameObject.ImportedObject, GARSALIX.Components.PDF4NET.PDFFile.FileElements.ModelItems.PDFShadingStream)
+					obj = nameObject.ImportedObject
 					stringBuilder.AppendFormat("{0} {1} 0 R" & vbLf, nameObject.ObjString, obj.ObjectNumber)
 				Next
 			End If
@@ -410,9 +410,9 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 			If _ImportedPageResources.Properties IsNot Nothing Then
 				For i As Integer = 0 To _ImportedPageResources.Properties.Count - 1
 					Dim nameObject As GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject
-					Dim layer As GARSALIX.Components.PDF4NET.PDFTypes.PDFLayer
+					Dim layer As PDFImportedLayer
 					nameObject = CType(_ImportedPageResources.Properties(i), GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject)
-					layer = TryCast(nameObject.ImportedObject, PDFLayer)
+					layer = TryCast(nameObject.ImportedObject, PDFImportedLayer)
 					If layer IsNot Nothing Then
 						resultList.Add(layer.Name)
 					End If
@@ -441,9 +441,9 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 
 				For i As Integer = 0 To _ImportedPageResources.Properties.Count - 1
 					Dim nameObject As GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject
-					Dim layer As GARSALIX.Components.PDF4NET.PDFTypes.PDFLayer
+					Dim layer As PDFImportedLayer
 					nameObject = CType(_ImportedPageResources.Properties(i), GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject)
-					layer = TryCast(nameObject.ImportedObject, PDFLayer)
+					layer = TryCast(nameObject.ImportedObject, PDFImportedLayer)
 
 					If layer IsNot Nothing AndAlso layer.Name = layerName Then
 						key = nameObject.ObjString

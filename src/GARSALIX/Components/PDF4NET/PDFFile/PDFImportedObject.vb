@@ -231,6 +231,14 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 			Me.saveToXrefStream(stream)
 		End Sub
 
+		Friend Overridable Sub PreparePDF(ByVal stream As System.IO.Stream, ByRef objectID As Int32)
+			Me.saveToStream(stream, objectID)
+		End Sub
+
+		Friend Overridable Sub WritePDF(ByVal stream As System.IO.Stream)
+			Me.saveToXrefStream(stream)
+		End Sub
+
 		Friend Overridable Function pdf4net_symbol00005(ByVal sessionID As Guid) As Int32
 			Return Me.countObjects(sessionID)
 		End Function

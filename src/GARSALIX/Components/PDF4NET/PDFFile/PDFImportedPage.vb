@@ -430,7 +430,7 @@ Public Class PDFImportedPage
         Dim currentObject As PDFImportedReference = TryCast(Me.m_rawResources.XObjectsReferences(i), PDFImportedReference)
         Dim xObject As PDFXObjectStream = TryCast(currentObject.ReferedObject, PDFXObjectStream)
         If xObject.Subtype <> "/Form" Then
-          Dim imageData As PDFImageData = xObject.GetImageData()
+          Dim imageData As PDFXObjectStream = xObject
           Dim imageProps As ImageProperties = New ImageProperties(imageData)
           Dim alphaExist As Boolean = False
           Dim imageBmp As Bitmap = imageProps.GetImage(alphaExist, True)
@@ -752,8 +752,8 @@ Public Class PDFImportedPage
     ' The annotation order matches the other save path: under canvas, page canvas, then page-level
     ' references, with raw imported annotations appended after them.
     Dim annotReferences As String = _
-     m_canvas.GetAnnotationReferences() & _
-       canvas.GetAnnotationReferences() & _
+     m_canvas.GetLinkReferences() & _
+       canvas.GetLinkReferences() & _
        MyBase.GetAnnotationReferences(True)
 
     If (Not rawAnnotations Is Nothing AndAlso rawAnnotations.Count > 0) OrElse _
@@ -1098,32 +1098,32 @@ Public Class PDFImportedPage
     If Me.canvas.ImagesCount <> 0 OrElse Me.canvas.Layers.ImagesCount <> 0 OrElse _
       Me.m_canvas.ImagesCount <> 0 OrElse Me.m_canvas.Layers.ImagesCount <> 0 OrElse _
       (Me.ApplyTemplate AndAlso Not Me.Template Is Nothing AndAlso Me.Template.Canvas.ImagesCount <> 0) Then
-      xObjectReferences.Append(Me.m_canvas.GetXObject())
-      xObjectReferences.Append(Me.m_canvas.Layers.GetXObject())
-      xObjectReferences.Append(Me.canvas.GetXObject())
-      xObjectReferences.Append(Me.canvas.Layers.GetXObject())
+      xObjectReferences.Append(Me.m_canvas.GetImageReferences())
+      xObjectReferences.Append(Me.m_canvas.Layers.GetImageReferences())
+      xObjectReferences.Append(Me.canvas.GetImageReferences())
+      xObjectReferences.Append(Me.canvas.Layers.GetImageReferences())
       If Me.ApplyTemplate AndAlso Not Me.Template Is Nothing Then
-        xObjectReferences.Append(Me.Template.Canvas.GetXObject())
-        xObjectReferences.Append(Me.Template.Canvas.Layers.GetXObject())
+        xObjectReferences.Append(Me.Template.Canvas.GetImageReferences())
+        xObjectReferences.Append(Me.Template.Canvas.Layers.GetImageReferences())
       End If
     End If
 
     If Me.canvas.FormsCount <> 0 OrElse Me.canvas.Layers.FormsCount <> 0 OrElse _
       Me.m_canvas.FormsCount <> 0 OrElse Me.m_canvas.Layers.FormsCount <> 0 OrElse _
       (Me.ApplyTemplate AndAlso Not Me.Template Is Nothing AndAlso Me.Template.Canvas.FormsCount <> 0) Then
-      xObjectReferences.Append(Me.m_canvas.GetPDFBlocks())
-      xObjectReferences.Append(Me.m_canvas.Layers.GetPDFBlocks())
-      xObjectReferences.Append(Me.canvas.GetPDFBlocks())
-      xObjectReferences.Append(Me.canvas.Layers.GetPDFBlocks())
+      xObjectReferences.Append(Me.m_canvas.GetFormReferences())
+      xObjectReferences.Append(Me.m_canvas.Layers.GetFormReferences())
+      xObjectReferences.Append(Me.canvas.GetFormReferences())
+      xObjectReferences.Append(Me.canvas.Layers.GetFormReferences())
       If Me.ApplyTemplate AndAlso Not Me.Template Is Nothing Then
-        xObjectReferences.Append(Me.Template.Canvas.GetPDFBlocks())
-        xObjectReferences.Append(Me.Template.Canvas.Layers.GetPDFBlocks())
+        xObjectReferences.Append(Me.Template.Canvas.GetFormReferences())
+        xObjectReferences.Append(Me.Template.Canvas.Layers.GetFormReferences())
       End If
     End If
 
     If Me.blocksData.Count > 0 Then
       For i As Integer = 0 To blocksData.Count - 1
-        Dim currentPDFBlock As PDFBlock = CType(Me.blocksData(i), PDFBlock)
+        Dim currentPDFBlock As PDFBlockData = CType(Me.blocksData(i), PDFBlockData)
         xObjectReferences.AppendFormat("/{0} {1} 0 R" & vbLf, currentPDFBlock.Name, currentPDFBlock.ObjectID)
       Next
     End If
@@ -1133,7 +1133,7 @@ Public Class PDFImportedPage
         Dim currentImage As PDFImageData = CType(Me.imagesData(i), PDFImageData)
         ' Image names get the "/Image_" prefix here, so content streams must refer to them with
         ' that prefix.
-        xObjectReferences.AppendFormat("/Image_{0} {1} 0 R" & vbLf, currentImage.ReferenceName, currentImage.ObjectID)
+        xObjectReferences.AppendFormat("/Image_{0} {1} 0 R" & vbLf, currentImage.Name, currentImage.ObjectID)
       Next
     End If
     xObjectReferences.Append(">>" & vbLf)
@@ -1153,13 +1153,13 @@ Public Class PDFImportedPage
       Me.canvas.Fonts.Count <> 0 OrElse Me.canvas.Layers.FontsCount <> 0 OrElse _
       (Me.ApplyTemplate AndAlso Not Me.Template Is Nothing AndAlso Me.Template.Canvas.Fonts.Count <> 0) Then
       fontsReferences.Append("/Font << ")
-      fontsReferences.Append(Me.m_canvas.GetFontsReferences())
-      fontsReferences.Append(Me.m_canvas.Layers.GetFontsReferences())
-      fontsReferences.Append(Me.canvas.GetFontsReferences())
-      fontsReferences.Append(Me.canvas.Layers.GetFontsReferences())
+      fontsReferences.Append(Me.m_canvas.GetFontReferences())
+      fontsReferences.Append(Me.m_canvas.Layers.GetFontReferences())
+      fontsReferences.Append(Me.canvas.GetFontReferences())
+      fontsReferences.Append(Me.canvas.Layers.GetFontReferences())
       If Me.ApplyTemplate AndAlso Not Me.Template Is Nothing Then
-        fontsReferences.Append(Me.Template.Canvas.GetFontsReferences())
-        fontsReferences.Append(Me.Template.Canvas.Layers.GetFontsReferences())
+        fontsReferences.Append(Me.Template.Canvas.GetFontReferences())
+        fontsReferences.Append(Me.Template.Canvas.Layers.GetFontReferences())
       End If
       fontsReferences.Append(">>" & vbLf)
 
@@ -1173,13 +1173,13 @@ Public Class PDFImportedPage
       Me.canvas.Patterns.Count <> 0 OrElse Me.canvas.Layers.PatternsCount <> 0 OrElse _
       (Me.ApplyTemplate AndAlso Not Me.Template Is Nothing AndAlso Me.Template.Canvas.Patterns.Count <> 0) Then
       patternsReferences.Append("/Pattern << ")
-      patternsReferences.Append(Me.m_canvas.GetPatternsReferences())
-      patternsReferences.Append(Me.m_canvas.Layers.GetPatternsReferences())
-      patternsReferences.Append(Me.canvas.GetPatternsReferences())
-      patternsReferences.Append(Me.canvas.Layers.GetPatternsReferences())
+      patternsReferences.Append(Me.m_canvas.GetPatternReferences())
+      patternsReferences.Append(Me.m_canvas.Layers.GetPatternReferences())
+      patternsReferences.Append(Me.canvas.GetPatternReferences())
+      patternsReferences.Append(Me.canvas.Layers.GetPatternReferences())
       If Me.ApplyTemplate AndAlso Not Me.Template Is Nothing Then
-        patternsReferences.Append(Me.Template.Canvas.GetPatternsReferences())
-        patternsReferences.Append(Me.Template.Canvas.Layers.GetPatternsReferences())
+        patternsReferences.Append(Me.Template.Canvas.GetPatternReferences())
+        patternsReferences.Append(Me.Template.Canvas.Layers.GetPatternReferences())
       End If
       patternsReferences.Append(">>" + vbLf)
     End If
@@ -1190,17 +1190,17 @@ Public Class PDFImportedPage
   Protected Overrides Function getGraphicStatesReferences() As String
     Dim graphicStateReferences As StringBuilder = New StringBuilder("")
 
-    If Me.m_canvas.GraphicStates.Count <> 0 OrElse Me.m_canvas.Layers.GraphicsStateCount <> 0 OrElse _
-   Me.canvas.GraphicStates.Count <> 0 OrElse Me.canvas.Layers.GraphicsStateCount <> 0 OrElse _
+    If Me.m_canvas.GraphicStates.Count <> 0 OrElse Me.m_canvas.Layers.GraphicStatesCount <> 0 OrElse _
+   Me.canvas.GraphicStates.Count <> 0 OrElse Me.canvas.Layers.GraphicStatesCount <> 0 OrElse _
       (Me.ApplyTemplate AndAlso Not Me.Template Is Nothing AndAlso Me.Template.Canvas.GraphicStates.Count <> 0) Then
       graphicStateReferences.Append("/ExtGState << ")
-      graphicStateReferences.Append(Me.m_canvas.GetGraphicStatesReferences())
-      graphicStateReferences.Append(Me.m_canvas.Layers.GetGraphicStatesReferences())
-      graphicStateReferences.Append(Me.canvas.GetGraphicStatesReferences())
-      graphicStateReferences.Append(Me.canvas.Layers.GetGraphicStatesReferences())
+      graphicStateReferences.Append(Me.m_canvas.GetGraphicStateReferences())
+      graphicStateReferences.Append(Me.m_canvas.Layers.GetGraphicStateReferences())
+      graphicStateReferences.Append(Me.canvas.GetGraphicStateReferences())
+      graphicStateReferences.Append(Me.canvas.Layers.GetGraphicStateReferences())
       If Me.ApplyTemplate AndAlso Not Me.Template Is Nothing Then
-        graphicStateReferences.Append(Me.Template.Canvas.GetGraphicStatesReferences())
-        graphicStateReferences.Append(Me.Template.Canvas.Layers.GetGraphicStatesReferences())
+        graphicStateReferences.Append(Me.Template.Canvas.GetGraphicStateReferences())
+        graphicStateReferences.Append(Me.Template.Canvas.Layers.GetGraphicStateReferences())
       End If
       graphicStateReferences.Append(">>" & vbLf)
     End If
@@ -1213,16 +1213,16 @@ Public Class PDFImportedPage
     Dim colorSpaceReferences As StringBuilder = New StringBuilder("")
 
 
-    If Me.m_canvas.ColorSpaces.Count <> 0 OrElse Me.m_canvas.Layers.ColorspaceCount <> 0 OrElse _
-      Me.canvas.ColorSpaces.Count <> 0 OrElse Me.canvas.Layers.ColorspaceCount <> 0 OrElse _
+    If Me.m_canvas.ColorSpaces.Count <> 0 OrElse Me.m_canvas.Layers.ColorSpacesCount <> 0 OrElse _
+      Me.canvas.ColorSpaces.Count <> 0 OrElse Me.canvas.Layers.ColorSpacesCount <> 0 OrElse _
       (Me.ApplyTemplate AndAlso Not Me.Template Is Nothing AndAlso Me.Template.Canvas.ColorSpaces.Count <> 0) Then
       colorSpaceReferences.Append("/ColorSpace << ")
-      colorSpaceReferences.Append(Me.m_canvas.GetColorSpacesReferences())
+      colorSpaceReferences.Append(Me.m_canvas.GetColorSpaceReferences())
       colorSpaceReferences.Append(Me.m_canvas.Layers.GetColorSpaceReferences())
-      colorSpaceReferences.Append(Me.canvas.GetColorSpacesReferences())
+      colorSpaceReferences.Append(Me.canvas.GetColorSpaceReferences())
       colorSpaceReferences.Append(Me.canvas.Layers.GetColorSpaceReferences())
       If Me.ApplyTemplate AndAlso Not Me.Template Is Nothing Then
-        colorSpaceReferences.Append(Me.Template.Canvas.GetColorSpacesReferences())
+        colorSpaceReferences.Append(Me.Template.Canvas.GetColorSpaceReferences())
         colorSpaceReferences.Append(Me.Template.Canvas.Layers.GetColorSpaceReferences())
       End If
       colorSpaceReferences.Append(">>" & vbLf)
@@ -1579,7 +1579,7 @@ Public Class PDFImportedPage
         Next
 
         For i As Integer = 0 To blocksData.Count - 1
-            TryCast(Me.blocksData(i), PDFBlock).AssignObjectToFirstPage(firstPageID)
+            TryCast(Me.blocksData(i), PDFBlockData).AssignObjectToFirstPage(firstPageID)
         Next
 
         For i As Integer = 0 To Me.m_canvas.Patterns.Count - 1
@@ -2168,8 +2168,8 @@ Public Class PDFImportedPage
     Protected Friend Overrides Function GetContentStreamReferences() As String
         Dim conStreams As String = ""
 
-        conStreams &= m_canvas.GetContentsStreamsReferences()
-        conStreams &= m_canvas.Layers.GetContentsStreamsReferences
+        conStreams &= m_canvas.GetContentStreamReferences()
+        conStreams &= m_canvas.Layers.GetContentStreamReferences
         conStreams &= MyBase.GetContentStreamReferences()
 
         Return conStreams
@@ -2182,7 +2182,7 @@ Public Class PDFImportedPage
     ''' </summary>
     Protected Friend Overrides Sub CreateContentStreams()
 
-        m_canvas.CreateTextContent()
+        m_canvas.CreateContentStreams()
         m_canvas.Layers.CreateContentStreams()
         MyBase.CreateContentStreams()
 

@@ -257,6 +257,30 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
     End Class
 
     ''' <summary>
+    ''' An optional content group (/Type /OCG, a layer) named in the /Properties of an imported
+    ''' page.
+    ''' </summary>
+    Friend Class PDFImportedLayer
+        Inherits PDFImportedStream
+
+        ''' <summary>
+        ''' The layer's /Name as text.
+        ''' </summary>
+        Friend ReadOnly Property Name() As String
+            Get
+                Dim value As Byte() = Me.GetEntry("/Name")
+                If value Is Nothing Then Return ""
+                Dim text As Byte() = Global.pdf4net_symbol00004.pdf4net_symbol000061.ehj(value)
+                If text.Length >= 2 AndAlso text(0) = &HFE AndAlso text(1) = &HFF Then
+                    Return Encoding.BigEndianUnicode.GetString(text, 2, text.Length - 2)
+                End If
+                Return Encoding.GetEncoding(1252).GetString(text)
+            End Get
+        End Property
+
+    End Class
+
+    ''' <summary>
     ''' A shading of an imported page.
     ''' </summary>
     Friend Class PDFShading

@@ -126,6 +126,94 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 
 #End Region
 
+#Region " Categories under the names imported content uses "
+
+        Friend ReadOnly Property Fonts() As ArrayList
+            Get
+                Return m_fonts
+            End Get
+        End Property
+
+        Friend ReadOnly Property XObjects() As ArrayList
+            Get
+                Return m_xObjects
+            End Get
+        End Property
+
+        Friend ReadOnly Property ExtGStates() As ArrayList
+            Get
+                Return m_graphicsStates
+            End Get
+        End Property
+
+        Friend ReadOnly Property ColorSpaces() As ArrayList
+            Get
+                Return m_colorSpaces
+            End Get
+        End Property
+
+        Friend ReadOnly Property Patterns() As ArrayList
+            Get
+                Return m_patterns
+            End Get
+        End Property
+
+        Friend ReadOnly Property Shadings() As ArrayList
+            Get
+                Return m_shadings
+            End Get
+        End Property
+
+        Friend ReadOnly Property Properties() As ArrayList
+            Get
+                Return m_properties
+            End Get
+        End Property
+
+#End Region
+
+#Region " Stream-order write "
+
+        Private m_document As PDFDocument
+
+        ''' <summary>
+        ''' The document the resource objects are written for; Nothing once the write is done.
+        ''' </summary>
+        Friend Sub SetDocument(ByVal document As PDFDocument)
+            m_document = document
+        End Sub
+
+        ''' <summary>
+        ''' Writes the objects of every category in the stream-order write, numbering from
+        ''' objectID on.
+        ''' </summary>
+        Friend Sub PreparePDF(ByVal stream As System.IO.Stream, ByRef objectID As Integer)
+            For Each reference As PDFImportedReference In Me.AllReferences()
+                reference.ReferedObject.pdf4net_symbol00006(m_document)
+                reference.ReferedObject.pdf4net_symbol00003(stream, objectID)
+                reference.ReferedObject.pdf4net_symbol00006(CType(Nothing, PDFDocument))
+            Next
+        End Sub
+
+        ''' <summary>
+        ''' The cross-reference entries of what PreparePDF wrote, in the same order.
+        ''' </summary>
+        Friend Sub WritePDF(ByVal stream As System.IO.Stream)
+            For Each reference As PDFImportedReference In Me.AllReferences()
+                reference.ReferedObject.pdf4net_symbol00004(stream)
+            Next
+        End Sub
+
+        Private Function AllReferences() As ArrayList
+            Dim result As New ArrayList()
+            For Each category As ArrayList In New ArrayList() {m_fonts, m_xObjects, m_graphicsStates, m_colorSpaces, m_patterns, m_shadings, m_properties}
+                If category IsNot Nothing Then result.AddRange(category)
+            Next
+            Return result
+        End Function
+
+#End Region
+
 #Region " Images "
 
         ''' <summary>

@@ -298,6 +298,40 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
             Next
         End Sub
 
+        ''' <summary>
+        ''' The stream-order write: the object takes the next number, the objects it refers to
+        ''' are written (and numbered) after it, then it is written itself at the present place.
+        ''' </summary>
+        Friend Overrides Sub saveToStream(ByVal stream As Stream, ByRef objectID As Int32)
+            If Me.isObjectSaved AndAlso Me.lastSaveObjectStream Is stream Then Exit Sub
+            Me.isObjectSaved = True
+            Me.lastSaveObjectStream = stream
+            Me.objectID = objectID
+            objectID += 1
+            For Each child As PDFImportedObject In Me.Children
+                child.pdf4net_symbol00006(Me.document)
+                child.pdf4net_symbol00003(stream, objectID)
+                child.pdf4net_symbol00006(CType(Nothing, PDFDocument))
+            Next
+            Me.StreamOffset = CInt(stream.Position)
+            Dim securityManager As PDFSecurityManager = Nothing
+            If Me.document IsNot Nothing Then securityManager = Me.document.SecurityManager
+            Dim data As Byte() = GetObjectBytes(securityManager)
+            stream.Write(data, 0, data.Length)
+        End Sub
+
+        ''' <summary>
+        ''' The cross-reference entries of the stream-order write, in the order of its numbers:
+        ''' this object's, then those of the objects it refers to.
+        ''' </summary>
+        Friend Overrides Sub saveToXrefStream(ByVal stream As Stream)
+            If Me.isXrefSaved AndAlso Me.lastSaveXrefStream Is stream Then Exit Sub
+            MyBase.saveToXrefStream(stream)
+            For Each child As PDFImportedObject In Me.Children
+                child.pdf4net_symbol00004(stream)
+            Next
+        End Sub
+
         Private ReadOnly Property Children() As List(Of PDFImportedObject)
             Get
                 Dim result As New List(Of PDFImportedObject)(m_children.Values)
@@ -500,7 +534,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
     ''' A content stream of an imported page as stored in the source file, with its dictionary.
     ''' </summary>
     Friend Class PDFImportedContentStream
-        Inherits PDFImportedStream
+        Inherits PDFStreamEx
 
         Private m_infoDict As PDFDictionary
 
