@@ -131,6 +131,16 @@ Namespace GARSALIX.Components.PDF4NET
 			Return objectID
 		End Function
 
+		Friend ReadOnly Property PDFObjectID() As Long
+			Get
+				Return objectID
+			End Get
+		End Property
+
+		Friend Function GetObjID() As Long
+			Return objectID
+		End Function
+
 		''' <summary>
 		''' The object number that keys the encryption of this object's strings and streams.
 		''' </summary>

@@ -1973,24 +1973,11 @@ Namespace GARSALIX.Components.PDF4NET
             End Get
         End Property
 
-        ''' <summary>
-        ''' The page's object number.
-        ''' </summary>
-        Friend ReadOnly Property PDFObjectID() As Long
-            Get
-                Return objectID
-            End Get
-        End Property
-
         Friend ReadOnly Property ObjectIdentifier() As Long
             Get
                 Return objectID
             End Get
         End Property
-
-        Friend Function GetObjID() As Long
-            Return objectID
-        End Function
 
         ''' <summary>
         ''' A vertical length in the page's logical unit, in PDF points.
