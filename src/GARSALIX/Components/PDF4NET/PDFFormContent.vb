@@ -46,3 +46,47 @@ Namespace GARSALIX.Components.PDF4NET
     End Class
 
 End Namespace
+
+Namespace GARSALIX.Components.PDF4NET
+
+    ''' <summary>
+    ''' An annotation that imported content shares with the pages it is drawn on; it is written
+    ''' as the imported object it is.
+    ''' </summary>
+    Friend Class PDFSharedAnnotation
+        Inherits PDFImportedObject
+    End Class
+
+    ''' <summary>
+    ''' An XObject that imported content shares with the pages it is drawn on.
+    ''' </summary>
+    Friend Class PDFSharedXObject
+        Inherits PDFImportedObject
+    End Class
+
+    ''' <summary>
+    ''' A form XObject that imported content shares with the pages it is drawn on.
+    ''' </summary>
+    Friend Class PDFSharedFormObject
+        Inherits PDFImportedObject
+    End Class
+
+    ''' <summary>
+    ''' A block of content (a form XObject) the page names in its /XObject resources by Name.
+    ''' </summary>
+    Friend Class PDFBlockData
+        Inherits PDFImportedObject
+
+        Private m_Name As String = ""
+
+        Friend Property Name() As String
+            Get
+                Return m_Name
+            End Get
+            Set(ByVal value As String)
+                m_Name = value
+            End Set
+        End Property
+    End Class
+
+End Namespace

@@ -12,6 +12,7 @@ Imports GARSALIX.Components.PDF4NET.Layers
 Imports GARSALIX.Components.PDF4NET.Annotations
 Imports GARSALIX.Components.PDF4NET.Graphics.Shapes
 Imports GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
+Imports PDFImportedShading = pdf4net_symbol00009.PDFImportedShading
 
 #End Region 'Imports
 
