@@ -818,8 +818,8 @@ Namespace GARSALIX.Components.PDF4NET
 
                 If page.pdf4net_symbol000011() IsNot Nothing Then
                     For j As Integer = 0 To page.pdf4net_symbol000011().Count - 1
-                        If TypeOf page.pdf4net_symbol000011()(j) Is pdf4net_symbol00010.PDFImportedAnnotation Then
-                            Dim better As pdf4net_symbol00010.PDFImportedAnnotation = CType(page.pdf4net_symbol000011().Item(j), pdf4net_symbol00010.PDFImportedAnnotation)
+                        If TypeOf page.pdf4net_symbol000011()(j) Is PDFImportedAnnotation Then
+                            Dim better As PDFImportedAnnotation = CType(page.pdf4net_symbol000011().Item(j), PDFImportedAnnotation)
                             If better.pdf4net_symbol00001() IsNot Nothing Then
                                 Dim clouserObject3 As Long = CType(better, PDFBaseObject).pdf4net_symbol00001()
                                 ' The offset is the digit count of this object's own number plus
