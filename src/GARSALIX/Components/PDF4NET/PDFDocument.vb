@@ -344,6 +344,13 @@ Namespace GARSALIX.Components.PDF4NET
                 Throw New ArgumentException("The page is already in the document.", "page")
             End If
             page.ParentDocument = Me
+            ' Fields added to the page before it joined a document move to the document's form.
+            Dim pageRoots As ArrayList = page.Fields.RootFields
+            For Each field As PDFField In pageRoots
+                field.Document = Me
+                PDFFields.MergeFields(m_Form.Fields.RootFields, Nothing, field)
+            Next
+            pageRoots.Clear()
             m_PageTree.AddPage(index, page)
             ' A page holds three objects of its own: the page, its resources and its content.
             m_ObjectCounter += 3
