@@ -134,6 +134,24 @@ Namespace GARSALIX.Components.PDF4NET
             End Get
         End Property
 
+        ''' <summary>
+        ''' Gets the files attached to the document (written in the names dictionary).
+        ''' </summary>
+        Public ReadOnly Property Attachments() As PDFDocumentAttachmentCollection
+            Get
+                Return m_NamesDictionary.Attachments
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' Gets the document-level JavaScript blocks (written in the names dictionary).
+        ''' </summary>
+        Public ReadOnly Property JavaScript() As PDFJavaScriptCollection
+            Get
+                Return m_NamesDictionary.JavaScript
+            End Get
+        End Property
+
         Public ReadOnly Property PageLabels() As PageNumberingRangeCollection
             Get
                 Return m_PageLabels
@@ -803,6 +821,12 @@ Namespace GARSALIX.Components.PDF4NET
             Dim pageModes() As String = {"UseNone", "UseOutlines", "UseThumbs", "FullScreen", "UseOC", "UseAttachments"}
             If m_ViewerPreferences.DisplayMode <> DisplayMode.DisplayNone Then
                 sb.AppendFormat("/PageMode /{0}" & vbLf, pageModes(CInt(m_ViewerPreferences.DisplayMode)))
+            End If
+            ' Page backgrounds are optional content groups: printed ones before the bar, others after.
+            Dim backgrounds() As String = m_PageTree.Collection.egr().Split("|"c)
+            Dim groups As String = (backgrounds(0) & backgrounds(1)).Trim()
+            If groups.Length > 0 Then
+                sb.AppendFormat("/OCProperties << /OCGs [{0}] /D << /ON [{0}] /AS [<< /Event /View /OCGs [{0}] /Category [/View] >> << /Event /Print /OCGs [{0}] /Category [/Print] >> << /Event /Export /OCGs [{0}] /Category [/Export] >>] >> >>" & vbLf, groups)
             End If
             If m_PageLabels.Count > 0 Then
                 Dim styles() As String = {"/R", "/r", "/A", "/a", "/D"}
