@@ -65,7 +65,8 @@ Public Class PartBTests
         Assert.Contains("/Subject (pdfMerger)", myFile)
         Assert.Contains("/Author (contoso.example)", myFile)
         Assert.Contains("/Creator (contoso.example)", myFile)
-        Assert.Equal(5, ReadCrossReference(myFile).Count)
+        ' Catalog, page, its resources and content stream, page tree, viewer preferences, information.
+        Assert.Equal(7, ReadCrossReference(myFile).Count)
     End Sub
 
     <Fact>
