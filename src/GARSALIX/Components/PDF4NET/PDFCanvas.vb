@@ -23,7 +23,7 @@ Partial Public NotInheritable Class PDFCanvas
     Private isLayer As Boolean
 
     Private layer As PDFLayer
-    Private links As ArrayList
+    Private linkList As ArrayList
     Private _layers As PDFLayers
     Private contentLayers As ArrayList
 
@@ -38,7 +38,7 @@ Partial Public NotInheritable Class PDFCanvas
     Friend Sub New(ByVal page As PDFPage)
         Me.ownerPage = page
         Me.lub = page.LogicalUnit
-        links = New ArrayList(8)
+        linkList = New ArrayList(8)
         contentLayers = New ArrayList
         isTemplateOverlay = False
         isLayer = False
@@ -82,7 +82,7 @@ Partial Public NotInheritable Class PDFCanvas
 
     Friend ReadOnly Property LinkAnnotations() As ArrayList
         Get
-            Return links
+            Return linkList
         End Get
     End Property
 
@@ -378,8 +378,8 @@ Partial Public NotInheritable Class PDFCanvas
     ''' </summary>
     Friend Function LinkAnnotationsStr() As String
         Dim sb As New StringBuilder
-        For n1 As Integer = 0 To links.Count - 1
-            Dim pDFAnnotation As PDFLink = TryCast(links(n1), PDFLink)
+        For n1 As Integer = 0 To linkList.Count - 1
+            Dim pDFAnnotation As PDFLink = TryCast(linkList(n1), PDFLink)
             sb.AppendFormat("{0} 0 R ", pDFAnnotation.ObjectID)
         Next n1
         Return sb.ToString
@@ -433,7 +433,7 @@ Partial Public NotInheritable Class PDFCanvas
                 ' is, so it is never encoded twice.
                 If pdfStream.Filter.Length = 0 AndAlso pdfStream.contents IsNot Nothing AndAlso _
                 pdfStream.contents.Length > 16 AndAlso document.UseCompression Then
-                    pdfStream.contents = PDFSecurityHelper.CompressionContents(pdfStream.contents, Nothing, CInt(pdfStream.ObjectID))
+                    pdfStream.contents = PDFDocument.Compress(pdfStream.contents)
                     pdfStream.Filter = "/FlateDecode"
                 End If
                 pdfStream.SaveObject(document, stream)
@@ -448,7 +448,7 @@ Partial Public NotInheritable Class PDFCanvas
             If pdfStream.Marker.Length > 0 Then
                 If pdfStream.Filter.Length = 0 AndAlso pdfStream.contents IsNot Nothing AndAlso _
                       pdfStream.contents.Length > 16 AndAlso document.UseCompression Then
-                    pdfStream.contents = PDFSecurityHelper.CompressionContents(pdfStream.contents, Nothing, CInt(pdfStream.ObjectID))
+                    pdfStream.contents = PDFDocument.Compress(pdfStream.contents)
                     pdfStream.Filter = "/FlateDecode"
                 End If
                 pdfStream.SaveObject(document, stream)
@@ -586,7 +586,7 @@ Partial Public NotInheritable Class PDFCanvas
                     form.DisplayWidth = loc.Width
                     form.DisplayHeight = loc.Height
 
-                    form.Canvas = Me
+                    form.attachCanvas(Me)
                     form.SaveObject(Nothing, streamContents)
                     WriteObjectToStream(streamContents, " Q " & ControlChars.Lf)
                 End If
@@ -799,7 +799,7 @@ Partial Public NotInheritable Class PDFCanvas
                     form.DisplayWidth = loc.Width
                     form.DisplayHeight = loc.Height
 
-                    form.Canvas = Me
+                    form.attachCanvas(Me)
                     form.SaveObject(streamContents, gen)
                     writeStringToStream(streamContents, " Q " & ControlChars.Lf)
                 End If
@@ -903,8 +903,8 @@ Partial Public NotInheritable Class PDFCanvas
     End Sub
 
     Friend Sub SaveLinkAnnotations(ByVal outputStream As Stream, ByRef gen As Integer)
-        For n1 As Integer = 0 To links.Count - 1
-            Dim pdfLink As PDFLink = CType(links(n1), PDFLink)
+        For n1 As Integer = 0 To linkList.Count - 1
+            Dim pdfLink As PDFLink = CType(linkList(n1), PDFLink)
             pdfLink.SaveAnnotation(outputStream, gen)
         Next n1
     End Sub
@@ -941,7 +941,7 @@ Partial Public NotInheritable Class PDFCanvas
         ' Each link takes two object numbers, matching the Capacity increase of 2 in SaveGraphics.
         ' Starting at 40 with three links, this writes "40 0 R 42 0 R 44 0 R " and leaves
         ' nextObjectID at 46.
-        Do While n1 < links.Count
+        Do While n1 < linkList.Count
             ' write link reference
             sb.AppendFormat("{0} 0 R ", nextObjectID)
             ' increase offset
@@ -999,8 +999,8 @@ Partial Public NotInheritable Class PDFCanvas
     End Sub
 
     Friend Sub InsertLinkAnnotationsToXrefTable(ByVal stream As Stream)
-        For n1 As Integer = 0 To links.Count - 1
-            Dim pdfLink As PDFLink = CType(links(n1), PDFLink)
+        For n1 As Integer = 0 To linkList.Count - 1
+            Dim pdfLink As PDFLink = CType(linkList(n1), PDFLink)
             pdfLink.InsertObjectToXrefTable(stream)
         Next n1
     End Sub
@@ -1037,7 +1037,7 @@ Partial Public NotInheritable Class PDFCanvas
         If Not TypeOf graphic Is PDFLink Then
             graphics.Add(graphic)
         Else
-            links.Add(graphic)
+            linkList.Add(graphic)
             Dim doc As PDFDocument = Page.Document
             ' Reserves the two object numbers per link that LinkAnnotationsStr counts on.
             doc.Capacity = doc.Capacity + 2

@@ -14,7 +14,7 @@ Namespace GARSALIX.Components.PDF4NET
     ''' priority: a .dcx file name, then CCITT, raw, JPEG and JPEG 2000 bytes, then a GDI+ bitmap
     ''' from file, stream or Image.
     ''' </summary>
-    Friend Class PDFImage
+    Friend Class PDFImageData
         Inherits PDFObject
 
         Private m_interpolate As Boolean

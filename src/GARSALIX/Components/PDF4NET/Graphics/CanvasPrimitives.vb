@@ -341,3 +341,37 @@ Namespace GARSALIX.Components.PDF4NET
     End Class
 
 End Namespace
+
+Namespace GARSALIX.Components.PDF4NET
+    ''' <summary>
+    ''' Reads the numbers of PDF text such as "1 0 0 1 20.5 -3 cm" or "[0 0 612 792]".
+    ''' </summary>
+    Friend NotInheritable Class Numeric
+
+        Private Sub New()
+        End Sub
+
+        ''' <summary>
+        ''' The numbers in the ASCII text, in order; anything that is not a number separates them.
+        ''' </summary>
+        Friend Shared Function ParseNumericArray(ByVal data As Byte()) As Single()
+            Dim result As New List(Of Single)
+            Dim token As New StringBuilder
+            For i As Integer = 0 To data.Length
+                Dim c As Char = If(i < data.Length, ChrW(data(i)), " "c)
+                If Char.IsDigit(c) OrElse c = "."c OrElse ((c = "-"c OrElse c = "+"c) AndAlso token.Length = 0) Then
+                    token.Append(c)
+                Else
+                    If token.Length > 0 Then
+                        Dim value As Single
+                        If Single.TryParse(token.ToString(), NumberStyles.Float, CultureInfo.InvariantCulture, value) Then result.Add(value)
+                        token.Length = 0
+                    End If
+                    If c = "-"c OrElse c = "+"c Then token.Append(c)
+                End If
+            Next
+            Return result.ToArray()
+        End Function
+
+    End Class
+End Namespace

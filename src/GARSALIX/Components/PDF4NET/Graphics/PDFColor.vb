@@ -146,7 +146,7 @@ Public Class PDFColor
 		Dim color As New PDFColor
 		' One number sets gray, three set RGB as 0–1 fractions, and four set CMYK. Any other count
 		' leaves the default black.
-		Dim values() As Single = PDFParser.GetNumbers(System.Text.Encoding.ASCII.GetBytes(components))
+		Dim values() As Single = Numeric.ParseNumericArray(System.Text.Encoding.ASCII.GetBytes(components))
 		If values.Length = 1 Then
 			color.Gray = values(0)
 		End If

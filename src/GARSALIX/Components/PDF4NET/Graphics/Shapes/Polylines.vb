@@ -97,7 +97,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
         ''' <param name="stream">The stream, where the operations will be written.</param>
         ''' <remarks>The start and end offset are known only when the canvas is reeady to insert it 
         ''' to the stream.</remarks>
-        Friend Overrides Sub pdf4net_symbol00003(ByVal stream As IO.Stream, ByRef contentsEndOffset As Integer)
+        Friend Overrides Sub pdf4net_symbol00003(ByVal stream As System.IO.Stream, ByRef contentsEndOffset As Integer)
             ' Without a pen nothing is written at all, not even the base output, because the path
             ' is only ever stroked.
             If Pen Is Nothing Then Exit Sub
@@ -258,7 +258,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
         ''' <param name="stream">The stream, where the operations will be written.</param>
         ''' <remarks>The start and end offset are known only when the canvas is reeady to insert it
         ''' into the stream.</remarks>
-        Friend Overrides Sub pdf4net_symbol00003(ByVal stream As IO.Stream, ByRef contentsEndOffset As Integer)
+        Friend Overrides Sub pdf4net_symbol00003(ByVal stream As System.IO.Stream, ByRef contentsEndOffset As Integer)
             Dim fillString As String
             ' An empty suffix keeps f and B on the nonzero rule, while "*" turns them into f* and
             ' B* (even-odd). S has no fill rule, so stroke-only output ignores the suffix.
@@ -423,7 +423,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
         ''' <param name="stream">The stream, where the operations will be written.</param>
         ''' <remarks>The start and end offset are known only when the canvas is reeady to insert it 
         ''' to the stream.</remarks>
-        Friend Overrides Sub pdf4net_symbol00003(ByVal stream As IO.Stream, ByRef contentsEndOffset As Integer)
+        Friend Overrides Sub pdf4net_symbol00003(ByVal stream As System.IO.Stream, ByRef contentsEndOffset As Integer)
             Dim fillString As String
             ' Same suffix rule as PDFPolygon: "*" selects f* or B*.
             If Me.fmode = FillMode.NonZeroWinding Then

@@ -186,7 +186,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
         ''' <param name="stream">The stream, where the operations will be written.</param>
         ''' <remarks>The start and end offset are known only when the canvas is reeady to insert it 
         ''' to the stream.</remarks>
-        Friend Overrides Sub pdf4net_symbol00003(ByVal stream As IO.Stream, ByRef contentsEndOffset As Integer)
+        Friend Overrides Sub pdf4net_symbol00003(ByVal stream As System.IO.Stream, ByRef contentsEndOffset As Integer)
             ' The base always receives 0. The caller's value is only read: -1 means stop once the
             ' base has written its part. PDFRoundRectangle uses this to reuse this override
             ' without also getting a square-cornered rectangle.
@@ -377,7 +377,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 
 #Region "Methods"
 
-        Friend Overrides Sub pdf4net_symbol00003(ByVal stream As IO.Stream, ByRef contentsEndOffset As Integer)
+        Friend Overrides Sub pdf4net_symbol00003(ByVal stream As System.IO.Stream, ByRef contentsEndOffset As Integer)
             ' Returning before the base call means a rounded rectangle with neither pen nor brush
             ' writes nothing, unlike PDFRectangle.
             If Me.Pen Is Nothing AndAlso Me.Brush Is Nothing Then Exit Sub
@@ -593,7 +593,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
         ''' The area is recomputed first, so changes to Text, Font, X, Y or TextAlign since
         ''' construction are reflected in what the base writes.
         ''' </summary>
-        Friend Overrides Sub RenderLinkObject(ByVal stream As IO.Stream, ByRef contentsEndOffset As Integer)
+        Friend Overrides Sub RenderLinkObject(ByVal stream As System.IO.Stream, ByRef contentsEndOffset As Integer)
             Me.pdf4net_symbol00007()
             MyBase.RenderLinkObject(stream, contentsEndOffset)
         End Sub
@@ -787,7 +787,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
         ''' <param name="stream">The stream, where the operations will be written.</param>
         ''' <remarks>The start and end offset are known only when the canvas is reeady to insert it 
         ''' to the stream.</remarks>
-        Friend Overrides Sub RenderLinkObject(ByVal stream As IO.Stream, ByRef contentsEndOffset As Integer)
+        Friend Overrides Sub RenderLinkObject(ByVal stream As System.IO.Stream, ByRef contentsEndOffset As Integer)
             ' The area is recomputed from the current text before the base writes.
             Me.pdf4net_symbol00007()
             MyBase.RenderLinkObject(stream, contentsEndOffset)

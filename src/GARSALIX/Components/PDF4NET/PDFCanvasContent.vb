@@ -1,0 +1,282 @@
+Imports System.IO
+Imports System.Text
+Imports System.Globalization
+
+Imports GARSALIX.Components.PDF4NET.Graphics
+Imports GARSALIX.Components.PDF4NET.Graphics.Shapes
+
+Namespace GARSALIX.Components.PDF4NET
+    ''' <summary>
+    ''' What the page reads off its canvas when it is saved: the resources the graphics use, the
+    ''' content streams and the link annotations.
+    ''' </summary>
+    Partial Public NotInheritable Class PDFCanvas
+
+        Private m_drawingStartIndex As Integer
+
+#Region "Resources"
+
+        ''' <summary>
+        ''' The font resources used, by resource name.
+        ''' </summary>
+        Friend ReadOnly Property Fonts() As Hashtable
+            Get
+                Return usedFonts
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' The image XObjects drawn.
+        ''' </summary>
+        Friend ReadOnly Property Images() As ArrayList
+            Get
+                Return images
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' The custom brushes whose patterns fill graphics.
+        ''' </summary>
+        Friend ReadOnly Property Patterns() As ArrayList
+            Get
+                Return patterns
+            End Get
+        End Property
+
+        Friend ReadOnly Property GraphicStates() As ArrayList
+            Get
+                Return graphicStates
+            End Get
+        End Property
+
+        Friend ReadOnly Property ColorSpaces() As ArrayList
+            Get
+                Return colorSpaces
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' The link annotations drawn, written as annotations of the page.
+        ''' </summary>
+        Friend ReadOnly Property Links() As ArrayList
+            Get
+                Return linkList
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' The imported content drawn on the canvas, whose shared resources the page writes.
+        ''' </summary>
+        Friend ReadOnly Property FormContents() As ArrayList
+            Get
+                Dim result As New ArrayList(contentLayers.Count)
+                For Each layer As PDFImportedContentLayer In contentLayers
+                    result.Add(New PDFFormContent(layer.Layer))
+                Next
+                Return result
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' The graphics in drawing order.
+        ''' </summary>
+        Friend ReadOnly Property Operations() As ArrayList
+            Get
+                Return graphics
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' Index in Operations of the first graphic of the drawing being added (the page number).
+        ''' </summary>
+        Friend Property DrawingStartIndex() As Integer
+            Get
+                Return m_drawingStartIndex
+            End Get
+            Set(ByVal value As Integer)
+                m_drawingStartIndex = value
+            End Set
+        End Property
+
+        Friend ReadOnly Property ImagesCount() As Integer
+            Get
+                Return images.Count
+            End Get
+        End Property
+
+        Friend ReadOnly Property FormsCount() As Integer
+            Get
+                Return FormXObjects().Count
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' The forms drawn on the canvas, each once.
+        ''' </summary>
+        Private Function FormXObjects() As ArrayList
+            Dim result As New ArrayList
+            For Each gr As Object In graphics
+                Dim form As PDFFormXObject = TryCast(gr, PDFFormXObject)
+                If form IsNot Nothing AndAlso result.IndexOf(form.XObject) = -1 Then result.Add(form.XObject)
+            Next
+            Return result
+        End Function
+
+        ''' <summary>
+        ''' "/Image_name n 0 R" for each image XObject.
+        ''' </summary>
+        Friend Function GetImageReferences() As String
+            Dim sb As New StringBuilder
+            For Each image As PDFImageData In images
+                sb.AppendFormat(CultureInfo.InvariantCulture, "/Image_{0} {1} 0 R" & vbLf, image.Name, image.ObjectNumber)
+            Next
+            Return sb.ToString()
+        End Function
+
+        Friend Function GetFormReferences() As String
+            Dim sb As New StringBuilder
+            For Each form As PDFFormXObject In FormXObjects()
+                sb.AppendFormat(CultureInfo.InvariantCulture, "/{0} {1} 0 R" & vbLf, form.ResourceName, form.ObjectNumber)
+            Next
+            Return sb.ToString()
+        End Function
+
+        Friend Function GetFontReferences() As String
+            Dim sb As New StringBuilder
+            For Each entry As DictionaryEntry In usedFonts
+                Dim font As PDFFontResource = TryCast(entry.Value, PDFFontResource)
+                If font IsNot Nothing Then sb.AppendFormat(CultureInfo.InvariantCulture, "/{0} {1} 0 R" & vbLf, font.Name, font.ObjectNumber)
+            Next
+            Return sb.ToString()
+        End Function
+
+        Friend Function GetPatternReferences() As String
+            Dim sb As New StringBuilder
+            For Each brush As PDFCustomBrush In patterns
+                sb.AppendFormat(CultureInfo.InvariantCulture, "/{0} {1} 0 R" & vbLf, brush.Pattern.Name, brush.Pattern.ObjectNumber)
+            Next
+            Return sb.ToString()
+        End Function
+
+        Friend Function GetGraphicStateReferences() As String
+            Dim sb As New StringBuilder
+            For Each gs As PDFGraphicState In graphicStates
+                sb.AppendFormat(CultureInfo.InvariantCulture, "/{0} {1} 0 R" & vbLf, gs.Name, gs.ObjectNumber)
+            Next
+            Return sb.ToString()
+        End Function
+
+        ''' <summary>
+        ''' An imported separation refers to the object number of its imported colour space.
+        ''' </summary>
+        Friend Function GetColorSpaceReferences() As String
+            Dim sb As New StringBuilder
+            For Each cs As Graphics.ColorSpaces.PDFColorSpace In colorSpaces
+                Dim imported As Graphics.ColorSpaces.PDFImportedSeparationColorSpace = TryCast(cs, Graphics.ColorSpaces.PDFImportedSeparationColorSpace)
+                If imported IsNot Nothing Then
+                    sb.AppendFormat(CultureInfo.InvariantCulture, "/{0} {1} 0 R" & vbLf, cs.UniqueID, imported.ImportedObject.ObjectNumber)
+                Else
+                    sb.AppendFormat(CultureInfo.InvariantCulture, "/{0} {1} 0 R" & vbLf, cs.UniqueID, cs.ObjectNumber)
+                End If
+            Next
+            Return sb.ToString()
+        End Function
+
+        ''' <summary>
+        ''' The optional content groups of the layers, for the /Properties resources.
+        ''' </summary>
+        Friend Function GetPropertiesReferences() As String
+            Return BuildLayerResources().ToString()
+        End Function
+
+        ''' <summary>
+        ''' The resource dictionaries of the imported content, for the page to merge.
+        ''' </summary>
+        Friend Function GetResources() As String
+            Return BuildPageResourcesStr()
+        End Function
+
+        Friend Function GetLinkReferences() As String
+            Return LinkAnnotationsStr()
+        End Function
+
+#End Region
+
+#Region "Content streams"
+
+        ''' <summary>
+        ''' Builds the content streams from the graphics; a layer with child layers adds the
+        ''' stream that closes its marked content.
+        ''' </summary>
+        Friend Sub CreateContentStreams()
+            CreateContentStream()
+            If LayerCanvas Then CreateEndCanvasStream()
+        End Sub
+
+        Friend Sub SaveContentStreams(ByVal doc As PDFDocument, ByVal stream As Stream)
+            SaveStreams(doc, stream)
+        End Sub
+
+        ''' <summary>
+        ''' "n 0 R " for each content stream, the closing streams last.
+        ''' </summary>
+        Friend Function GetContentStreamReferences() As String
+            Return BuildContentsStr()
+        End Function
+
+        Friend Sub AssignIDToContentStreams(ByVal saveSessionID As Integer, ByRef pdfObjectID As Long, ByVal assignMode As Integer)
+            AssignStreamID(saveSessionID, pdfObjectID, assignMode)
+        End Sub
+
+        Friend Sub AssignContentStreamsToFirstPage(ByVal firstPageID As Integer)
+            AssignStreamToFirstPage(firstPageID)
+        End Sub
+
+        ''' <summary>
+        ''' Writes the content as stream objects numbered from objID (the stream-order save).
+        ''' </summary>
+        Friend Sub SaveContent(ByVal stream As Stream, ByRef objID As Integer)
+            SaveCanvas(stream, objID)
+        End Sub
+
+        Friend Sub SaveContentXRef(ByVal stream As Stream)
+            InsertContentsStreamToXrefTable(stream)
+            InsertContentsEndStreamToXrefTable(stream)
+        End Sub
+
+        ''' <summary>
+        ''' The references of the content streams SaveContent wrote.
+        ''' </summary>
+        Friend Function GetContentReferences() As String
+            Return ContentsStreamStr() & ContentsEndStr()
+        End Function
+
+        ''' <summary>
+        ''' References to the link annotations numbered from nextObjectID, two numbers a link.
+        ''' </summary>
+        Friend Function SaveLinkAnnotations(ByRef nextObjectID As Long) As StringBuilder
+            Return LinkAnnotationsStr(nextObjectID)
+        End Function
+
+        ''' <summary>
+        ''' Releases the graphics and resources of the canvas.
+        ''' </summary>
+        Friend Sub ReleaseResources()
+            FinalizeCanvas()
+        End Sub
+
+#End Region
+
+#Region "Registration"
+
+        ''' <summary>
+        ''' Graphics drawn through the drawing methods are registered as page graphics.
+        ''' </summary>
+        Friend Overrides Sub AddDictionarySources(ByVal graphic As PDFGraphic)
+            SaveGraphics(graphic)
+        End Sub
+
+#End Region
+
+    End Class
+End Namespace
