@@ -81,7 +81,7 @@ Friend Class pdf4net_symbol00004
         End Set
     End Property
 
-    Friend Overrides Sub pdf4net_symbol00003(ByVal pdfStream As IO.Stream, _
+    Friend Overrides Sub pdf4net_symbol00003(ByVal pdfStream As System.IO.Stream, _
                             ByRef counter As Integer)
         ' Returns early only when this object was already written to this same stream. A different
         ' stream gets a fresh copy.

@@ -73,7 +73,7 @@ Class pdf4net_symbol000011
 
     End Sub
 
-    Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As IO.Stream)
+    Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As System.IO.Stream)
         
         ' Writes at most once per save session.
         If (IsSaved(doc.SaveSessionID)) Then

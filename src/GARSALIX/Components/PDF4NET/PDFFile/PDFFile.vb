@@ -481,6 +481,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
             Dim tabs As Byte() = ResolveValue(node("/Tabs"))
             If tabs IsNot Nothing Then page.PageTabs = Encoding.ASCII.GetString(tabs).Trim()
 
+            page.pageGroup = ImportValue(node("/Group"), GetType(PDFImportedStream))
             ImportContents(page, node)
             page.IndirectResourcesObjects = ImportResources(PageValue(node, inherited, "/Resources"))
             ImportAnnotations(page, node)

@@ -231,6 +231,14 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 			Me.saveToXrefStream(stream)
 		End Sub
 
+		Friend Overridable Sub Save(ByVal stream As System.IO.Stream, ByRef objectID As Int32)
+			Me.saveToStream(stream, objectID)
+		End Sub
+
+		Friend Overridable Sub init(ByVal stream As System.IO.Stream, ByRef objectID As Int32)
+			Me.saveToStream(stream, objectID)
+		End Sub
+
 		Friend Overridable Sub PreparePDF(ByVal stream As System.IO.Stream, ByRef objectID As Int32)
 			Me.saveToStream(stream, objectID)
 		End Sub
@@ -262,8 +270,11 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 			Me.document = value
 		End Sub
 
-		Friend Function pdf4net_symbol00006() As PDFDocument
-			Return Me.document
+		''' <summary>
+		''' Where the object was written in the stream-order write.
+		''' </summary>
+		Friend Function pdf4net_symbol00006() As Long
+			Return Me.StreamOffset
 		End Function
 
 		''' <summary>

@@ -6,6 +6,11 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
     ''' </summary>
     Partial Public Class PDFImportedPage
 
+        ''' <summary>
+        ''' The copied /Group of the source page (its transparency group), written with the page.
+        ''' </summary>
+        Friend pageGroup As PDFImportedStream
+
         Private m_pageContents As ArrayList
         Private m_pageID As Integer
         Private m_indexInPdfFile As Integer

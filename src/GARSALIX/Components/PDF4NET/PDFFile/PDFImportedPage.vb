@@ -1508,6 +1508,9 @@ Public Class PDFImportedPage
     ''' AssignIDToResourceObjects and SaveObjects.
     ''' </summary>
     Friend Overrides Sub AssignResourcesToFirstPage(ByVal firstPageID As Integer)
+        If Not pageGroup Is Nothing Then
+            pageGroup.AssignObjectToFirstPage(firstPageID)
+        End If
 
         If Not Me.m_rawResources Is Nothing Then
 
@@ -1689,6 +1692,9 @@ Public Class PDFImportedPage
     ''' written there. pdfObjectID is ByRef and advances as numbers are taken.
     ''' </summary>
     Friend Overrides Sub AssignIDToResourceObjects(ByVal saveSessionID As Integer, ByRef pdfObjectID As Long, ByVal assignMode As Integer, ByVal objectMode As PDFSaveMode)
+        If Not pageGroup Is Nothing AndAlso pageGroup.MatchesSaveMode(objectMode) Then
+            pageGroup.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
+        End If
 
         If Not Me.m_rawResources Is Nothing Then
 
@@ -1916,6 +1922,9 @@ Public Class PDFImportedPage
   ''' and finally the base page.
   ''' </summary>
   Friend Overrides Sub SaveObjects(ByVal doc As PDFDocument, ByVal pdfStream As Stream, ByVal saveID As PDFSaveMode)
+    If Not pageGroup Is Nothing AndAlso pageGroup.MatchesSaveMode(saveID) Then
+      pageGroup.SaveObject(doc, pdfStream)
+    End If
 
     If Not Me.m_rawResources Is Nothing Then
 

@@ -112,15 +112,15 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 			If _Resources.ColorSpaces IsNot Nothing AndAlso _Resources.ColorSpaces.Count > 0 Then
 				For i As Integer = 0 To _Resources.ColorSpaces.Count - 1
 					Dim nameObject As GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject
-					Dim imported As GARSALIX.Components.PDF4NET.PDFTypes.PDFImportedObject
-					Dim obj As GARSALIX.Components.PDF4NET.PDFTypes.PDFBaseObject
+					Dim imported As PDFImportedColorSpace
+					Dim obj As Byte()
 					Dim separationColorSpace As GARSALIX.Components.PDF4NET.Graphics.ColorSpaces.PDFImportedSeparationColorSpace
 					nameObject = CType(_Resources.ColorSpaces(i), GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject)
-					imported = CType(nameObject.ImportedObject, PDFImportedObject)
-					obj = imported.BaseObject
-					If CType(obj, PDFArray)(0).ObjString = "/Separation" Then
-						separationColorSpace = New Graphics.ColorSpaces.PDFImportedSeparationColorSpace(CType(obj, PDFArray)._objects, nameObject.ObjString, CType(obj, PDFArray))
-						Me._ResourceManager.ColorSpaces.Add(separationColorSpace)
+					imported = TryCast(nameObject.ImportedObject, PDFImportedColorSpace)
+					obj = If(imported Is Nothing, Nothing, imported.GetElement(1))
+					If imported IsNot Nothing AndAlso imported.Family = "/Separation" AndAlso obj IsNot Nothing Then
+						separationColorSpace = New Graphics.ColorSpaces.PDFImportedSeparationColorSpace(System.Text.Encoding.ASCII.GetString(obj).Trim().Substring(1), nameObject.ObjString, Nothing)
+						Me._ResourceManager.ColorSpaces.AddColorSpace(separationColorSpace)
 					End If
 				Next
 			End If
