@@ -362,17 +362,17 @@ Namespace GARSALIX.Components.PDF4NET
                 If TypeOf m_pagesArray(co) Is PDFImportedPage Then
                     Dim clouserObject2 As PDFImportedPage = CType(m_pagesArray(co), PDFImportedPage)
                     Dim i As Integer = 0
-                    Do While (i < CType(clouserObject2.UnderCanvas, PDFBasicCanvas).pdf4net_symbol00002().Count)
-                        If (TypeOf CType(clouserObject2.UnderCanvas, PDFBasicCanvas).pdf4net_symbol00002().Item(i) Is PDFHatchBrush) Then
-                            brush = CType(CType(clouserObject2.UnderCanvas, PDFBasicCanvas).pdf4net_symbol00002().Item(i), PDFHatchBrush)
-                            CType(brush.pdf4net_symbol00001(), pdf4net_symbol00004.f).pdf4net_symbol00001(brush.Color)
-                            brush.pdf4net_symbol00001().pdf4net_symbol00001(clouserObject2.Document)
-                            brush.pdf4net_symbol00001().pdf4net_symbol00003(outputStream, objectId)
+                    Do While (i < CType(clouserObject2.UnderCanvas, PDFBasicCanvas).Patterns.Count)
+                        If (TypeOf CType(clouserObject2.UnderCanvas, PDFBasicCanvas).Patterns.Item(i) Is PDFHatchBrush) Then
+                            brush = CType(CType(clouserObject2.UnderCanvas, PDFBasicCanvas).Patterns.Item(i), PDFHatchBrush)
+                            CType(brush.Pattern, pdf4net_symbol00004.f).pdf4net_symbol00001(brush.Color)
+                            brush.Pattern.pdf4net_symbol00001(clouserObject2.Document)
+                            brush.Pattern.pdf4net_symbol00003(outputStream, objectId)
                         Else
-                            If (TypeOf CType(clouserObject2.UnderCanvas, PDFBasicCanvas).pdf4net_symbol00002().Item(i) Is PDFGradientBrush) Then
-                                brush2 = CType(CType(clouserObject2.UnderCanvas, PDFBasicCanvas).pdf4net_symbol00002().Item(i), PDFGradientBrush)
-                                CType(brush2, PDFCustomBrush).pdf4net_symbol00001().pdf4net_symbol00001(clouserObject2.Document)
-                                CType(brush2, PDFCustomBrush).pdf4net_symbol00001().pdf4net_symbol00003(outputStream, objectId)
+                            If (TypeOf CType(clouserObject2.UnderCanvas, PDFBasicCanvas).Patterns.Item(i) Is PDFGradientBrush) Then
+                                brush2 = CType(CType(clouserObject2.UnderCanvas, PDFBasicCanvas).Patterns.Item(i), PDFGradientBrush)
+                                CType(brush2, PDFCustomBrush).Pattern.pdf4net_symbol00001(clouserObject2.Document)
+                                CType(brush2, PDFCustomBrush).Pattern.pdf4net_symbol00003(outputStream, objectId)
                             End If
                         End If
                         i = (i + 1)
@@ -381,17 +381,17 @@ Namespace GARSALIX.Components.PDF4NET
                 End If
                 Dim page As PDFPage = CType(m_pagesArray(co), PDFPage)
                 Dim j As Integer = 0
-                Do While (j < CType(page.Canvas, PDFBasicCanvas).pdf4net_symbol00002().Count)
-                    If (TypeOf CType(page.Canvas, PDFBasicCanvas).pdf4net_symbol00002().Item(j) Is PDFHatchBrush) Then
-                        Dim brush3 As PDFHatchBrush = CType(CType(page.Canvas, PDFBasicCanvas).pdf4net_symbol00002().Item(j), PDFHatchBrush)
-                        CType(brush3.pdf4net_symbol00001(), pdf4net_symbol00004.f).pdf4net_symbol00001(brush3.Color)
-                        brush3.pdf4net_symbol00001().pdf4net_symbol00001(page.Document)
-                        brush3.pdf4net_symbol00001().pdf4net_symbol00003(outputStream, objectId)
+                Do While (j < CType(page.Canvas, PDFBasicCanvas).Patterns.Count)
+                    If (TypeOf CType(page.Canvas, PDFBasicCanvas).Patterns.Item(j) Is PDFHatchBrush) Then
+                        Dim brush3 As PDFHatchBrush = CType(CType(page.Canvas, PDFBasicCanvas).Patterns.Item(j), PDFHatchBrush)
+                        CType(brush3.Pattern, pdf4net_symbol00004.f).pdf4net_symbol00001(brush3.Color)
+                        brush3.Pattern.pdf4net_symbol00001(page.Document)
+                        brush3.Pattern.pdf4net_symbol00003(outputStream, objectId)
                     Else
-                        If (TypeOf CType(page.Canvas, PDFBasicCanvas).pdf4net_symbol00002().Item(j) Is PDFGradientBrush) Then
-                            Dim brush4 As PDFGradientBrush = CType(CType(page.Canvas, PDFBasicCanvas).pdf4net_symbol00002().Item(j), PDFGradientBrush)
-                            CType(brush4, PDFCustomBrush).pdf4net_symbol00001().pdf4net_symbol00001(page.Document)
-                            CType(brush4, PDFCustomBrush).pdf4net_symbol00001().pdf4net_symbol00003(outputStream, objectId)
+                        If (TypeOf CType(page.Canvas, PDFBasicCanvas).Patterns.Item(j) Is PDFGradientBrush) Then
+                            Dim brush4 As PDFGradientBrush = CType(CType(page.Canvas, PDFBasicCanvas).Patterns.Item(j), PDFGradientBrush)
+                            CType(brush4, PDFCustomBrush).Pattern.pdf4net_symbol00001(page.Document)
+                            CType(brush4, PDFCustomBrush).Pattern.pdf4net_symbol00003(outputStream, objectId)
                         End If
                     End If
                     j = (j + 1)
@@ -406,12 +406,12 @@ Namespace GARSALIX.Components.PDF4NET
                 If TypeOf m_pagesArray(i) Is PDFImportedPage Then
                     Dim page2 As PDFImportedPage = CType(m_pagesArray(i), PDFImportedPage)
                     Dim j As Integer = 0
-                    Do While j < CType(page2.UnderCanvas, PDFBasicCanvas).pdf4net_symbol00002().Count
+                    Do While j < CType(page2.UnderCanvas, PDFBasicCanvas).Patterns.Count
                         ' Every entry is cast to PDFCustomBrush, so an entry of any other type
                         ' throws InvalidCastException. The objectId pass handles only hatch and
                         ' gradient brushes.
-                        Dim b2 As PDFCustomBrush = CType(CType(page2.UnderCanvas, PDFBasicCanvas).pdf4net_symbol00002().Item(j), PDFCustomBrush)
-                        b2.pdf4net_symbol00001().pdf4net_symbol00004(outputStream)
+                        Dim b2 As PDFCustomBrush = CType(CType(page2.UnderCanvas, PDFBasicCanvas).Patterns.Item(j), PDFCustomBrush)
+                        b2.Pattern.pdf4net_symbol00004(outputStream)
 
                         j = j + 1
                     Loop
@@ -419,9 +419,9 @@ Namespace GARSALIX.Components.PDF4NET
                 End If
                 Dim page As PDFPage = CType(m_pagesArray(i), PDFPage)
                 Dim k As Integer = 0
-                Do While k < CType(page.Canvas, PDFBasicCanvas).pdf4net_symbol00002().Count
-                    Dim b3 As PDFCustomBrush = CType(CType(page.Canvas, PDFBasicCanvas).pdf4net_symbol00002().Item(k), PDFCustomBrush)
-                    b3.pdf4net_symbol00001().pdf4net_symbol00004(outputStream)
+                Do While k < CType(page.Canvas, PDFBasicCanvas).Patterns.Count
+                    Dim b3 As PDFCustomBrush = CType(CType(page.Canvas, PDFBasicCanvas).Patterns.Item(k), PDFCustomBrush)
+                    b3.Pattern.pdf4net_symbol00004(outputStream)
 
                     k = k + 1
                 Loop
@@ -485,11 +485,11 @@ Namespace GARSALIX.Components.PDF4NET
                 If TypeOf m_pagesArray(co) Is PDFImportedPage Then
                     Dim clouserObject2 As PDFImportedPage = CType(m_pagesArray(co), PDFImportedPage)
                     Dim i As Integer = 0
-                    Do While (i < CType(clouserObject2.UnderCanvas, PDFBasicCanvas).pdf4net_symbol00007().Count)
+                    Do While (i < CType(clouserObject2.UnderCanvas, PDFBasicCanvas).ColorSpaces.Count)
                         ' Color spaces of type PDFImportedSeparationColorSpace are skipped here
                         ' and in the stream-only overload.
-                        If Not TypeOf CType(clouserObject2.UnderCanvas, PDFBasicCanvas).pdf4net_symbol00007().Item(i) Is PDFImportedSeparationColorSpace Then
-                            Dim space As Graphics.ColorSpaces.PDFColorSpace = CType(CType(clouserObject2.UnderCanvas, PDFBasicCanvas).pdf4net_symbol00007().Item(i), Graphics.ColorSpaces.PDFColorSpace)
+                        If Not TypeOf CType(clouserObject2.UnderCanvas, PDFBasicCanvas).ColorSpaces.Item(i) Is PDFImportedSeparationColorSpace Then
+                            Dim space As Graphics.ColorSpaces.PDFColorSpace = CType(CType(clouserObject2.UnderCanvas, PDFBasicCanvas).ColorSpaces.Item(i), Graphics.ColorSpaces.PDFColorSpace)
                             ' The document is attached only while the color space is written, and
                             ' is set back to Nothing right afterwards.
                             space.pdf4net_symbol00001(m_document)
@@ -502,9 +502,9 @@ Namespace GARSALIX.Components.PDF4NET
                 End If
                 Dim clouserObject3 As PDFPage = CType(m_pagesArray(co), PDFPage)
                 Dim j As Integer = 0
-                Do While (j < CType(clouserObject3.Canvas, PDFBasicCanvas).pdf4net_symbol00007().Count)
-                    If Not TypeOf CType(clouserObject3.Canvas, PDFBasicCanvas).pdf4net_symbol00007().Item(j) Is PDFImportedSeparationColorSpace Then
-                        Dim clouserObject4 As Graphics.ColorSpaces.PDFColorSpace = CType(CType(clouserObject3.Canvas, PDFBasicCanvas).pdf4net_symbol00007().Item(j), Graphics.ColorSpaces.PDFColorSpace)
+                Do While (j < CType(clouserObject3.Canvas, PDFBasicCanvas).ColorSpaces.Count)
+                    If Not TypeOf CType(clouserObject3.Canvas, PDFBasicCanvas).ColorSpaces.Item(j) Is PDFImportedSeparationColorSpace Then
+                        Dim clouserObject4 As Graphics.ColorSpaces.PDFColorSpace = CType(CType(clouserObject3.Canvas, PDFBasicCanvas).ColorSpaces.Item(j), Graphics.ColorSpaces.PDFColorSpace)
                         clouserObject4.pdf4net_symbol00001(m_document)
                         clouserObject4.pdf4net_symbol00003(outputStream, objectId)
                         clouserObject4.pdf4net_symbol00001(CType(Nothing, PDFDocument))
@@ -521,9 +521,9 @@ Namespace GARSALIX.Components.PDF4NET
                 If TypeOf m_pagesArray(i) Is PDFImportedPage Then
                     Dim underpage As PDFImportedPage = CType(m_pagesArray(i), PDFImportedPage)
                     Dim j As Integer = 0
-                    Do While j < CType(underpage.UnderCanvas, PDFBasicCanvas).pdf4net_symbol00007().Count
-                        If Not TypeOf CType(underpage.UnderCanvas, PDFBasicCanvas).pdf4net_symbol00007().Item(j) Is PDFImportedSeparationColorSpace Then
-                            Dim space2 As Graphics.ColorSpaces.PDFColorSpace = CType(CType(underpage.UnderCanvas, PDFBasicCanvas).pdf4net_symbol00007().Item(j), Graphics.ColorSpaces.PDFColorSpace)
+                    Do While j < CType(underpage.UnderCanvas, PDFBasicCanvas).ColorSpaces.Count
+                        If Not TypeOf CType(underpage.UnderCanvas, PDFBasicCanvas).ColorSpaces.Item(j) Is PDFImportedSeparationColorSpace Then
+                            Dim space2 As Graphics.ColorSpaces.PDFColorSpace = CType(CType(underpage.UnderCanvas, PDFBasicCanvas).ColorSpaces.Item(j), Graphics.ColorSpaces.PDFColorSpace)
                             space2.pdf4net_symbol00004(outputStream)
                         End If
                         j = j + 1
@@ -532,9 +532,9 @@ Namespace GARSALIX.Components.PDF4NET
                 End If
                 Dim page As PDFPage = CType(m_pagesArray(i), PDFPage)
                 Dim k As Integer = 0
-                Do While k < CType(page.Canvas, PDFBasicCanvas).pdf4net_symbol00007().Count
-                    If Not TypeOf CType(page.Canvas, PDFBasicCanvas).pdf4net_symbol00007().Item(k) Is PDFImportedSeparationColorSpace Then
-                        Dim space3 As Graphics.ColorSpaces.PDFColorSpace = CType(CType(page.Canvas, PDFBasicCanvas).pdf4net_symbol00007().Item(k), Graphics.ColorSpaces.PDFColorSpace)
+                Do While k < CType(page.Canvas, PDFBasicCanvas).ColorSpaces.Count
+                    If Not TypeOf CType(page.Canvas, PDFBasicCanvas).ColorSpaces.Item(k) Is PDFImportedSeparationColorSpace Then
+                        Dim space3 As Graphics.ColorSpaces.PDFColorSpace = CType(CType(page.Canvas, PDFBasicCanvas).ColorSpaces.Item(k), Graphics.ColorSpaces.PDFColorSpace)
                         space3.pdf4net_symbol00004(outputStream)
                     End If
                     k = k + 1
