@@ -90,6 +90,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             Set(ByVal Value As PDFCheckBoxAppearance)
                 Dim annot As PDFWidgetAnnotation = CType(kids(Me.activeAnnotationIndex), PDFWidgetAnnotation)
                 Value.CheckFont()
+                Value.WidgetAnnotation = annot
                 annot.Appearances(2) = Value
             End Set
         End Property
@@ -105,6 +106,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             Set(ByVal Value As PDFCheckBoxAppearance)
                 Dim annot As PDFWidgetAnnotation = CType(kids(Me.activeAnnotationIndex), PDFWidgetAnnotation)
                 Value.CheckFont()
+                Value.WidgetAnnotation = annot
                 annot.Appearances(3) = Value
             End Set
         End Property
@@ -120,6 +122,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             Set(ByVal Value As PDFCheckBoxAppearance)
                 Dim annot As PDFWidgetAnnotation = CType(kids(Me.activeAnnotationIndex), PDFWidgetAnnotation)
                 Value.CheckFont()
+                Value.WidgetAnnotation = annot
                 annot.Appearances(4) = Value
             End Set
         End Property
@@ -135,6 +138,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             Set(ByVal Value As PDFCheckBoxAppearance)
                 Dim annot As PDFWidgetAnnotation = CType(kids(Me.activeAnnotationIndex), PDFWidgetAnnotation)
                 Value.CheckFont()
+                Value.WidgetAnnotation = annot
                 annot.Appearances(5) = Value
             End Set
         End Property
@@ -201,7 +205,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         ''' Only settings and actions are copied. Kids is cleared, so the clone has no widgets, and
         ''' the value and appearances are not carried over.
         ''' </summary>
-        Friend Overrides Function GetClone() As PDFField
+        Friend Overrides Function Clone() As PDFField
             Dim cloneField As New PDFCheckBoxField(name)
             cloneField.Kids.Clear()
             cloneField.Align = align
@@ -267,7 +271,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         End Function
 
         ' this method is used to provide default appearance for widget annotations
-        Friend Overrides Sub SetDefaultAppearance(ByVal fromForm As Boolean)
+        Friend Overrides Sub PrepareAppearances(ByVal fromForm As Boolean)
             For i As Integer = 0 To kids.Count - 1
                 If TypeOf kids.Item(i) Is PDFWidgetAnnotation Then
                     Dim dString As String = GetSymbolValue(style)
@@ -283,14 +287,12 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                             If f.Font.GetType() Is GetType(GARSALIX.Components.PDF4NET.Graphics.PDFFont) AndAlso CType(f.Font, GARSALIX.Components.PDF4NET.Graphics.PDFFont).FontFace = FontFace.Symbol Then
                                 f.Font = New GARSALIX.Components.PDF4NET.Graphics.PDFFont(FontFace.ZapfDingbats, f.Font.Size)
                             End If
-                            document = CType(f, PDFFieldAppearance).Widget.Document
-                            ' The form XObject takes the appearance's size before it is drawn and
-                            ' placed on the document canvas.
-                            CType(f, PDFFieldAppearance).BoxXObject.Width = f.Width
-                            CType(f, PDFFieldAppearance).BoxXObject.Height = f.Height
+                            document = CType(f, PDFFieldAppearance).WidgetAnnotation.Page.Document
+                            ' The form XObject takes the appearance's size before it is drawn.
+                            CType(f, PDFFieldAppearance).FormXObject.Width = f.Width
+                            CType(f, PDFFieldAppearance).FormXObject.Height = f.Height
                             SetAppearance(IIf(normal, dString, ""), f)
-                            CType(f, PDFFieldAppearance).Widget.Document.Canvas.DrawFormXObject(CType(f, PDFFieldAppearance).BoxXObject)
-                            CType(f, PDFFieldAppearance).Widget.Document.Canvas.CacheFont(f.Font)
+                            f.Canvas.CacheFont(f.Font)
                         End If
                     Next
                 End If
@@ -306,8 +308,8 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 
                 Dim pageRotation = 0
                 ' Only imported pages supply a rotation. Any other page draws with rotation 0.
-                If TypeOf CType(checkAppearance, PDFFieldAppearance).Widget.Page Is pdf4net.PDFFile.PDFImportedPage Then
-                    pageRotation = CType(CType(checkAppearance, PDFFieldAppearance).Widget.Page, pdf4net.PDFFile.PDFImportedPage).Rotation
+                If TypeOf CType(checkAppearance, PDFFieldAppearance).WidgetAnnotation.Page Is pdf4net.PDFFile.PDFImportedPage Then
+                    pageRotation = CType(CType(checkAppearance, PDFFieldAppearance).WidgetAnnotation.Page, pdf4net.PDFFile.PDFImportedPage).Rotation
                 End If
                 Dim boundaries As SizeF = AdjustAppearanceCoordinateSystem(checkAppearance, pageRotation)
                 Dim dwz As Single = 0
@@ -373,7 +375,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         Protected Overrides Function GetCustomKeys() As String
             Dim result As System.Text.StringBuilder = New System.Text.StringBuilder
             Dim val As String = GetCheckedValue()
-            result.AppendFormat("/V /{0}" & ControlChars.Lf & "/DV /{0}" & ControlChars.Lf, Global.pdf4net.PDFTextUtility.EncodeName(val))
+            result.AppendFormat("/V /{0}" & ControlChars.Lf & "/DV /{0}" & ControlChars.Lf, Util.PDFUtil.ToPDFString(val))
             Return result.ToString
         End Function
 
@@ -434,7 +436,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 
         End Function
 
-        Friend Overrides Sub SynchronizeWithFdf(ByVal fieldData As FDFField)
+        Friend Overrides Sub Import(ByVal fieldData As FDFField)
             ' HACK :
             ' this fix is mad because /V can often mess things about
             ' in acrobat v references a object number (no idea why)
@@ -456,11 +458,11 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 
             ' The base sync runs after the value is set. The widget sync applies to the active
             ' widget only.
-            MyBase.SynchronizeWithFdf(fieldData)
-            CType(Me.CheckedNormalAppearance, PDFFieldAppearance).Widget.SynchronizeWithFdf(fieldData)
+            MyBase.Import(fieldData)
+            CType(Me.CheckedNormalAppearance, PDFFieldAppearance).WidgetAnnotation.Import(fieldData)
         End Sub
 
-        Friend Overrides Sub SynchronizeWithXfdf(ByVal fieldData As XFDFField)
+        Friend Overrides Sub Import(ByVal fieldData As XFDFField)
             ' The XFDF value is assigned as given, with no "/" stripping.
             Dim isReadOnly As Boolean = Me.ReadOnly
             Me.ReadOnly = False
@@ -477,15 +479,15 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             Dim index As Integer = Me.activeAnnotationIndex
             Me.ActivateFirstWidget()
             If CheckedNormalAppearance.ExportValue = fieldValue Then
-                CType(CheckedNormalAppearance, PDFFieldAppearance).BoxXObject.ExportValue = fieldValue
+                CType(CheckedNormalAppearance, PDFFieldAppearance).WidgetAnnotation.Value = fieldValue
             ElseIf Me.Checked Then
-                CType(CheckedNormalAppearance, PDFFieldAppearance).BoxXObject.ExportValue = OFF_STATE
+                CType(CheckedNormalAppearance, PDFFieldAppearance).WidgetAnnotation.Value = OFF_STATE
             End If
             While Me.ActivateNextWidget()
                 If CheckedNormalAppearance.ExportValue = fieldValue Then
-                    CType(CheckedNormalAppearance, PDFFieldAppearance).BoxXObject.ExportValue = fieldValue
+                    CType(CheckedNormalAppearance, PDFFieldAppearance).WidgetAnnotation.Value = fieldValue
                 ElseIf Me.Checked Then
-                    CType(CheckedNormalAppearance, PDFFieldAppearance).BoxXObject.ExportValue = OFF_STATE
+                    CType(CheckedNormalAppearance, PDFFieldAppearance).WidgetAnnotation.Value = OFF_STATE
                 End If
             End While
             Me.activeAnnotationIndex = index

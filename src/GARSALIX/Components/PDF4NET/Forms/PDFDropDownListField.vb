@@ -90,7 +90,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 #End Region
 
 #Region "Friend functions"
-        Friend Overrides Function GetClone() As PDFField
+        Friend Overrides Function Clone() As PDFField
             Dim cloneField As New PDFDropDownListField(name)
 
             cloneField.Kids.Clear()
@@ -261,7 +261,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 #End Region
 
 #Region "Friend methods"
-        Friend Overrides Sub SynchronizeWithFdf(ByVal fieldData As FDFField)
+        Friend Overrides Sub Import(ByVal fieldData As FDFField)
             ' The value is assigned before the flags below are read, so the current Edit setting
             ' decides whether an unlisted value is accepted or throws.
             Dim isReadOnly As Boolean = Me.ReadOnly
@@ -269,7 +269,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             Me.SelectedValue = fieldData.FieldValue
             Me.ReadOnly = isReadOnly
 
-            MyBase.SynchronizeWithFdf(fieldData)
+            MyBase.Import(fieldData)
 
             ' Long.MaxValue means the field carries no flags of its own. In that case the flags of
             ' a single kid are used.
@@ -299,10 +299,10 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             End If
 
             ' Appearance reads the active widget only.
-            Me.Appearance.SynchronizeWithFdf(fieldData)
+            Me.Appearance.WidgetAnnotation.Import(fieldData)
         End Sub
 
-        Friend Overrides Sub SynchronizeWithXfdf(ByVal fieldData As XFDFField)
+        Friend Overrides Sub Import(ByVal fieldData As XFDFField)
             ' XFDF import sets only the selection; the flags keep their current values.
             Dim isReadOnly As Boolean = Me.ReadOnly
             Me.ReadOnly = False

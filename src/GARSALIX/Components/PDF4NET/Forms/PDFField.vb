@@ -225,8 +225,8 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                 ' the full dotted name, not the partial name.
                 If Me._readOnly <> Value Then
                     Me._readOnly = Value
-                    If Not _document Is Nothing AndAlso Not _document.Form.AcroForm.XFAData Is Nothing Then
-                        Dim xfaField As GARSALIX.Components.PDF4NET.Forms.XFA.XFAField = _document.Form.AcroForm.FindXFAField(_name)
+                    If Not _document Is Nothing AndAlso Not _document.XFAForm.Dataset Is Nothing Then
+                        Dim xfaField As GARSALIX.Components.PDF4NET.Forms.XFA.XFAField = _document.XFAForm.GetIndexedField(_name)
                         If Not xfaField Is Nothing Then xfaField.Access = If(Me._readOnly, XFA.XFAContentAccess.[ReadOnly], XFA.XFAContentAccess.Open)
                     End If
                 End If
@@ -391,7 +391,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                 w = wa.Appearance.Width
                 h = wa.Appearance.Height
 
-                fn = wa.Appearance.Font.Font.Name
+                fn = wa.Appearance.Font.FontObject.BaseFont
                 fs = wa.Appearance.Font.Size
             End If
 
@@ -730,11 +730,11 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             textBrush = New PDFBrush(foreColor)
 
             ' construct appearance content
-            Dim fs As Single = If(appearance.AutoSize, 0, appearance.Font.Size)
+            Dim fs As Single = If(appearance.SizeUpdated, 0, appearance.Font.Size)
             Dim sb As StringBuilder = New StringBuilder()
             ' Needs _document to be set, because the colour operator depends on the document
             ' colour space.
-            sb.AppendFormat("/{0} {1:0.###} Tf", appearance.Font.Font.FontNameReference, fs)
+            sb.AppendFormat("/{0} {1:0.###} Tf", appearance.Font.FontObject.Name, fs)
 
             If _document.ColorSpace = ColorSpace.RGB Then
                 ' RGB components are scaled from 0–255 to 0–1 and written with at most three
@@ -876,8 +876,8 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         Protected Sub SynchronizeXFAField()
             ' Skipped while UpdateInProgress is set, so a value written in during an update is not
             ' pushed back to the XFA data.
-            If Not Me._updateInProgress AndAlso Not _document Is Nothing AndAlso Not Me._document.XFAForm.Data Is Nothing Then
-                Me._document.Form.AcroForm.UpdateXFADataField(Me)
+            If Not Me._updateInProgress AndAlso Not _document Is Nothing AndAlso Not Me._document.XFAForm.Dataset Is Nothing Then
+                Me._document.XFAForm.UpdateAcrofields(Me)
             End If
         End Sub
 
@@ -890,7 +890,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 
                 If TypeOf Me._kids(i) Is PDFWidgetAnnotation Then
                     Dim wa As PDFWidgetAnnotation = DirectCast(Me._kids(i), PDFWidgetAnnotation)
-                    wa.ClearReferences()
+                    wa.Free()
                 End If
             Next
 
@@ -1044,9 +1044,9 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             Dim font As PDFFont = widget.Appearance.Font
 
             ' construct appearance content
-            Dim fs As Single = If(widget.Appearance.AutoSize, 0, widget.Appearance.Font.Size)
+            Dim fs As Single = If(widget.Appearance.SizeUpdated, 0, widget.Appearance.Font.Size)
             Dim sb As StringBuilder = New StringBuilder()
-            sb.AppendFormat("/{0} {1:0.###} Tf", font.Font.FontNameReference, fs)
+            sb.AppendFormat("/{0} {1:0.###} Tf", font.FontObject.Name, fs)
 
             Dim foreColor As PDFColor = widget.Appearance.ForeColor
             If foreColor Is Nothing Then foreColor = New PDFColor(0, 0, 0)
@@ -1228,7 +1228,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                     objBuilder.AppendFormat("/DA {0}" & vbLf, PdfUtils.EncryptString(Me._document.SecurityManager, CInt(Me.objectID), 0, fieldNameBuff))
 
                     ' /DR
-                    Dim appFont As AppearanceFont = TryCast(Me._document.AppearanceFonts(font.Font.FontNameReference), AppearanceFont)
+                    Dim appFont As AppearanceFont = TryCast(Me._document.AppearanceFonts(font.FontObject.Name), AppearanceFont)
 
                     If Not appFont Is Nothing Then
                         objBuilder.AppendFormat("/DR <</Font <</{0} {1} 0 R>> >>" & vbLf, appFont.FontReference, appFont.GetObjectID())
@@ -1431,8 +1431,8 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                     objBuilder.AppendFormat("/DA {0}" & vbLf, PdfUtils.EncryptString(doc.SecurityManager, CInt(Me.objectID), 0, fieldNameBuff))
 
                     ' /DR
-                    Dim fontObjectID As Long = If(font.GetType() Is GetType(PDFFont), font.GetObjectID(), font.Font.GetObjectID())
-                    objBuilder.AppendFormat("/DR <</Font <</{0} {1} 0 R>> >>" & vbLf, font.Font.FontNameReference, fontObjectID)
+                    Dim fontObjectID As Long = If(font.GetType() Is GetType(PDFFont), font.GetObjectID(), font.FontObject.GetObjectID())
+                    objBuilder.AppendFormat("/DR <</Font <</{0} {1} 0 R>> >>" & vbLf, font.FontObject.Name, fontObjectID)
                 End If
 
                 ' /AA actions (only if there is at least one action)
@@ -1458,6 +1458,160 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             doc.SetXRefItem(Me.objectID, pos2 - pos1)
         End Sub
 
+        ''' <summary>
+        ''' -1 until the field is added to a page; then the order in which it was added, in steps
+        ''' of 100 per page. The widgets take it as their tab order.
+        ''' </summary>
+        Protected _creationOrderIndex As Integer = -1
+        ''' <summary>
+        ''' The save session in which the appearances were last prepared, so that they are drawn
+        ''' once per save however many widgets the field has.
+        ''' </summary>
+        Private _preparedSessionID As Integer
+
+        ''' <summary>
+        ''' Binds the field to a page, so that widget counts and the active widget refer to it.
+        ''' </summary>
+        Friend Sub SetPage(ByVal page As PDFPage)
+            Me._ownerPage = page
+        End Sub
+
+        ''' <summary>
+        ''' Gets or sets the creation order of the field. Setting it gives every widget of the
+        ''' field that tab order, so widgets are listed on their page in the order their fields
+        ''' were added.
+        ''' </summary>
+        Friend Property CreationOrderIndex() As Integer
+            Get
+                Return Me._creationOrderIndex
+            End Get
+            Set(ByVal value As Integer)
+                Me._creationOrderIndex = value
+                For i = 0 To Me._kids.Count - 1
+                    Dim widget As PDFWidgetAnnotation = TryCast(Me._kids(i), PDFWidgetAnnotation)
+                    If Not widget Is Nothing Then widget.TabOrder = value
+                Next
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' Returns a field of the same kind and settings, without kids. The base field copies the
+        ''' settings common to every field; the field kinds override it with their own settings.
+        ''' </summary>
+        Friend Overridable Function Clone() As PDFField
+            Dim field As PDFField = New PDFField(Me._name)
+            field.fieldType = Me.fieldType
+            field.PartialName = Me._partialName
+            field.MappingName = Me._mappingName
+            field.Tooltip = Me._tooltip
+            field.Align = Me._align
+            field.CalcOrderIndex = Me._calcOrderIndex
+            field.NoExport = Me._noExport
+            field.Required = Me._required
+            field.SetFieldValue(Me._value)
+            field.ReadOnly = Me._readOnly
+            Return field
+        End Function
+
+        ''' <summary>
+        ''' Returns the copy of this field that a fields collection stores: a clone that takes over
+        ''' the widgets of this field (the widgets then refer to the clone), below group fields
+        ''' built from the dotted name. For example "a.b" gives group "a" with the clone "b" as its
+        ''' kid. Subfields are not copied.
+        ''' </summary>
+        Friend Function CloneWithoutChildren() As PDFField
+            Dim field As PDFField = Me.Clone()
+            field.Kids.Clear()
+            field.Document = Me._document
+            field.CreationOrderIndex = Me._creationOrderIndex
+            For i = 0 To Me._kids.Count - 1
+                Dim widget As PDFWidgetAnnotation = TryCast(Me._kids(i), PDFWidgetAnnotation)
+                If Not widget Is Nothing Then
+                    field.Kids.Add(widget)
+                    widget.Field = field
+                End If
+            Next
+            field.ActivateFirstWidget()
+            Return field.CreateFieldHierarchyFromName()
+        End Function
+
+        ''' <summary>
+        ''' Returns a new field of the same kind and settings as this one, without widgets, that a
+        ''' widget of this field can be moved to.
+        ''' </summary>
+        Friend Function GetOrCreateParentField() As PDFField
+            Dim field As PDFField = Me.Clone()
+            field.Kids.Clear()
+            field.Document = Me._document
+            field.Parent = Nothing
+            Return field
+        End Function
+
+        ''' <summary>
+        ''' Removes the subfields of this field, and theirs, so that none of them refers to it any
+        ''' more. The widgets stay.
+        ''' </summary>
+        Friend Sub DetachSubfields()
+            For i = Me._kids.Count - 1 To 0 Step -1
+                Dim subfield As PDFField = TryCast(Me._kids(i), PDFField)
+                If Not subfield Is Nothing Then
+                    subfield.DetachSubfields()
+                    subfield.Parent = Nothing
+                    Me._kids.RemoveAt(i)
+                End If
+            Next
+        End Sub
+
+        ''' <summary>
+        ''' Draws the appearance streams of the widgets from the field's current value and
+        ''' settings. A group field has no widget of its own and draws nothing.
+        ''' </summary>
+        Friend Overridable Sub PrepareAppearances(ByVal forceRegeneration As Boolean)
+        End Sub
+
+        ''' <summary>
+        ''' Prepares the appearances once in the save session saveSessionID, before the widgets
+        ''' and their appearance streams are numbered.
+        ''' </summary>
+        Friend Sub PrepareAppearancesForSave(ByVal saveSessionID As Integer)
+            If Me._preparedSessionID <> saveSessionID Then
+                Me._preparedSessionID = saveSessionID
+                PrepareAppearances(False)
+            End If
+        End Sub
+
+    End Class
+
+    ''' <summary>
+    ''' A field that carries objects of its own besides its widgets; they are numbered and saved
+    ''' with the field. ObjectContainer is bound late: it takes the document with SetDocument and
+    ''' the PDFObject members AssignObjectID, SaveObject, SaveDependentObjects and
+    ''' SaveDependentObjectsAssemblyLine.
+    ''' </summary>
+    Friend Interface IPDFFieldContainer
+        ReadOnly Property ObjectContainer() As Object
+    End Interface
+
+    ''' <summary>
+    ''' A font of the document's appearance fonts (PDFDocument.AppearanceFonts, keyed by the font
+    ''' resource name) that a field's /DR refers to.
+    ''' </summary>
+    Friend Class AppearanceFont
+        Inherits PDFObject
+
+        Private _fontReference As String = ""
+
+        ''' <summary>
+        ''' The resource name of the font, without the slash.
+        ''' </summary>
+        Friend Property FontReference() As String
+            Get
+                Return _fontReference
+            End Get
+            Set(ByVal value As String)
+                _fontReference = value
+            End Set
+        End Property
     End Class
 
 End Namespace

@@ -432,6 +432,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         Inherits PDFFieldAppearance
 
         Private _buttonLabel As String
+        Private _exportValue As String = "Yes"
 
 
 #Region "Constructors"
@@ -466,6 +467,29 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                 _buttonLabel = value
             End Set
         End Property
+
+        ''' <summary>
+        ''' The name of the on state this appearance draws, written in /AP and as the field value
+        ''' when the box is checked. "Yes" until set.
+        ''' </summary>
+        Friend Property ExportValue() As String
+            Get
+                Return _exportValue
+            End Get
+            Set(ByVal value As String)
+                _exportValue = value
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' Makes the font one that draws the check symbols: a built-in Symbol font is replaced by
+        ''' ZapfDingbats at the same size, as the appearances are drawn with ZapfDingbats glyphs.
+        ''' </summary>
+        Friend Sub CheckFont()
+            If Not _font Is Nothing AndAlso _font.GetType() Is GetType(GARSALIX.Components.PDF4NET.Graphics.PDFFont) AndAlso _font.FontFace = GARSALIX.Components.PDF4NET.Graphics.FontFace.Symbol Then
+                _font = New GARSALIX.Components.PDF4NET.Graphics.PDFFont(GARSALIX.Components.PDF4NET.Graphics.FontFace.ZapfDingbats, _font.Size)
+            End If
+        End Sub
 
 
 #End Region

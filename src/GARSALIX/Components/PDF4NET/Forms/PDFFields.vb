@@ -109,6 +109,56 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             End Get
         End Property
 
+        ''' <summary>
+        ''' Sets the document of a page's collection when the page joins a document. The fields
+        ''' added to the page before are then merged into the document's fields.
+        ''' </summary>
+        Friend WriteOnly Property ParentDocument() As PDFDocument
+            Set(ByVal value As PDFDocument)
+                Me.document = value
+                If value Is Nothing OrElse Me.page Is Nothing OrElse value.Fields Is Me Then Return
+                For i As Integer = 0 To Me.rootFieldList.Count - 1
+                    Dim field As PDFField = TryCast(Me.rootFieldList(i), PDFField)
+                    If Not field Is Nothing Then
+                        field.Document = value
+                        MergeFields(value.Fields.RootFields, Nothing, field)
+                    End If
+                Next
+                Me.rootFieldList.Clear()
+                Me.Reset()
+            End Set
+        End Property
+
+        Friend Property ParentPage() As PDFPage
+            Get
+                Return Me.page
+            End Get
+            Set(ByVal value As PDFPage)
+                Me.page = value
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' The top-level fields the collection's fields hang from: the document's when the
+        ''' collection belongs to a document or to a page of one, else the page's own.
+        ''' </summary>
+        Friend ReadOnly Property Items() As ArrayList
+            Get
+                If Not Me.document Is Nothing Then Return Me.document.Fields.RootFields
+                Return Me.rootFieldList
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' Drops the cached field list and the references to the page and the document.
+        ''' </summary>
+        Friend Sub ReleaseResources()
+            Me.Reset()
+            Me.rootFieldList.Clear()
+            Me.page = Nothing
+            Me.document = Nothing
+        End Sub
+
 
         '// Public properties
         ''' <summary>
@@ -153,8 +203,8 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                 Dim field As PDFField = CType(fields(index), PDFField)
                 ' The same field object is rebound to this collection's page (Nothing for the
                 ' document collection), so its active widget is chosen from that page.
-                If (field.Page IsNot Me.page) Then
-                    field.Page = Me.page
+                If (field.OwnerPage IsNot Me.page) Then
+                    field.OwnerPage = Me.page
                     field.ActivateFirstWidget()
                 End If
 
@@ -180,21 +230,21 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                     ' The document collection unbinds the field from any page so
                     ' ActivateFirstWidget can pick a widget on any page.
                     If (Me.page Is Nothing) Then
-                        If Not (field.Page Is Nothing) Then
-                            field.Page = Nothing
+                        If Not (field.OwnerPage Is Nothing) Then
+                            field.OwnerPage = Nothing
                             field.ActivateFirstWidget()
                         End If
-                    ElseIf Not (field.Page Is Me.page) Then
+                    ElseIf Not (field.OwnerPage Is Me.page) Then
                         '// Before returning the field check if its page assignment has changed
-                        Dim previousPage As PDFPage = field.Page
-                        field.Page = Me.page
+                        Dim previousPage As PDFPage = field.OwnerPage
+                        field.OwnerPage = Me.page
                         field.ActivateFirstWidget()
 
                         ' -1 after rebinding means the field has no widget on this page. The
                         ' previous binding is restored and Nothing is returned, so a page
                         ' collection only yields fields that appear on it.
-                        If (field.ActiveWidgetIndex = -1) Then
-                            field.Page = previousPage
+                        If (field.ActiveAnnotationIndex = -1) Then
+                            field.OwnerPage = previousPage
                             field = Nothing
                         End If
                     End If
@@ -407,11 +457,11 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             ' this page counts as missing and throws ArgumentException below. When the field is
             ' found, it is bound to this page with its first widget here active.
             If Not (field Is Nothing) Then
-                If (Not Me.page Is Nothing) AndAlso (removeOptions = FieldRemoveOptions.RemoveSingleWidget) Then
+                If (Not Me.page Is Nothing) AndAlso (removeOptions = FieldRemoveOptions.RemoveActiveWidget) Then
                     ' RemoveSingleWidget removes only the active widget, which Item has just set
                     ' to the field's first widget on this page. On the document collection the
                     ' option is ignored and every widget goes.
-                    field.Kids.RemoveAt(field.ActiveWidgetIndex)
+                    field.Kids.RemoveAt(field.ActiveAnnotationIndex)
                 Else
                     Dim i As Integer
                     ' The loop runs backwards so RemoveAt does not shift the kids still to be
@@ -427,13 +477,13 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                 End If
 
                 '// After the widgets removal set the ActiveWidget to the next left widget
-                field.Page = Nothing
+                field.OwnerPage = Nothing
                 ' With the page binding cleared, -1 after activation means no widget of the field
                 ' is left on any page.
                 field.ActivateFirstWidget()
 
                 ' Radio button lists are removed whole even when widgets remain on other pages.
-                If (field.ActiveWidgetIndex = -1 OrElse TypeOf (field) Is PDFRadioButtonListField) Then
+                If (field.ActiveAnnotationIndex = -1 OrElse TypeOf (field) Is PDFRadioButtonListField) Then
                     '// The field itself has no widgets or it was a PDFRadioButtonListField
                     '// In this case remove the field with it's subfields
 
@@ -465,20 +515,20 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                     rootList = Nothing
                 Else
                     '// The field still contains widgets that are located on other pages
-                    field.Page = Me.page
+                    field.OwnerPage = Me.page
                     ' Some widgets remain elsewhere. Rebinding to this page checks whether one is
                     ' still here, which can happen after RemoveSingleWidget on a page holding
                     ' several widgets of the field. If one is found, the field stays bound to this
                     ' page.
                     field.ActivateFirstWidget()
 
-                    If Not (field.ActiveWidgetIndex = -1) Then
+                    If Not (field.ActiveAnnotationIndex = -1) Then
                         '// A widget has been found on this page
                         Return
                     End If
 
                     '// There are widgets of the field but none of them is located on this page
-                    field.Page = Nothing
+                    field.OwnerPage = Nothing
                     ' No widget is left on this page, so the field is unbound and its active
                     ' widget comes from another page.
                     field.ActivateFirstWidget()
@@ -533,13 +583,13 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                     oldName = ""
                 End If
                 Throw New ArgumentException("The field """ & oldName & """ does not exist.", "oldName")
-            ElseIf (Global.PDF4NETInternal.StringHelper.IsNullOrEmpty(newName)) Then
+            ElseIf (String.IsNullOrEmpty(newName)) Then
                 Throw New ArgumentException("Parameter newName can not be null or empty.", "newName")
             End If
 
             ' With one widget in total, the field itself is renamed. Otherwise OnlySingleField
             ' moves just the active widget, and any other option moves all widgets.
-            If (field.TotalWidgetCount = 1) Then
+            If (field.WidgetCount_Nocheck = 1) Then
                 '// The field has a single widget, rename the field itself
                 RenameSingleField(field, newName)
             ElseIf (renameOptions = FieldRenameOptions.OnlySingleField) Then
@@ -557,11 +607,11 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             '// The temporary field that will keep the original name and its subfields (if any)
             Dim holderField As PDFField = Nothing
             Dim parentList As ArrayList = Nothing
-            ' Subfields do not go with the renamed field. They are moved to a holder field created
-            ' on the field's page, and parentList is set only in this case.
-            If (field.SubfieldCount > 0) Then
+            ' Subfields do not go with the renamed field. They are moved to a holder field with the
+            ' original name, and parentList is set only in this case.
+            If (field.FieldCount_Nocheck > 0) Then
                 '// Detach the subfields and add them to the temporary field with the original name
-                holderField = New PDFField(field.Page)
+                holderField = New PDFField(field.Name)
                 Dim i As Integer
                 ' Runs backwards so RemoveAt does not shift unvisited kids. Since Add appends, the
                 ' holder receives the subfields in reverse order: A,B,C becomes C,B,A.
@@ -605,7 +655,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 
                 '// If the parent field has subfields then some other field with the same name exists.
                 '// This other field could be unnamed thus if it is renamed the original field will be treated as inherited
-                If (topField.SubfieldCount > 0) Then
+                If (topField.FieldCount_Nocheck > 0) Then
                     hasOtherFields = True
                     Exit Do
                 End If
@@ -628,7 +678,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             If Not (holderField Is Nothing) Then parentList.Add(holderField)
 
             '// Change the field name
-            field.Name = newName
+            field.SetName(newName)
 
             '// Add the original field with new name
             Dim renamedField As PDFField = field.CloneWithoutChildren()
@@ -650,7 +700,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             ' ActiveWidgetIndex must point at a widget, since -1 makes Item throw. The widget is
             ' added to the parent before it is removed here, and its Field is repointed to the
             ' parent.
-            Dim widget As PDFWidgetAnnotation = CType(field.Kids.Item(field.ActiveWidgetIndex), PDFWidgetAnnotation)
+            Dim widget As PDFWidgetAnnotation = CType(field.Kids.Item(field.ActiveAnnotationIndex), PDFWidgetAnnotation)
 
             '// Detach the annotation from this field and attach it to the parent field
             parentField.Kids.Add(widget)
@@ -658,7 +708,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             field.Kids.Remove(widget)
 
             '// Rename the parent field
-            parentField.Name = newName
+            parentField.SetName(newName)
 
             '// Add the renamed field
             Dim renamedField As PDFField = parentField.CloneWithoutChildren()
@@ -673,9 +723,9 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             ' Reactivation leaves ActiveWidgetIndex on a remaining widget, preferring this page
             ' and otherwise any page. RenameFullAuto relies on this to keep calling here.
             field.ActivateFirstWidget()
-            If (field.ActiveWidgetIndex = -1) Then
+            If (field.ActiveAnnotationIndex = -1) Then
                 '// If there is no any widget left to this page
-                field.Page = Nothing
+                field.OwnerPage = Nothing
                 field.ActivateFirstWidget()
             End If
         End Sub
@@ -694,7 +744,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 
             ' When TotalWidgetCount and WidgetCount differ, the last widget is moved like the
             ' others instead of the field being renamed.
-            If (field.TotalWidgetCount <> field.WidgetCount) Then
+            If (field.WidgetCount_Nocheck <> field.WidgetCount) Then
                 RenameInheritedField(field, newName)
             Else
                 RenameSingleField(field, newName)

@@ -137,11 +137,11 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             For i As Integer = 0 To kids.Count - 1
                 If TypeOf kids(i) Is PDFWidgetAnnotation Then
                     Dim signatureAppearance As PDFSignatureAppearance = TryCast(CType(kids(i), PDFWidgetAnnotation).Appearance, PDFSignatureAppearance)
-                    document = signatureAppearance.SignatureAnnotation.Document
+                    document = signatureAppearance.WidgetAnnotation.Page.Document
                     ' The annotation takes the appearance size before the XObjects below are sized
                     ' from it.
-                    signatureAppearance.SignatureAnnotation.Width = signatureAppearance.Width
-                    signatureAppearance.SignatureAnnotation.Height = signatureAppearance.Height
+                    signatureAppearance.WidgetAnnotation.Width = signatureAppearance.Width
+                    signatureAppearance.WidgetAnnotation.Height = signatureAppearance.Height
 
                     ' Signing or forced regeneration drops the cached appearance string and
                     ' character ranges so they are rebuilt.
@@ -151,8 +151,8 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                     End If
 
                     Dim pageRotation As Integer = 0
-                    If TypeOf signatureAppearance.SignatureAnnotation.Page Is PDFImportedPage Then
-                        pageRotation = TryCast(signatureAppearance.SignatureAnnotation.Page, PDFImportedPage).Rotation
+                    If TypeOf signatureAppearance.WidgetAnnotation.Page Is PDFImportedPage Then
+                        pageRotation = TryCast(signatureAppearance.WidgetAnnotation.Page, PDFImportedPage).Rotation
                     End If
 
                     Dim newSize As SizeF = AdjustAppearanceCoordinateSystem(signatureAppearance, pageRotation)
@@ -164,8 +164,8 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 
                     ' The XObject is swapped so that the background drawn by DrawFieldBackground
                     ' goes into mkXObject. The original is put back before the final drawing.
-                    Dim currXObject As Shapes.PDFFormXObject = signatureAppearance.XObject
-                    signatureAppearance.XObject = mkXObject
+                    Dim currXObject As Shapes.PDFFormXObject = signatureAppearance.FormXObject
+                    signatureAppearance.FormXObject = mkXObject
 
                     Dim ba As Single = 0
                     Dim ca As Single = 0
@@ -174,16 +174,16 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 
                     DrawFieldBackground(signatureAppearance, newSize, ba, ca, bc, bg)
 
-                    signatureAppearance.XObject = currXObject
+                    signatureAppearance.FormXObject = currXObject
 
-                    Dim signatureXObject As Shapes.PDFFormXObject = signatureAppearance.SignatureXObject
+                    Dim signatureXObject As Shapes.PDFFormXObject = signatureAppearance.N2
                     signatureXObject.ResourceName = "n2"
                     signatureXObject.Width = signatureAppearance.Width
                     signatureXObject.Height = signatureAppearance.Height
 
                     ' The signature text is added only when the canvas is still empty, so
                     ' preparing appearances again does not draw it twice.
-                    If _signature IsNot Nothing AndAlso signatureXObject.Canvas.Shapes.Count = 0 Then
+                    If _signature IsNot Nothing AndAlso signatureXObject.Canvas.FormContentList.Count = 0 Then
                         signatureXObject.Width = signatureAppearance.Width
                         signatureXObject.Height = signatureAppearance.Height
 
@@ -198,7 +198,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                         textBox.Height = textBox.RequiredHeight
                         signatureXObject.Height = textBox.Height + 4
 
-                        signatureXObject.Canvas.DrawShape(textBox)
+                        signatureXObject.Canvas.Add(textBox)
                     End If
 
                     Dim asXObject As Shapes.PDFFormXObject = New Shapes.PDFFormXObject
@@ -213,23 +213,23 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                         asXObject.Canvas.DrawFormXObject(signatureXObject, 0, 0, asXObject.Width, asXObject.Height)
                     End If
 
-                    signatureAppearance.XObject.Canvas.DrawFormXObject(asXObject, 0, 0, asXObject.Width, asXObject.Height)
+                    signatureAppearance.FormXObject.Canvas.DrawFormXObject(asXObject, 0, 0, asXObject.Width, asXObject.Height)
 
                     ' Fonts used by the appearance are registered on the annotation canvas so the
                     ' saved file references them.
-                    signatureAppearance.SignatureAnnotation.Canvas.ResourceFontManager.AddFontEntries(signatureAppearance.XObject)
-                    signatureAppearance.SignatureAnnotation.Canvas.CacheFont(signatureAppearance.Font)
+                    signatureAppearance.FormXObject.Canvas.CacheFont(signatureAppearance.Font)
+                    signatureAppearance.Canvas.CacheFont(signatureAppearance.Font)
                 End If
             Next
         End Sub
 
-        Friend Overrides Sub ImportFromFDF(ByVal fdf As FDFField)
+        Friend Overrides Sub Import(ByVal fdf As FDFField)
         End Sub
 
         ''' <summary>
         ''' Signature fields take no values from imported form data.
         ''' </summary>
-        Friend Overrides Sub ImportFromXFDF(ByVal xfdf As XFDFField)
+        Friend Overrides Sub Import(ByVal xfdf As XFDFField)
         End Sub
 
         Protected Friend Overrides Sub SetFieldValue(ByVal fieldValue As String)
@@ -241,31 +241,31 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         ''' object. Each child takes its object numbers from offset first, and this field takes the
         ''' next free number at the end.
         ''' </summary>
-        Friend Overrides Sub SaveObjects(ByVal output As Stream, ByRef offset As Integer)
+        Friend Overrides Sub _SaveObjectInStream(ByVal output As Stream, ByRef offset As Integer)
             Dim annots As String = ""
 
             For i As Integer = 0 To kids.Count - 1
                 If TypeOf kids(i) Is PDFWidgetAnnotation Then
                     Dim widget As PDFWidgetAnnotation = CType(kids(i), PDFWidgetAnnotation)
-                    annots = widget.SaveObjects(output, offset)
+                    annots = widget.SerializeWidgetEntries(output, offset)
                 End If
                 If TypeOf kids(i) Is PDFField Then
                     Dim f As PDFField = CType(kids(i), PDFField)
                     f.Document = document
-                    f.SaveObjects(output, offset)
+                    f.SaveDependentObjects(output, offset)
                     f.Document = Nothing
                 End If
             Next
 
             If Not actions.IsEmpty Then
                 actions.Document = document
-                actions.SaveObjects(output, offset)
+                actions._SaveObjectInStream(output, offset)
                 actions.Document = Nothing
             End If
 
             If Signature IsNot Nothing Then
                 Signature.Document = document
-                Signature.SaveObjects(output, offset)
+                Signature._SaveObjectInStream(output, offset)
                 Signature.Document = Nothing
             End If
 
@@ -274,7 +274,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             offset += 1
 
             ' Records the byte position of this object so SaveXrefEntry can write it later.
-            Me.Offset = output.Position
+            Me.StreamOffset = output.Position
 
             Dim fieldFlags As Long = GetFieldFlags()
             sb.AppendFormat("{0} 0 obj" & vbLf & "<</Parent <0000000000>" & vbLf & "/P <0000000000>" & _
@@ -318,29 +318,29 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         ''' this field). Keep the two methods aligned, or the cross-reference entries will not match
         ''' the written objects.
         ''' </summary>
-        Friend Overrides Sub SaveXrefEntry(ByVal output As Stream)
+        Friend Overrides Sub _SaveXReference(ByVal output As Stream)
             For i As Integer = 0 To kids.Count - 1
                 If TypeOf kids(i) Is PDFWidgetAnnotation Then
                     Dim widget As PDFWidgetAnnotation = CType(kids(i), PDFWidgetAnnotation)
-                    widget.SaveXrefEntry(output)
+                    widget.SerializeChildren(output)
                 End If
                 If TypeOf kids(i) Is PDFField Then
                     Dim f As PDFField = CType(kids(i), PDFField)
-                    f.SaveXrefEntry(output)
+                    f.SaveDependentObjectsAssemblyLine(output)
                 End If
             Next
 
             If Not actions.IsEmpty Then
-                actions.SaveXrefEntry(output)
+                actions._SaveXReference(output)
             End If
 
             If Signature IsNot Nothing Then
-                Signature.SaveXrefEntry(output)
+                Signature._SaveXReference(output)
             End If
 
             ' The entry is the byte position recorded in SaveObjects, zero-padded to 10 digits.
             ' For example, 1234 becomes "0000001234 00000 n ".
-            WriteStringToStream(output, String.Format("{0:0000000000} 00000 n " & vbLf, Me.Offset))
+            WriteStringToStream(output, String.Format("{0:0000000000} 00000 n " & vbLf, Me.StreamOffset))
         End Sub
     End Class
 
@@ -696,9 +696,9 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                 End If
 
                 Dim widgetAppearance As PDFFieldAppearance = CType(kids(m), PDFWidgetAnnotation).Appearance
-                document = widgetAppearance.TextBoxAnnotation.Document
-                widgetAppearance.XObject.Width = widgetAppearance.Width
-                widgetAppearance.XObject.Height = widgetAppearance.Height
+                document = widgetAppearance.WidgetAnnotation.Page.Document
+                widgetAppearance.FormXObject.Width = widgetAppearance.Width
+                widgetAppearance.FormXObject.Height = widgetAppearance.Height
 
                 ' Existing appearances are redrawn only when the text or value changed since they
                 ' were built. Font entries below are registered in either case.
@@ -706,8 +706,8 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                     widgetAppearance.Canvas.DefaultAppearanceString = Nothing
                     widgetAppearance.Canvas.CharsRangeCollection = Nothing
                     Dim pageRotation As Integer = 0
-                    If TypeOf widgetAppearance.TextBoxAnnotation.Page Is PDFImportedPage Then
-                        pageRotation = (TryCast(widgetAppearance.TextBoxAnnotation.Page, PDFImportedPage)).Rotation
+                    If TypeOf widgetAppearance.WidgetAnnotation.Page Is PDFImportedPage Then
+                        pageRotation = (TryCast(widgetAppearance.WidgetAnnotation.Page, PDFImportedPage)).Rotation
                     End If
 
                     Dim newSize As SizeF = AdjustAppearanceCoordinateSystem(widgetAppearance, pageRotation)
@@ -768,7 +768,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                                     Else
                                         font = New TrueTypeFont(ttf.TypeFaceBuf, True, True)
                                     End If
-                                    widgetAppearance.TextBoxAnnotation.Canvas.CacheFont(font)
+                                    widgetAppearance.Canvas.CacheFont(font)
                                 End If
                             Case Else
 
@@ -778,7 +778,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                     ' Multiline fields ignore Comb here.
                     If _multiline Then
                         widgetAppearance.Canvas.DrawMultilineText(text, font, ab, wa, widgetAppearance.Width, widgetAppearance.Height, _
-                            ba, ca, bc, bg, widgetAppearance.Rotation, pageRotation, ta, widgetAppearance.XObject, _usedSpaceForBorderWidth)
+                            ba, ca, bc, bg, widgetAppearance.Rotation, pageRotation, ta, widgetAppearance.FormXObject, _usedSpaceForBorderWidth)
                     Else
                         ' The comb prefix carries MaxLen into DrawText. For example, MaxLen 5 and
                         ' "abc" become "PDF4NETComb|||5###abc". A single-line comb with MaxLen 0
@@ -792,16 +792,15 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                             End If
 
                         End If
-                        widgetAppearance.Canvas.DrawText(text, font, ab, wa, widgetAppearance.Width, widgetAppearance.Height, 0, ba, ca, bc, bg, widgetAppearance.Rotation, pageRotation, ta, widgetAppearance.XObject)
+                        widgetAppearance.Canvas.DrawText(text, font, ab, wa, widgetAppearance.Width, widgetAppearance.Height, 0, ba, ca, bc, bg, widgetAppearance.Rotation, pageRotation, ta, widgetAppearance.FormXObject)
                     End If
 
                     ' The font actually used, which may be a substituted CJK or TrueType font, is
                     ' cached alongside the appearance font.
-                    widgetAppearance.TextBoxAnnotation.Canvas.CacheFont(font)
+                    widgetAppearance.Canvas.CacheFont(font)
                 End If
 
-                widgetAppearance.TextBoxAnnotation.Canvas.ResourceFontManager.AddFontEntries(widgetAppearance.XObject)
-                widgetAppearance.TextBoxAnnotation.Canvas.CacheFont(widgetAppearance.Font)
+                widgetAppearance.Canvas.CacheFont(widgetAppearance.Font)
             Next
         End Sub
 
@@ -809,14 +808,14 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         ''' ReadOnly is lifted for the import so the Value and Text setters take the data, then
         ''' restored.
         ''' </summary>
-        Friend Overrides Sub ImportFromFDF(ByVal fdf As FDFField)
+        Friend Overrides Sub Import(ByVal fdf As FDFField)
             Dim collapsedReadOnlyState As Boolean = [ReadOnly]
             [ReadOnly] = False
             Value = fdf.Value
             Text = fdf.Value
             [ReadOnly] = collapsedReadOnlyState
 
-            MyBase.ImportFromFDF(fdf)
+            MyBase.Import(fdf)
 
             ' Long.MaxValue marks field flags that are absent from the FDF data. When present,
             ' they replace the five text box options. RichText is not read from them.
@@ -827,14 +826,14 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                 _scrollLongText = Not ((fdf.FieldFlags And 8388608) = 8388608)
                 _comb = ((fdf.FieldFlags And 16777216) = 16777216)
             Else
-                If fdf.ValueOffsetOig <> Long.MaxValue Then
-                    _multiline = ((fdf.ValueOffsetOig And 4096) = 4096)
-                    _password = ((fdf.ValueOffsetOig And 8192) = 8192)
-                    _checkSpelling = Not ((fdf.ValueOffsetOig And 4194304) = 4194304)
-                    _scrollLongText = Not ((fdf.ValueOffsetOig And 8388608) = 8388608)
+                If fdf.SetFieldFlags <> Long.MaxValue Then
+                    _multiline = ((fdf.SetFieldFlags And 4096) = 4096)
+                    _password = ((fdf.SetFieldFlags And 8192) = 8192)
+                    _checkSpelling = Not ((fdf.SetFieldFlags And 4194304) = 4194304)
+                    _scrollLongText = Not ((fdf.SetFieldFlags And 8388608) = 8388608)
                     _comb = ((fdf.FieldFlags And 16777216) = 16777216)
                 End If
-                If fdf.IndirectReferencesOffset <> Long.MaxValue Then
+                If fdf.ClearFieldFlags <> Long.MaxValue Then
                     _multiline = ((fdf.FieldFlags And 4096) <> 4096)
                     _password = ((fdf.FieldFlags And 8192) <> 8192)
                     _checkSpelling = ((fdf.FieldFlags And 4194304) = 4194304)
@@ -844,13 +843,13 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             End If
 
             ' Applies the imported appearance data to the first widget's XObject.
-            Appearance.XObject.ImportFromFDF(fdf)
+            Appearance.WidgetAnnotation.Import(fdf)
         End Sub
 
         ''' <summary>
         ''' Only the value is imported from XFDF. Flags and appearance stay as they are.
         ''' </summary>
-        Friend Overrides Sub ImportFromXFDF(ByVal xfdf As XFDFField)
+        Friend Overrides Sub Import(ByVal xfdf As XFDFField)
             Dim collapsedReadOnlyState As Boolean = [ReadOnly]
             [ReadOnly] = False
             Value = xfdf.Value

@@ -209,7 +209,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 			' import form data
 			For i As Integer = 0 To fdfFields.Count - 1
 				Dim fdfField As FDFField = fdfFields(i)
-				Dim pdfField As PDFField = m_fields(fdfField.FieldName)
+				Dim pdfField As PDFField = m_fields(fdfField.Name)
 
 				If (Not pdfField Is Nothing) Then
 					Try
@@ -451,10 +451,10 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 			' Without the FormData flag no field objects are written, but the catalog, root and
 			' trailer still are.
 			If (options And ExportDataOptions.FormData) = ExportDataOptions.FormData Then
-				For i As Integer = 0 To m_fields.Fields.Count - 1
-					Dim field As PDFField = DirectCast(m_fields.Fields(i), PDFField) ' m_fields.Fields contains top level fields only
+				For i As Integer = 0 To m_fields.RootFields.Count - 1
+					Dim field As PDFField = DirectCast(m_fields.RootFields(i), PDFField) ' m_fields.RootFields contains top level fields only
 					If Not field.NoExport Then
-						field.ExportFDF(stream, objectID)
+						field.SaveToStream(stream, objectID)
 					End If
 				Next i
 			End If
@@ -464,11 +464,11 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 			' obj<</Version /1.4 /FDF 5 0 R>>" and "/Root 6 0 R". /F is the PDF file name as a hex
 			' string, and both /ID entries are the document ID.
 			Dim catalog As String = String.Format("{0} 0 obj<</F <{1}> /ID [<{2}><{2}>] /Fields [", objectID, PdfCore.PdfUtils.ToHexString(PdfUtils.ToBytes(pdfFilename)), m_document.DocumentID)
-			For i As Integer = 0 To m_fields.Fields.Count - 1
-				Dim field As PDFField = DirectCast(m_fields.Fields(i), PDFField) ' m_fields.Fields contains top level fields only
+			For i As Integer = 0 To m_fields.RootFields.Count - 1
+				Dim field As PDFField = DirectCast(m_fields.RootFields(i), PDFField) ' m_fields.RootFields contains top level fields only
 				' Fields whose ObjectID is still 0 are left out of /Fields.
-				If (Not field.NoExport) AndAlso field.ObjectID <> 0 Then
-					catalog = catalog & String.Format("{0} 0 R ", field.ObjectID)
+				If (Not field.NoExport) AndAlso field.FDFObjectID <> 0 Then
+					catalog = catalog & String.Format("{0} 0 R ", field.FDFObjectID)
 				End If
 			Next i
 
@@ -509,10 +509,10 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 			' Export form data
 			If (options And ExportDataOptions.FormData) = ExportDataOptions.FormData Then
 				xmlWriter.WriteStartElement("fields")
-				For i As Integer = 0 To m_fields.Fields.Count - 1
-					Dim field As PDFField = DirectCast(m_fields.Fields(i), PDFField) ' m_fields.Fields contains top level fields only
+				For i As Integer = 0 To m_fields.RootFields.Count - 1
+					Dim field As PDFField = DirectCast(m_fields.RootFields(i), PDFField) ' m_fields.RootFields contains top level fields only
 					If Not field.NoExport Then
-						field.ExportXFDF(xmlWriter)
+						field.SaveToFDFStream(xmlWriter)
 					End If
 				Next i
 
@@ -540,10 +540,10 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 			If (options And ExportDataOptions.FormData) = ExportDataOptions.FormData Then
 				xmlWriter.WriteStartElement("fields")
 
-				For i As Integer = 0 To m_fields.Fields.Count - 1
-					Dim field As PDFField = DirectCast(m_fields.Fields(i), PDFField) ' m_fields.Fields contains top level fields only
+				For i As Integer = 0 To m_fields.RootFields.Count - 1
+					Dim field As PDFField = DirectCast(m_fields.RootFields(i), PDFField) ' m_fields.RootFields contains top level fields only
 					If Not field.NoExport Then
-						field.ExportXML(xmlWriter)
+						field.SaveToStream(xmlWriter)
 					End If
 				Next i
 
@@ -558,10 +558,10 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 		''' </summary>
 		Friend Sub Dispose()
 			' Only top-level entries of type PDFField are disposed here.
-			For i As Integer = 0 To m_fields.Fields.Count - 1
-				If TypeOf m_fields.Fields(i) Is PDFField Then
-					Dim pdfField As PDFField = DirectCast(m_fields.Fields(i), PDFField)
-					pdfField.Dispose()
+			For i As Integer = 0 To m_fields.RootFields.Count - 1
+				If TypeOf m_fields.RootFields(i) Is PDFField Then
+					Dim pdfField As PDFField = DirectCast(m_fields.RootFields(i), PDFField)
+					pdfField.ClearReferences()
 				End If
 			Next i
 
@@ -576,15 +576,15 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 		Friend Shadows Sub AssignObjectID(ByVal fieldID As Integer, ByRef offset As Long, ByVal xrefSubsectionID As Integer)
 			' Fields get IDs before XFA datasets, in the same order that SavePDFFields writes
 			' them. offset is taken ByRef, so changes made while assigning reach the caller.
-			For i As Integer = 0 To m_fields.Fields.Count - 1
-				Dim field As PDFField = DirectCast(m_fields.Fields(i), PDFField)
+			For i As Integer = 0 To m_fields.RootFields.Count - 1
+				Dim field As PDFField = DirectCast(m_fields.RootFields(i), PDFField)
 				field.AssignObjectID(fieldID, offset, xrefSubsectionID)
 			Next i
 
-			If Not m_xfaForm.Datasets Is Nothing Then
-				Dim xfaArray As System.Collections.ArrayList = m_xfaForm.SortedDatasets
+			If Not m_xfaForm.Dataset Is Nothing Then
+				Dim xfaArray As System.Collections.ArrayList = m_xfaForm.GetChunks()
 				For j As Integer = 0 To xfaArray.Count - 1
-					Dim dataset As XFADataset = DirectCast(xfaArray(j), XFADataset)
+					Dim dataset As PDFStreamObject = DirectCast(xfaArray(j), PDFStreamObject)
 					dataset.AssignObjectID(fieldID, offset, xrefSubsectionID)
 				Next
 			End If
@@ -602,9 +602,9 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 				objectBuilder.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf, objectID)
 				objectBuilder.Append("/Fields [")
 
-				' /Fields lists only the top-level entries of m_fields.Fields.
-				For i As Integer = 0 To m_fields.Fields.Count - 1
-					Dim field As PDFField = DirectCast(m_fields.Fields(i), PDFField)
+				' /Fields lists only the top-level entries of m_fields.RootFields.
+				For i As Integer = 0 To m_fields.RootFields.Count - 1
+					Dim field As PDFField = DirectCast(m_fields.RootFields(i), PDFField)
 					objectBuilder.AppendFormat("{0} 0 R ", field.ObjectID)
 				Next i
 
@@ -626,7 +626,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 				' uses the name GetFontResources returns at size 0, which PDF treats as auto size,
 				' and is encrypted with this object's ID.
 				Dim sbFonts As StringBuilder = New StringBuilder
-				Dim fontResName As String = GetFontResources(m_fields.Fields, sbFonts)
+				Dim fontResName As String = GetFontResources(m_fields.RootFields, sbFonts)
 				If sbFonts.Length > 0 Then
 					objectBuilder.AppendFormat("/DR <</Font <<{0}>>" & vbLf & "/ProcSet [/PDF /Text /ImageC /ImageB /ImageI]>>" & vbLf, sbFonts.ToString)
 					Dim defaultAppearance As String = "/" & fontResName & " 0 Tf"
@@ -638,12 +638,12 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 
 				' Each /XFA entry is an encrypted dataset name followed by the dataset's
 				' reference, in SortedDatasets order, the same order AssignObjectID uses.
-				If Not m_xfaForm.Datasets Is Nothing Then
-					Dim xfaArray As ArrayList = m_xfaForm.SortedDatasets
+				If Not m_xfaForm.Dataset Is Nothing Then
+					Dim xfaArray As ArrayList = m_xfaForm.GetChunks()
 					objectBuilder.Append("/XFA [")
 
 					For i As Integer = 0 To xfaArray.Count - 1
-						Dim dataset As XFADataset = DirectCast(xfaArray(i), XFADataset)
+						Dim dataset As PDFStreamObject = DirectCast(xfaArray(i), PDFStreamObject)
 						Dim encDatasetName As String = PdfUtils.EncryptString(doc.SecurityManager, CType(objectID, Integer), 0, System.Text.Encoding.ASCII.GetBytes(dataset.Name))
 
 						objectBuilder.AppendFormat("{0} {1} 0 R ", encDatasetName, dataset.ObjectID)
@@ -672,15 +672,15 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 		''' Writes fields and then datasets, in the order AssignObjectID gave them IDs.
 		''' </summary>
 		Friend Sub SavePDFFields(ByVal doc As PDFDocument, ByVal pdfStream As Stream)
-			For i As Integer = 0 To m_fields.Fields.Count - 1
-				Dim field As PDFField = DirectCast(m_fields.Fields(i), PDFField)
+			For i As Integer = 0 To m_fields.RootFields.Count - 1
+				Dim field As PDFField = DirectCast(m_fields.RootFields(i), PDFField)
 				field.SaveObject(doc, pdfStream)
 			Next i
 
-			If m_xfaForm.Datasets Is Nothing = False Then
-				Dim xfaArray As System.Collections.ArrayList = m_xfaForm.SortedDatasets
+			If m_xfaForm.Dataset Is Nothing = False Then
+				Dim xfaArray As System.Collections.ArrayList = m_xfaForm.GetChunks()
 				For j As Integer = 0 To xfaArray.Count - 1
-					Dim dataset As XFADataset = DirectCast(xfaArray(j), XFADataset)
+					Dim dataset As PDFStreamObject = DirectCast(xfaArray(j), PDFStreamObject)
 					dataset.SaveObject(doc, pdfStream)
 				Next
 			End If
@@ -724,7 +724,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 		''' </summary>
 		Private Function GetSortedKids() As ArrayList
 			Dim arrayOfKids As ArrayList = New ArrayList()
-			FindKids(arrayOfKids, m_fields.Fields)
+			FindKids(arrayOfKids, m_fields.RootFields)
 			Dim comparer As WidgetComparer = New WidgetComparer()
 			arrayOfKids.Sort(comparer)
 			Return arrayOfKids

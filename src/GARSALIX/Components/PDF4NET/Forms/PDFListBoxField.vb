@@ -278,22 +278,22 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 
 			' Long.MaxValue marks an absent value. When Flags is present, it sets both properties
 			' from the same bits that GetFieldFlags writes (524288 = 1 << 19, 67108864 = 1 << 26).
-			If fdfField.Flags <> Long.MaxValue Then
-				m_sort = (fdfField.Flags And 524288) = 524288
-				m_commitOnSelChange = (fdfField.Flags And 67108864) = 67108864
+			If fdfField.FieldFlags <> Long.MaxValue Then
+				m_sort = (fdfField.FieldFlags And 524288) = 524288
+				m_commitOnSelChange = (fdfField.FieldFlags And 67108864) = 67108864
 			Else
-				If fdfField.GetSetFlagsValue() <> Long.MaxValue Then
-					m_sort = (fdfField.Flags And 524288) = 524288
-					m_commitOnSelChange = (fdfField.Flags And 67108864) = 67108864
+				If fdfField.SetFieldFlags <> Long.MaxValue Then
+					m_sort = (fdfField.FieldFlags And 524288) = 524288
+					m_commitOnSelChange = (fdfField.FieldFlags And 67108864) = 67108864
 				End If
 
-				If fdfField.GetClrFlagsValue() <> Long.MaxValue Then
-					m_sort = Not ((fdfField.Flags And 524288) = 524288)
-					m_commitOnSelChange = Not ((fdfField.Flags And 67108864) = 67108864)
+				If fdfField.ClearFieldFlags <> Long.MaxValue Then
+					m_sort = Not ((fdfField.FieldFlags And 524288) = 524288)
+					m_commitOnSelChange = Not ((fdfField.FieldFlags And 67108864) = 67108864)
 				End If
 			End If
 
-			Appearance.Canvas.Import(fdfField)
+			Appearance.WidgetAnnotation.Import(fdfField)
 		End Sub
 
 		''' <summary>

@@ -726,7 +726,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             Return keys.ToString()
         End Function
 
-        Friend Overrides Sub Load(ByVal fdfField As FDFField)
+        Friend Overrides Sub Import(ByVal fdfField As FDFField)
             Dim readOnly__1 As Boolean = [ReadOnly]
             ' ReadOnly is lifted for the assignment and restored before the base load, so the
             ' field's read-only setting is unchanged afterward.
@@ -740,24 +740,24 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             End If
             [ReadOnly] = readOnly__1
 
-            MyBase.Load(fdfField)
+            MyBase.Import(fdfField)
 
             ' Long.MaxValue marks a flag entry that is absent. A full Ff entry takes precedence
             ' over SetFf and ClrFf. Bit 16384 (0x4000) is NoToggleToOff.
-            If fdfField.FF <> Long.MaxValue Then
-                noToggleToOffFlag = (fdfField.FF And 16384) = 16384
+            If fdfField.FieldFlags <> Long.MaxValue Then
+                noToggleToOffFlag = (fdfField.FieldFlags And 16384) = 16384
             Else
-                If fdfField.SetFf <> Long.MaxValue Then
-                    noToggleToOffFlag = (fdfField.SetFf And 16384) = 16384
+                If fdfField.SetFieldFlags <> Long.MaxValue Then
+                    noToggleToOffFlag = (fdfField.SetFieldFlags And 16384) = 16384
                 End If
                 ' ClrFf is evaluated after SetFf, so its result wins when both are present.
-                If fdfField.ClrFf <> Long.MaxValue Then
-                    noToggleToOffFlag = (fdfField.ClrFf And 16384) <> 16384
+                If fdfField.ClearFieldFlags <> Long.MaxValue Then
+                    noToggleToOffFlag = (fdfField.ClearFieldFlags And 16384) <> 16384
                 End If
             End If
         End Sub
 
-        Friend Overrides Sub Load(ByVal xfdfField As XFDFField)
+        Friend Overrides Sub Import(ByVal xfdfField As XFDFField)
             Dim readOnly__1 As Boolean = [ReadOnly]
             [ReadOnly] = False
             ' There is no empty check here, so an empty or missing value clears the selection and

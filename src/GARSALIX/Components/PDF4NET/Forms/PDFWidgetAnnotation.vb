@@ -81,7 +81,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         End Sub
 
 
-        Friend Overridable Overloads Sub Serialize(ByVal source As FDFField)
+        Friend Overridable Overloads Sub Import(ByVal source As FDFField)
             ' Uses the widget's own flags when present and falls back to the parent field's flags;
             ' the code treats Long.MaxValue as no widget flags. In PDF annotation flags 2 is
             ' Hidden, 4 is Print and 32 is NoView, so 6 is Hidden plus Print and 36 is NoView plus
@@ -106,7 +106,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             ' The rectangle is recomputed from the field's rectangle, page and rotation on every
             ' write. Each appearance is resized to it before writing so its stream matches the
             ' widget bounds. Nothing slots are skipped.
-            Dim rect As PDFRect = Util.PDFUtil.MapRectangle(field.Rectangle, page, field.Rotation)
+            Dim rect As PDFRect = Util.PDFUtil.MapRectangle(Me.Rectangle, page, Me.rotation)
 
             For i As Integer = 0 To appearances.Count - 1 Step 1
                 Dim appearance As PDFFieldAppearance = CType(appearances(i), PDFFieldAppearance)
@@ -140,7 +140,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 
             ' Signature fields get no /DA entry.
             If TypeOf field IsNot PDFSignatureField Then
-                Dim s As String = Me.field.GetDefaultAppearanceString(Me)
+                Dim s As String = Me.field.GetFieldAppearance(Me)
                 ' Strings get this object's number and generation 0, the pair PDF uses to key
                 ' per-object string encryption. A string moved into another object would need that
                 ' object's number.
@@ -272,10 +272,10 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                 If mainAp.IconLayout <> IconLayoutMode.NoIcon Then
                     sb.AppendFormat("/TP {0}" + ControlChars.Lf, CInt(mainAp.IconLayout))
                     If mainAp.Icon IsNot Nothing Then
-                        If mainAp.Icon.Appearance.XObject Is Nothing Then
-                            sb.AppendFormat("/I {0} 0 R" + ControlChars.Lf, mainAp.Icon.Appearance.ObjectID)
+                        If mainAp.Icon.XObject Is Nothing Then
+                            sb.AppendFormat("/I {0} 0 R" + ControlChars.Lf, mainAp.Icon.ObjectID)
                         Else
-                            sb.AppendFormat("/I {0} 0 R" + ControlChars.Lf, mainAp.Icon.Appearance.XObject.ObjectID)
+                            sb.AppendFormat("/I {0} 0 R" + ControlChars.Lf, mainAp.Icon.XObject.ObjectID)
                         End If
                     End If
                 End If
@@ -289,10 +289,10 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                         captionBytes = PdfCore.PdfUtils.EncodeText(pushedAp.Caption)
                         sb.AppendFormat("/RC {0}" + ControlChars.Lf, PdfUtils.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, captionBytes))
                         If pushedAp.IconLayout <> IconLayoutMode.NoIcon AndAlso pushedAp.Icon IsNot Nothing Then
-                            If pushedAp.Icon.Appearance.XObject Is Nothing Then
-                                sb.AppendFormat("/RI {0} 0 R" + ControlChars.Lf, pushedAp.Icon.Appearance.ObjectID)
+                            If pushedAp.Icon.XObject Is Nothing Then
+                                sb.AppendFormat("/RI {0} 0 R" + ControlChars.Lf, pushedAp.Icon.ObjectID)
                             Else
-                                sb.AppendFormat("/RI {0} 0 R" + ControlChars.Lf, pushedAp.Icon.Appearance.XObject.ObjectID)
+                                sb.AppendFormat("/RI {0} 0 R" + ControlChars.Lf, pushedAp.Icon.XObject.ObjectID)
                             End If
                         End If
                     End If
@@ -301,10 +301,10 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                         captionBytes = PdfCore.PdfUtils.EncodeText(rolloverAp.Caption)
                         sb.AppendFormat("/AC {0}" + ControlChars.Lf, PdfUtils.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, captionBytes))
                         If rolloverAp.IconLayout <> IconLayoutMode.NoIcon AndAlso rolloverAp.Icon IsNot Nothing Then
-                            If rolloverAp.Icon.Appearance.XObject Is Nothing Then
-                                sb.AppendFormat("/IX {0} 0 R" + ControlChars.Lf, rolloverAp.Icon.Appearance.ObjectID)
+                            If rolloverAp.Icon.XObject Is Nothing Then
+                                sb.AppendFormat("/IX {0} 0 R" + ControlChars.Lf, rolloverAp.Icon.ObjectID)
                             Else
-                                sb.AppendFormat("/IX {0} 0 R" + ControlChars.Lf, rolloverAp.Icon.Appearance.XObject.ObjectID)
+                                sb.AppendFormat("/IX {0} 0 R" + ControlChars.Lf, rolloverAp.Icon.XObject.ObjectID)
                             End If
                         End If
                     End If
@@ -314,7 +314,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             ' An empty symbol string leaves /CA out.
             If TypeOf Me.field Is PDFCheckBoxField Then
                 Dim checkboxField As PDFCheckBoxField = CType(Me.field, PDFCheckBoxField)
-                Dim s As String = PDFCheckBoxField.GetSymbolForCheckBoxStyle(checkboxField.Style)
+                Dim s As String = PDFCheckBoxField.GetSymbolValue(checkboxField.Style)
                 If s <> "" Then
                     Dim symbolBytes As Byte() = PdfCore.PdfUtils.EncodeText(s)
                     sb.AppendFormat("/CA {0}" + ControlChars.Lf, PdfUtils.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, symbolBytes))
@@ -322,7 +322,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             End If
             If TypeOf Me.field Is PDFRadioButtonListField Then
                 Dim radioField As PDFRadioButtonListField = CType(Me.field, PDFRadioButtonListField)
-                Dim s As String = PDFCheckBoxField.GetSymbolForCheckBoxStyle(radioField.Style)
+                Dim s As String = PDFCheckBoxField.GetSymbolValue(radioField.Style)
                 If s <> "" Then
                     Dim symbolBytes As Byte() = PdfCore.PdfUtils.EncodeText(s)
                     sb.AppendFormat("/CA {0}" + ControlChars.Lf, PdfUtils.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, symbolBytes))
@@ -386,7 +386,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         ''' stream while building it.
         ''' </summary>
         Friend Function SerializeWidgetEntries(ByVal fdfAnnotation As Stream, ByRef offset As Integer) As String
-            Dim rect As PDFRect = Util.PDFUtil.MapRectangle(field.Rectangle, page, field.Rotation)
+            Dim rect As PDFRect = Util.PDFUtil.MapRectangle(Me.Rectangle, page, Me.rotation)
 
             For i As Integer = 0 To appearances.Count - 1 Step 1
                 Dim appearance As PDFFieldAppearance = CType(appearances(i), PDFFieldAppearance)
@@ -485,7 +485,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             ' Each object is written at most once per save session.
             If IsSaved(doc.SessionID) Then Return
 
-            Dim rect As PDFRect = Util.PDFUtil.MapRectangle(field.Rectangle, page, field.Rotation)
+            Dim rect As PDFRect = Util.PDFUtil.MapRectangle(Me.Rectangle, page, Me.rotation)
 
             For i As Integer = 0 To appearances.Count - 1 Step 1
                 Dim appearance As PDFFieldAppearance = CType(appearances(i), PDFFieldAppearance)
@@ -516,7 +516,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                             field.ObjectID, page.ObjectID)
 
             If TypeOf field IsNot PDFSignatureField Then
-                Dim s As String = Me.field.GetDefaultAppearanceString(Me)
+                Dim s As String = Me.field.GetFieldAppearance(Me)
                 sb.AppendFormat("/DA {0}" + ControlChars.Lf, PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, PdfCore.PdfUtils.EncodeText(s)))
             End If
 
@@ -622,10 +622,10 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                 If mainAp.IconLayout <> IconLayoutMode.NoIcon Then
                     sb.AppendFormat("/TP {0}" + ControlChars.Lf, CInt(mainAp.IconLayout))
                     If mainAp.Icon IsNot Nothing Then
-                        If mainAp.Icon.Appearance.XObject Is Nothing Then
-                            sb.AppendFormat("/I {0} 0 R" + ControlChars.Lf, mainAp.Icon.Appearance.ObjectID)
+                        If mainAp.Icon.XObject Is Nothing Then
+                            sb.AppendFormat("/I {0} 0 R" + ControlChars.Lf, mainAp.Icon.ObjectID)
                         Else
-                            sb.AppendFormat("/I {0} 0 R" + ControlChars.Lf, mainAp.Icon.Appearance.XObject.ObjectID)
+                            sb.AppendFormat("/I {0} 0 R" + ControlChars.Lf, mainAp.Icon.XObject.ObjectID)
                         End If
                     End If
                 End If
@@ -637,10 +637,10 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                         captionBytes = PdfCore.PdfUtils.EncodeText(pushedAp.Caption)
                         sb.AppendFormat("/RC {0}" + ControlChars.Lf, PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, captionBytes))
                         If pushedAp.IconLayout <> IconLayoutMode.NoIcon AndAlso pushedAp.Icon IsNot Nothing Then
-                            If pushedAp.Icon.Appearance.XObject Is Nothing Then
-                                sb.AppendFormat("/RI {0} 0 R" + ControlChars.Lf, pushedAp.Icon.Appearance.ObjectID)
+                            If pushedAp.Icon.XObject Is Nothing Then
+                                sb.AppendFormat("/RI {0} 0 R" + ControlChars.Lf, pushedAp.Icon.ObjectID)
                             Else
-                                sb.AppendFormat("/RI {0} 0 R" + ControlChars.Lf, pushedAp.Icon.Appearance.XObject.ObjectID)
+                                sb.AppendFormat("/RI {0} 0 R" + ControlChars.Lf, pushedAp.Icon.XObject.ObjectID)
                             End If
                         End If
                     End If
@@ -649,10 +649,10 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                         captionBytes = PdfCore.PdfUtils.EncodeText(rolloverAp.Caption)
                         sb.AppendFormat("/AC {0}" + ControlChars.Lf, PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, captionBytes))
                         If rolloverAp.IconLayout <> IconLayoutMode.NoIcon AndAlso rolloverAp.Icon IsNot Nothing Then
-                            If rolloverAp.Icon.Appearance.XObject Is Nothing Then
-                                sb.AppendFormat("/IX {0} 0 R" + ControlChars.Lf, rolloverAp.Icon.Appearance.ObjectID)
+                            If rolloverAp.Icon.XObject Is Nothing Then
+                                sb.AppendFormat("/IX {0} 0 R" + ControlChars.Lf, rolloverAp.Icon.ObjectID)
                             Else
-                                sb.AppendFormat("/IX {0} 0 R" + ControlChars.Lf, rolloverAp.Icon.Appearance.XObject.ObjectID)
+                                sb.AppendFormat("/IX {0} 0 R" + ControlChars.Lf, rolloverAp.Icon.XObject.ObjectID)
                             End If
                         End If
                     End If
@@ -661,7 +661,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 
             If TypeOf Me.field Is PDFCheckBoxField Then
                 Dim checkboxField As PDFCheckBoxField = CType(Me.field, PDFCheckBoxField)
-                Dim s As String = PDFCheckBoxField.GetSymbolForCheckBoxStyle(checkboxField.Style)
+                Dim s As String = PDFCheckBoxField.GetSymbolValue(checkboxField.Style)
                 If s <> "" Then
                     Dim symbolBytes As Byte() = PdfCore.PdfUtils.EncodeText(s)
                     sb.AppendFormat("/CA {0}" + ControlChars.Lf, PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, symbolBytes))
@@ -669,7 +669,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             End If
             If TypeOf Me.field Is PDFRadioButtonListField Then
                 Dim radioField As PDFRadioButtonListField = CType(Me.field, PDFRadioButtonListField)
-                Dim s As String = PDFCheckBoxField.GetSymbolForCheckBoxStyle(radioField.Style)
+                Dim s As String = PDFCheckBoxField.GetSymbolValue(radioField.Style)
                 If s <> "" Then
                     Dim symbolBytes As Byte() = PdfCore.PdfUtils.EncodeText(s)
                     sb.AppendFormat("/CA {0}" + ControlChars.Lf, PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, symbolBytes))

@@ -267,7 +267,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                 Dim pdfFld As PDFField = fAcroForm.Fields(xfaFld.GetFieldFullName())
                 If Not pdfFld Is Nothing Then
                     Dim pdfTbxFld As PDFTextBoxField = TryCast(pdfFld, PDFTextBoxField)
-                    pdfFld.SetOnValueChanged(True)
+                    pdfFld.UpdateInProgress = True
                     'set form field value
                     pdfFld.Value = xfaFld.GetFormattedValue()
                     If Not pdfTbxFld Is Nothing Then
@@ -283,7 +283,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                             pdfTbxFld.Appearance.Height = rh
                         End If
                     End If
-                    pdfFld.SetOnValueChanged(False)
+                    pdfFld.UpdateInProgress = False
                 End If
             End If
 
@@ -291,12 +291,12 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
             If TypeOf (xfaFld) Is XFABarcodeField Then
                 Dim pdfFld As PDFField = fAcroForm.Fields(xfaFld.GetFieldFullName())
                 If Not pdfFld Is Nothing Then
-                    pdfFld.SetOnValueChanged(True)
+                    pdfFld.UpdateInProgress = True
                     pdfFld.Value = Nothing
                     If TypeOf (pdfFld) Is PDFTextBoxField Then
                         CType(pdfFld, PDFTextBoxField).Text = Nothing
                     End If
-                    pdfFld.SetOnValueChanged(False)
+                    pdfFld.UpdateInProgress = False
                 End If
             End If
 
@@ -305,11 +305,11 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                 Dim xfaLst As XFAChoiceListField = CType(xfaFld, XFAChoiceListField)
                 Dim pdfFld As PDFField = fAcroForm.Fields(xfaLst.GetFieldFullName())
                 If Not pdfFld Is Nothing Then
-                    pdfFld.SetOnValueChanged(True)
+                    pdfFld.UpdateInProgress = True
                     If TypeOf (pdfFld) Is PDFListField Then
                         CType(pdfFld, PDFListField).SelectedIndex = xfaLst.SelectedIndex
                     End If
-                    pdfFld.SetOnValueChanged(False)
+                    pdfFld.UpdateInProgress = False
                 End If
             End If
 
@@ -318,11 +318,11 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                 Dim xfaChkFld As XFACheckButtonField = CType(xfaFld, XFACheckButtonField)
                 Dim pdfFld As PDFField = fAcroForm.Fields(xfaChkFld.GetFieldFullName())
                 If Not pdfFld Is Nothing Then
-                    pdfFld.SetOnValueChanged(True)
+                    pdfFld.UpdateInProgress = True
                     If TypeOf (pdfFld) Is PDFCheckBoxField Then
                         CType(pdfFld, PDFCheckBoxField).Checked = (xfaChkFld.CheckedState = XFACheckButtonState.Checked)
                     End If
-                    pdfFld.SetOnValueChanged(False)
+                    pdfFld.UpdateInProgress = False
                 End If
             End If
 
@@ -331,11 +331,11 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                 Dim rbLst As XFARadioButtonListField = CType(xfaFld, XFARadioButtonListField)
                 Dim pdfFld As PDFField = fAcroForm.Fields(rbLst.GetFieldFullName())
                 If Not pdfFld Is Nothing Then
-                    pdfFld.SetOnValueChanged(True)
+                    pdfFld.UpdateInProgress = True
                     If TypeOf (pdfFld) Is PDFRadioButtonListField Then
                         CType(pdfFld, PDFRadioButtonListField).SelectedIndex = rbLst.SelectedIndex
                     End If
-                    pdfFld.SetOnValueChanged(False)
+                    pdfFld.UpdateInProgress = False
                 End If
             End If
 
@@ -372,10 +372,10 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                     'barcode
                     If TypeOf (xfaFld) Is XFABarcodeField Then
                         xfaFld.Value = pdfFld.Value
-                        pdfFld.SetOnValueChanged(True)
+                        pdfFld.UpdateInProgress = True
                         pdfTextFld.Value = Nothing
                         pdfTextFld.Text = Nothing
-                        pdfFld.SetOnValueChanged(False)
+                        pdfFld.UpdateInProgress = False
                     End If
 
                     If TypeOf (xfaFld) Is XFADateTimeEditField Then
