@@ -87,7 +87,7 @@ Namespace PDF4NET.Security
         ''' </summary>
         Friend Overrides Sub SetPositionInFile(ByVal pdfStream As System.IO.Stream)
             If Not (Me.m_rendition Is Nothing) Then
-                CType(m_rendition, PDFBaseObject).SetPositionInFile(pdfStream)
+                m_rendition.SetPositionInFile(pdfStream)
             End If
 
             MyBase.SetPositionInFile(pdfStream)

@@ -2,6 +2,7 @@ Imports System.Collections.Specialized
 Imports System.IO
 Imports System.Runtime.InteropServices
 Imports System.Text
+Imports PDFDictionary = GARSALIX.Components.PDF4NET.PDFFile.PDFRestoredAction
 
 Namespace GARSALIX.Components.PDF4NET.Actions
 	''' <summary>
@@ -96,6 +97,13 @@ Namespace GARSALIX.Components.PDF4NET.Actions
 			End If
 
 			Return action
+		End Function
+
+		''' <summary>
+		''' The action an imported annotation starts, made from its action dictionary.
+		''' </summary>
+		Friend Shared Function Import(actionDictionary As PDFDictionary) As PDFAction
+			Return wrapPDFActionFromDictionary(actionDictionary)
 		End Function
 
 		Friend Shared Function wrapGoToAction(actionDictionary As PDFDictionary) As PDFGoToAction

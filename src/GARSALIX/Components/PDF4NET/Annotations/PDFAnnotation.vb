@@ -12,8 +12,9 @@ Imports PDFRenditions
 Imports PDFContentStreams
 Imports PDFParser
 Imports PDFArrays
-Imports PDFAppearanceDictionary = pdf4net_symbol00009.AppearanceDictionary
+Imports PDFAppearanceDictionary = GARSALIX.Components.PDF4NET.PDFFile.PDFImportedAppearance
 Imports PDFUnparsedContent = pdf4net_symbol00003.RawContentStreamObject
+Imports ArrayParser = pdf4net_symbol000011.PDFSyntacticParser
 
 Namespace GARSALIX.Components.PDF4NET.Annotations
 	''' <summary>
@@ -451,7 +452,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 					' the appearance state symbol.
 					textAnnotation.Icon = CType(System.Enum.Parse(GetType(TextAnnotationIcon), importedAnnotation.Name.Substring(1)), TextAnnotationIcon)
 				Catch
-					textAnnotation.AppearanceStateSymbol = importedAnnotation.Name
+					textAnnotation.PDFName = importedAnnotation.Name
 				End Try
 			End If
 			textAnnotation.ID = importedAnnotation.NM
@@ -475,8 +476,8 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 					textAnnotation.Open = importedAnnotation.Popup.Open = "true"
 				End If
 			End If
-			textAnnotation.Reply = importedAnnotation.RT
-			textAnnotation.ReplyType = importedAnnotation.IRT
+			textAnnotation.ReplyTypeValue = importedAnnotation.RT
+			textAnnotation.ReplyToSourceObjectID = importedAnnotation.IRT
 
 			' Keeping the source object and page IDs lets the annotation be tied back to its
 			' original page during import.
@@ -515,12 +516,12 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 			freeTextAnnotation.Border = PDFAnnotationBorder.Import(importedAnnotation.Border)
 
 			If importedAnnotation.APNormal IsNot Nothing AndAlso importedAnnotation.APNormal.N IsNot Nothing Then
-				freeTextAnnotation.AppearanceStream = New PDFFormXObject()
+				freeTextAnnotation.FormXObject = New PDFFormXObject()
 				' The start state is set before the content and the end state after it, so the
 				' canvas state around the inserted content follows the source stream.
-				freeTextAnnotation.AppearanceStream.Canvas.SetState(importedAnnotation.APNormal.N.StartState)
-				freeTextAnnotation.AppearanceStream.Canvas.InsertContent(ImportUtils.ImportContent(importedAnnotation.APNormal.N.Content, importedAnnotation.APNormal.N.Resources))
-				freeTextAnnotation.AppearanceStream.Canvas.SetState(importedAnnotation.APNormal.N.EndState)
+				freeTextAnnotation.FormXObject.Canvas.SetState(importedAnnotation.APNormal.N.StartState)
+				freeTextAnnotation.FormXObject.Canvas.InsertContent(ImportUtils.ImportContent(importedAnnotation.APNormal.N.Content, importedAnnotation.APNormal.N.Resources))
+				freeTextAnnotation.FormXObject.Canvas.SetState(importedAnnotation.APNormal.N.EndState)
 			End If
 
 			freeTextAnnotation.DefaultAppearance = importedAnnotation.DA

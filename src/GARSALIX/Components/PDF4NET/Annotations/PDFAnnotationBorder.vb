@@ -1,5 +1,7 @@
 Imports System.Runtime.InteropServices
 Imports System.Text
+Imports GARSALIX.Components.PDF4NET.PDFFile
+Imports ArrayParser = pdf4net_symbol000011.PDFSyntacticParser
 
 
 Namespace GARSALIX.Components.PDF4NET.Annotations
@@ -91,7 +93,7 @@ Public Class PDFAnnotationBorder
 #Region "Internal methods"
 
 	''' <exclude/>
-	Friend Shared Function FromBorderStyleDictionary(ByVal borderStyleDictionary As PDFBorderStyleDictionary) As PDFAnnotationBorder
+	Friend Shared Function Import(ByVal borderStyleDictionary As PDFBorderStyleDictionary) As PDFAnnotationBorder
 		' A missing dictionary yields no border, not a default one.
 		If borderStyleDictionary Is Nothing Then
 			Return Nothing
@@ -110,8 +112,8 @@ Public Class PDFAnnotationBorder
 			border.BorderStyle = GARSALIX.Components.PDF4NET.Annotations.BorderStyle.Dashed
 			' A dash pattern is read only for the dashed style, and only when the array text is
 			' non-empty. Otherwise DashPattern stays Nothing.
-			If borderStyleDictionary.DashArray.Length > 0 Then
-				border.DashPattern = PDFArrayParser.ParseNumbers(Encoding.ASCII.GetBytes(borderStyleDictionary.DashArray))
+			If borderStyleDictionary.DashPattern.Length > 0 Then
+				border.DashPattern = ArrayParser.ParseFloatArray(Encoding.ASCII.GetBytes(borderStyleDictionary.DashPattern))
 			End If
 		End If
 

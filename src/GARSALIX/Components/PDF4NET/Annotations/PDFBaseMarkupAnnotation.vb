@@ -99,6 +99,31 @@ Public MustInherit Class PDFBaseMarkupAnnotation
 		inReplyTo = parent
 	End Sub
 
+	''' <summary>
+	''' The number of the page object (/P) in the source file an imported annotation was on, and
+	''' that reference as written ("12 0 R").
+	''' </summary>
+	Friend Property SrcPageObjectID() As Integer
+		Get
+			Return srcPageObjectIDValue
+		End Get
+		Set(ByVal value As Integer)
+			srcPageObjectIDValue = value
+		End Set
+	End Property
+
+	Friend Property SourcePageReference() As String
+		Get
+			Return sourcePageReferenceValue
+		End Get
+		Set(ByVal value As String)
+			sourcePageReferenceValue = value
+		End Set
+	End Property
+
+	Private srcPageObjectIDValue As Integer = -1
+	Private sourcePageReferenceValue As String = ""
+
 	Friend Property Popup() As PDFPopupAnnotation
 		Get
 			Return popupAnnotation

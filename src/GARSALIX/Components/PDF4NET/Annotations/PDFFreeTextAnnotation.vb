@@ -404,6 +404,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             If Not intent = "" Then
                 sb.AppendFormat("/IT {0}" & vbLf, intent)
             End If
+            sb.Append(GetCalloutLine())
 
             sb.Append(">>" & vbLf & "endobj" & vbLf)
 
@@ -558,6 +559,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             If (intent.Length > 0) Then
                 sb.AppendFormat("/IT {0}" & vbLf, intent)
             End If
+            sb.Append(GetCalloutLine())
 
             sb.Append(">>" & vbLf & "endobj" & vbLf)
 
@@ -568,6 +570,79 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             ' ePos - sPos is the number of bytes this object took in the stream. A write from 1000
             ' to 1250 reports 250 for objectID.
             doc.OnPdfObjectGenerated(objectID, ePos - sPos)
+        End Sub
+
+#End Region
+
+#Region "Import and callout"
+
+        ''' <summary>
+        ''' The subject as read from a source annotation; unlike Subject it leaves LastModified.
+        ''' </summary>
+        Friend Property SubjectText() As String
+            Get
+                Return m_subject
+            End Get
+            Set(ByVal Value As String)
+                m_subject = Value
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' The callout line (/CL): its start point, knee and end point, in PDF page coordinates.
+        ''' Empty start and end points leave /CL out; an empty knee gives a straight line.
+        ''' </summary>
+        Friend Property CalloutPoint1() As PointF
+            Get
+                Return m_calloutPoint1
+            End Get
+            Set(ByVal Value As PointF)
+                m_calloutPoint1 = Value
+            End Set
+        End Property
+
+        Friend Property CalloutKnee() As PointF
+            Get
+                Return m_calloutKnee
+            End Get
+            Set(ByVal Value As PointF)
+                m_calloutKnee = Value
+            End Set
+        End Property
+
+        Friend Property CalloutPoint2() As PointF
+            Get
+                Return m_calloutPoint2
+            End Get
+            Set(ByVal Value As PointF)
+                m_calloutPoint2 = Value
+            End Set
+        End Property
+
+        Private m_calloutPoint1 As PointF = PointF.Empty
+        Private m_calloutKnee As PointF = PointF.Empty
+        Private m_calloutPoint2 As PointF = PointF.Empty
+
+        Private Function GetCalloutLine() As String
+            If m_calloutPoint1.IsEmpty AndAlso m_calloutPoint2.IsEmpty Then Return ""
+            Dim line As New StringBuilder("/CL [")
+            line.AppendFormat(CultureInfo.InvariantCulture, "{0:0.###} {1:0.###} ", m_calloutPoint1.X, m_calloutPoint1.Y)
+            If Not m_calloutKnee.IsEmpty AndAlso m_calloutKnee <> m_calloutPoint1 Then
+                line.AppendFormat(CultureInfo.InvariantCulture, "{0:0.###} {1:0.###} ", m_calloutKnee.X, m_calloutKnee.Y)
+            End If
+            line.AppendFormat(CultureInfo.InvariantCulture, "{0:0.###} {1:0.###}]" & vbLf, m_calloutPoint2.X, m_calloutPoint2.Y)
+            Return line.ToString()
+        End Function
+
+        ''' <summary>
+        ''' The appearance form, as the page collection's writer reads and sets it.
+        ''' </summary>
+        Friend Function pdf4net_symbol00001() As GARSALIX.Components.PDF4NET.Graphics.Shapes.PDFFormXObject
+            Return m_formXObject
+        End Function
+
+        Friend Sub pdf4net_symbol00001(ByVal form As GARSALIX.Components.PDF4NET.Graphics.Shapes.PDFFormXObject)
+            m_formXObject = form
         End Sub
 
 #End Region

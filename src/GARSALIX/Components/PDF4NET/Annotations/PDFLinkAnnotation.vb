@@ -32,6 +32,23 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
         End Property
 
         ''' <summary>
+        ''' Gets or sets the web address the link opens: the URI of its action, which setting makes a
+        ''' URI action. Empty when the action is of another kind or there is none.
+        ''' </summary>
+        Friend Property URI() As String
+            Get
+                Dim uriAction As PDFURIAction = TryCast(MyBase.action, PDFURIAction)
+                If uriAction Is Nothing Then Return ""
+                Return uriAction.URI
+            End Get
+            Set(ByVal value As String)
+                Dim uriAction As New PDFURIAction()
+                uriAction.URI = value
+                MyBase.action = uriAction
+            End Set
+        End Property
+
+        ''' <summary>
         ''' Gets or sets the title for the annotation.
         ''' </summary>
         ''' <value>The title as a String.</value>
