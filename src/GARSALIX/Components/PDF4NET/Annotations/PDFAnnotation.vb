@@ -388,7 +388,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 					If movieActionDict.RenditionType = "/MR" AndAlso movieActionDict.Rendition IsNot Nothing Then
 						Dim renditionDict As PDFImportedRenditionDictionary = movieActionDict.Rendition
 
-						movieAnnotation.MovieType = PDFMovieAnnotation.ParseMovieType(renditionDict.CT)
+						movieAnnotation.MovieType = PDFMovieAnnotation.GetMovieTypeEnum(renditionDict.CT)
 
 						If renditionDict.C IsNot Nothing Then
 							' If the clip also has a file stream, the next step replaces this

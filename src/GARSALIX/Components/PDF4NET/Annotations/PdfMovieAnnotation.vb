@@ -20,6 +20,15 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
         Friend _posterContents As PdfStreams.PDFStream
         Private _showPlayerControls As Boolean
         Private _duration As Single
+        ''' <summary>
+        ''' The appearance (/AP) and appearance characteristics (/MK) made from the poster.
+        ''' </summary>
+        Friend AP As PdfAppearances.PDFAppearance
+        Friend MK As PdfDictionaries.PDFAppearanceCharacteristics
+        ''' <summary>
+        ''' The dictionary the movie was imported from, by its number in the source file.
+        ''' </summary>
+        Private ReadOnly _dictionary As New PDFImportedDictionaryType()
 
         ''' <summary>
         ''' Constructs a new instance of PDFMovieAnnotation class.
@@ -155,6 +164,12 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             End Set
         End Property
 
+        Friend ReadOnly Property Dictionary() As PDFImportedDictionaryType
+            Get
+                Return _dictionary
+            End Get
+        End Property
+
         Friend Property _Action() As PDFAction
             Get
                 Return action
@@ -194,7 +209,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             Return MovieType.Video_Mpeg
         End Function
 
-        Friend Overrides Sub OpenObject()
+        Friend Sub OpenObject()
             ' Without a poster image or poster stream, no MK or AP is built and the annotation is
             ' written with no appearance.
             If _poster Is Nothing AndAlso _posterContents Is Nothing Then
@@ -314,7 +329,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             TryCast(action, Global.pdf4net.MovieAction).Movie.Movie.FileSpec.EmbeddedFileSubtype = PDFMovieAnnotation.GetMovieTypeString(_movieType, True)
         End Sub
 
-        Friend Overrides Sub CalculateSize(ByRef length As Integer)
+        Friend Overrides Sub IncrementObjectCount(ByRef length As Integer)
             If Not _poster Is Nothing Then
                 length += 6
             ElseIf Not _posterContents Is Nothing Then
@@ -324,10 +339,10 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
                 action.CalculateSize(length)
             End If
 
-            MyBase.CalculateSize(length)
+            MyBase.IncrementObjectCount(length)
         End Sub
 
-        Friend Overrides Sub WriteToStream(ByVal objectStream As Stream, ByRef xrefOffset As Integer)
+        Friend Overrides Sub savePDFObjectToStream(ByVal objectStream As Stream, ByRef xrefOffset As Integer)
             ' Data, MK and AP are rebuilt on every write, so changes to MovieFile, MovieData or
             ' Poster made since the last write are picked up.
             PrepareData()
@@ -359,13 +374,13 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 
             If Not action Is Nothing Then
 
-                action.OwnerDocument = page.Document
+                action.Document = page.Document
                 action.WriteToStream(objectStream, xrefOffset)
-                action.OwnerDocument = Nothing
+                action.Document = Nothing
             End If
             ' Child objects are written before the annotation dictionary, which refers to them by
             ' object ID.
-            MyBase.WriteToStream(objectStream, xrefOffset)
+            MyBase.savePDFObjectToStream(objectStream, xrefOffset)
 
             Dim sb As New Text.StringBuilder
             Dim r As PDFRect = Global.pdf4net.Helpers.TranslateRectangle(Me.Rectangle, page, Me.rotate)
@@ -428,7 +443,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             WriteStringToStream(objectStream, sb.ToString)
         End Sub
 
-        Friend Overrides Sub UpdateStreamOffsets(ByVal objectStream As Stream)
+        Friend Overrides Sub saveOffsetsToFile(ByVal objectStream As Stream)
             If Not MK Is Nothing Then
                 If Not Me._poster Is Nothing Then
                     ' Flags the poster resource as having an offset in this output stream before
@@ -444,7 +459,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             If Not action Is Nothing Then
                 action.UpdateStreamOffsets(objectStream)
             End If
-            MyBase.UpdateStreamOffsets(objectStream)
+            MyBase.saveOffsetsToFile(objectStream)
         End Sub
 
         Protected Friend Overrides Sub AssignObjectToFirstPage(ByVal firstPageID As Integer)
