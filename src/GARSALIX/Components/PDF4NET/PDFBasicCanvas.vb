@@ -35,15 +35,15 @@ Namespace GARSALIX.Components.PDF4NET
         'Defines that the canvas is in clip mode
         Protected isClipMode As Boolean
         'Represents the used images
-        Protected images As ArrayList
+        Protected Friend images As ArrayList
         'Represents the used fonts
         Protected usedFonts As Hashtable
         'Represents the used patterns
-        Protected patterns As ArrayList
+        Protected Friend patterns As ArrayList
         'Represents the used graphic states
-        Protected graphicStates As ArrayList
+        Protected Friend graphicStates As ArrayList
         'Represents the used color spaces
-        Protected colorSpaces As ArrayList
+        Protected Friend colorSpaces As ArrayList
         'Represents the graphic objects
         Protected graphics As ArrayList
         'Represents the default pen
@@ -510,7 +510,7 @@ Namespace GARSALIX.Components.PDF4NET
                         'Add the color space to the list.
                         colorSpaces.Add(extColor.ColorSpace)
                     Else
-                        extColor.InnerColorSpace = CType(colorSpaces.Item(index), Graphics.ColorSpaces.PDFColorSpace)
+                        extColor.InnerColorSpace = CType(colorSpaces.Item(index), GARSALIX.Components.PDF4NET.Graphics.ColorSpaces.PDFColorSpace)
                     End If
                 End If
             End If
@@ -528,7 +528,7 @@ Namespace GARSALIX.Components.PDF4NET
                         'Add the color space to the list.
                         colorSpaces.Add(extColor.ColorSpace)
                     Else
-                        extColor.InnerColorSpace = CType(colorSpaces.Item(index), Graphics.ColorSpaces.PDFColorSpace)
+                        extColor.InnerColorSpace = CType(colorSpaces.Item(index), GARSALIX.Components.PDF4NET.Graphics.ColorSpaces.PDFColorSpace)
                     End If
                 End If
 
@@ -795,14 +795,14 @@ Namespace GARSALIX.Components.PDF4NET
         Friend Function GetColorSpaceDictionaryEntries() As StringBuilder
             Dim retval As New StringBuilder("")
             For i As Integer = 0 To colorSpaces.Count - 1
-                Dim cs As Graphics.ColorSpaces.PDFColorSpace = CType(colorSpaces.Item(i), Graphics.ColorSpaces.PDFColorSpace)
+                Dim cs As GARSALIX.Components.PDF4NET.Graphics.ColorSpaces.PDFColorSpace = CType(colorSpaces.Item(i), GARSALIX.Components.PDF4NET.Graphics.ColorSpaces.PDFColorSpace)
                 ' An imported separation refers to the object number of its imported resource, not
                 ' to its own.
                 If TypeOf cs Is PDFImportedSeparationColorSpace Then
                     Dim ioc As PDFImportedSeparationColorSpace = CType(cs, PDFImportedSeparationColorSpace)
-                    retval.AppendFormat("/{0} {1} 0 R" & vbLf, cs.Name, ioc.Resource.ObjectBase)
+                    retval.AppendFormat("/{0} {1} 0 R" & vbLf, cs.UniqueID, ioc.ImportedObject.ObjectNumber)
                 Else
-                    retval.AppendFormat("/{0} {1} 0 R" & vbLf, cs.Name, cs.ObjectBase)
+                    retval.AppendFormat("/{0} {1} 0 R" & vbLf, cs.UniqueID, cs.ObjectNumber)
                 End If
             Next
 
@@ -1984,7 +1984,7 @@ Namespace GARSALIX.Components.PDF4NET
             If TypeOf clipGraphic Is PDFRectangle OrElse TypeOf clipGraphic Is PDFRoundRectangle OrElse TypeOf clipGraphic Is PDFPolygon OrElse TypeOf clipGraphic Is PDFPie OrElse TypeOf clipGraphic Is PDFPath OrElse TypeOf clipGraphic Is PDFEllipse Then
                 'Create the new clip region graphic
                 Dim clipGraph As PDFClippingRegion = New PDFClippingRegion(clipGraphic)
-                clipGraph.IsPainting = painting
+                clipGraph.WriteQ = painting
                 AddDictionarySources(clipGraph)
                 ' The flag is set only after the region is added, so a failed add leaves clip mode
                 ' off.

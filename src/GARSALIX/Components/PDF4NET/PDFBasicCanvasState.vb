@@ -16,6 +16,7 @@ Namespace GARSALIX.Components.PDF4NET
         ' Counters kept by the writer for the colours written last.
         Private m_strokeColorIndex As Integer
         Private m_fillColorIndex As Integer
+        Private m_shadings As New ArrayList
 
 #Region "Current graphics state"
 
@@ -95,9 +96,31 @@ Namespace GARSALIX.Components.PDF4NET
             End If
         End Sub
 
+        ''' <summary>
+        ''' The shading objects painted with the sh operator, written with the resources.
+        ''' </summary>
+        Friend ReadOnly Property Shadings() As ArrayList
+            Get
+                Return m_shadings
+            End Get
+        End Property
+
         Friend Sub SetOverprint(ByVal strokeOverprint As Boolean, ByVal fillOverprint As Boolean)
             SetStrokeOverprint(strokeOverprint, fillOverprint)
         End Sub
+
+#End Region
+
+#Region "Resources"
+
+        ''' <summary>
+        ''' The font resources used, by resource name.
+        ''' </summary>
+        Friend ReadOnly Property Fonts() As Hashtable
+            Get
+                Return usedFonts
+            End Get
+        End Property
 
 #End Region
 

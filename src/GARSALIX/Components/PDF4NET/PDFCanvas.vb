@@ -156,62 +156,62 @@ Partial Public NotInheritable Class PDFCanvas
                 If importedContent.ImportedPageResource.Fonts IsNot Nothing Then
                     Dim n2 As Integer = 0
                     Do While n2 < importedContent.ImportedPageResource.Fonts.Count
-                        Dim pdfDictionaryEntry As PDFDictionaryEntry = CType(importedContent.ImportedPageResource.Fonts(n2), PDFDictionaryEntry)
-                        Dim pdfName As PDFName = CType(pdfDictionaryEntry.Value, PDFName)
-                        sb.AppendFormat("{0} {1} 0 R" & ControlChars.Lf, pdfDictionaryEntry.Key, pdfName.ObjectID)
+                        Dim pdfDictionaryEntry As PDFImportedReference = CType(importedContent.ImportedPageResource.Fonts(n2), PDFImportedReference)
+                        Dim pdfName As PDFImportedObject = pdfDictionaryEntry.ReferedObject
+                        sb.AppendFormat("{0} {1} 0 R" & ControlChars.Lf, ResourceKey(pdfDictionaryEntry), pdfName.ObjectID)
                         n2 = n2 + 1
                     Loop
                 End If
                 If importedContent.ImportedPageResource.XObjects IsNot Nothing Then
                     Dim n3 As Integer = 0
                     Do While n3 < importedContent.ImportedPageResource.XObjects.Count
-                        Dim pdfDictionaryEntry As PDFDictionaryEntry = CType(importedContent.ImportedPageResource.XObjects(n3), PDFDictionaryEntry)
-                        Dim pdfXObject As PDFXObject = CType(pdfDictionaryEntry.Value, PDFXObject)
-                        sb1.AppendFormat("{0} {1} 0 R" & ControlChars.Lf, pdfDictionaryEntry.Key, pdfXObject.ObjectID)
+                        Dim pdfDictionaryEntry As PDFImportedReference = CType(importedContent.ImportedPageResource.XObjects(n3), PDFImportedReference)
+                        Dim pdfXObject As PDFImportedObject = pdfDictionaryEntry.ReferedObject
+                        sb1.AppendFormat("{0} {1} 0 R" & ControlChars.Lf, ResourceKey(pdfDictionaryEntry), pdfXObject.ObjectID)
                         n3 = n3 + 1
                     Loop
                 End If
                 If importedContent.ImportedPageResource.ExtGStates IsNot Nothing Then
                     Dim n4 As Integer = 0
                     Do While n4 < importedContent.ImportedPageResource.ExtGStates.Count
-                        Dim pdfDictionaryEntry As PDFDictionaryEntry = CType(importedContent.ImportedPageResource.ExtGStates(n4), PDFDictionaryEntry)
-                        Dim pDExtGState As PDFExtGState = CType(pdfDictionaryEntry.Value, PDFExtGState)
-                        sb2.AppendFormat("{0} {1} 0 R" & ControlChars.Lf, pdfDictionaryEntry.Key, pDExtGState.ObjectID)
+                        Dim pdfDictionaryEntry As PDFImportedReference = CType(importedContent.ImportedPageResource.ExtGStates(n4), PDFImportedReference)
+                        Dim pDExtGState As PDFImportedObject = pdfDictionaryEntry.ReferedObject
+                        sb2.AppendFormat("{0} {1} 0 R" & ControlChars.Lf, ResourceKey(pdfDictionaryEntry), pDExtGState.ObjectID)
                         n4 = n4 + 1
                     Loop
                 End If
                 If importedContent.ImportedPageResource.ColorSpaces IsNot Nothing Then
                     Dim n5 As Integer = 0
                     Do While n5 < importedContent.ImportedPageResource.ColorSpaces.Count
-                        Dim pdfDictionaryEntry As PDFDictionaryEntry = CType(importedContent.ImportedPageResource.ColorSpaces(n5), PDFDictionaryEntry)
-                        Dim pdfColorSpace As PDFColorSpace = CType(pdfDictionaryEntry.Value, PDFColorSpace)
-                        sbC1.AppendFormat("{0} {1} 0 R" & ControlChars.Lf, pdfDictionaryEntry.Key, pdfColorSpace.ObjectID)
+                        Dim pdfDictionaryEntry As PDFImportedReference = CType(importedContent.ImportedPageResource.ColorSpaces(n5), PDFImportedReference)
+                        Dim pdfColorSpace As PDFImportedObject = pdfDictionaryEntry.ReferedObject
+                        sbC1.AppendFormat("{0} {1} 0 R" & ControlChars.Lf, ResourceKey(pdfDictionaryEntry), pdfColorSpace.ObjectID)
                         n5 = n5 + 1
                     Loop
                 End If
                 If importedContent.ImportedPageResource.Patterns IsNot Nothing Then
                     Dim n6 As Integer = 0
                     Do While n6 < importedContent.ImportedPageResource.Patterns.Count
-                        Dim pdfDictionaryEntry As PDFDictionaryEntry = CType(importedContent.ImportedPageResource.Patterns(n6), PDFDictionaryEntry)
-                        Dim pdfPattern As PDFPattern = CType(pdfDictionaryEntry.Value, PDFPattern)
-                        sbPT.AppendFormat("{0} {1} 0 R" & ControlChars.Lf, pdfDictionaryEntry.Key, pdfPattern.ObjectID)
+                        Dim pdfDictionaryEntry As PDFImportedReference = CType(importedContent.ImportedPageResource.Patterns(n6), PDFImportedReference)
+                        Dim pdfPattern As PDFImportedObject = pdfDictionaryEntry.ReferedObject
+                        sbPT.AppendFormat("{0} {1} 0 R" & ControlChars.Lf, ResourceKey(pdfDictionaryEntry), pdfPattern.ObjectID)
                         n6 = n6 + 1
                     Loop
                 End If
                 If importedContent.ImportedPageResource.Shadings IsNot Nothing Then
                     Dim n7 As Integer = 0
                     Do While n7 < importedContent.ImportedPageResource.Shadings.Count
-                        Dim pdfDictionaryEntry As PDFDictionaryEntry = CType(importedContent.ImportedPageResource.Shadings(n7), PDFDictionaryEntry)
-                        Dim pdfShading As PDFShading = CType(pdfDictionaryEntry.Value, PDFShading)
-                        sbSH.AppendFormat("{0} {1} 0 R" & ControlChars.Lf, pdfDictionaryEntry.Key, pdfShading.ObjectID)
+                        Dim pdfDictionaryEntry As PDFImportedReference = CType(importedContent.ImportedPageResource.Shadings(n7), PDFImportedReference)
+                        Dim pdfShading As PDFImportedObject = pdfDictionaryEntry.ReferedObject
+                        sbSH.AppendFormat("{0} {1} 0 R" & ControlChars.Lf, ResourceKey(pdfDictionaryEntry), pdfShading.ObjectID)
                         n7 = n7 + 1
                     Loop
                 End If
                 If importedContent.ImportedPageResource.Properties IsNot Nothing Then
                     For n8 As Integer = 0 To importedContent.ImportedPageResource.Properties.Count - 1
-                        Dim pdfDictionaryEntry As PDFDictionaryEntry = CType(importedContent.ImportedPageResource.Properties(n8), PDFDictionaryEntry)
-                        Dim obj As PDFImportedObject = pdfDictionaryEntry.Value
-                        sbPR.AppendFormat("{0} {1} 0 R" & ControlChars.Lf, pdfDictionaryEntry.Key, obj.ObjectID)
+                        Dim pdfDictionaryEntry As PDFImportedReference = CType(importedContent.ImportedPageResource.Properties(n8), PDFImportedReference)
+                        Dim obj As PDFImportedObject = pdfDictionaryEntry.ReferedObject
+                        sbPR.AppendFormat("{0} {1} 0 R" & ControlChars.Lf, ResourceKey(pdfDictionaryEntry), obj.ObjectID)
                     Next n8
                 End If
             End If
@@ -326,7 +326,7 @@ Partial Public NotInheritable Class PDFCanvas
                                 Next glyph
                             End If
 
-                            If ttFont.Subset = False AndAlso cFont.pdfFontDescriptor IsNot Nothing AndAlso cFont.pdfFontDescriptor.pdfFontStream IsNot Nothing Then cFont.pdfFontDescriptor.pdfFontStream.SaveFullFont = False
+                            If ttFont.IsSubset = False AndAlso cFont.pdfFontDescriptor IsNot Nothing AndAlso cFont.pdfFontDescriptor.pdfFontStream IsNot Nothing Then cFont.pdfFontDescriptor.pdfFontStream.SaveFullFont = False
                         End If
 
                     End If
@@ -339,7 +339,7 @@ Partial Public NotInheritable Class PDFCanvas
             Dim cFont As PDFFontResource = TryCast(usedFonts(cachedFont.pdfFont.Name), PDFFontResource)
             cachedFont.SetCacheFont(cFont)
             Dim ttFont As TrueTypeFont = TryCast(cachedFont, TrueTypeFont)
-            If ttFont IsNot Nothing AndAlso ttFont.Subset = False AndAlso cFont.pdfFontDescriptor IsNot Nothing AndAlso cFont.pdfFontDescriptor.pdfFontStream IsNot Nothing Then cFont.pdfFontDescriptor.pdfFontStream.SaveFullFont = False
+            If ttFont IsNot Nothing AndAlso ttFont.IsSubset = False AndAlso cFont.pdfFontDescriptor IsNot Nothing AndAlso cFont.pdfFontDescriptor.pdfFontStream IsNot Nothing Then cFont.pdfFontDescriptor.pdfFontStream.SaveFullFont = False
         End If
     End Sub
 
@@ -578,7 +578,7 @@ Partial Public NotInheritable Class PDFCanvas
 
                     ' Only forms without imported page resources take the page size; imported
                     ' forms keep their own dimensions.
-                    If form.XObject.ImportedPageResource Is Nothing Then
+                    If form.XObject.ImportedContent Is Nothing Then
                         form.Width = ownerPage.Width
                         form.Height = ownerPage.Height
                     End If
@@ -791,7 +791,7 @@ Partial Public NotInheritable Class PDFCanvas
                     form.Left = loc.Left
                     form.Top = loc.Top
 
-                    If form.XObject.ImportedPageResource Is Nothing Then
+                    If form.XObject.ImportedContent Is Nothing Then
                         form.Width = ownerPage.Width
                         form.Height = ownerPage.Height
                     End If
@@ -905,7 +905,7 @@ Partial Public NotInheritable Class PDFCanvas
     Friend Sub SaveLinkAnnotations(ByVal outputStream As Stream, ByRef gen As Integer)
         For n1 As Integer = 0 To linkList.Count - 1
             Dim pdfLink As PDFLink = CType(linkList(n1), PDFLink)
-            pdfLink.SaveAnnotation(outputStream, gen)
+            pdfLink.RenderLinkObject(outputStream, gen)
         Next n1
     End Sub
 
@@ -1001,7 +1001,7 @@ Partial Public NotInheritable Class PDFCanvas
     Friend Sub InsertLinkAnnotationsToXrefTable(ByVal stream As Stream)
         For n1 As Integer = 0 To linkList.Count - 1
             Dim pdfLink As PDFLink = CType(linkList(n1), PDFLink)
-            pdfLink.InsertObjectToXrefTable(stream)
+            pdfLink.WriteObjectOffset(stream)
         Next n1
     End Sub
 
@@ -1052,10 +1052,10 @@ Partial Public NotInheritable Class PDFCanvas
 
         If TypeOf graphic Is PDFFormXObject Then
             Dim form As PDFFormXObject = DirectCast(graphic, PDFFormXObject)
-            If form.XObject.ImportedPageResource IsNot Nothing Then
+            If form.XObject.ImportedContent IsNot Nothing Then
                 ' Resources that the form brings from an imported page are registered on the page
                 ' so its resource dictionary can name them.
-                ownerPage.SavePageImportedResources(form.XObject.ImportedPageResource)
+                contentLayers.Add(New PDFImportedContentLayer(form.XObject.ImportedContent))
             End If
             SaveGraphics_PDFFormXObject_Inner(form)
         End If
@@ -1092,16 +1092,16 @@ Partial Public NotInheritable Class PDFCanvas
 
         If graphic.GetType.Equals(GetType(PDFTextWebLink)) Then
             ' The link's line goes through Add, so it is stored and cached like any other graphic.
-            Add(CType(graphic, PDFTextWebLink).Line)
+            Add(CType(graphic, PDFTextWebLink).TextObject)
         End If
         If graphic.GetType().Equals(GetType(PDFTextDocLink)) Then
-            Add(CType(graphic, PDFTextDocLink).Line)
+            Add(CType(graphic, PDFTextDocLink).pdfTL)
         End If
         If graphic.GetType().Equals(GetType(PDFTextRemoteDocLink)) Then
-            Add(CType(graphic, PDFTextRemoteDocLink).Line)
+            Add(CType(graphic, PDFTextRemoteDocLink).TextObject)
         End If
         If graphic.GetType().Equals(GetType(PDFTextFileLink)) Then
-            Add(CType(graphic, PDFTextFileLink).Line)
+            Add(CType(graphic, PDFTextFileLink).pdfTfL)
         End If
     End Sub
 

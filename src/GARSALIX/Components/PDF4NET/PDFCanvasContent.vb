@@ -4,6 +4,7 @@ Imports System.Globalization
 
 Imports GARSALIX.Components.PDF4NET.Graphics
 Imports GARSALIX.Components.PDF4NET.Graphics.Shapes
+Imports GARSALIX.Components.PDF4NET.PDFFile
 
 Namespace GARSALIX.Components.PDF4NET
     ''' <summary>
@@ -17,43 +18,13 @@ Namespace GARSALIX.Components.PDF4NET
 #Region "Resources"
 
         ''' <summary>
-        ''' The font resources used, by resource name.
+        ''' The resource key of an imported resource, slash included.
         ''' </summary>
-        Friend ReadOnly Property Fonts() As Hashtable
-            Get
-                Return usedFonts
-            End Get
-        End Property
-
-        ''' <summary>
-        ''' The image XObjects drawn.
-        ''' </summary>
-        Friend ReadOnly Property Images() As ArrayList
-            Get
-                Return images
-            End Get
-        End Property
-
-        ''' <summary>
-        ''' The custom brushes whose patterns fill graphics.
-        ''' </summary>
-        Friend ReadOnly Property Patterns() As ArrayList
-            Get
-                Return patterns
-            End Get
-        End Property
-
-        Friend ReadOnly Property GraphicStates() As ArrayList
-            Get
-                Return graphicStates
-            End Get
-        End Property
-
-        Friend ReadOnly Property ColorSpaces() As ArrayList
-            Get
-                Return colorSpaces
-            End Get
-        End Property
+        Private Shared Function ResourceKey(ByVal reference As PDFImportedReference) As String
+            Dim name As String = reference.ReferenceName
+            If name.StartsWith("/") Then Return name
+            Return "/" & name
+        End Function
 
         ''' <summary>
         ''' The link annotations drawn, written as annotations of the page.
@@ -171,8 +142,8 @@ Namespace GARSALIX.Components.PDF4NET
         ''' </summary>
         Friend Function GetColorSpaceReferences() As String
             Dim sb As New StringBuilder
-            For Each cs As Graphics.ColorSpaces.PDFColorSpace In colorSpaces
-                Dim imported As Graphics.ColorSpaces.PDFImportedSeparationColorSpace = TryCast(cs, Graphics.ColorSpaces.PDFImportedSeparationColorSpace)
+            For Each cs As GARSALIX.Components.PDF4NET.Graphics.ColorSpaces.PDFColorSpace In colorSpaces
+                Dim imported As GARSALIX.Components.PDF4NET.Graphics.ColorSpaces.PDFImportedSeparationColorSpace = TryCast(cs, GARSALIX.Components.PDF4NET.Graphics.ColorSpaces.PDFImportedSeparationColorSpace)
                 If imported IsNot Nothing Then
                     sb.AppendFormat(CultureInfo.InvariantCulture, "/{0} {1} 0 R" & vbLf, cs.UniqueID, imported.ImportedObject.ObjectNumber)
                 Else

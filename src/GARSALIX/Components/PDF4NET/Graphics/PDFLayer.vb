@@ -35,8 +35,8 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
 
             MyBase.New()
             _canvas = New PDFCanvas(page)
-            _canvas.pdf4net_symbol00002(True)
-            _canvas.pdf4net_symbol00001(Me)
+            _canvas.LayerCanvas = True
+            _canvas.CurrentLayer = Me
 
             ' Visible and Name are stored in this properties object, not in fields of the layer.
             ' They reach the file only when this object is numbered and saved at the end of each
@@ -72,10 +72,10 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
             Get
                 ' Visibility is read from the properties object, so it reflects whatever state
                 ' that object will write when saved.
-                Return _objProperties.pdf4net_symbol00001()
+                Return _objProperties.Visible
             End Get
             Set(ByVal value As Boolean)
-                _objProperties.pdf4net_symbol00001(value)
+                _objProperties.Visible = value
             End Set
         End Property
         ''' <summary>
@@ -83,13 +83,13 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
         ''' </summary>
         Public Property Name() As String
             Get
-                Return _objProperties.pdf4net_symbol00002()
+                Return _objProperties.Name
             End Get
             Set(ByVal value As String)
                 ' The setter uses the String overload while the getter uses pdf4net_symbol00002.
                 ' Overload choice here depends on the argument type, so changing the type of value
                 ' changes which member is called.
-                _objProperties.pdf4net_symbol00001(value)
+                _objProperties.Name = value
             End Set
         End Property
 
@@ -108,35 +108,35 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
             Next
 
             'We will search now the collection of fonts and acroforms used on the page
-            For Each itm As DictionaryEntry In CType(_canvas, PDFBasicCanvas).pdf4net_symbol00001()
+            For Each itm As DictionaryEntry In _canvas.Fonts
 
                 'Cast the item to font object 
-                Dim font As pdf4net_symbol00004.pdf4net_symbol000021 = TryCast(itm.Value, pdf4net_symbol00004.pdf4net_symbol000021)
+                Dim font As PDFFontResource = TryCast(itm.Value, PDFFontResource)
                 ' The fonts are the values of the dictionary entries; the keys are not used here.
                 font.AssignObjectToFirstPage(firstPageID)
 
             Next
-            For j As Integer = 0 To CType(_canvas, PDFBasicCanvas).pdf4net_symbol00001().Count - 1
-                Dim acroForm As pdf4net_symbol00008.pdf4net_symbol00007 = TryCast(CType(_canvas, PDFBasicCanvas).pdf4net_symbol00001()(j), pdf4net_symbol00008.pdf4net_symbol00007)
+            For j As Integer = 0 To _canvas.Images.Count - 1
+                Dim acroForm As PDFImageData = TryCast(_canvas.Images(j), PDFImageData)
                 acroForm.AssignObjectToFirstPage(firstPageID)
             Next
 
             'Soft masks
-            For s As Integer = 0 To CType(_canvas, PDFBasicCanvas).pdf4net_symbol00002().Count - 1
-                Dim soft As PDFCustomBrush = CType(CType(_canvas, PDFBasicCanvas).pdf4net_symbol00002()(s), PDFCustomBrush)
+            For s As Integer = 0 To _canvas.Patterns.Count - 1
+                Dim soft As PDFCustomBrush = CType(_canvas.Patterns(s), PDFCustomBrush)
                 ' The brush is not marked itself. The mark goes on the object it returns, which is
                 ' the same object the save and numbering passes use for soft masks.
-                soft.pdf4net_symbol00001().AssignObjectToFirstPage(firstPageID)
+                soft.Pattern.AssignObjectToFirstPage(firstPageID)
             Next
 
             'Now we can process shadings
-            For sh As Integer = 0 To CType(_canvas, PDFBasicCanvas).pdf4net_symbol00004().Count - 1
-                Dim shading As pdf4net_symbol00001.i = CType(CType(_canvas, PDFBasicCanvas).pdf4net_symbol00004()(sh), pdf4net_symbol00001.i)
+            For sh As Integer = 0 To _canvas.Shadings.Count - 1
+                Dim shading As PDFObject = CType(_canvas.Shadings(sh), PDFObject)
                 shading.AssignObjectToFirstPage(firstPageID)
             Next
             'Color spaces
-            For j As Integer = 0 To CType(_canvas, PDFBasicCanvas).pdf4net_symbol00007().Count - 1
-                Dim colorSpace As GARSALIX.Components.PDF4NET.Graphics.ColorSpaces.PDFColorSpace = CType(CType(_canvas, PDFBasicCanvas).pdf4net_symbol00007()(j), GARSALIX.Components.PDF4NET.Graphics.ColorSpaces.PDFColorSpace)
+            For j As Integer = 0 To _canvas.ColorSpaces.Count - 1
+                Dim colorSpace As GARSALIX.Components.PDF4NET.Graphics.ColorSpaces.PDFColorSpace = CType(_canvas.ColorSpaces(j), GARSALIX.Components.PDF4NET.Graphics.ColorSpaces.PDFColorSpace)
 
                 'Check if color space is imported
                 Dim imported As GARSALIX.Components.PDF4NET.Graphics.ColorSpaces.PDFImportedSeparationColorSpace = TryCast(colorSpace, GARSALIX.Components.PDF4NET.Graphics.ColorSpaces.PDFImportedSeparationColorSpace)
@@ -146,7 +146,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 If (imported Is Nothing = False) Then
 
                     'Assign object
-                    imported.pdf4net_symbol00001().AssignObjectToFirstPage(firstPageID)
+                    imported.ImportedObject.AssignObjectToFirstPage(firstPageID)
 
                 Else
 
@@ -164,7 +164,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
         ''' <summary>
         ''' This is the essence of the object management. Tiny bit change here can breake system
         ''' </summary>
-        Friend Overloads Sub AssignObjectID(ByVal objID As Integer, ByRef ntentsEndOffset As Long, ByVal generation As Integer, ByVal mode As pdf4net_symbol000011.pdf4net_symbol00009)
+        Friend Overloads Sub AssignObjectID(ByVal objID As Integer, ByRef ntentsEndOffset As Long, ByVal generation As Integer, ByVal mode As PDFSaveMode)
 
             'We will process sublayers now
             Dim i As Integer
@@ -178,10 +178,10 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
             Next
 
             'We will search now the collection of fonts and acroforms used on the page
-            For Each itm As DictionaryEntry In CType(_canvas, PDFBasicCanvas).pdf4net_symbol00001()
+            For Each itm As DictionaryEntry In _canvas.Fonts
 
                 'Cast the item to font object 
-                Dim font As pdf4net_symbol00004.pdf4net_symbol000021 = CType(itm.Value, pdf4net_symbol00004.pdf4net_symbol000021)
+                Dim font As PDFFontResource = CType(itm.Value, PDFFontResource)
 
                 'Check if font fas already been saved and if not
                 If CType(font, PDFBaseObject).pdf4net_symbol00001(mode) = True Then
@@ -193,8 +193,8 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 End If
 
             Next
-            For j As Integer = 0 To CType(_canvas, PDFBasicCanvas).pdf4net_symbol00001().Count - 1
-                Dim acroForm As pdf4net_symbol00008.pdf4net_symbol00007 = TryCast(CType(_canvas, PDFBasicCanvas).pdf4net_symbol00001()(j), pdf4net_symbol00008.pdf4net_symbol00007)
+            For j As Integer = 0 To _canvas.Images.Count - 1
+                Dim acroForm As PDFImageData = TryCast(_canvas.Images(j), PDFImageData)
                 'Check if acro form has already been saved and if not
                 If CType(acroForm, PDFBaseObject).pdf4net_symbol00001(mode) = True Then
 
@@ -203,20 +203,20 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 End If
             Next
             'Soft masks
-            For s As Integer = 0 To CType(_canvas, PDFBasicCanvas).pdf4net_symbol00002().Count - 1
-                Dim soft As PDFCustomBrush = CType(CType(_canvas, PDFBasicCanvas).pdf4net_symbol00002()(s), PDFCustomBrush)
+            For s As Integer = 0 To _canvas.Patterns.Count - 1
+                Dim soft As PDFCustomBrush = CType(_canvas.Patterns(s), PDFCustomBrush)
                 'Check if soft mask has already been saved and if not
-                If CType(soft.pdf4net_symbol00001(), PDFBaseObject).pdf4net_symbol00001(mode) = True Then
+                If CType(soft.Pattern, PDFBaseObject).pdf4net_symbol00001(mode) = True Then
 
                     ' The saved check is made on the soft mask object returned by the brush, not
                     ' on the brush, because that object is the one that is numbered.
-                    soft.pdf4net_symbol00001().AssignObjectID(objID, ntentsEndOffset, generation)
+                    soft.Pattern.AssignObjectID(objID, ntentsEndOffset, generation)
 
                 End If
             Next
             'Now we can process shadings
-            For sh As Integer = 0 To CType(_canvas, PDFBasicCanvas).pdf4net_symbol00004().Count - 1
-                Dim shading As pdf4net_symbol00001.i = CType(CType(_canvas, PDFBasicCanvas).pdf4net_symbol00004()(sh), pdf4net_symbol00001.i)
+            For sh As Integer = 0 To _canvas.Shadings.Count - 1
+                Dim shading As PDFObject = CType(_canvas.Shadings(sh), PDFObject)
                 'Check if shading has already been saved and if not
                 If CType(shading, PDFBaseObject).pdf4net_symbol00001(mode) = True Then
 
@@ -225,8 +225,8 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 End If
             Next
             'Color spaces
-            For j As Integer = 0 To CType(_canvas, PDFBasicCanvas).pdf4net_symbol00007().Count - 1
-                Dim colorSpace As GARSALIX.Components.PDF4NET.Graphics.ColorSpaces.PDFColorSpace = CType(CType(_canvas, PDFBasicCanvas).pdf4net_symbol00007()(j), GARSALIX.Components.PDF4NET.Graphics.ColorSpaces.PDFColorSpace)
+            For j As Integer = 0 To _canvas.ColorSpaces.Count - 1
+                Dim colorSpace As GARSALIX.Components.PDF4NET.Graphics.ColorSpaces.PDFColorSpace = CType(_canvas.ColorSpaces(j), GARSALIX.Components.PDF4NET.Graphics.ColorSpaces.PDFColorSpace)
 
                 'Check if color space is imported
                 Dim imported As GARSALIX.Components.PDF4NET.Graphics.ColorSpaces.PDFImportedSeparationColorSpace = TryCast(colorSpace, GARSALIX.Components.PDF4NET.Graphics.ColorSpaces.PDFImportedSeparationColorSpace)
@@ -239,7 +239,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                         ' The saved check is made on the wrapper, but the inner object is what
                         ' gets the number. Code that looks at the wrapper's state to decide on
                         ' saving relies on the two staying in step.
-                        imported.pdf4net_symbol00001().AssignObjectID(objID, ntentsEndOffset, generation)
+                        imported.ImportedObject.AssignObjectID(objID, ntentsEndOffset, generation)
                     End If
 
                 Else
@@ -276,14 +276,14 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
             i = 0
             ' Unlike the For loops, Do While reads Count again on every iteration, so entries
             ' added to the list during the loop are still visited.
-            Do While i < Me._canvas.pdf4net_symbol00004().Count
+            Do While i < Me._canvas.ImportedLayers.Count
 
-                Dim imp As pdf4net_symbol00008.l = CType(Me._canvas.pdf4net_symbol00004()(i), pdf4net_symbol00008.l)
+                Dim imp As PDFImportedContentLayer = CType(Me._canvas.ImportedLayers(i), PDFImportedContentLayer)
 
                 ' Each entry holds an imported content whose resources are grouped by kind: fonts,
                 ' shadings, color spaces, annotations, group XObjects, image XObjects and other
                 ' XObjects. A kind with no list is Nothing and is skipped.
-                Dim ip As PDFImportedContent = imp.pdf4net_symbol00001()
+                Dim ip As PDFImportedContent = imp.Layer
 
                 'Fonts
                 If (ip.pdf4net_symbol00001().pdf4net_symbol00006() Is Nothing = False) Then
@@ -412,7 +412,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
         ''' masks, shadings, color spaces, and the properties object last. Imported content is
         ''' written separately by SaveObjectAndResources.
         ''' </summary>
-        Friend Overloads Sub SaveObject(ByVal doc As GARSALIX.Components.PDF4NET.PDFDocument, ByVal stream As System.IO.Stream, ByVal mode As pdf4net_symbol000011.pdf4net_symbol00009)
+        Friend Overloads Sub SaveObject(ByVal doc As GARSALIX.Components.PDF4NET.PDFDocument, ByVal stream As System.IO.Stream, ByVal mode As PDFSaveMode)
 
             'Check if layer has alrady been saved
             If IsSaved(doc.pdf4net_symbol00001()) Then
@@ -430,10 +430,10 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
 
 
             'We will search now the collection of fonts and acroforms used on the page
-            For Each itm As DictionaryEntry In CType(_canvas, PDFBasicCanvas).pdf4net_symbol00001()
+            For Each itm As DictionaryEntry In _canvas.Fonts
 
                 'Cast the item to font object 
-                Dim font As pdf4net_symbol00004.pdf4net_symbol000021 = TryCast(itm.Value, pdf4net_symbol00004.pdf4net_symbol000021)
+                Dim font As PDFFontResource = TryCast(itm.Value, PDFFontResource)
 
                 'Check if font fas already been saved and if not
                 If CType(font, PDFBaseObject).pdf4net_symbol00001(mode) = True Then
@@ -446,8 +446,8 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 End If
 
             Next
-            For j As Integer = 0 To CType(_canvas, PDFBasicCanvas).pdf4net_symbol00001().Count - 1
-                Dim acroForm As pdf4net_symbol00008.pdf4net_symbol00007 = TryCast(CType(_canvas, PDFBasicCanvas).pdf4net_symbol00001()(j), pdf4net_symbol00008.pdf4net_symbol00007)
+            For j As Integer = 0 To _canvas.Images.Count - 1
+                Dim acroForm As PDFImageData = TryCast(_canvas.Images(j), PDFImageData)
 
                 'Check if acro form has already been saved and if not
                 If CType(acroForm, PDFBaseObject).pdf4net_symbol00001(mode) = True Then
@@ -457,21 +457,21 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 End If
             Next
             'Soft masks
-            For s As Integer = 0 To CType(_canvas, PDFBasicCanvas).pdf4net_symbol00002().Count - 1
-                Dim soft As PDFCustomBrush = CType(CType(_canvas, PDFBasicCanvas).pdf4net_symbol00002()(s), PDFCustomBrush)
+            For s As Integer = 0 To _canvas.Patterns.Count - 1
+                Dim soft As PDFCustomBrush = CType(_canvas.Patterns(s), PDFCustomBrush)
 
                 'Check if soft mask has already been saved and if not
-                If CType(soft.pdf4net_symbol00001(), PDFBaseObject).pdf4net_symbol00001(mode) = True Then
+                If CType(soft.Pattern, PDFBaseObject).pdf4net_symbol00001(mode) = True Then
 
                     ' The object written is the one returned by the brush, which is the same
                     ' object that was numbered.
-                    soft.pdf4net_symbol00001().SaveObject(doc, stream)
+                    soft.Pattern.SaveObject(doc, stream)
 
                 End If
             Next
             'Now we can process shadings
-            For sh As Integer = 0 To CType(_canvas, PDFBasicCanvas).pdf4net_symbol00004().Count - 1
-                Dim shading As pdf4net_symbol00001.i = CType(CType(_canvas, PDFBasicCanvas).pdf4net_symbol00004()(sh), pdf4net_symbol00001.i)
+            For sh As Integer = 0 To _canvas.Shadings.Count - 1
+                Dim shading As PDFObject = CType(_canvas.Shadings(sh), PDFObject)
 
                 'Check if shading has already been saved and if not
                 If CType(shading, PDFBaseObject).pdf4net_symbol00001(mode) = True Then
@@ -481,8 +481,8 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 End If
             Next
             'Color spaces
-            For j As Integer = 0 To CType(_canvas, PDFBasicCanvas).pdf4net_symbol00007().Count - 1
-                Dim colorSpace As GARSALIX.Components.PDF4NET.Graphics.ColorSpaces.PDFColorSpace = CType(CType(_canvas, PDFBasicCanvas).pdf4net_symbol00007()(j), GARSALIX.Components.PDF4NET.Graphics.ColorSpaces.PDFColorSpace)
+            For j As Integer = 0 To _canvas.ColorSpaces.Count - 1
+                Dim colorSpace As GARSALIX.Components.PDF4NET.Graphics.ColorSpaces.PDFColorSpace = CType(_canvas.ColorSpaces(j), GARSALIX.Components.PDF4NET.Graphics.ColorSpaces.PDFColorSpace)
 
                 'Check if color space is imported
                 Dim imported As GARSALIX.Components.PDF4NET.Graphics.ColorSpaces.PDFImportedSeparationColorSpace = TryCast(colorSpace, GARSALIX.Components.PDF4NET.Graphics.ColorSpaces.PDFImportedSeparationColorSpace)
@@ -494,7 +494,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
 
                         ' Only the inner object of an imported separation color space is written,
                         ' while the saved check looks at the wrapper.
-                        imported.pdf4net_symbol00001().SaveObject(doc, stream)
+                        imported.ImportedObject.SaveObject(doc, stream)
 
                     End If
 
@@ -518,7 +518,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
         ''' <summary>
         ''' This is the essence of the object management. Tiny bit change here can breake system
         ''' </summary>
-        Friend Overloads Sub SaveObjectAndResources(ByVal doc As GARSALIX.Components.PDF4NET.PDFDocument, ByVal stream As System.IO.Stream, ByVal mode As pdf4net_symbol000011.pdf4net_symbol00009)
+        Friend Overloads Sub SaveObjectAndResources(ByVal doc As GARSALIX.Components.PDF4NET.PDFDocument, ByVal stream As System.IO.Stream, ByVal mode As PDFSaveMode)
 
             'We will process sublayers now
             Dim i As Integer
@@ -532,14 +532,14 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
             i = 0
             ' Count is read again on each iteration, as in
             ' AssignImportedResourceObjectsToFirstPage.
-            Do While i < Me._canvas.pdf4net_symbol00004().Count
+            Do While i < Me._canvas.ImportedLayers.Count
 
-                Dim imp As pdf4net_symbol00008.l = CType(Me._canvas.pdf4net_symbol00004()(i), pdf4net_symbol00008.l)
+                Dim imp As PDFImportedContentLayer = CType(Me._canvas.ImportedLayers(i), PDFImportedContentLayer)
 
                 ' The categories below follow the same order as in
                 ' AssignImportedContentResourceManager, which numbers the same objects before they
                 ' are written here.
-                Dim ip As PDFImportedContent = imp.pdf4net_symbol00001()
+                Dim ip As PDFImportedContent = imp.Layer
 
                 'Fonts
                 If (ip.pdf4net_symbol00001().pdf4net_symbol00006() Is Nothing = False) Then
@@ -684,7 +684,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
         ''' <summary>
         ''' This is the essence of the object management. Tiny bit change here can breake system
         ''' </summary>
-        Friend Overloads Sub AssignImportedContentResourceManager(ByVal objID As Integer, ByRef ntentsEndOffset As Long, ByVal generation As Integer, ByVal mode As pdf4net_symbol000011.pdf4net_symbol00009)
+        Friend Overloads Sub AssignImportedContentResourceManager(ByVal objID As Integer, ByRef ntentsEndOffset As Long, ByVal generation As Integer, ByVal mode As PDFSaveMode)
 
             'We will process sublayers now
             Dim i As Integer
@@ -699,11 +699,11 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
             i = 0
             ' Count is read again on each iteration, so imported content added while numbering is
             ' still handled.
-            Do While i < Me._canvas.pdf4net_symbol00004().Count
+            Do While i < Me._canvas.ImportedLayers.Count
 
-                Dim imp As pdf4net_symbol00008.l = CType(Me._canvas.pdf4net_symbol00004()(i), pdf4net_symbol00008.l)
+                Dim imp As PDFImportedContentLayer = CType(Me._canvas.ImportedLayers(i), PDFImportedContentLayer)
 
-                Dim ip As PDFImportedContent = imp.pdf4net_symbol00001()
+                Dim ip As PDFImportedContent = imp.Layer
 
                 'Fonts
                 If (ip.pdf4net_symbol00001().pdf4net_symbol00006() Is Nothing = False) Then

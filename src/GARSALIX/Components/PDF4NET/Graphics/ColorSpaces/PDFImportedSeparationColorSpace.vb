@@ -95,3 +95,30 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
     End Class
 
 End Namespace
+
+Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
+    Partial Public Class PDFImportedSeparationColorSpace
+
+        ''' <summary>
+        ''' The object written for the colour space: the wrapped separation space, or this one
+        ''' when none was read.
+        ''' </summary>
+        Friend ReadOnly Property ImportedObject() As PDFSeparationColorSpace
+            Get
+                If _colorSpace Is Nothing Then Return Me
+                Return _colorSpace
+            End Get
+        End Property
+
+    End Class
+End Namespace
+
+Namespace GARSALIX.Components.PDF4NET.Graphics.Shading
+    ''' <summary>
+    ''' A separation colour space read from a shading or page resource of an imported document.
+    ''' </summary>
+    <System.Runtime.InteropServices.ComVisible(True)> _
+    Public Class PDFSeparationColorSpace
+        Inherits ColorSpaces.PDFSeparationColorSpace
+    End Class
+End Namespace

@@ -16,12 +16,12 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
         Inherits PDFRectangularObject
 
         Private m_content As PDFFormXObject
-        Private m_canvas As FormXObjectCanvas
+        Protected m_canvas As FormXObjectCanvas
         Private m_name As String = "Fm_" & PDFObject.GenerateUniqueID()
         Private m_scaleWidth As Single = -1
         Private m_scaleHeight As Single = -1
         Private m_orientation As Single
-        Private m_mirroring As ContentMirroring = Shapes.ContentMirroring.NoMirroring
+        Private m_mirroring As ContentMirroring = PDFFile.ContentMirroring.NoMirroring
         Private m_document As PDFDocument
         Private m_importedContent As PDFImportedContent
         Private m_properties As PDFFormXObjectProperties
@@ -257,10 +257,10 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             ' Turn about the top-left corner, then move down to the bottom of the form.
             sb.AppendFormat(CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} {2:0.####} {3:0.####} {4:0.####} {5:0.####} cm" & vbLf, cosA, sinA, -sinA, cosA, x, y)
             sb.AppendFormat(CultureInfo.InvariantCulture, "{0:0.####} 0 0 {1:0.####} 0 {2:0.####} cm" & vbLf, sx, sy, -lu.ToPDFUnitY(Me.ScaleHeight))
-            If m_mirroring = Shapes.ContentMirroring.YAxisMirroring Then
+            If m_mirroring = PDFFile.ContentMirroring.YAxisMirroring Then
                 sb.AppendFormat(CultureInfo.InvariantCulture, "-1 0 0 1 {0:0.####} 0 cm" & vbLf, lu.ToPDFUnitX(w))
             End If
-            If m_mirroring = Shapes.ContentMirroring.XAxisMirroring Then
+            If m_mirroring = PDFFile.ContentMirroring.XAxisMirroring Then
                 sb.AppendFormat(CultureInfo.InvariantCulture, "1 0 0 -1 0 {0:0.####} cm" & vbLf, lu.ToPDFUnitY(h))
             End If
             sb.AppendFormat("/{0} Do" & vbLf & "Q" & vbLf, Me.ResourceName)
@@ -554,7 +554,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             End If
             If colorSpaces.Count > 0 Then
                 sb.Append("/ColorSpace <<")
-                For Each cs As Graphics.ColorSpaces.PDFColorSpace In colorSpaces
+                For Each cs As GARSALIX.Components.PDF4NET.Graphics.ColorSpaces.PDFColorSpace In colorSpaces
                     sb.AppendFormat(CultureInfo.InvariantCulture, " /{0} {1} 0 R", cs.UniqueID, cs.ObjectNumber)
                 Next
                 sb.Append(" >>" & vbLf)

@@ -4,14 +4,14 @@ Imports System.Globalization
 
 Imports GARSALIX.Components.PDF4NET.PDFFile
 
-Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
+Namespace GARSALIX.Components.PDF4NET.Graphics
 
     ''' <summary>
     ''' Content imported from another document, placed in a rectangle of the canvas: its content
     ''' streams are drawn between SaveLayer (q, placement, clip) and SaveEnd (Q).
     ''' </summary>
     Friend Class PDFImportedContentLayer
-        Inherits PDFRectangularObject
+        Inherits Shapes.PDFRectangularObject
 
         Private m_content As PDFImportedContent
         Private m_orientation As Single
@@ -45,7 +45,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
         ''' </summary>
         Private Function LayerPrefix() As String
             Dim lu As PDFLogicalUnitBase = ownerCanvas.LogicalUnit
-            Dim box As PDFRect = m_content.MediaBox
+            Dim box As Shapes.PDFRect = m_content.MediaBox
             Dim llx As Single = 0, lly As Single = 0
             Dim boxWidth As Single = m_content.Width
             Dim boxHeight As Single = m_content.Height
