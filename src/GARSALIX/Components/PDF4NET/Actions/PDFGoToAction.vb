@@ -31,6 +31,11 @@ Namespace GARSALIX.Components.PDF4NET.Actions
 
 #End Region
 
+        ''' <summary>
+        ''' The action dictionary an imported go-to action was made from.
+        ''' </summary>
+        Friend Property ActionDictionary() As GARSALIX.Components.PDF4NET.PDFFile.PDFRestoredAction
+
         Friend Property DestinationReference() As DestinationReference
             Get
                 Return m_destinationReference

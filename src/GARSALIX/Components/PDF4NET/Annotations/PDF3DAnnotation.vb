@@ -73,9 +73,8 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 				appearanceFXO.Height = Height
 				' The document binding lasts only for this write. Setting it back to Nothing
 				' leaves the appearance stream unattached between writes.
-				appearanceFXO.Stream.setPDFPage(MyBase.page.Document)
-				appearanceFXO.Stream.writeStream(outputStream, objID)
-				appearanceFXO.Stream.setPDFPage(CType(Nothing, PDFDocument))
+				appearanceFXO.XObject.WriteToStream(outputStream, objID)
+				appearanceFXO.XObject.SaveObject(MyBase.page.Document, outputStream)
 			End If
 			If Not pdfStream Is Nothing Then
 				pdfStream.setPDFPage(MyBase.page.Document)
@@ -150,7 +149,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 			If Not appearanceFXO Is Nothing Then
 				' Uses the object ID given to the appearance stream during assignment. That ID
 				' must be assigned before this runs.
-				aOut.AppendFormat("/AP <</N {0} 0 R>>" & ControlChars.Lf, appearanceFXO.Stream.ObjectID)
+				aOut.AppendFormat("/AP <</N {0} 0 R>>" & ControlChars.Lf, appearanceFXO.XObject.ObjectID)
 			End If
 
 			If Not pdfStream Is Nothing Then
@@ -173,7 +172,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 		''' </summary>
 		Friend Overrides Sub saveOffsetsToFile(ByVal outputStream As Stream)
 			If Not appearanceFXO Is Nothing Then
-				appearanceFXO.Stream.assignObject(outputStream)
+				appearanceFXO.XObject.WriteToStream(outputStream)
 			End If
 
 			If Not pdfStream Is Nothing Then
@@ -196,7 +195,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 			MyBase.AssignObjectToFirstPage(firstPageID)
 
 			'Assign appearance
-			If Not appearanceFXO Is Nothing Then appearanceFXO.Stream.AssignObjectToFirstPage(firstPageID)
+			If Not appearanceFXO Is Nothing Then appearanceFXO.XObject.AssignObjectToFirstPage(firstPageID)
 
 			'Assign 3D stream
 			If Not pdfStream Is Nothing Then pdfStream.AssignObjectToFirstPage(firstPageID)
@@ -216,7 +215,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 
 			'Assign object ID to appearance
 			If (Not Me.appearanceFXO Is Nothing) Then
-				Me.appearanceFXO.Stream.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
+				Me.appearanceFXO.XObject.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
 			End If
 
 			'Assign object ID to 3D stream
@@ -243,13 +242,13 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 
 			'Save annotation appearance
 			If Not Me.appearanceFXO Is Nothing Then
-				' In SaveObject the appearance is bound to the page rather than to the document.
-				Me.appearanceFXO.Stream.setPDFPage(MyBase.page)
+				' The appearance is written for the page's document.
+				Me.appearanceFXO.Document = MyBase.page.Document
 
 				Me.appearanceFXO.Width = MyBase.Width
 				Me.appearanceFXO.Height = MyBase.Height
 
-				Me.appearanceFXO.Stream.SaveObject(doc, pdfStream)
+				Me.appearanceFXO.XObject.SaveObject(doc, pdfStream)
 			End If
 
 			'Save object
@@ -305,7 +304,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 				aOut.AppendFormat("/C [{0:0.####} {1:0.####} {2:0.####}]" & ControlChars.Lf, borderColor.R / 255.0F, borderColor.G / 255.0F, borderColor.B / 255.0F)
 			End If
 			If Not appearanceFXO Is Nothing Then
-				aOut.AppendFormat("/AP <</N {0} 0 R>>" & ControlChars.Lf, appearanceFXO.Stream.ObjectID)
+				aOut.AppendFormat("/AP <</N {0} 0 R>>" & ControlChars.Lf, appearanceFXO.XObject.ObjectID)
 			End If
 
 			If Not Me.pdfStream Is Nothing Then
