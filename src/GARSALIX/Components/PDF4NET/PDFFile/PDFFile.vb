@@ -567,7 +567,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
                 If dictionary Is Nothing OrElse data Is Nothing Then Continue For
 
                 Dim rawStream As New PDFImportedContentStream()
-                rawStream.Load(Me, number, Nothing, data)
+                rawStream.Load(Me, number, GetObjectValue(number), data)
                 rawStream.InfoDict = dictionary
                 rawStreams.Add(rawStream)
 
@@ -629,7 +629,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
             If annotations Is Nothing OrElse PDFParser.GetTokenType(annotations) <> pdf4net_symbol00006.PdfTokenType.Array Then Exit Sub
             Dim imported As New ArrayList()
             For Each item As Byte() In PDFParser.ParseArray(annotations)
-                Dim annotation As PDFImportedStream = ImportValue(item, GetType(PDFImportedStream))
+                Dim annotation As PDFImportedStream = ImportValue(item, GetType(PDFImportedAnnotation))
                 If annotation IsNot Nothing Then
                     imported.Add(annotation)
                 End If
@@ -649,6 +649,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
                 Return ImportObject(number, kind)
             End If
             If PDFParser.GetTokenType(value) = pdf4net_symbol00006.PdfTokenType.Null Then Return Nothing
+            If kind Is GetType(PDFImportedStream) Then kind = NaturalKind(value)
             Dim copy As PDFImportedStream = CType(Activator.CreateInstance(kind, True), PDFImportedStream)
             copy.Load(Me, -1, value, Nothing)
             Return copy
@@ -663,6 +664,10 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
             If m_imported.TryGetValue(number, copy) AndAlso kind.IsInstanceOfType(copy) Then Return copy
             Dim value As Byte() = GetObjectValue(number)
             If value Is Nothing Then Return Nothing
+            If kind Is GetType(PDFImportedStream) Then
+                kind = NaturalKind(value)
+                If copy IsNot Nothing AndAlso kind.IsInstanceOfType(copy) Then Return copy
+            End If
             ' An object copied before as another kind gets a copy of its own of this kind.
             Dim firstCopy As Boolean = copy Is Nothing
             copy = CType(Activator.CreateInstance(kind, True), PDFImportedStream)
@@ -670,6 +675,49 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
             If firstCopy Then m_imported(number) = copy
             copy.Load(Me, number, value, GetStreamData(number))
             Return copy
+        End Function
+
+        ''' <summary>
+        ''' The class an object is copied as when nothing asks for one: an annotation, font,
+        ''' XObject, graphics state, pattern, shading, layer or color space by what its value
+        ''' says, so an object reached first through another object gets the class it has when
+        ''' reached as a resource or annotation, and is copied once.
+        ''' </summary>
+        Private Function NaturalKind(ByVal value As Byte()) As Type
+            Dim tokenType As Global.pdf4net_symbol00006.PdfTokenType = PDFParser.GetTokenType(value)
+            If tokenType = Global.pdf4net_symbol00006.PdfTokenType.Array Then
+                Dim elements As ArrayList = PDFParser.ParseArray(value)
+                If elements.Count > 0 Then
+                    Select Case Encoding.ASCII.GetString(CType(elements(0), Byte())).Trim()
+                        Case "/ICCBased", "/Indexed", "/Separation", "/DeviceN", "/CalRGB", "/CalGray", "/Lab", "/Pattern"
+                            Return GetType(PDFImportedColorSpace)
+                    End Select
+                End If
+                Return GetType(PDFImportedStream)
+            End If
+            If tokenType <> Global.pdf4net_symbol00006.PdfTokenType.Dictionary Then Return GetType(PDFImportedStream)
+
+            Dim dictionary As PDFDictionary = PDFParser.ParseDictionary(value, Nothing)
+            Select Case dictionary.GetText("/Type")
+                Case "/Annot"
+                    Return GetType(PDFImportedAnnotation)
+                Case "/Font"
+                    Return GetType(PDFFontObject)
+                Case "/XObject"
+                    Return GetType(PDFXObjectStream)
+                Case "/ExtGState"
+                    Return GetType(PDFGraphicsState)
+                Case "/Pattern"
+                    Return GetType(PDFArtificialTiling)
+                Case "/OCG"
+                    Return GetType(PDFImportedLayer)
+            End Select
+            If dictionary.ContainsKey("/PatternType") Then Return GetType(PDFArtificialTiling)
+            If dictionary.ContainsKey("/ShadingType") Then Return GetType(PDFShading)
+            If dictionary.ContainsKey("/Rect") AndAlso dictionary.ContainsKey("/Subtype") AndAlso Not dictionary.ContainsKey("/Type") Then
+                Return GetType(PDFImportedAnnotation)
+            End If
+            Return GetType(PDFImportedStream)
         End Function
 
         ''' <summary>

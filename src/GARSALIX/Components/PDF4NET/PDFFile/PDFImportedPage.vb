@@ -630,7 +630,7 @@ Public Class PDFImportedPage
     ' to the number already written after /Resources in the page object above.
     resourceDictionaryID = objID
 
-    If Canvas.ImportedContentItems.Count > 0 Then
+    If Canvas.ImportedLayers.Count > 0 Then
       ' MyBase is needed here. Me would resolve to the override in this class, which merges the
       ' under canvas's imported resources, not the page canvas's, so those entries would be added
       ' twice and the page canvas's lost.
@@ -642,7 +642,7 @@ Public Class PDFImportedPage
       shadingsReferences = MyBase.CombinePDFDictionaryEntries(shadingsReferences, "/Shading")
       propertiesReferences = MyBase.CombinePDFDictionaryEntries(propertiesReferences, "/Properties")
     End If
-    If UnderCanvas.ImportedContentItems.Count > 0 Then
+    If UnderCanvas.ImportedLayers.Count > 0 Then
       ' The override merges the under canvas's imported resources into each dictionary. It must
       ' run after the base merge so the strings it splices into already end in ">>" plus a line
       ' feed.
@@ -654,7 +654,7 @@ Public Class PDFImportedPage
       shadingsReferences = Me.CombinePDFDictionaryEntries(shadingsReferences, "/Shading")
       propertiesReferences = Me.CombinePDFDictionaryEntries(propertiesReferences, "/Properties")
     End If
-    If applyTemplate AndAlso Not template Is Nothing AndAlso template.Canvas.ImportedContentItems.Count > 0 Then
+    If applyTemplate AndAlso Not template Is Nothing AndAlso template.Canvas.ImportedLayers.Count > 0 Then
       xObjectReferences = template.CombinePDFDictionaryEntries(xObjectReferences, "/XObject")
       fontsReferences = template.CombinePDFDictionaryEntries(fontsReferences, "/Font")
       graphicsReferences = template.CombinePDFDictionaryEntries(graphicsReferences, "/ExtGState")
@@ -841,7 +841,7 @@ Public Class PDFImportedPage
     Dim shadingsReferences As String = ""
     Dim propertiesReferences As String = getPropertiesReferences()
 
-    If canvas.ImportedContentItems.Count > 0 Then
+    If canvas.ImportedLayers.Count > 0 Then
       ' MyBase keeps this call on the base merge. The override in this class handles the under
       ' canvas and runs next.
       xObjectReferences = MyBase.CombinePDFDictionaryEntries(xObjectReferences, "/XObject")
@@ -852,7 +852,7 @@ Public Class PDFImportedPage
       shadingsReferences = MyBase.CombinePDFDictionaryEntries(shadingsReferences, "/Shading")
       propertiesReferences = MyBase.CombinePDFDictionaryEntries(propertiesReferences, "/Properties")
     End If
-    If m_canvas.ImportedContentItems.Count > 0 Then
+    If m_canvas.ImportedLayers.Count > 0 Then
       xObjectReferences = Me.CombinePDFDictionaryEntries(xObjectReferences, "/XObject")
       fontsReferences = Me.CombinePDFDictionaryEntries(fontsReferences, "/Font")
       graphicsReferences = Me.CombinePDFDictionaryEntries(graphicsReferences, "/ExtGState")
@@ -1613,9 +1613,9 @@ Public Class PDFImportedPage
 
         ' Content imported onto the under canvas brings its own resource lists. These are walked
         ' here because they are not part of m_rawResources.
-        For i As Integer = 0 To m_canvas.ImportedContentItems.Count - 1
-            Dim contentItem As PDFImportedContentItem = CType(m_canvas.ImportedContentItems(i), PDFImportedContentItem)
-            Dim impContent As PDFImportedContent = contentItem.Content
+        For i As Integer = 0 To m_canvas.ImportedLayers.Count - 1
+            Dim contentItem As PDFImportedContentLayer = CType(m_canvas.ImportedLayers(i), PDFImportedContentLayer)
+            Dim impContent As PDFImportedContent = contentItem.Layer
 
             If Not impContent.Resources.FontsReferences Is Nothing Then
                 For j As Integer = 0 To impContent.Resources.FontsReferences.Count - 1
@@ -1816,9 +1816,9 @@ Public Class PDFImportedPage
             m_canvas.Layers(i).AssignObjectID(saveSessionID, pdfObjectID, assignMode, objectMode)
         Next
 
-        For i As Integer = 0 To m_canvas.ImportedContentItems.Count - 1
-            Dim contentItem As PDFImportedContentItem = CType(m_canvas.ImportedContentItems(i), PDFImportedContentItem)
-            Dim impContent As PDFImportedContent = contentItem.Content
+        For i As Integer = 0 To m_canvas.ImportedLayers.Count - 1
+            Dim contentItem As PDFImportedContentLayer = CType(m_canvas.ImportedLayers(i), PDFImportedContentLayer)
+            Dim impContent As PDFImportedContent = contentItem.Layer
 
             If Not impContent.Resources.FontsReferences Is Nothing Then
                 For j As Integer = 0 To impContent.Resources.FontsReferences.Count - 1
@@ -1892,7 +1892,7 @@ Public Class PDFImportedPage
         Next
 
         For i As Integer = 0 To m_canvas.Layers.Count - 1
-            m_canvas.Layers(i).AssignImportedResourceObjectIDs(saveSessionID, pdfObjectID, assignMode, objectMode)
+            m_canvas.Layers(i).AssignIDToImportedResources(saveSessionID, pdfObjectID, assignMode, objectMode)
         Next
 
         ' The base page's resources are numbered last, after everything belonging to the under
@@ -2042,12 +2042,12 @@ Public Class PDFImportedPage
     Next
 
     For i As Integer = 0 To m_canvas.Layers.Count - 1
-      m_canvas.Layers(i).SaveObjects(doc, pdfStream, saveID)
+      m_canvas.Layers(i).SaveResources(doc, pdfStream, saveID)
     Next
 
-    For i As Integer = 0 To m_canvas.ImportedContentItems.Count - 1
-      Dim contentItem As PDFImportedContentItem = CType(m_canvas.ImportedContentItems(i), PDFImportedContentItem)
-      Dim impContent As PDFImportedContent = contentItem.Content
+    For i As Integer = 0 To m_canvas.ImportedLayers.Count - 1
+      Dim contentItem As PDFImportedContentLayer = CType(m_canvas.ImportedLayers(i), PDFImportedContentLayer)
+      Dim impContent As PDFImportedContent = contentItem.Layer
 
       If Not impContent.Resources.FontsReferences Is Nothing Then
         For j As Integer = 0 To impContent.Resources.FontsReferences.Count - 1
@@ -2121,7 +2121,7 @@ Public Class PDFImportedPage
     Next
 
     For i As Integer = 0 To m_canvas.Layers.Count - 1
-      m_canvas.Layers(i).SaveImportedResourceObjects(doc, pdfStream, saveID)
+      m_canvas.Layers(i).SaveImportedResources(doc, pdfStream, saveID)
     Next
 
     MyBase.SaveObjects(doc, pdfStream, saveID)

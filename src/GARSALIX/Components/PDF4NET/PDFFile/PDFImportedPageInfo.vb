@@ -120,6 +120,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 					obj = If(imported Is Nothing, Nothing, imported.GetElement(1))
 					If imported IsNot Nothing AndAlso imported.Family = "/Separation" AndAlso obj IsNot Nothing Then
 						separationColorSpace = New Graphics.ColorSpaces.PDFImportedSeparationColorSpace(System.Text.Encoding.ASCII.GetString(obj).Trim().Substring(1), nameObject.ObjString, Nothing)
+						separationColorSpace.ImportedObject = imported
 						Me._ResourceManager.ColorSpaces.AddColorSpace(separationColorSpace)
 					End If
 				Next
