@@ -60,9 +60,9 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 		Friend Property valueOffset() As Int64 = Long.MaxValue
 		Friend Property valueLength() As Int64 = Long.MaxValue
 		Friend Property widgetsList() As ArrayList
-		Friend Property psWidgetObject() As Global.pdf4net_symbol00009.q
-		Friend Property parentDocument() As Global.pdf4net_symbol00002.p
-		Friend Property referencingArray() As Global.pdf4net_symbol00001.pdf4net_symbol000061
+		Friend Property psWidgetObject() As PDFImportedObject
+		Friend Property parentDocument() As PDFImportedObject
+		Friend Property referencingArray() As PDFImportedObject
 
 		''' <summary>
 		''' Depth of the field in the /Fields tree: 0 for a field of the /Fields array, 1 for its

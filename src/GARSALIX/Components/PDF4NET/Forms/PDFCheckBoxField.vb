@@ -303,8 +303,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             If checkAppearance.OverrideExistingAppearance Then
                 ' Content and resources are cleared so each call redraws from scratch instead of
                 ' appending to the old stream.
-                checkAppearance.Canvas.Content = Nothing
-                checkAppearance.Canvas.Resources = Nothing
+                checkAppearance.FormXObject.Canvas.Prepare(document)
 
                 Dim pageRotation = 0
                 ' Only imported pages supply a rotation. Any other page draws with rotation 0.

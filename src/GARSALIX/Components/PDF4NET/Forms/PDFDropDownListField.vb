@@ -159,8 +159,8 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             ' /V and /DV are left out when there is no selection and no unlisted value. Each
             ' string goes through the document's security manager with this field's object ID.
             If Not Me.SelectedValue Is Nothing Then
-                value = CreateByteString(Me.SelectedValue)
-                result.AppendFormat("/V {0}" & ControlChars.Lf & "/DV {0}" & ControlChars.Lf, Global.pdf4net.PDFTextUtility.GetFinalText(document.SecurityManager, CInt(Me.objectID), 0, value))
+                value = PdfCore.PdfUtils.EncodeText(Me.SelectedValue)
+                result.AppendFormat("/V {0}" & ControlChars.Lf & "/DV {0}" & ControlChars.Lf, PdfUtils.EncryptString(document.SecurityManager, CInt(Me.objectID), 0, value))
             End If
 
             ' Each /Opt entry is a two-element array with the item's Value first and its Name
@@ -170,9 +170,9 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                 result.Append("/Opt [")
                 Dim i As Integer = 0
                 While i < items.Count
-                    value = CreateByteString(CType(items(i), PDFListItem).Value)
-                    exportValue = CreateByteString(CType(items(i), PDFListItem).Name)
-                    result.AppendFormat("[{0}{1}]" & ControlChars.Lf, Global.pdf4net.PDFTextUtility.GetFinalText(document.SecurityManager, CInt(Me.objectID), 0, value), Global.pdf4net.PDFTextUtility.GetFinalText(document.SecurityManager, CInt(Me.objectID), 0, exportValue))
+                    value = PdfCore.PdfUtils.EncodeText(CType(items(i), PDFListItem).Value)
+                    exportValue = PdfCore.PdfUtils.EncodeText(CType(items(i), PDFListItem).Name)
+                    result.AppendFormat("[{0}{1}]" & ControlChars.Lf, PdfUtils.EncryptString(document.SecurityManager, CInt(Me.objectID), 0, value), PdfUtils.EncryptString(document.SecurityManager, CInt(Me.objectID), 0, exportValue))
                     i += 1
                 End While
                 result.Append("]" & ControlChars.Lf)
@@ -181,7 +181,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         End Function
 
         ' this method is used to provide default appearance for widget annotations
-        Friend Overrides Sub SetDefaultAppearance(ByVal fromForm As Boolean)
+        Friend Overrides Sub PrepareAppearances(ByVal fromForm As Boolean)
             ' The subset character ranges are set before any text is drawn.
             SetSubsetCharRanges()
 
@@ -190,13 +190,13 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                     Dim w As PDFWidgetAnnotation = CType(kids.Item(i), PDFWidgetAnnotation)
                     Dim da As PDFFieldAppearance = w.Appearances.Item(0)
 
-                    document = da.Widget.Document
-                    da.BoxXObject.Width = da.Width
-                    da.BoxXObject.Height = da.Height
+                    document = da.WidgetAnnotation.Page.Document
+                    da.FormXObject.Width = da.Width
+                    da.FormXObject.Height = da.Height
 
                     Dim pageRotation = 0
-                    If TypeOf CType(da, PDFFieldAppearance).Widget.Page Is pdf4net.PDFFile.PDFImportedPage Then
-                        pageRotation = CType(CType(da, PDFFieldAppearance).Widget.Page, pdf4net.PDFFile.PDFImportedPage).Rotation
+                    If TypeOf CType(da, PDFFieldAppearance).WidgetAnnotation.Page Is pdf4net.PDFFile.PDFImportedPage Then
+                        pageRotation = CType(CType(da, PDFFieldAppearance).WidgetAnnotation.Page, pdf4net.PDFFile.PDFImportedPage).Rotation
                     End If
                     Dim boundaries As SizeF = AdjustAppearanceCoordinateSystem(da, pageRotation)
                     Dim dwz As Single = 0
@@ -223,15 +223,15 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                     Dim font = da.Font
                     ' Double-byte text switches to a CJK font chosen by the detected language.
                     ' Western text keeps the appearance font.
-                    If Global.pdf4net.PDFTextUtility.HasDoubleByteContents(selectedItemName) Then
-                        Select Case Global.pdf4net.PDFTextUtility.GetLanguage(selectedItemName)
-                            Case Global.pdf4net.Language.Chinese
+                    If PdfCore.PdfUtils.IsUnicode(selectedItemName) Then
+                        Select Case Util.PDFUtil.GetFontLanguage(selectedItemName)
+                            Case Util.PDFFontCharset.Chinese
                                 font = New CJKFont(CJKFontFace.SinoTypeSongLight, font.Size)
-                            Case Global.pdf4net.Language.Japanese
+                            Case Util.PDFFontCharset.Japanese
                                 font = New CJKFont(CJKFontFace.KozMinProVIRegular, font.Size)
-                            Case Global.pdf4net.Language.Korean
+                            Case Util.PDFFontCharset.Korean
                                 font = New CJKFont(CJKFontFace.HanyangSystemsShinMyeongJoMedium, font.Size)
-                            Case Global.pdf4net.Language.Western
+                            Case Util.PDFFontCharset.Western
 
                         End Select
                         Dim trueFont As TrueTypeFont = TryCast(font, TrueTypeFont)
@@ -243,7 +243,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                             Dim ms As MemoryStream = New MemoryStream(bytes)
                             font = New TrueTypeFont(ms, trueFont.Size, True, True)
 
-                            CType(da, PDFFieldAppearance).Widget.Document.Canvas.CacheFont(font)
+                            da.Canvas.CacheFont(font)
                         End If
                     End If
                     ' No text is drawn for an empty name, but the XObject is still placed and the
@@ -253,8 +253,8 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                                            pageRotation, _
                                            backXObjDAString, False)
                     End If
-                    da.Widget.Document.Canvas.DrawFormXObject(da.BoxXObject)
-                    da.Widget.Document.Canvas.CacheFont(da.Font)
+                    da.FormXObject.Document = document
+                    da.Canvas.CacheFont(da.Font)
                 End If
             Next
         End Sub
@@ -284,13 +284,13 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                 Me._checkSpelling = ((CType(fieldData.Kids.Item(0), FDFField).FieldFlags And (1 << 22)) <> (1 << 22))
                 Me._commitOnSelChange = (CType(fieldData.Kids.Item(0), FDFField).FieldFlags And (1 << 26)) = (1 << 26)
             Else
-                If fieldData.FieldType.ToString.Length > 0 Then
+                If fieldData.SetFieldFlags <> Long.MaxValue Then
                     Me.edit = ((CType(fieldData.Kids.Item(0), FDFField).FieldFlags And (1 << 18)) = (1 << 18))
                     Me._sort = ((CType(fieldData.Kids.Item(0), FDFField).FieldFlags And (1 << 19)) = (1 << 19))
                     Me._checkSpelling = ((CType(fieldData.Kids.Item(0), FDFField).FieldFlags And (1 << 22)) <> (1 << 22))
                     Me._commitOnSelChange = ((CType(fieldData.Kids.Item(0), FDFField).FieldFlags And (1 << 26)) = (1 << 26))
                 End If
-                If fieldData.FieldName.ToString.Length > 0 Then
+                If fieldData.ClearFieldFlags <> Long.MaxValue Then
                     Me.edit = ((CType(fieldData.Kids.Item(0), FDFField).FieldFlags And (1 << 18)) <> (1 << 18))
                     Me._sort = ((CType(fieldData.Kids.Item(0), FDFField).FieldFlags And (1 << 19)) <> (1 << 19))
                     Me._checkSpelling = ((CType(fieldData.Kids.Item(0), FDFField).FieldFlags And (1 << 22)) = (1 << 22))

@@ -146,8 +146,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                     ' Signing or forced regeneration drops the cached appearance string and
                     ' character ranges so they are rebuilt.
                     If _signature IsNot Nothing OrElse forceRegeneration Then
-                        signatureAppearance.Canvas.DefaultAppearanceString = Nothing
-                        signatureAppearance.Canvas.CharsRangeCollection = Nothing
+                        signatureAppearance.N2.Canvas.Prepare(document)
                     End If
 
                     Dim pageRotation As Integer = 0
@@ -158,7 +157,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                     Dim newSize As SizeF = AdjustAppearanceCoordinateSystem(signatureAppearance, pageRotation)
 
                     Dim mkXObject As PDFFormXObject = New PDFFormXObject
-                    mkXObject.ResourceName = "n0"
+
                     mkXObject.Width = signatureAppearance.Width
                     mkXObject.Height = signatureAppearance.Height
 
@@ -177,7 +176,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                     signatureAppearance.FormXObject = currXObject
 
                     Dim signatureXObject As Shapes.PDFFormXObject = signatureAppearance.N2
-                    signatureXObject.ResourceName = "n2"
+
                     signatureXObject.Width = signatureAppearance.Width
                     signatureXObject.Height = signatureAppearance.Height
 
@@ -703,8 +702,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                 ' Existing appearances are redrawn only when the text or value changed since they
                 ' were built. Font entries below are registered in either case.
                 If widgetAppearance.OverrideExistingAppearance Then
-                    widgetAppearance.Canvas.DefaultAppearanceString = Nothing
-                    widgetAppearance.Canvas.CharsRangeCollection = Nothing
+                    widgetAppearance.FormXObject.Canvas.Prepare(document)
                     Dim pageRotation As Integer = 0
                     If TypeOf widgetAppearance.WidgetAnnotation.Page Is PDFImportedPage Then
                         pageRotation = (TryCast(widgetAppearance.WidgetAnnotation.Page, PDFImportedPage)).Rotation
@@ -743,14 +741,14 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                     ' TrueType font gets a new TrueTypeFont built from whichever font data source
                     ' is available.
                     If Not String.IsNullOrEmpty(text) Then
-                        Select Case PDFUtils.GetStringCulture(text)
-                            Case PDFStringCulture.Chinese
+                        Select Case Util.PDFUtil.GetFontLanguage(text)
+                            Case Util.PDFFontCharset.Chinese
                                 font = New CJKFont(CJKFontFace.SinoTypeSongLight, font.Size)
-                            Case PDFStringCulture.Japanese
+                            Case Util.PDFFontCharset.Japanese
                                 font = New CJKFont(CJKFontFace.KozMinProVIRegular, font.Size)
-                            Case PDFStringCulture.Korean
+                            Case Util.PDFFontCharset.Korean
                                 font = New CJKFont(CJKFontFace.HanyangSystemsShinMyeongJoMedium, font.Size)
-                            Case PDFStringCulture.Western
+                            Case Util.PDFFontCharset.Western
                                 Dim ttf As TrueTypeFont = TryCast(font, TrueTypeFont)
                                 If ttf IsNot Nothing Then
                                     If ttf.TypeFace.CmpSubtable.CmpTable IsNot Nothing Then
@@ -777,8 +775,8 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 
                     ' Multiline fields ignore Comb here.
                     If _multiline Then
-                        widgetAppearance.Canvas.DrawMultilineText(text, font, ab, wa, widgetAppearance.Width, widgetAppearance.Height, _
-                            ba, ca, bc, bg, widgetAppearance.Rotation, pageRotation, ta, widgetAppearance.FormXObject, _usedSpaceForBorderWidth)
+                        widgetAppearance.Canvas.DrawTextBox(text, font, ab, wa, widgetAppearance.Width, widgetAppearance.Height, _
+                            ba, ca, bc, bg, widgetAppearance.Rotation, pageRotation, ta, False, _usedSpaceForBorderWidth)
                     Else
                         ' The comb prefix carries MaxLen into DrawText. For example, MaxLen 5 and
                         ' "abc" become "PDF4NETComb|||5###abc". A single-line comb with MaxLen 0
@@ -792,7 +790,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                             End If
 
                         End If
-                        widgetAppearance.Canvas.DrawText(text, font, ab, wa, widgetAppearance.Width, widgetAppearance.Height, 0, ba, ca, bc, bg, widgetAppearance.Rotation, pageRotation, ta, widgetAppearance.FormXObject)
+                        widgetAppearance.Canvas.DrawText(text, font, ab, wa, widgetAppearance.Width, widgetAppearance.Height, 0, ba, ca, bc, bg, widgetAppearance.Rotation, pageRotation, ta, False)
                     End If
 
                     ' The font actually used, which may be a substituted CJK or TrueType font, is

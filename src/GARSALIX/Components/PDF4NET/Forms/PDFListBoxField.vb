@@ -159,7 +159,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 			Return tmpBuilder.ToString()
 		End Function
 
-		Friend Overrides Sub SetupWidgetCanvases(ByVal editMode As Boolean)
+		Friend Overrides Sub PrepareAppearances(ByVal editMode As Boolean)
 			' A list with no items gets no appearance drawn.
 			If items.Count = 0 Then
 				Return
@@ -171,12 +171,12 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 				If TypeOf kids(iKidPage) Is PDFWidgetAnnotation Then
 					Dim appearance As PDFFieldAppearance = DirectCast(DirectCast(kids(iKidPage), PDFWidgetAnnotation).Appearance, PDFFieldAppearance)
 					document = appearance.Page.Document
-					appearance.Canvas.Width = appearance.Width
-					appearance.Canvas.Height = appearance.Height
+					appearance.FormXObject.Width = appearance.Width
+					appearance.FormXObject.Height = appearance.Height
 
 					Dim absolutePageIndex As Integer = 0
 					If TypeOf appearance.Page Is PDFImportedPage Then
-						absolutePageIndex = TryCast(appearance.Page, PDFImportedPage).IndexInPdfFile
+						absolutePageIndex = TryCast(appearance.Page, PDFImportedPage).Rotation
 					End If
 
 					Dim canvasSize As SizeF = AdjustAppearanceCoordinateSystem(appearance, absolutePageIndex)
@@ -240,28 +240,28 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 					' Western text, an embedded TrueType font file is decrypted, reloaded as a new
 					' font and cached on the page canvas.
 					If (PdfCore.PdfUtils.IsUnicode(lineText)) Then
-						Select Case PdfUtils.GetCharacterSet(lineText)
-							Case CharacterSet.Chinese
+						Select Case Util.PDFUtil.GetFontLanguage(lineText)
+							Case Util.PDFFontCharset.Chinese
 								font = New CJKFont(CJKFontFace.SinoTypeSongLight, font.Size)
-							Case CharacterSet.Japanese
+							Case Util.PDFFontCharset.Japanese
 								font = New CJKFont(CJKFontFace.KozMinProVIRegular, font.Size)
-							Case CharacterSet.Korean
+							Case Util.PDFFontCharset.Korean
 								font = New CJKFont(CJKFontFace.HanyangSystemsShinMyeongJoMedium, font.Size)
-							Case CharacterSet.Western
+							Case Util.PDFFontCharset.Western
 								Dim trueTypeFont As GARSALIX.Components.PDF4NET.Graphics.Fonts.TrueTypeFont = TryCast(font, GARSALIX.Components.PDF4NET.Graphics.Fonts.TrueTypeFont)
 
 								If Not trueTypeFont Is Nothing AndAlso (Not trueTypeFont.PDFFontDictionary.FontDescriptor.FontFile2 Is Nothing) Then
 									Dim binaryFontData As Byte() = PdfUtils.DecryptData(document.SecurityManager, CInt(trueTypeFont.PDFFontDictionary.FontDescriptor.FontFile2.ObjectID), 0, trueTypeFont.PDFFontDictionary.FontDescriptor.FontFile2.GetData())
 									Dim inputStream As MemoryStream = New MemoryStream(binaryFontData)
 									font = New GARSALIX.Components.PDF4NET.Graphics.Fonts.TrueTypeFont(inputStream, trueTypeFont.Size, True, True)
-									appearance.Parent.Page.Canvas.CacheFont(font)
+									appearance.Canvas.CacheFont(font)
 								End If
 						End Select
 
 					End If
 
-					appearance.Canvas.DrawString(lineText, font, brushText, textAlign, canvasSize.Width, canvasSize.Height, borderLeft, borderRight, borderTop, borderBottom, appearance.Rotation, 0, defaultAppearance, False, False)
-					appearance.Parent.Page.Canvas.AppendWidget(appearance)
+					appearance.Canvas.DrawText(lineText, font, brushText, textAlign, canvasSize.Width, canvasSize.Height, 0, borderLeft, borderRight, borderTop, borderBottom, appearance.Rotation, 0, defaultAppearance, False)
+					appearance.FormXObject.Document = document
 				End If
 			Next
 		End Sub

@@ -181,16 +181,16 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 			' The XFA list is mirrored only when the field has a document, that document's XFA
 			' form returns data, and the field's own flag is False. Otherwise only the local list
 			' changes.
-			If DirectCast(m_listField, PDFField).pdf4net_symbol00001() IsNot Nothing AndAlso DirectCast(m_listField, PDFField).pdf4net_symbol00001().XFAForm.pdf4net_symbol00001() IsNot Nothing AndAlso Not DirectCast(m_listField, PDFField).pdf4net_symbol00002() Then
-				Dim field As XFAField = DirectCast(m_listField, PDFField).pdf4net_symbol00001().XFAForm.dvr(m_listField.Name)
+			If DirectCast(m_listField, PDFField).Document IsNot Nothing AndAlso DirectCast(m_listField, PDFField).Document.XFAForm.Dataset IsNot Nothing AndAlso Not DirectCast(m_listField, PDFField).UpdateInProgress Then
+				Dim field As XFAField = DirectCast(m_listField, PDFField).Document.XFAForm.GetIndexedField(m_listField.Name)
 				If TypeOf field Is XFAChoiceListField Then
 					Dim choiceField As XFAChoiceListField = DirectCast(field, XFAChoiceListField)
 					Dim newItem As XFAListItem = New XFAListItem(item.Name, item.Value)
 					' The insert is bracketed by this call with True and then False. Keep any
 					' further XFA list edits inside that pair.
-					DirectCast(choiceField, XFAField).pdf4net_symbol00001(True)
+					DirectCast(choiceField, XFAField).IsUpdateInProgress = True
 					choiceField.Items.Insert(index, newItem)
-					DirectCast(choiceField, XFAField).pdf4net_symbol00001(False)
+					DirectCast(choiceField, XFAField).IsUpdateInProgress = False
 				End If
 			End If
 		End Sub
@@ -224,14 +224,14 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 			' list is changed.
 			Me.m_items.RemoveAt(index)
 
-			If DirectCast(m_listField, PDFField).pdf4net_symbol00001() IsNot Nothing AndAlso DirectCast(m_listField, PDFField).pdf4net_symbol00001().XFAForm.pdf4net_symbol00001() IsNot Nothing AndAlso Not DirectCast(m_listField, PDFField).pdf4net_symbol00002() Then
-				Dim field As XFAField = DirectCast(m_listField, PDFField).pdf4net_symbol00001().XFAForm.dvr(m_listField.Name)
+			If DirectCast(m_listField, PDFField).Document IsNot Nothing AndAlso DirectCast(m_listField, PDFField).Document.XFAForm.Dataset IsNot Nothing AndAlso Not DirectCast(m_listField, PDFField).UpdateInProgress Then
+				Dim field As XFAField = DirectCast(m_listField, PDFField).Document.XFAForm.GetIndexedField(m_listField.Name)
 				If TypeOf field Is XFAChoiceListField Then
 					Dim choiceField As XFAChoiceListField = DirectCast(field, XFAChoiceListField)
 					' Same True/False bracket as in Insert, around the removal at the same index.
-					DirectCast(choiceField, XFAField).pdf4net_symbol00001(True)
+					DirectCast(choiceField, XFAField).IsUpdateInProgress = True
 					choiceField.Items.RemoveAt(index)
-					DirectCast(choiceField, XFAField).pdf4net_symbol00001(False)
+					DirectCast(choiceField, XFAField).IsUpdateInProgress = False
 				End If
 			End If
 		End Sub
@@ -262,10 +262,10 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 			' The parameterless constructor runs first, so the caption, layout and size defaults
 			' are in place before the widget is bound and its alignment is set to center.
 			Me.New()
-			Me.ir = widgetAnnotation
+			Me._widgetAnnotation = widgetAnnotation
 			' set default text alignment to center
-			widgetAnnotation.pdf4net_symbol00001().Align = FieldTextAlign.Center
-			widgetAnnotation.pdf4net_symbol00001(FieldTextAlign.Center)
+			widgetAnnotation.Field.Align = FieldTextAlign.Center
+			widgetAnnotation.TextAlign = FieldTextAlign.Center
 		End Sub
 
 		Public Sub New()
@@ -318,34 +318,6 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 					Dim formSize As SizeF = New SizeF(Me.m_iconImage.Width, Me.m_iconImage.Height)
 					Me.m_iconSize = formSize
 
-					' Saved state of form XObjects
-					If Me.m_iconImage.pdf4net_symbol00001().pdf4net_symbol00001() IsNot Nothing AndAlso Canvas.pdf4net_symbol00001() IsNot Nothing Then
-						Dim shapeObject As pdf4net_symbol00005.pdf4net_symbol00003 = Nothing
-						Dim pdfObject As pdf4net_symbol00004.pdf4net_symbol00007 = Nothing
-
-						If Canvas.pdf4net_symbol00001().pdf4net_symbol00002() Is Nothing Then
-							Canvas.pdf4net_symbol00001().pdf4net_symbol00002(New ArrayList())
-						End If
-						' Only the first entry of the canvas list is compared. If it already
-						' refers to the same imported object, the method returns without adding a
-						' second "/Icon" entry.
-						If Canvas.pdf4net_symbol00001().pdf4net_symbol00002().Count > 0 Then
-							shapeObject = TryCast(Canvas.pdf4net_symbol00001().pdf4net_symbol00002()(0), pdf4net_symbol00005.pdf4net_symbol00003)
-							pdfObject = TryCast(shapeObject.pdf4net_symbol00001(), pdf4net_symbol00004.pdf4net_symbol00007)
-						End If
-
-						If pdfObject Is Me.m_iconImage.pdf4net_symbol00001().pdf4net_symbol00001() Then
-							Return
-						End If
-
-						' A new entry named "/Icon" is added that wraps the imported object of the
-						' icon.
-						shapeObject = New pdf4net_symbol00005.pdf4net_symbol00003()
-						shapeObject.pdf4net_symbol00001("/Icon")
-						shapeObject.pdf4net_symbol00001(DirectCast(Me.m_iconImage.pdf4net_symbol00001().pdf4net_symbol00001(), PDFFile.PDFImportedObject))
-						Canvas.pdf4net_symbol00001().pdf4net_symbol00002().Add(shapeObject)
-						Return
-					End If
 
 				Else
 					Me.m_iconSize = New SizeF(0.0F, 0.0F)
@@ -383,42 +355,42 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 
 		' Friend Methods 
 
-		Friend Overrides Sub pdf4net_symbol00003(ByVal contentsOffset As System.IO.Stream, ByRef num As Integer)
+		Friend Overrides Sub _SaveObjectInStream(ByVal contentsOffset As System.IO.Stream, ByRef num As Integer)
 			' An icon without an imported object is written with the widget's document set as its
 			' owner just for this call. The owner is restored to Nothing afterwards, so the next
 			' save starts from the same state.
-			If Me.m_iconImage IsNot Nothing AndAlso Me.m_iconImage.pdf4net_symbol00001().pdf4net_symbol00001() Is Nothing Then
+			If Me.m_iconImage IsNot Nothing AndAlso Me.m_iconImage.XObject.ImportedContent Is Nothing Then
 				' Set owner document of form XObject
-				Me.m_iconImage.pdf4net_symbol00001().pdf4net_symbol00001(DirectCast(Me.ir, Annotations.PDFAnnotation).pdf4net_symbol00001().Document)
-				Me.m_iconImage.pdf4net_symbol00001().pdf4net_symbol00003(contentsOffset, num)
-				Me.m_iconImage.pdf4net_symbol00001().pdf4net_symbol00001(CType(Nothing, PDFDocument))
+				Me.m_iconImage.XObject.Document = Me._widgetAnnotation.Page.Document
+				Me.m_iconImage.XObject._SaveObjectInStream(contentsOffset, num)
+				Me.m_iconImage.XObject.Document = Nothing
 			End If
 			' These four overrides use the same icon condition. Keep them identical, so that an
 			' icon which receives an object ID is also written and saved. The icon is always
 			' handled before the base appearance.
-			MyBase.pdf4net_symbol00003(contentsOffset, num)
+			MyBase._SaveObjectInStream(contentsOffset, num)
 		End Sub
 
-		Friend Overrides Sub pdf4net_symbol00004(ByVal e As System.IO.Stream)
-			If Me.m_iconImage IsNot Nothing AndAlso Me.m_iconImage.pdf4net_symbol00001().pdf4net_symbol00001() Is Nothing Then
-				Me.m_iconImage.pdf4net_symbol00001().pdf4net_symbol00004(e)
+		Friend Overrides Sub _SaveXReference(ByVal e As System.IO.Stream)
+			If Me.m_iconImage IsNot Nothing AndAlso Me.m_iconImage.XObject.ImportedContent Is Nothing Then
+				Me.m_iconImage.XObject._SaveXReference(e)
 			End If
-			MyBase.pdf4net_symbol00004(e)
+			MyBase._SaveXReference(e)
 		End Sub
 
 		' Protected Methods 
 
 		Protected Friend Overrides Sub AssignObjectID(ByVal saveSessionID As Integer, ByRef pdfObjectID As Long, ByVal assignMode As Integer)
-			If Me.m_iconImage IsNot Nothing AndAlso Me.m_iconImage.pdf4net_symbol00001().pdf4net_symbol00001() Is Nothing Then
-				Me.m_iconImage.pdf4net_symbol00001().AssignObjectID(saveSessionID, pdfObjectID, assignMode)
+			If Me.m_iconImage IsNot Nothing AndAlso Me.m_iconImage.XObject.ImportedContent Is Nothing Then
+				Me.m_iconImage.XObject.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
 			End If
 			MyBase.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
 		End Sub
 
 		Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As System.IO.Stream)
 
-			If Me.m_iconImage IsNot Nothing AndAlso Me.m_iconImage.pdf4net_symbol00001().pdf4net_symbol00001() Is Nothing Then
-				Me.m_iconImage.pdf4net_symbol00001().SaveObject(doc, pdfStream)
+			If Me.m_iconImage IsNot Nothing AndAlso Me.m_iconImage.XObject.ImportedContent Is Nothing Then
+				Me.m_iconImage.XObject.SaveObject(doc, pdfStream)
 			End If
 			MyBase.SaveObject(doc, pdfStream)
 		End Sub
@@ -449,11 +421,11 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 
 			' Add appearance
 			Dim pdfAppearance As New PDFPushbuttonAppearance(annot)
-			annot.pdf4net_symbol00001().Add(pdfAppearance)
+			annot.Appearances.Add(pdfAppearance)
 			' The two Nothing placeholders make indices 1 and 2 exist, so the Rollover and Down
 			' setters can assign by index instead of failing on a list of Count 1.
-			annot.pdf4net_symbol00001().Add(Nothing)
-			annot.pdf4net_symbol00001().Add(Nothing)
+			annot.Appearances.Add(Nothing)
+			annot.Appearances.Add(Nothing)
 		End Sub
 
 		' Public Properties 
@@ -466,7 +438,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 				' All three appearance properties read the widget at activeAnnotationIndex, not
 				' necessarily the first kid.
 				Dim annotation As PDFWidgetAnnotation = DirectCast(Me.kids(Me.activeAnnotationIndex), PDFWidgetAnnotation)
-				Return DirectCast(annotation.pdf4net_symbol00001()(0), PDFPushbuttonAppearance)
+				Return DirectCast(annotation.Appearances(0), PDFPushbuttonAppearance)
 			End Get
 		End Property
 
@@ -476,15 +448,15 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 		Public Property RolloverAppearance() As PDFPushbuttonAppearance
 			Get
 				Dim annotation As PDFWidgetAnnotation = DirectCast(Me.kids(Me.activeAnnotationIndex), PDFWidgetAnnotation)
-				Return DirectCast(annotation.pdf4net_symbol00001()(1), PDFPushbuttonAppearance)
+				Return DirectCast(annotation.Appearances(1), PDFPushbuttonAppearance)
 			End Get
 
 			Set(ByVal value As PDFPushbuttonAppearance)
 				Dim annotation As PDFWidgetAnnotation = DirectCast(Me.kids(Me.activeAnnotationIndex), PDFWidgetAnnotation)
 				' The value must not be Nothing, because a method is called on it before it is
 				' stored.
-				value.pdf4net_symbol00001(annotation)
-				annotation.pdf4net_symbol00001()(1) = value
+				value.WidgetAnnotation = annotation
+				annotation.Appearances(1) = value
 			End Set
 		End Property
 
@@ -494,13 +466,13 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 		Public Property DownAppearance() As PDFPushbuttonAppearance
 			Get
 				Dim annotation As PDFWidgetAnnotation = DirectCast(Me.kids(Me.activeAnnotationIndex), PDFWidgetAnnotation)
-				Return DirectCast(annotation.pdf4net_symbol00001()(2), PDFPushbuttonAppearance)
+				Return DirectCast(annotation.Appearances(2), PDFPushbuttonAppearance)
 			End Get
 
 			Set(ByVal value As PDFPushbuttonAppearance)
 				Dim annotation As PDFWidgetAnnotation = DirectCast(Me.kids(Me.activeAnnotationIndex), PDFWidgetAnnotation)
-				value.pdf4net_symbol00001(annotation)
-				annotation.pdf4net_symbol00001()(2) = value
+				value.WidgetAnnotation = annotation
+				annotation.Appearances(2) = value
 			End Set
 		End Property
 
@@ -531,14 +503,14 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 
 		' Friend Methods 
 
-		Friend Overrides Function pdf4net_symbol00005() As PDFField
+		Friend Overrides Function Clone() As PDFField
 			' Only the listed field-level properties and four actions are copied. The clone keeps
 			' the default appearances from its own constructor, not this field's captions or
 			' icons.
 			Dim pbField As New PDFPushbuttonField(Me.name)
 
 			' Set properties
-			DirectCast(pbField, PDFField).pdf4net_symbol00001().Clear()
+			DirectCast(pbField, PDFField).Kids.Clear()
 
 			pbField.Align = Me.align
 			pbField.HighlightMode = Me.m_highlightMode
@@ -578,46 +550,46 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 			Return num
 		End Function
 
-		Friend Overrides Sub pdf4net_symbol00006(ByVal fromXFA As Boolean)
+		Friend Overrides Sub PrepareAppearances(ByVal fromXFA As Boolean)
 			For i As Integer = 0 To Me.kids.Count - 1
 				' Update normal appearance 
 				If TypeOf Me.kids(i) Is PDFWidgetAnnotation Then
 					Dim defaultState As PDFWidgetAnnotation = DirectCast(Me.kids(i), PDFWidgetAnnotation)
-					Dim buttonApp As PDFPushbuttonAppearance = DirectCast(defaultState.pdf4net_symbol00001()(0), PDFPushbuttonAppearance)
+					Dim buttonApp As PDFPushbuttonAppearance = DirectCast(defaultState.Appearances(0), PDFPushbuttonAppearance)
 					' The document is refreshed from each appearance's page, because
 					' UpdatePushbuttonAppearance reads it for the XFA check.
-					Me.document = DirectCast(DirectCast(buttonApp, PDFFieldAppearance).pdf4net_symbol00001(), Annotations.PDFAnnotation).pdf4net_symbol00001().Document
+					Me.document = DirectCast(buttonApp, PDFFieldAppearance).WidgetAnnotation.Page.Document
 
 
 					' The canvas size is copied from the appearance before drawing, so the layout
 					' uses the current widget size.
-					CType(buttonApp, PDFFieldAppearance).pdf4net_symbol00001().Width = buttonApp.Width
-					CType(buttonApp, PDFFieldAppearance).pdf4net_symbol00001().Height = buttonApp.Height
+					CType(buttonApp, PDFFieldAppearance).FormXObject.Width = buttonApp.Width
+					CType(buttonApp, PDFFieldAppearance).FormXObject.Height = buttonApp.Height
 
 					UpdatePushbuttonAppearance(buttonApp, fromXFA)
-					DirectCast(DirectCast(buttonApp, PDFFieldAppearance).pdf4net_symbol00001(), Annotations.PDFAnnotation).pdf4net_symbol00001().Canvas.pdf4net_symbol00001(DirectCast(buttonApp, PDFFieldAppearance).pdf4net_symbol00001())
-					DirectCast(DirectCast(buttonApp, PDFFieldAppearance).pdf4net_symbol00001(), Annotations.PDFAnnotation).pdf4net_symbol00001().Canvas.CacheFont(buttonApp.Font)
+					DirectCast(buttonApp, PDFFieldAppearance).FormXObject.Document = Me.document
+					buttonApp.Canvas.CacheFont(buttonApp.Font)
 
 					' Rollover and down appearances are regenerated only in Push mode. In other
 					' modes they keep whatever they already contain.
 					If Me.m_highlightMode = GARSALIX.Components.PDF4NET.Forms.HighlightMode.Push Then
 						' Update rollover and down appearance
-						For j As Integer = 1 To defaultState.pdf4net_symbol00001().Count - 1
-							buttonApp = DirectCast(defaultState.pdf4net_symbol00001()(j), PDFPushbuttonAppearance)
+						For j As Integer = 1 To defaultState.Appearances.Count - 1
+							buttonApp = DirectCast(defaultState.Appearances(j), PDFPushbuttonAppearance)
 							' Unset rollover or down slots remain Nothing from the constructor and
 							' are skipped.
 							If buttonApp Is Nothing Then
 								Continue For
 							End If
 
-							Me.document = DirectCast(DirectCast(buttonApp, PDFFieldAppearance).pdf4net_symbol00001(), Annotations.PDFAnnotation).pdf4net_symbol00001().Document
+							Me.document = DirectCast(buttonApp, PDFFieldAppearance).WidgetAnnotation.Page.Document
 
-							CType(buttonApp, PDFFieldAppearance).pdf4net_symbol00001().Width = buttonApp.Width
-							CType(buttonApp, PDFFieldAppearance).pdf4net_symbol00001().Height = buttonApp.Height
+							CType(buttonApp, PDFFieldAppearance).FormXObject.Width = buttonApp.Width
+							CType(buttonApp, PDFFieldAppearance).FormXObject.Height = buttonApp.Height
 
 							UpdatePushbuttonAppearance(buttonApp, fromXFA)
-							DirectCast(DirectCast(buttonApp, PDFFieldAppearance).pdf4net_symbol00001(), Annotations.PDFAnnotation).pdf4net_symbol00001().Canvas.pdf4net_symbol00001(DirectCast(buttonApp, PDFFieldAppearance).pdf4net_symbol00001())
-							DirectCast(DirectCast(buttonApp, PDFFieldAppearance).pdf4net_symbol00001(), Annotations.PDFAnnotation).pdf4net_symbol00001().Canvas.CacheFont(buttonApp.Font)
+							DirectCast(buttonApp, PDFFieldAppearance).FormXObject.Document = Me.document
+							buttonApp.Canvas.CacheFont(buttonApp.Font)
 						Next
 					End If
 				End If
@@ -628,10 +600,10 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 
 		Private Sub UpdatePushbuttonAppearance(ByVal pbAppearance As PDFPushbuttonAppearance, ByVal fromXFA As Boolean)
 			' Check XFA data
-			If fromXFA AndAlso Me.document IsNot Nothing AndAlso Me.document.XFAForm.pdf4net_symbol00001() IsNot Nothing Then
+			If fromXFA AndAlso Me.document IsNot Nothing AndAlso Me.document.XFAForm.Dataset IsNot Nothing Then
 				' When an XFA image field matches by name, the image replaces all drawing below.
 				' This also ignores OverrideExistingAppearance.
-				Dim field As XFAField = Me.document.XFAForm.dvr(Me.name)
+				Dim field As XFAField = Me.document.XFAForm.GetIndexedField(Me.name)
 				Dim xfaImageField As XFAImageEditField = TryCast(field, XFAImageEditField)
 				If xfaImageField IsNot Nothing Then
 					UpdatePushbuttonAppearance(pbAppearance, xfaImageField)
@@ -646,17 +618,16 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 			End If
 
 			' Clear existing canvas and fonts
-			pbAppearance.Canvas.pdf4net_symbol00001(CType(Nothing, Byte()))
+			pbAppearance.FormXObject.Canvas.Prepare(Me.document)
 			' The content and fonts are cleared first, so that repeated updates do not stack
 			' drawings on the canvas.
-			pbAppearance.Canvas.pdf4net_symbol00001(CType(Nothing, pdf4net_symbol00004.pdf4net_symbol000041))
 
 			' Adjust coordinate system
 			Dim pageRotation As Integer = 0
 
 			' Page rotation is taken only from imported pages. Pages created in code use 0.
-			If TypeOf DirectCast(DirectCast(pbAppearance, PDFFieldAppearance).pdf4net_symbol00001(), Annotations.PDFAnnotation).pdf4net_symbol00001() Is PDFFile.PDFImportedPage Then
-				pageRotation = DirectCast(DirectCast(DirectCast(pbAppearance, PDFFieldAppearance).pdf4net_symbol00001(), Annotations.PDFAnnotation).pdf4net_symbol00001(), PDFFile.PDFImportedPage).pdf4net_symbol00004()
+			If TypeOf DirectCast(pbAppearance, PDFFieldAppearance).WidgetAnnotation.Page Is PDFFile.PDFImportedPage Then
+				pageRotation = DirectCast(DirectCast(pbAppearance, PDFFieldAppearance).WidgetAnnotation.Page, PDFFile.PDFImportedPage).Rotation
 			End If
 
 			Dim bounds As SizeF = Me.AdjustAppearanceCoordinateSystem(pbAppearance, pageRotation)
@@ -679,7 +650,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 			If pbAppearance.IconLayout = IconLayoutMode.NoIcon Then
 
 				' Draw text 
-				pbAppearance.Canvas.pdf4net_symbol00001(pbAppearance.Caption, pbAppearance.Font, brush, alignX, pbAppearance.Width, pbAppearance.Height, 0.0F, paddingLeft, paddingRight, paddingTop, paddingBottom, pbAppearance.Rotation, _
+				pbAppearance.Canvas.DrawText(pbAppearance.Caption, pbAppearance.Font, brush, alignX, pbAppearance.Width, pbAppearance.Height, 0.0F, paddingLeft, paddingRight, paddingTop, paddingBottom, pbAppearance.Rotation, _
 				 pageRotation, appearanceString, False)
 			Else
 				' Check if icon is present
@@ -768,17 +739,16 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 
 					' Draw text 
 					If textExists Then
-						pbAppearance.Canvas.pdf4net_symbol00001(pbAppearance.Caption, pbAppearance.Font, brush, alignX, textWidth, textHeight, offsetX, paddingLeft, paddingRight, paddingTop, paddingBottom, pbAppearance.Rotation, _
+						pbAppearance.Canvas.DrawText(pbAppearance.Caption, pbAppearance.Font, brush, alignX, textWidth, textHeight, offsetX, paddingLeft, paddingRight, paddingTop, paddingBottom, pbAppearance.Rotation, _
 						 pageRotation, appearanceString, False)
 					End If
 
-					DirectCast(DirectCast(pbAppearance, PDFFieldAppearance).pdf4net_symbol00001(), Annotations.PDFAnnotation).pdf4net_symbol00001().Canvas.pdf4net_symbol00002(pbAppearance.Icon)
 				End If
 			End If
 		End Sub
 
 		Private Sub UpdatePushbuttonAppearance(ByVal pbAppearance As PDFPushbuttonAppearance, ByVal xfaImageField As XFAImageEditField)
-			Dim imageData As Byte() = xfaImageField.pdf4net_symbol00001()
+			Dim imageData As Byte() = xfaImageField.ImageData
 			' With no image data, nothing is drawn and the previous canvas content is kept.
 			If imageData IsNot Nothing Then
 				' Get image from stream
@@ -846,13 +816,9 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 				If xfaImageField.ImageAspect = XFAImageAspect.Height Then
 					img.KeepAspectRatio = GARSALIX.Components.PDF4NET.Graphics.Shapes.KeepAspectRatio.KeepHeight
 				End If
-				pbAppearance.Canvas.pdf4net_symbol00006(img)
+				pbAppearance.FormXObject.Canvas.Add(img)
 				' The ratio is width over height. For example, a 200 by 100 bitmap gives 2.
-				img.pdf4net_symbol00001().pdf4net_symbol00001(CSng(bmp.Width) / CSng(bmp.Height))
 
-				' Save image in document dictionary
-				DirectCast(DirectCast(pbAppearance, PDFFieldAppearance).pdf4net_symbol00001(), Annotations.PDFAnnotation).pdf4net_symbol00001().pdf4net_symbol00002().Add(img.pdf4net_symbol00001())
-				DirectCast(DirectCast(pbAppearance, PDFFieldAppearance).pdf4net_symbol00001(), Annotations.PDFAnnotation).pdf4net_symbol00001().Document.pdf4net_symbol00001().Add(img.pdf4net_symbol00001())
 
 				bmpStream.Close()
 				bmpStream = Nothing
@@ -889,8 +855,8 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 			' The parameterless constructor runs first, so the ZapfDingbats font is set before the
 			' widget is bound and its alignment is set to center.
 			Me.New()
-			Me.ir = widgetAnnotation
-			widgetAnnotation.pdf4net_symbol00001(FieldTextAlign.Center)
+			Me._widgetAnnotation = widgetAnnotation
+			widgetAnnotation.TextAlign = FieldTextAlign.Center
 		End Sub
 
 	End Class

@@ -22,7 +22,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             Dim checkedNormalAppearance As New PDFRadioButtonAppearance(Me)
             ' Slot order is fixed: 0 checked normal, 1 unchecked normal, 2 checked rollover, 3
             ' unchecked rollover, 4 checked down, 5 unchecked down. Even slots are the checked
-            ' states; CreateAppearanceStreams draws the symbol only into those.
+            ' states; PrepareAppearances draws the symbol only into those.
             appearances.Add(checkedNormalAppearance)
             Dim uncheckedNormalAppearance As New PDFRadioButtonAppearance(Me)
             appearances.Add(uncheckedNormalAppearance)
@@ -255,12 +255,12 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             ' The item list is changed first, so a bad index throws before KidsList or the item is
             ' touched.
             itemList.Insert(index, item)
-            Dim kidsList As ArrayList = radioBtnListField.KidsList
+            Dim kidsList As ArrayList = radioBtnListField.Kids
             ' The item is added to KidsList only if it is not already there. RemoveAt below
             ' removes by the same index, so that removal relies on both lists keeping the items in
             ' the same order.
             If kidsList.IndexOf(item) = -1 Then kidsList.Insert(index, item)
-            item._field = radioBtnListField
+            item.field = radioBtnListField
             ' A checked item takes over the selection. The SelectedItem setter clears the
             ' previously checked item.
             If item.Checked Then
@@ -282,7 +282,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         ''' </summary>
         Public Sub Remove(ByVal item As PDFRadioButtonItem)
             itemList.Remove(item)
-            radioBtnListField.KidsList.Remove(item)
+            radioBtnListField.Kids.Remove(item)
         End Sub
 
         ''' <summary>
@@ -292,7 +292,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             itemList.RemoveAt(index)
             ' Removes by the same index from KidsList. This matches only while KidsList and the
             ' item list hold the items in the same order.
-            radioBtnListField.KidsList.RemoveAt(index)
+            radioBtnListField.Kids.RemoveAt(index)
         End Sub
 
         ''' <summary>
@@ -300,7 +300,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         ''' </summary>
         Public Sub Clear()
             itemList.Clear()
-            radioBtnListField.KidsList.Clear()
+            radioBtnListField.Kids.Clear()
         End Sub
     End Class
 
@@ -464,7 +464,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             Dim result As New PDFRadioButtonListField(name)
             ' The clone starts with no kids, no items and no selection. Only settings and actions
             ' are copied.
-            result.KidsList.Clear()
+            result.Kids.Clear()
             result.Align = align
             result.MappingName = mappingName
             result.NoExport = noExport
@@ -519,7 +519,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                 top = _items(i).CheckedNormalAppearance.Top
                 width = _items(i).CheckedNormalAppearance.Width
                 height = _items(i).CheckedNormalAppearance.Height
-                fontName = _items(i).CheckedNormalAppearance.Font.StandardFont.FontName
+                fontName = _items(i).CheckedNormalAppearance.Font.FontObject.BaseFont
                 fontSize = _items(i).CheckedNormalAppearance.Font.Size
                 fieldInfo(i) = New PDFFieldInfo(left, top, width, height, fontName, fontSize)
             Next i
@@ -529,12 +529,12 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         ''' <summary>
         ''' Creates the normal appearance streams for widget.
         ''' </summary>
-        Friend Overrides Sub CreateAppearanceStreams(ByVal regenAppearance As Boolean)
+        Friend Overrides Sub PrepareAppearances(ByVal regenAppearance As Boolean)
             Dim symbol As String
             ' Walks the kids list, not Items. Kids that are not widget annotations are skipped.
             For i As Integer = 0 To kids.Count - 1
                 If TypeOf kids(i) Is PDFWidgetAnnotation Then
-                    symbol = PDFCheckBoxField.ConvertSymbolStyle(_style)
+                    symbol = PDFCheckBoxField.GetSymbolValue(_style)
                     Dim annot As PDFWidgetAnnotation = CType(kids(i), PDFWidgetAnnotation)
                     For j As Integer = 0 To annot.AppearanceList.Count - 1
                         ' Even slots are checked states and get the symbol. Odd slots are drawn
@@ -544,13 +544,13 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                         ' appearance type throws InvalidCastException here.
                         Dim radioButtonAppearance As PDFRadioButtonAppearance = CType(annot.AppearanceList(j), PDFRadioButtonAppearance)
                         If Not radioButtonAppearance Is Nothing Then
-                            document = CType(radioButtonAppearance, PDFFieldAppearance).FieldAnnotation.PDFPage.Document
+                            document = CType(radioButtonAppearance, PDFFieldAppearance).WidgetAnnotation.Page.Document
                             ' Sizes the form XObject to the appearance before drawing into it.
-                            CType(radioButtonAppearance, PDFFieldAppearance).N.Width = radioButtonAppearance.Width
-                            CType(radioButtonAppearance, PDFFieldAppearance).N.Height = radioButtonAppearance.Height
+                            CType(radioButtonAppearance, PDFFieldAppearance).FormXObject.Width = radioButtonAppearance.Width
+                            CType(radioButtonAppearance, PDFFieldAppearance).FormXObject.Height = radioButtonAppearance.Height
                             DrawToRadioButtonAppearance(If(isNormalAppearance, symbol, ""), radioButtonAppearance)
-                            CType(radioButtonAppearance, PDFFieldAppearance).FieldAnnotation.PDFPage.Canvas.AddFormXObject(CType(radioButtonAppearance, PDFFieldAppearance).N)
-                            CType(radioButtonAppearance, PDFFieldAppearance).FieldAnnotation.PDFPage.Canvas.CacheFont(radioButtonAppearance.Font)
+                            CType(radioButtonAppearance, PDFFieldAppearance).FormXObject.Document = document
+                            radioButtonAppearance.Canvas.CacheFont(radioButtonAppearance.Font)
                         End If
                     Next j
                 End If
@@ -562,12 +562,11 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             ' is.
             If appearance.OverrideExistingAppearance Then
                 ' Remove all existing resources and content streams from the appearance stream dictionary.
-                appearance.Canvas.ContentStream = Nothing
-                appearance.Canvas.ContentResources = Nothing
+                appearance.FormXObject.Canvas.Prepare(document)
                 Dim FContent As Integer = 0
                 ' Imported pages pass their rotation so the appearance is drawn in the page's
                 ' orientation. Other pages use 0.
-                If TypeOf CType(appearance, PDFFieldAppearance).FieldAnnotation.PDFPage Is PDFImportedPage Then FContent = CType(CType(appearance, PDFFieldAppearance).FieldAnnotation.PDFPage, PDFImportedPage).rotation
+                If TypeOf CType(appearance, PDFFieldAppearance).WidgetAnnotation.Page Is PDFImportedPage Then FContent = CType(CType(appearance, PDFFieldAppearance).WidgetAnnotation.Page, PDFImportedPage).rotation
                 Dim newSize As SizeF = AdjustAppearanceCoordinateSystem(appearance, FContent)
                 Dim borderLeft As Single = 0
                 Dim borderBottom As Single = 0
@@ -608,10 +607,10 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                         ' Builds the "Tf" font-selection and "rg" fill-color operators. PDF
                         ' expects color components from 0 to 1, so 255 becomes 1 and 128 becomes
                         ' about 0.502.
-                        appearanceCode.AppendFormat("/{0} {1:0.###} Tf", font.StandardFont.TagName, font.Size)
+                        appearanceCode.AppendFormat("/{0} {1:0.###} Tf", font.FontObject.Name, font.Size)
                         appearanceCode.AppendFormat(" {0:0.###} {1:0.###} {2:0.###} rg", backColor.R / 255.0F, backColor.G / 255.0F, backColor.B / 255.0F)
 
-                        appearance.Canvas.DrawText2(symbol, font, brush, alignment, appearance.Width, _
+                        appearance.Canvas.DrawText(symbol, font, brush, alignment, appearance.Width, _
                                 appearance.Height, 0.0F, borderLeft, borderBottom, borderRight, borderTop, appearance.Rotation, FContent, appearanceCode.ToString(), False)
                     End If
                 End If
@@ -708,7 +707,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             Dim selVal As String = SelectedValue
             ' With nothing selected, /V and /DV are written as /Off. For example, a selected "Yes"
             ' gives "/V /Yes" and "/DV /Yes".
-            Dim pdfValue As String = If(selVal IsNot Nothing, ObjectSerializer.EncodeValue(selVal), "Off")
+            Dim pdfValue As String = If(selVal IsNot Nothing, Util.PDFUtil.ToPDFString(selVal), "Off")
             keys.AppendFormat("/V /{0}" & vbLf & "/DV /{0}" & vbLf, pdfValue)
 
             ' /Opt is written only when export values were set. Each entry is decoded, then
@@ -717,7 +716,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             If exportValuesList IsNot Nothing Then
                 keys.Append("/Opt [")
                 For i As Integer = 0 To exportValuesList.Count - 1
-                    Dim value As Byte() = ObjectSerializer.DecodeValue(exportValuesList(i))
+                    Dim value As Byte() = PdfCore.PdfUtils.EncodeText(exportValuesList(i))
                     keys.AppendFormat("{0} ", PdfUtils.EncryptString(document.SecurityManager, CInt(objectID), 0, value))
                 Next i
                 keys.Append("]")

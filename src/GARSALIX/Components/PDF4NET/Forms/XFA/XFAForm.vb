@@ -355,7 +355,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                 Dim pdfTextFld As PDFTextBoxField = CType(pdfFld, PDFTextBoxField)
                 Dim xfaFld As XFAField = GetIndexedField(pdfTextFld.Name)
                 If Not xfaFld Is Nothing Then
-                    xfaFld.SetOnValueChanged(True)
+                    xfaFld.IsUpdateInProgress = True
                     If TypeOf (xfaFld) Is XFATextEditField OrElse TypeOf (xfaFld) Is XFAPasswordEditField Then
                         xfaFld.Value = pdfFld.Value
                         Dim txtEditFld As XFATextEditField = TryCast(xfaFld, XFATextEditField)
@@ -409,7 +409,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                             xfaFld.Value = Nothing
                         End Try
                     End If
-                    xfaFld.SetOnValueChanged(False)
+                    xfaFld.IsUpdateInProgress = False
                 End If
             End If
 
@@ -418,11 +418,11 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                 Dim lstFld As PDFListField = CType(pdfFld, PDFListField)
                 Dim xfaFld As XFAField = GetIndexedField(lstFld.Name)
                 If Not xfaFld Is Nothing Then
-                    xfaFld.SetOnValueChanged(True)
+                    xfaFld.IsUpdateInProgress = True
                     If TypeOf (xfaFld) Is XFAChoiceListField Then
                         CType(xfaFld, XFAChoiceListField).SelectedIndex = lstFld.SelectedIndex
                     End If
-                    xfaFld.SetOnValueChanged(False)
+                    xfaFld.IsUpdateInProgress = False
                 End If
             End If
 
@@ -431,11 +431,11 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                 Dim chkFld As PDFCheckBoxField = CType(pdfFld, PDFCheckBoxField)
                 Dim xfaFld As XFAField = GetIndexedField(chkFld.Name)
                 If Not xfaFld Is Nothing Then
-                    xfaFld.SetOnValueChanged(True)
+                    xfaFld.IsUpdateInProgress = True
                     If TypeOf (xfaFld) Is XFACheckButtonField Then
                         CType(xfaFld, XFACheckButtonField).CheckedState = If(chkFld.Checked, XFACheckButtonState.Checked, XFACheckButtonState.UnChecked)
                     End If
-                    xfaFld.SetOnValueChanged(False)
+                    xfaFld.IsUpdateInProgress = False
                 End If
             End If
 
@@ -444,11 +444,11 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                 Dim rbFld As PDFRadioButtonListField = CType(pdfFld, PDFRadioButtonListField)
                 Dim xfaFld As XFAField = GetIndexedField(rbFld.Name)
                 If Not xfaFld Is Nothing Then
-                    xfaFld.SetOnValueChanged(True)
+                    xfaFld.IsUpdateInProgress = True
                     If TypeOf (xfaFld) Is XFARadioButtonListField Then
                         CType(xfaFld, XFARadioButtonListField).SelectedIndex = rbFld.SelectedIndex
                     End If
-                    xfaFld.SetOnValueChanged(False)
+                    xfaFld.IsUpdateInProgress = False
                 End If
             End If
         End Sub
