@@ -105,6 +105,19 @@ Namespace GARSALIX.Components.PDF4NET
             End Get
         End Property
 
+        ''' <summary>
+        ''' Removes every graphic and resource from the canvas.
+        ''' </summary>
+        Friend Overridable Sub Clear()
+            graphics.Clear()
+            usedFonts.Clear()
+            images.Clear()
+            patterns.Clear()
+            graphicStates.Clear()
+            colorSpaces.Clear()
+            m_shadings.Clear()
+        End Sub
+
         Friend Sub SetOverprint(ByVal strokeOverprint As Boolean, ByVal fillOverprint As Boolean)
             SetStrokeOverprint(strokeOverprint, fillOverprint)
         End Sub

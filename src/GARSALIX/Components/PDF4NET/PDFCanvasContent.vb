@@ -180,6 +180,10 @@ Namespace GARSALIX.Components.PDF4NET
         ''' stream that closes its marked content.
         ''' </summary>
         Friend Sub CreateContentStreams()
+            If Not Visible Then
+                streams.Clear()
+                Return
+            End If
             CreateContentStream()
             If LayerCanvas Then CreateEndCanvasStream()
         End Sub
@@ -248,6 +252,89 @@ Namespace GARSALIX.Components.PDF4NET
         End Sub
 
 #End Region
+
+    End Class
+End Namespace
+
+Namespace GARSALIX.Components.PDF4NET
+    Partial Public NotInheritable Class PDFCanvas
+
+        Private m_visible As Boolean = True
+
+        ''' <summary>
+        ''' Whether the content of the canvas is written; a hidden canvas writes no content.
+        ''' </summary>
+        Friend Property Visible() As Boolean
+            Get
+                Return m_visible
+            End Get
+            Set(ByVal value As Boolean)
+                m_visible = value
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' Removes every graphic, link, imported content and resource from the canvas.
+        ''' </summary>
+        Friend Overrides Sub Clear()
+            MyBase.Clear()
+            linkList.Clear()
+            contentLayers.Clear()
+            ContentStreams.Clear()
+        End Sub
+
+        ''' <summary>
+        ''' References to the link annotations numbered from nextObjectID, two numbers a link.
+        ''' </summary>
+        Friend Function GetAnnotationReferences(ByRef nextObjectID As Long) As StringBuilder
+            Return LinkAnnotationsStr(nextObjectID)
+        End Function
+
+        Friend Function GetAnnotationReferences() As String
+            Return LinkAnnotationsStr()
+        End Function
+
+        ''' <summary>
+        ''' The resource dictionaries of the imported content drawn on the canvas.
+        ''' </summary>
+        Friend Function GetImportedResourcesReferences() As String
+            Return BuildPageResourcesStr()
+        End Function
+
+        ''' <summary>
+        ''' Gives the fonts and images of the canvas consecutive numbers from objID (stream-order
+        ''' writer).
+        ''' </summary>
+        Friend Sub AssignIDToImagesAndFontsObjects(ByVal objID As Integer)
+            Dim nextID As Long = objID
+            For Each entry As DictionaryEntry In usedFonts
+                Dim font As PDFObject = TryCast(entry.Value, PDFObject)
+                If font IsNot Nothing Then
+                    font.ObjectNumber = nextID
+                    nextID += 1
+                End If
+            Next
+            For Each image As Object In images
+                Dim data As PDFObject = TryCast(image, PDFObject)
+                If data IsNot Nothing Then
+                    data.ObjectNumber = nextID
+                    nextID += 1
+                End If
+            Next
+        End Sub
+
+    End Class
+End Namespace
+
+Namespace GARSALIX.Components.PDF4NET.Graphics
+    Partial Public NotInheritable Class PDFLayers
+
+        Friend Sub AssignIDToImagesAndFontsObjects(ByVal objID As Integer)
+            For i As Integer = 0 To Me.Count - 1
+                Me.Item(i).Canvas.AssignIDToImagesAndFontsObjects(objID)
+                Me.Item(i).Canvas.Layers.AssignIDToImagesAndFontsObjects(objID)
+            Next
+        End Sub
 
     End Class
 End Namespace

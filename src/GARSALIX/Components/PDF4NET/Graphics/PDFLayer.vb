@@ -296,7 +296,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                     For j = 0 To ip.pdf4net_symbol00001().pdf4net_symbol00006().Count - 1
 
                         info = CType(ip.pdf4net_symbol00001().pdf4net_symbol00006()(j), pdf4net_symbol00005.pdf4net_symbol00003)
-                        Dim o As pdf4net_symbol00008.pdf4net_symbol00009 = CType(info.pdf4net_symbol00001(), pdf4net_symbol00008.pdf4net_symbol00009)
+                        Dim o As PDFImportedObject = CType(info.pdf4net_symbol00001(), PDFImportedObject)
 
                         o.AssignObjectToFirstPage(firstPageID)
                     Next
@@ -311,7 +311,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                     For j = 0 To ip.pdf4net_symbol00001().pdf4net_symbol00002().Count - 1
 
                         info = CType(ip.pdf4net_symbol00001().pdf4net_symbol00002()(j), pdf4net_symbol00005.pdf4net_symbol00003)
-                        Dim o As pdf4net_symbol00004.pdf4net_symbol00007 = CType(info.pdf4net_symbol00001(), pdf4net_symbol00004.pdf4net_symbol00007)
+                        Dim o As PDFImportedObject = CType(info.pdf4net_symbol00001(), PDFImportedObject)
 
                         o.AssignObjectToFirstPage(firstPageID)
                     Next
@@ -325,7 +325,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                     Dim info As pdf4net_symbol00005.pdf4net_symbol00003 = Nothing
                     For j = 0 To ip.pdf4net_symbol00001().pdf4net_symbol00007().Count - 1
                         info = CType(ip.pdf4net_symbol00001().pdf4net_symbol00007()(j), pdf4net_symbol00005.pdf4net_symbol00003)
-                        Dim o As pdf4net_symbol00004.pdf4net_symbol000031 = CType(info.pdf4net_symbol00001(), pdf4net_symbol00004.pdf4net_symbol000031)
+                        Dim o As PDFImportedObject = CType(info.pdf4net_symbol00001(), PDFImportedObject)
 
 
                         o.AssignObjectToFirstPage(firstPageID)
@@ -341,7 +341,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                     For j = 0 To ip.pdf4net_symbol00001().pdf4net_symbol00010().Count - 1
 
                         info = CType(ip.pdf4net_symbol00001().pdf4net_symbol00010()(j), pdf4net_symbol00005.pdf4net_symbol00003)
-                        Dim o As pdf4net_symbol000031.pdf4net_symbol00010 = CType(info.pdf4net_symbol00001(), pdf4net_symbol000031.pdf4net_symbol00010)
+                        Dim o As PDFImportedObject = CType(info.pdf4net_symbol00001(), PDFImportedObject)
 
                         ' Imported annotations are marked here together with the page resources,
                         ' so they follow the same first-page assignment as fonts and XObjects.
@@ -358,7 +358,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                     For j = 0 To ip.pdf4net_symbol00001().pdf4net_symbol00008().Count - 1
 
                         info = CType(ip.pdf4net_symbol00001().pdf4net_symbol00008()(j), pdf4net_symbol00005.pdf4net_symbol00003)
-                        Dim o As pdf4net_symbol000011.pdf4net_symbol00006 = CType(info.pdf4net_symbol00001(), pdf4net_symbol000011.pdf4net_symbol00006)
+                        Dim o As PDFImportedObject = CType(info.pdf4net_symbol00001(), PDFImportedObject)
 
                         o.AssignObjectToFirstPage(firstPageID)
 
@@ -372,7 +372,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                     For j = 0 To ip.pdf4net_symbol00001().pdf4net_symbol00009().Count - 1
 
                         info = CType(ip.pdf4net_symbol00001().pdf4net_symbol00009()(j), pdf4net_symbol00005.pdf4net_symbol00003)
-                        Dim o As pdf4net_symbol00009.pdf4net_symbol00010 = CType(info.pdf4net_symbol00001(), pdf4net_symbol00009.pdf4net_symbol00010)
+                        Dim o As PDFImportedObject = CType(info.pdf4net_symbol00001(), PDFImportedObject)
 
                         o.AssignObjectToFirstPage(firstPageID)
 
@@ -549,7 +549,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                     For j = 0 To ip.pdf4net_symbol00001().pdf4net_symbol00006().Count - 1
 
                         info = CType(ip.pdf4net_symbol00001().pdf4net_symbol00006()(j), pdf4net_symbol00005.pdf4net_symbol00003)
-                        Dim o As pdf4net_symbol00008.pdf4net_symbol00009 = CType(info.pdf4net_symbol00001(), pdf4net_symbol00008.pdf4net_symbol00009)
+                        Dim o As PDFImportedObject = CType(info.pdf4net_symbol00001(), PDFImportedObject)
 
                         ' A font used by several imported contents or layers passes this check
                         ' only while it still needs to be written in this mode.
@@ -568,7 +568,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                     For j = 0 To ip.pdf4net_symbol00001().pdf4net_symbol00002().Count - 1
 
                         info = CType(ip.pdf4net_symbol00001().pdf4net_symbol00002()(j), pdf4net_symbol00005.pdf4net_symbol00003)
-                        Dim o As pdf4net_symbol00004.pdf4net_symbol00007 = CType(info.pdf4net_symbol00001(), pdf4net_symbol00004.pdf4net_symbol00007)
+                        Dim o As PDFImportedObject = CType(info.pdf4net_symbol00001(), PDFImportedObject)
 
                         ' Shadings are checked directly, not through a PDFBaseObject cast as the
                         ' other categories are.
@@ -588,7 +588,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                     Dim info As pdf4net_symbol00005.pdf4net_symbol00003 = Nothing
                     For j = 0 To ip.pdf4net_symbol00001().pdf4net_symbol00007().Count - 1
                         info = CType(ip.pdf4net_symbol00001().pdf4net_symbol00007()(j), pdf4net_symbol00005.pdf4net_symbol00003)
-                        Dim o As pdf4net_symbol00004.pdf4net_symbol000031 = CType(info.pdf4net_symbol00001(), pdf4net_symbol00004.pdf4net_symbol000031)
+                        Dim o As PDFImportedObject = CType(info.pdf4net_symbol00001(), PDFImportedObject)
 
 
                         If CType(o, PDFBaseObject).pdf4net_symbol00001(mode) = True Then
@@ -608,7 +608,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                     For j = 0 To ip.pdf4net_symbol00001().pdf4net_symbol00010().Count - 1
 
                         info = CType(ip.pdf4net_symbol00001().pdf4net_symbol00010()(j), pdf4net_symbol00005.pdf4net_symbol00003)
-                        Dim o As pdf4net_symbol000031.pdf4net_symbol00010 = CType(info.pdf4net_symbol00001(), pdf4net_symbol000031.pdf4net_symbol00010)
+                        Dim o As PDFImportedObject = CType(info.pdf4net_symbol00001(), PDFImportedObject)
 
                         If CType(o, PDFBaseObject).pdf4net_symbol00001(mode) Then
 
@@ -625,7 +625,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                     For j = 0 To ip.pdf4net_symbol00001().pdf4net_symbol00008().Count - 1
 
                         info = CType(ip.pdf4net_symbol00001().pdf4net_symbol00008()(j), pdf4net_symbol00005.pdf4net_symbol00003)
-                        Dim o As pdf4net_symbol000011.pdf4net_symbol00006 = CType(info.pdf4net_symbol00001(), pdf4net_symbol000011.pdf4net_symbol00006)
+                        Dim o As PDFImportedObject = CType(info.pdf4net_symbol00001(), PDFImportedObject)
 
                         If CType(o, PDFBaseObject).pdf4net_symbol00001(mode) Then
 
@@ -644,7 +644,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                     For j = 0 To ip.pdf4net_symbol00001().pdf4net_symbol00009().Count - 1
 
                         info = CType(ip.pdf4net_symbol00001().pdf4net_symbol00009()(j), pdf4net_symbol00005.pdf4net_symbol00003)
-                        Dim o As pdf4net_symbol00009.pdf4net_symbol00010 = CType(info.pdf4net_symbol00001(), pdf4net_symbol00009.pdf4net_symbol00010)
+                        Dim o As PDFImportedObject = CType(info.pdf4net_symbol00001(), PDFImportedObject)
 
                         If CType(o, PDFBaseObject).pdf4net_symbol00001(mode) Then
 
@@ -713,7 +713,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                     For j = 0 To ip.pdf4net_symbol00001().pdf4net_symbol00006().Count - 1
 
                         info = CType(ip.pdf4net_symbol00001().pdf4net_symbol00006()(j), pdf4net_symbol00005.pdf4net_symbol00003)
-                        Dim o As pdf4net_symbol00008.pdf4net_symbol00009 = CType(info.pdf4net_symbol00001(), pdf4net_symbol00008.pdf4net_symbol00009)
+                        Dim o As PDFImportedObject = CType(info.pdf4net_symbol00001(), PDFImportedObject)
 
                         If CType(o, PDFBaseObject).pdf4net_symbol00001(mode) = True Then
 
@@ -734,7 +734,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                     For j = 0 To ip.pdf4net_symbol00001().pdf4net_symbol00002().Count - 1
 
                         info = CType(ip.pdf4net_symbol00001().pdf4net_symbol00002()(j), pdf4net_symbol00005.pdf4net_symbol00003)
-                        Dim o As pdf4net_symbol00004.pdf4net_symbol00007 = CType(info.pdf4net_symbol00001(), pdf4net_symbol00004.pdf4net_symbol00007)
+                        Dim o As PDFImportedObject = CType(info.pdf4net_symbol00001(), PDFImportedObject)
 
                         ' Shadings are checked without the PDFBaseObject cast, as in
                         ' SaveObjectAndResources.
@@ -754,7 +754,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                     Dim info As pdf4net_symbol00005.pdf4net_symbol00003 = Nothing
                     For j = 0 To ip.pdf4net_symbol00001().pdf4net_symbol00007().Count - 1
                         info = CType(ip.pdf4net_symbol00001().pdf4net_symbol00007()(j), pdf4net_symbol00005.pdf4net_symbol00003)
-                        Dim o As pdf4net_symbol00004.pdf4net_symbol000031 = CType(info.pdf4net_symbol00001(), pdf4net_symbol00004.pdf4net_symbol000031)
+                        Dim o As PDFImportedObject = CType(info.pdf4net_symbol00001(), PDFImportedObject)
 
 
                         If CType(o, PDFBaseObject).pdf4net_symbol00001(mode) = True Then
@@ -776,7 +776,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                     For j = 0 To ip.pdf4net_symbol00001().pdf4net_symbol00010().Count - 1
 
                         info = CType(ip.pdf4net_symbol00001().pdf4net_symbol00010()(j), pdf4net_symbol00005.pdf4net_symbol00003)
-                        Dim o As pdf4net_symbol000031.pdf4net_symbol00010 = CType(info.pdf4net_symbol00001(), pdf4net_symbol000031.pdf4net_symbol00010)
+                        Dim o As PDFImportedObject = CType(info.pdf4net_symbol00001(), PDFImportedObject)
 
                         If CType(o, PDFBaseObject).pdf4net_symbol00001(mode) Then
 
@@ -793,7 +793,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                     For j = 0 To ip.pdf4net_symbol00001().pdf4net_symbol00008().Count - 1
 
                         info = CType(ip.pdf4net_symbol00001().pdf4net_symbol00008()(j), pdf4net_symbol00005.pdf4net_symbol00003)
-                        Dim o As pdf4net_symbol000011.pdf4net_symbol00006 = CType(info.pdf4net_symbol00001(), pdf4net_symbol000011.pdf4net_symbol00006)
+                        Dim o As PDFImportedObject = CType(info.pdf4net_symbol00001(), PDFImportedObject)
 
                         If CType(o, PDFBaseObject).pdf4net_symbol00001(mode) Then
 
@@ -812,7 +812,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                     For j = 0 To ip.pdf4net_symbol00001().pdf4net_symbol00009().Count - 1
 
                         info = CType(ip.pdf4net_symbol00001().pdf4net_symbol00009()(j), pdf4net_symbol00005.pdf4net_symbol00003)
-                        Dim o As pdf4net_symbol00009.pdf4net_symbol00010 = CType(info.pdf4net_symbol00001(), pdf4net_symbol00009.pdf4net_symbol00010)
+                        Dim o As PDFImportedObject = CType(info.pdf4net_symbol00001(), PDFImportedObject)
 
                         If CType(o, PDFBaseObject).pdf4net_symbol00001(mode) Then
 

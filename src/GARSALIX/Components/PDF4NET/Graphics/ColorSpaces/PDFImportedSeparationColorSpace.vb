@@ -99,15 +99,18 @@ End Namespace
 Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
     Partial Public Class PDFImportedSeparationColorSpace
 
+        Private m_importedObject As PDFFile.PDFImportedObject
+
         ''' <summary>
-        ''' The object written for the colour space: the wrapped separation space, or this one
-        ''' when none was read.
+        ''' The copy of the imported colour space that is written for it.
         ''' </summary>
-        Friend ReadOnly Property ImportedObject() As PDFSeparationColorSpace
+        Friend Property ImportedObject() As PDFFile.PDFImportedObject
             Get
-                If _colorSpace Is Nothing Then Return Me
-                Return _colorSpace
+                Return m_importedObject
             End Get
+            Set(ByVal value As PDFFile.PDFImportedObject)
+                m_importedObject = value
+            End Set
         End Property
 
     End Class
