@@ -9,21 +9,17 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 
 	''' <summary>
 	''' The string, date and rectangle helpers that the annotation and action classes call, under
-	''' the names each of them uses. Text is encoded by PdfCore.PdfUtils, rectangles are mapped by
-	''' PDFUtil, and a string is written as a hex string, encrypted under its object when the
-	''' document has a security manager.
+	''' the names each of them uses. Text is encoded by PdfCore.PdfUtils, strings are written by
+	''' PdfUtils.EncryptString and rectangles are mapped by PDFUtil.
 	''' </summary>
 	Friend Class PDFCommon
 
 		''' <summary>
-		''' The bytes as a PDF hex string, encrypted with the object's key when securityManager is
-		''' set. Example: "AB" with no security manager gives &lt;4142&gt;.
+		''' The bytes as a PDF string: a literal string, or a hex string encrypted with the
+		''' object's key when securityManager is set. Example: "A(B" gives (A\(B).
 		''' </summary>
 		Friend Shared Function EncryptStringIfNeeded(ByVal securityManager As PDFSecurityManager, ByVal objectNumber As Integer, ByVal generation As Integer, ByVal data As Byte()) As String
-			If securityManager IsNot Nothing Then
-				data = securityManager.encryptData(data, objectNumber, generation)
-			End If
-			Return PdfCore.PdfUtils.ToHexLiteral(data)
+			Return GARSALIX.Components.PDF4NET.PdfUtils.EncryptString(securityManager, objectNumber, generation, data)
 		End Function
 
 		''' <summary>
