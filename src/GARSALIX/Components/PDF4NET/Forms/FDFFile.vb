@@ -7,6 +7,8 @@ Imports System.Threading
 
 Imports GARSALIX.Components.PDF4NET.Actions
 Imports GARSALIX.Components.PDF4NET.Security
+Imports PDFTokenType = pdf4net_symbol00006.PdfTokenType
+Imports StringTokenizer = pdf4net_symbol000021.StringTokenizer
 
 Namespace GARSALIX.Components.PDF4NET.Forms
 
@@ -361,10 +363,10 @@ Public Class FDFFile
         End If
 
         'Performs the decryption, if required
-        result = PDFConvert.Decrypt(CType(Nothing, PDFSecurityManager), objectNumber, generationNumber, result)
+        result = PdfUtils.DecryptData(CType(Nothing, PDFSecurityManager), objectNumber, generationNumber, result)
 
         'Recodes the string
-        Return PDFTextHelper.RecodeString(result)
+        Return PdfCore.PdfUtils.DecodeText(result)
     End Function
 
     Private Function GetValue(ByVal value As Byte(), ByVal defaultValue As String) As String
@@ -714,7 +716,7 @@ Public Class FDFFile
             Else
                 Result.fieldValue = GetValue(objV, "")
                 If (Pd = PDFTokenType.Name) Then
-                    Result.fieldValue = PDFConvert.NameFromPDF(Result.fieldValue)
+                    Result.fieldValue = Util.PDFUtil.FromPDFString(Result.fieldValue)
                 End If
             End If
         End If
@@ -935,7 +937,7 @@ Public Class FDFFile
         result.DL = GetInt(sDict.GetValue("/DL"), -1)
         Dim DLstream As Integer = GetInt(sDict.GetValue("/Length"), 0)
         result.Filter = GetValue(sDict.GetValue("/Filter"), "")
-        result.StreamDecode = PDFConvert.Decrypt(CType(Nothing, PDFSecurityManager), objIntOffset, objIntlength, PDFHelper.Decode(fstream, DLstream))
+        result.StreamDecode = PdfUtils.DecryptData(CType(Nothing, PDFSecurityManager), objIntOffset, objIntlength, PDFHelper.Decode(fstream, DLstream))
         Return result
     End Function
 
@@ -1008,7 +1010,7 @@ Public Class FDFFile
         PDFHelper.GetBounds(objJavaScript, u, V)
         Dim DLstream As Integer = GetInt(dict.GetValue("/Length"), 0)
         jsStream.Filter = GetValue(dict.GetValue("/Filter"), "")
-        jsStream.StreamDecode = PDFConvert.Decrypt(CType(Nothing, PDFSecurityManager), u, V, PDFHelper.Decode(dObject, DLstream))
+        jsStream.StreamDecode = PdfUtils.DecryptData(CType(Nothing, PDFSecurityManager), u, V, PDFHelper.Decode(dObject, DLstream))
         Return jsStream
     End Function
 

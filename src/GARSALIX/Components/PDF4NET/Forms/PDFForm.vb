@@ -204,7 +204,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 			' FDF fields whose name matches no form field are skipped silently. Only exceptions
 			' thrown by Import are collected or rethrown.
 			Dim errors As ArrayList = New ArrayList
-			Dim fdfFields As FDFFieldCollection = fdfFile.GetBody().GetFields()
+			Dim fdfFields As FDFFieldCollection = fdfFile.Subsection.GetFields()
 
 			' import form data
 			For i As Integer = 0 To fdfFields.Count - 1
@@ -226,7 +226,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 			Next i
 
 			' Imports annotations
-			Dim fdfPDFAnnots As ArrayList = fdfFile.GetBody().GetAnnots()
+			Dim fdfPDFAnnots As ArrayList = fdfFile.Subsection.GetAnnots()
 			' Annotations are imported even when some field failed. The page refresh runs whenever
 			' the body yields an annotation list, even an empty one.
 			If fdfPDFAnnots IsNot Nothing Then
