@@ -100,7 +100,7 @@ Namespace pdf4net
 
                         If childFields.Count > 0 Then
                             ' populate childs
-                            newField.ChildCollection = ParseFieldsFlatCollection(childFields, xnm)
+                            newField.Children = ParseFieldsFlatCollection(childFields, xnm)
                         Else
                             Dim fieldValue As XmlNode = fieldNode.SelectSingleNode("xfdf:value", xnm)
                             If fieldValue IsNot Nothing Then
@@ -133,10 +133,10 @@ Namespace pdf4net
 
         Private Sub ParseField(ByVal fieldDictionary As XFDFFieldCollection, ByVal fieldFullName As String, ByVal field As XFDFField)
             Dim i As Integer
-            If field.ChildCollection IsNot Nothing AndAlso field.ChildCollection.Count > 0 Then
+            If field.Children IsNot Nothing AndAlso field.Children.Count > 0 Then
                 i = 0
-                Do While i < field.ChildCollection.Count
-                    ParseField(fieldDictionary, fieldFullName & "." & field.ChildCollection(i).Name, field.ChildCollection(i))
+                Do While i < field.Children.Count
+                    ParseField(fieldDictionary, fieldFullName & "." & field.Children(i).Name, field.Children(i))
                     i += 1
                 Loop
             Else

@@ -325,6 +325,16 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 			End Set
 		End Property
 
+		''' <summary>
+		''' True when the appearance shows something, a caption or an icon; the widget writes /AP
+		''' only then.
+		''' </summary>
+		Friend ReadOnly Property HasAppearanceDictionary() As Boolean
+			Get
+				Return Me.m_caption.Length > 0 OrElse Me.m_iconImage IsNot Nothing
+			End Get
+		End Property
+
 		Private m_iconSize As SizeF
 		''' <summary>
 		''' Gets or sets the size of the icon. The value must be less or equal to the bounding box of the pushbutton.

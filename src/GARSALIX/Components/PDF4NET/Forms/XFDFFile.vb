@@ -5,6 +5,7 @@ Imports System.Threading
 Imports System.Xml
 
 Imports GARSALIX.Components.PDF4NET.Forms.XFDF
+Imports pdf4net
 
 Namespace GARSALIX.Components.PDF4NET.Forms
     ''' <summary>
@@ -141,11 +142,11 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             ' The parser's fields, annotations and PDF file reference become this file's data.
             Dim parser As New XFDFParser(xfdfDoc)
             parser.Parse()
-            Me.fieldCollection = parser.Fields
+            Me.fieldCollection = parser.FieldsCollection
 
-            Me.annotationList = parser.Annotations
+            Me.annotationList = parser.FieldList
 
-            Me.pdfFileSpec = parser.PDFFileName
+            Me.pdfFileSpec = parser.Href
 
             xfdfDoc = Nothing
         End Sub
