@@ -167,7 +167,7 @@ Namespace GARSALIX.Components.PDF4NET
 		''' <summary>
 		''' Sets Document (the name the names dictionary calls it by).
 		''' </summary>
-		Friend Overloads Sub pdf4net_symbol00001(ByVal document As PDFDocument)
+		Friend Overrides Sub pdf4net_symbol00001(ByVal document As PDFDocument)
 			Me.Document = document
 		End Sub
 

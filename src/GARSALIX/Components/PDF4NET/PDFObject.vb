@@ -303,6 +303,23 @@ Namespace GARSALIX.Components.PDF4NET
 		''' the cross-reference entry (_SaveXReference), numbers (_AssignObjectCodes) or counts
 		''' (_CountRefs).
 		''' </summary>
+		''' <summary>
+		''' The document an object is written for, bound by the stream-order writer for the time of
+		''' the write (Nothing afterwards).
+		''' </summary>
+		Protected Friend boundDocument As PDFDocument
+
+		Friend Overridable Overloads Sub pdf4net_symbol00001(document As PDFDocument)
+			boundDocument = document
+		End Sub
+
+		''' <summary>
+		''' Whether the object is already counted in the counting session (_IsCounted).
+		''' </summary>
+		Friend Function dsc(countingSessionID As Guid) As Boolean
+			Return _IsCounted(countingSessionID)
+		End Function
+
 		Friend Overridable Overloads Function pdf4net_symbol00001(countingSessionID As Guid) As Integer
 			Return _CountRefs(countingSessionID)
 		End Function

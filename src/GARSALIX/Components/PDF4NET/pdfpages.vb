@@ -365,7 +365,7 @@ Namespace GARSALIX.Components.PDF4NET
                     Do While (i < CType(clouserObject2.UnderCanvas, PDFBasicCanvas).Patterns.Count)
                         If (TypeOf CType(clouserObject2.UnderCanvas, PDFBasicCanvas).Patterns.Item(i) Is PDFHatchBrush) Then
                             brush = CType(CType(clouserObject2.UnderCanvas, PDFBasicCanvas).Patterns.Item(i), PDFHatchBrush)
-                            CType(brush.Pattern, pdf4net_symbol00004.f).pdf4net_symbol00001(brush.Color)
+                            CType(brush.Pattern, pdf4net_symbol00004.HatchPattern).ForegroundColor = brush.Color
                             brush.Pattern.pdf4net_symbol00001(clouserObject2.Document)
                             brush.Pattern.pdf4net_symbol00003(outputStream, objectId)
                         Else
@@ -377,14 +377,14 @@ Namespace GARSALIX.Components.PDF4NET
                         End If
                         i = (i + 1)
                     Loop
-                    clouserObject2.UnderCanvas.Layers.pdf4net_symbol00005(outputStream, objectId)
+                    clouserObject2.UnderCanvas.Layers.PrepareHatchBrushColorSpaceResourcesReferences(outputStream, objectId)
                 End If
                 Dim page As PDFPage = CType(m_pagesArray(co), PDFPage)
                 Dim j As Integer = 0
                 Do While (j < CType(page.Canvas, PDFBasicCanvas).Patterns.Count)
                     If (TypeOf CType(page.Canvas, PDFBasicCanvas).Patterns.Item(j) Is PDFHatchBrush) Then
                         Dim brush3 As PDFHatchBrush = CType(CType(page.Canvas, PDFBasicCanvas).Patterns.Item(j), PDFHatchBrush)
-                        CType(brush3.Pattern, pdf4net_symbol00004.f).pdf4net_symbol00001(brush3.Color)
+                        CType(brush3.Pattern, pdf4net_symbol00004.HatchPattern).ForegroundColor = brush3.Color
                         brush3.Pattern.pdf4net_symbol00001(page.Document)
                         brush3.Pattern.pdf4net_symbol00003(outputStream, objectId)
                     Else
@@ -396,7 +396,7 @@ Namespace GARSALIX.Components.PDF4NET
                     End If
                     j = (j + 1)
                 Loop
-                page.Canvas.Layers.pdf4net_symbol00005(outputStream, objectId)
+                page.Canvas.Layers.PrepareHatchBrushColorSpaceResourcesReferences(outputStream, objectId)
             Next
         End Sub
 
@@ -415,7 +415,7 @@ Namespace GARSALIX.Components.PDF4NET
 
                         j = j + 1
                     Loop
-                    page2.UnderCanvas.Layers.pdf4net_symbol00005(outputStream)
+                    page2.UnderCanvas.Layers.PrepareHatchBrushColorSpaceResourcesReferences(outputStream)
                 End If
                 Dim page As PDFPage = CType(m_pagesArray(i), PDFPage)
                 Dim k As Integer = 0
@@ -425,7 +425,7 @@ Namespace GARSALIX.Components.PDF4NET
 
                     k = k + 1
                 Loop
-                page.Canvas.Layers.pdf4net_symbol00005(outputStream)
+                page.Canvas.Layers.PrepareHatchBrushColorSpaceResourcesReferences(outputStream)
 
                 i = i + 1
             Loop
@@ -436,19 +436,19 @@ Namespace GARSALIX.Components.PDF4NET
                 If TypeOf m_pagesArray(co) Is PDFImportedPage Then
                     Dim clouserObject2 As PDFImportedPage = CType(m_pagesArray(co), PDFImportedPage)
                     Dim i As Integer = 0
-                    Do While (i < CType(clouserObject2.UnderCanvas, PDFBasicCanvas).pdf4net_symbol00004().Count)
-                        CType(CType(clouserObject2.UnderCanvas, PDFBasicCanvas).pdf4net_symbol00004().Item(i), pdf4net_symbol00001.i).pdf4net_symbol00003(outputStream, objectId)
+                    Do While (i < CType(clouserObject2.UnderCanvas, PDFBasicCanvas).ContentImageBrushes.Count)
+                        CType(CType(clouserObject2.UnderCanvas, PDFBasicCanvas).ContentImageBrushes.Item(i), pdf4net_symbol00004.PDFImportedImage).pdf4net_symbol00003(outputStream, objectId)
                         i = (i + 1)
                     Loop
-                    clouserObject2.UnderCanvas.Layers.pdf4net_symbol00006(outputStream, objectId)
+                    clouserObject2.UnderCanvas.Layers.WritePenBrushImagesReferences(outputStream, objectId)
                 End If
                 Dim clouserObject3 As PDFPage = CType(m_pagesArray(co), PDFPage)
                 Dim j As Integer = 0
-                Do While (j < CType(clouserObject3.Canvas, PDFBasicCanvas).pdf4net_symbol00004().Count)
-                    CType(CType(clouserObject3.Canvas, PDFBasicCanvas).pdf4net_symbol00004().Item(j), pdf4net_symbol00001.i).pdf4net_symbol00003(outputStream, objectId)
+                Do While (j < CType(clouserObject3.Canvas, PDFBasicCanvas).ContentImageBrushes.Count)
+                    CType(CType(clouserObject3.Canvas, PDFBasicCanvas).ContentImageBrushes.Item(j), pdf4net_symbol00004.PDFImportedImage).pdf4net_symbol00003(outputStream, objectId)
                     j = (j + 1)
                 Loop
-                clouserObject3.Canvas.Layers.pdf4net_symbol00006(outputStream, objectId)
+                clouserObject3.Canvas.Layers.WritePenBrushImagesReferences(outputStream, objectId)
             Next
         End Sub
 
@@ -458,23 +458,23 @@ Namespace GARSALIX.Components.PDF4NET
                 If (TypeOf m_pagesArray(i) Is PDFImportedPage) Then
                     Dim underpage As PDFImportedPage = CType(m_pagesArray(i), PDFImportedPage)
                     Dim j As Integer = 0
-                    Do While j < CType(underpage.UnderCanvas, PDFBasicCanvas).pdf4net_symbol00004().Count
-                        Dim annot As pdf4net_symbol00001.i = CType(CType(underpage.UnderCanvas, PDFBasicCanvas).pdf4net_symbol00004().Item(j), pdf4net_symbol00001.i)
+                    Do While j < CType(underpage.UnderCanvas, PDFBasicCanvas).ContentImageBrushes.Count
+                        Dim annot As pdf4net_symbol00004.PDFImportedImage = CType(CType(underpage.UnderCanvas, PDFBasicCanvas).ContentImageBrushes.Item(j), pdf4net_symbol00004.PDFImportedImage)
                         annot.pdf4net_symbol00004(outputStream)
 
                         j = j + 1
                     Loop
-                    underpage.UnderCanvas.Layers.pdf4net_symbol00006(outputStream)
+                    underpage.UnderCanvas.Layers.WritePenBrushImagesReferences(outputStream)
                 End If
                 Dim clouserObject2 As PDFPage = CType(m_pagesArray(i), PDFPage)
                 Dim k As Integer = 0
-                Do While k < CType(clouserObject2.Canvas, PDFBasicCanvas).pdf4net_symbol00004().Count
-                    Dim clouserObject3 As pdf4net_symbol00001.i = CType(CType(clouserObject2.Canvas, PDFBasicCanvas).pdf4net_symbol00004().Item(k), pdf4net_symbol00001.i)
+                Do While k < CType(clouserObject2.Canvas, PDFBasicCanvas).ContentImageBrushes.Count
+                    Dim clouserObject3 As pdf4net_symbol00004.PDFImportedImage = CType(CType(clouserObject2.Canvas, PDFBasicCanvas).ContentImageBrushes.Item(k), pdf4net_symbol00004.PDFImportedImage)
                     clouserObject3.pdf4net_symbol00004(outputStream)
 
                     k = k + 1
                 Loop
-                clouserObject2.Canvas.Layers.pdf4net_symbol00006(outputStream)
+                clouserObject2.Canvas.Layers.WritePenBrushImagesReferences(outputStream)
 
                 i = i + 1
             Loop
@@ -498,7 +498,7 @@ Namespace GARSALIX.Components.PDF4NET
                         End If
                         i = (i + 1)
                     Loop
-                    clouserObject2.UnderCanvas.Layers.pdf4net_symbol00007(outputStream, objectId)
+                    clouserObject2.UnderCanvas.Layers.WriteContentColorSpaceResourcesReferences(outputStream, objectId)
                 End If
                 Dim clouserObject3 As PDFPage = CType(m_pagesArray(co), PDFPage)
                 Dim j As Integer = 0
@@ -511,7 +511,7 @@ Namespace GARSALIX.Components.PDF4NET
                     End If
                     j = (j + 1)
                 Loop
-                clouserObject3.Canvas.Layers.pdf4net_symbol00007(outputStream, objectId)
+                clouserObject3.Canvas.Layers.WriteContentColorSpaceResourcesReferences(outputStream, objectId)
             Next
         End Sub
 
@@ -528,7 +528,7 @@ Namespace GARSALIX.Components.PDF4NET
                         End If
                         j = j + 1
                     Loop
-                    underpage.UnderCanvas.Layers.pdf4net_symbol00007(outputStream)
+                    underpage.UnderCanvas.Layers.WriteContentColorSpaceResourcesReferences(outputStream)
                 End If
                 Dim page As PDFPage = CType(m_pagesArray(i), PDFPage)
                 Dim k As Integer = 0
@@ -539,7 +539,7 @@ Namespace GARSALIX.Components.PDF4NET
                     End If
                     k = k + 1
                 Loop
-                page.Canvas.Layers.pdf4net_symbol00007(outputStream)
+                page.Canvas.Layers.WriteContentColorSpaceResourcesReferences(outputStream)
 
                 i = i + 1
             Loop
@@ -549,10 +549,10 @@ Namespace GARSALIX.Components.PDF4NET
             For co As Integer = 0 To m_pagesArray.Count - 1
                 If TypeOf m_pagesArray(co) Is PDFImportedPage Then
                     Dim clouserObject2 As PDFImportedPage = CType(m_pagesArray(co), PDFImportedPage)
-                    clouserObject2.UnderCanvas.Layers.pdf4net_symbol00003(outputStream, objectId)
+                    clouserObject2.UnderCanvas.Layers.WriteReferences(outputStream, objectId)
                 End If
                 Dim clouserObject3 As PDFPage = CType(m_pagesArray(co), PDFPage)
-                clouserObject3.Canvas.Layers.pdf4net_symbol00003(outputStream, objectId)
+                clouserObject3.Canvas.Layers.WriteReferences(outputStream, objectId)
             Next
         End Sub
 
@@ -561,10 +561,10 @@ Namespace GARSALIX.Components.PDF4NET
             Do While i < m_pagesArray.Count
                 If (TypeOf m_pagesArray(i) Is PDFImportedPage) Then
                     Dim underpage As PDFImportedPage = CType(m_pagesArray(i), PDFImportedPage)
-                    underpage.UnderCanvas.Layers.pdf4net_symbol00004(outputStream)
+                    underpage.UnderCanvas.Layers.SaveXRef(outputStream)
                 End If
                 Dim clouserObject2 As PDFPage = CType(m_pagesArray(i), PDFPage)
-                clouserObject2.Canvas.Layers.pdf4net_symbol00004(outputStream)
+                clouserObject2.Canvas.Layers.SaveXRef(outputStream)
 
                 i = i + 1
             Loop
@@ -600,12 +600,12 @@ Namespace GARSALIX.Components.PDF4NET
             Do While index < m_pagesArray.Count
                 If TypeOf m_pagesArray(index) Is PDFImportedPage Then
                     Dim page2 As PDFImportedPage = CType(m_pagesArray(index), PDFImportedPage)
-                    page2.UnderCanvas.pdf4net_symbol00003(outputStream, objectId)
-                    page2.UnderCanvas.Layers.pdf4net_symbol00002(outputStream, objectId)
+                    page2.UnderCanvas.SaveContent(outputStream, objectId)
+                    page2.UnderCanvas.Layers.WriteCanvasReferences(outputStream, objectId)
                 End If
                 Dim page As PDFPage = CType(m_pagesArray(index), PDFPage)
-                page.Canvas.pdf4net_symbol00003(outputStream, objectId)
-                page.Canvas.Layers.pdf4net_symbol00002(outputStream, objectId)
+                page.Canvas.SaveContent(outputStream, objectId)
+                page.Canvas.Layers.WriteCanvasReferences(outputStream, objectId)
 
                 ' Progress is reported once per page, after both canvases of that page are
                 ' handled.
@@ -624,41 +624,41 @@ Namespace GARSALIX.Components.PDF4NET
                 If TypeOf m_pagesArray(index) Is PDFImportedPage Then
                     Dim page2 As PDFImportedPage = CType(m_pagesArray(index), PDFImportedPage)
 
-                    If page2.UnderCanvas.pdf4net_symbol00004().Count > 0 Then
+                    If page2.UnderCanvas.ImportedLayers.Count > 0 Then
                         Dim j As Integer = 0
-                        Do While j < page2.UnderCanvas.pdf4net_symbol00004().Count
-                            Dim annot As pdf4net_symbol00008.l = CType(page2.UnderCanvas.pdf4net_symbol00004().Item(j), pdf4net_symbol00008.l)
-                            annot.pdf4net_symbol00001().pdf4net_symbol00006(m_document)
-                            annot.pdf4net_symbol00001().pdf4net_symbol00003(outputStream, objectId)
-                            CType(annot.pdf4net_symbol00001(), PDFImportedObject).pdf4net_symbol00006(CType(Nothing, PDFDocument))
+                        Do While j < page2.UnderCanvas.ImportedLayers.Count
+                            Dim annot As PDFImportedContentLayer = CType(page2.UnderCanvas.ImportedLayers.Item(j), PDFImportedContentLayer)
+                            annot.Layer.pdf4net_symbol00006(m_document)
+                            annot.Layer.pdf4net_symbol00003(outputStream, objectId)
+                            CType(annot.Layer, PDFImportedObject).pdf4net_symbol00006(CType(Nothing, PDFDocument))
                             j = j + 1
                         Loop
                     End If
 
-                    page2.UnderCanvas.Layers.pdf4net_symbol00001(outputStream, objectId)
+                    page2.UnderCanvas.Layers.WriteImportedContentsReferences(outputStream, objectId)
                 End If
                 Dim page As PDFPage = CType(m_pagesArray(index), PDFPage)
 
-                If page.Canvas.pdf4net_symbol00004().Count > 0 Then
-                    For j As Integer = 0 To page.Canvas.pdf4net_symbol00004().Count - 1
-                        Dim annot As pdf4net_symbol00008.l = CType(page.Canvas.pdf4net_symbol00004().Item(j), pdf4net_symbol00008.l)
-                        annot.pdf4net_symbol00001().pdf4net_symbol00006(m_document)
-                        annot.pdf4net_symbol00001().pdf4net_symbol00003(outputStream, objectId)
-                        CType(annot.pdf4net_symbol00001(), PDFImportedObject).pdf4net_symbol00006(CType(Nothing, PDFDocument))
+                If page.Canvas.ImportedLayers.Count > 0 Then
+                    For j As Integer = 0 To page.Canvas.ImportedLayers.Count - 1
+                        Dim annot As PDFImportedContentLayer = CType(page.Canvas.ImportedLayers.Item(j), PDFImportedContentLayer)
+                        annot.Layer.pdf4net_symbol00006(m_document)
+                        annot.Layer.pdf4net_symbol00003(outputStream, objectId)
+                        CType(annot.Layer, PDFImportedObject).pdf4net_symbol00006(CType(Nothing, PDFDocument))
 
                     Next
                 End If
-                page.Canvas.Layers.pdf4net_symbol00001(outputStream, objectId)
+                page.Canvas.Layers.WriteImportedContentsReferences(outputStream, objectId)
 
                 ' The template's annotations are included only when ApplyTemplate is set and a
                 ' Template exists. pdf4net_symbol000021 uses the same condition.
                 If page.ApplyTemplate AndAlso page.Template IsNot Nothing Then
-                    If page.Template.Canvas.pdf4net_symbol00004().Count > 0 Then
-                        For j As Integer = 0 To page.Template.Canvas.pdf4net_symbol00004().Count - 1
-                            Dim annot As pdf4net_symbol00008.l = CType(page.Template.Canvas.pdf4net_symbol00004().Item(j), pdf4net_symbol00008.l)
-                            annot.pdf4net_symbol00001().pdf4net_symbol00006(m_document)
-                            annot.pdf4net_symbol00001().pdf4net_symbol00003(outputStream, objectId)
-                            CType(annot.pdf4net_symbol00001(), PDFImportedObject).pdf4net_symbol00006(CType(Nothing, PDFDocument))
+                    If page.Template.Canvas.ImportedLayers.Count > 0 Then
+                        For j As Integer = 0 To page.Template.Canvas.ImportedLayers.Count - 1
+                            Dim annot As PDFImportedContentLayer = CType(page.Template.Canvas.ImportedLayers.Item(j), PDFImportedContentLayer)
+                            annot.Layer.pdf4net_symbol00006(m_document)
+                            annot.Layer.pdf4net_symbol00003(outputStream, objectId)
+                            CType(annot.Layer, PDFImportedObject).pdf4net_symbol00006(CType(Nothing, PDFDocument))
                         Next
                     End If
                 End If
@@ -982,11 +982,11 @@ Namespace GARSALIX.Components.PDF4NET
                 Dim page As PDFPage = CType(m_pagesArray(i), PDFPage)
                 If TypeOf m_pagesArray(i) Is PDFImportedPage Then
                     Dim imported As PDFImportedPage = CType(m_pagesArray.Item(i), PDFImportedPage)
-                    imported.UnderCanvas.pdf4net_symbol00001(outputStream)
-                    imported.UnderCanvas.Layers.pdf4net_symbol00002(outputStream)
+                    imported.UnderCanvas.SaveContentXRef(outputStream)
+                    imported.UnderCanvas.Layers.WriteCanvasReferences(outputStream)
                 End If
-                page.Canvas.pdf4net_symbol00001(outputStream)
-                page.Canvas.Layers.pdf4net_symbol00002(outputStream)
+                page.Canvas.SaveContentXRef(outputStream)
+                page.Canvas.Layers.WriteCanvasReferences(outputStream)
             Next
         End Sub
 
@@ -994,31 +994,31 @@ Namespace GARSALIX.Components.PDF4NET
             For i As Integer = 0 To m_pagesArray.Count - 1
                 If (TypeOf m_pagesArray(i) Is PDFImportedPage) Then
                     Dim underpage As PDFImportedPage = CType(m_pagesArray(i), PDFImportedPage)
-                    If underpage.UnderCanvas.pdf4net_symbol00004().Count > 0 Then
+                    If underpage.UnderCanvas.ImportedLayers.Count > 0 Then
                         Dim j As Integer = 0
-                        Do While j < underpage.UnderCanvas.pdf4net_symbol00004().Count
-                            Dim annot As pdf4net_symbol00008.l = CType(underpage.UnderCanvas.pdf4net_symbol00004().Item(j), pdf4net_symbol00008.l)
-                            annot.pdf4net_symbol00001().pdf4net_symbol00004(outputStream)
+                        Do While j < underpage.UnderCanvas.ImportedLayers.Count
+                            Dim annot As PDFImportedContentLayer = CType(underpage.UnderCanvas.ImportedLayers.Item(j), PDFImportedContentLayer)
+                            annot.Layer.pdf4net_symbol00004(outputStream)
 
                             j = j + 1
                         Loop
                     End If
-                    underpage.UnderCanvas.Layers.pdf4net_symbol00001(outputStream)
+                    underpage.UnderCanvas.Layers.WriteImportedContentsReferences(outputStream)
                 End If
                 Dim page As PDFPage = CType(m_pagesArray(i), PDFPage)
-                If page.Canvas.pdf4net_symbol00004().Count > 0 Then
-                    For j As Integer = 0 To page.Canvas.pdf4net_symbol00004().Count - 1
-                        Dim annot As pdf4net_symbol00008.l = CType(page.Canvas.pdf4net_symbol00004().Item(j), pdf4net_symbol00008.l)
-                        annot.pdf4net_symbol00001().pdf4net_symbol00004(outputStream)
+                If page.Canvas.ImportedLayers.Count > 0 Then
+                    For j As Integer = 0 To page.Canvas.ImportedLayers.Count - 1
+                        Dim annot As PDFImportedContentLayer = CType(page.Canvas.ImportedLayers.Item(j), PDFImportedContentLayer)
+                        annot.Layer.pdf4net_symbol00004(outputStream)
                     Next
                 End If
-                page.Canvas.Layers.pdf4net_symbol00001(outputStream)
+                page.Canvas.Layers.WriteImportedContentsReferences(outputStream)
 
                 If page.ApplyTemplate AndAlso page.Template IsNot Nothing Then
-                    If page.Template.Canvas.pdf4net_symbol00004().Count > 0 Then
-                        For j As Integer = 0 To page.Template.Canvas.pdf4net_symbol00004().Count - 1
-                            Dim annot As pdf4net_symbol00008.l = CType(page.Template.Canvas.pdf4net_symbol00004().Item(j), pdf4net_symbol00008.l)
-                            annot.pdf4net_symbol00001().pdf4net_symbol00004(outputStream)
+                    If page.Template.Canvas.ImportedLayers.Count > 0 Then
+                        For j As Integer = 0 To page.Template.Canvas.ImportedLayers.Count - 1
+                            Dim annot As PDFImportedContentLayer = CType(page.Template.Canvas.ImportedLayers.Item(j), PDFImportedContentLayer)
+                            annot.Layer.pdf4net_symbol00004(outputStream)
                         Next
                     End If
                 End If
