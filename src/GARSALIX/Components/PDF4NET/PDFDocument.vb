@@ -570,8 +570,8 @@ Namespace GARSALIX.Components.PDF4NET
         End Property
 
         ''' <summary>
-        ''' The image stream already made from the same file, stream or image, frame and bits per
-        ''' component, or Nothing.
+        ''' The image stream already made from the same file, stream or image and frame, or Nothing.
+        ''' Images have no bits-per-component choice here, so that name is not compared.
         ''' </summary>
         Friend Function RegisterPDFXObject(ByVal bitsPerComponentName As String, ByVal fileName As String, ByVal stream As System.IO.Stream, ByVal image As System.Drawing.Image, ByVal frame As Integer) As PDFImageStream
             For Each imageStream As PDFImageStream In m_ImageStreams
@@ -583,9 +583,7 @@ Namespace GARSALIX.Components.PDF4NET
                 Else
                     sameSource = (image IsNot Nothing AndAlso imageStream.Image Is image)
                 End If
-                Dim bitsName As String = ""
-                If imageStream.BitsPerComponent IsNot Nothing Then bitsName = imageStream.BitsPerComponent.PDFName
-                If sameSource AndAlso imageStream.ActiveFrame = frame AndAlso bitsName = bitsPerComponentName AndAlso Not imageStream.IsMask Then
+                If sameSource AndAlso imageStream.ActiveFrame = frame AndAlso Not imageStream.IsMask Then
                     Return imageStream
                 End If
             Next

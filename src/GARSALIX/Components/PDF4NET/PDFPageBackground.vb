@@ -64,13 +64,6 @@ Public Class PDFPageBackground
         End Get
     End Property
 
-    ''' <summary>
-    ''' The background's form XObject (the name the page collection calls it by).
-    ''' </summary>
-    Friend Shadows Function pdf4net_symbol00001() As PDFFormXObject
-        Return formX
-    End Function
-
     Public ReadOnly Property Canvas() As PDFBasicCanvas
         Get
             Return formX.Canvas

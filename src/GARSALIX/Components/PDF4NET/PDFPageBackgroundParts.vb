@@ -162,10 +162,6 @@ Namespace GARSALIX.Components.PDF4NET
             m_Items.Add(item)
         End Sub
 
-        Friend Function pdf4net_symbol00001(ByVal index As Integer) As PDFResourceItem
-            Return Item(index)
-        End Function
-
     End Class
 
     ''' <summary>
@@ -180,10 +176,6 @@ Namespace GARSALIX.Components.PDF4NET
                 Return m_Items
             End Get
         End Property
-
-        Friend Function pdf4net_symbol00001() As PDFResourceItemCollection
-            Return m_Items
-        End Function
 
     End Class
 

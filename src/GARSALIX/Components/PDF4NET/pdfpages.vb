@@ -955,7 +955,7 @@ Namespace GARSALIX.Components.PDF4NET
             Dim previous As String = ""
             For i As Integer = 0 To m_pagesArray.Count - 1
                 If Me.Item(i).Background IsNot Nothing Then
-                    Dim n As Long = CType(Me.Item(i).Background.pdf4net_symbol00001().pdf4net_symbol00001().pdf4net_symbol00001().pdf4net_symbol00001().pdf4net_symbol00001(0), PDFBaseObject).pdf4net_symbol00001()
+                    Dim n As Long = CType(Me.Item(i).Background.FormXObject.ContentProperties.PropertyResources.Items(0), PDFBaseObject).pdf4net_symbol00001()
                     Dim sn As String = n.ToString(System.Globalization.CultureInfo.InvariantCulture)
                     ' previous holds only the last number seen. So a background is skipped only
                     ' when the page before used the same one: backgrounds 40, 40, 41, 40 give "40
