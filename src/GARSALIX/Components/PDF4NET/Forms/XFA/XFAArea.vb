@@ -61,6 +61,17 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
             Return myArea
         End Function
 
+        ''' <summary>
+        ''' Reads an area of the template, as CreateArea.
+        ''' </summary>
+        Friend Shared Function CreateFromXmlNode(ByVal areaNode As XmlNode, ByVal myForm As XFAForm, ByVal parent As XFAElement) As XFAArea
+            Return CreateArea(areaNode, myForm, parent)
+        End Function
+
+        Friend Shared Function FromXmlNode(ByVal areaNode As XmlNode, ByVal myForm As XFAForm, ByVal parent As XFAElement) As XFAArea
+            Return CreateArea(areaNode, myForm, parent)
+        End Function
+
 #End Region
 
     End Class

@@ -10,9 +10,9 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
     Public MustInherit Class XFAElement
 
 #Region "Private Variables"
-        Protected parent As XFAElement
+        Protected Friend parent As XFAElement
         Protected form As XFAForm
-        Protected xmlNode As XmlNode
+        Protected Friend xmlNode As XmlNode
         Protected relativeIndex As Integer
 
         ''' <summary>
@@ -21,10 +21,10 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
         ''' </summary>
         Protected dataRelativeIndex As Integer = -1
 
-        Protected x As Single
-        Protected y As Single
-        Protected width As Single
-        Protected height As Single
+        Protected Friend x As Single
+        Protected Friend y As Single
+        Protected Friend width As Single
+        Protected Friend height As Single
         ' Margin impose various signed offsets on the four edges of the BasingElement.
         Protected topMargin As Single
         Protected bottomMargin As Single
@@ -209,6 +209,65 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
             ' with left and right margins of 0.25 gives 3.5. Nothing is clamped, so margins larger
             ' than the size give a negative width or height.
             Return New RectangleF(absX, absY, width - leftMargin - rightMargin, height - topMargin - bottomMargin)
+        End Function
+#End Region
+
+#Region "Members under the names their callers use"
+
+        ''' <summary>
+        ''' The element this one belongs to (ParentElement).
+        ''' </summary>
+        Friend Property Container() As XFAElement
+            Get
+                Return parent
+            End Get
+            Set(ByVal Value As XFAElement)
+                parent = Value
+            End Set
+        End Property
+
+        ''' <summary>
+        ''' The index of the element among the same-named elements of its container (the n of
+        ''' "name[n]" in a full path); IndexInParent.
+        ''' </summary>
+        Friend ReadOnly Property OccurrenceIndex() As Integer
+            Get
+                Return relativeIndex
+            End Get
+        End Property
+
+        Friend ReadOnly Property OccurenceIndex() As Integer
+            Get
+                Return relativeIndex
+            End Get
+        End Property
+
+        Friend Sub SetOccurenceIndex(ByVal index As Integer)
+            relativeIndex = index
+        End Sub
+
+        Friend Sub SetOwnerForm(ByVal ownerForm As XFAForm)
+            form = ownerForm
+        End Sub
+
+        Friend Sub SetForm(ByVal ownerForm As XFAForm)
+            form = ownerForm
+        End Sub
+
+        Friend Sub SetParentElement(ByVal parentElement As XFAElement)
+            parent = parentElement
+        End Sub
+
+        Friend Sub SetContainer(ByVal containerElement As XFAElement)
+            parent = containerElement
+        End Sub
+
+        Friend Sub SetXmlNode(ByVal node As XmlNode)
+            xmlNode = node
+        End Sub
+
+        Friend Function GetOwnerForm() As XFAForm
+            Return form
         End Function
 #End Region
 

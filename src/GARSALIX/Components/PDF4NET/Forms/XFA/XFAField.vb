@@ -5,6 +5,7 @@ Imports GARSALIX.Components.PDF4NET.Forms
 Imports System.Drawing
 Imports System.ComponentModel
 Imports System.Runtime.InteropServices
+Imports XFAXmlHelpers
 
 Namespace GARSALIX.Components.PDF4NET.Forms.XFA
 
@@ -85,7 +86,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
         ''' </summary>
         Protected Friend Overrides Function GetFormattedValue() As String
             Try
-                Dim ci As New CultureInfo(Me.Layout)
+                Dim ci As New CultureInfo(Me.GetNextLocale())
                 If internalValue IsNot Nothing Then
                     If Me.valueType = XFAContentType.Date Then
                         Return DateTimeValue.ToString(ci.DateTimeFormat.ShortDatePattern)
@@ -154,7 +155,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
         ''' type.
         ''' </summary>
         Friend Sub New()
-            Me.valueType = XFAContentType.DateTime
+            Me.contentValueType = XFAContentType.DateTime
         End Sub
 
 #End Region

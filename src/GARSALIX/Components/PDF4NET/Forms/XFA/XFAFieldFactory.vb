@@ -2,6 +2,7 @@ Imports GARSALIX.Components.PDF4NET
 Imports GARSALIX.Components.PDF4NET.Forms
 
 Imports System.Xml
+Imports XFAXmlHelpers
 
 Namespace GARSALIX.Components.PDF4NET.Forms.XFA
 #If Not REMOVE_XFA_CODE Then
@@ -112,7 +113,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                     For k As Integer = 0 To formatList.Count - 1
                         If formatList(k).Name = "picture" Then
                             ' When there are several picture elements, the last one wins.
-                            textEdit.Wipe = formatList(k).InnerText
+                            textEdit.PictureClause = formatList(k).InnerText
                         End If
                     Next
                 End If
@@ -145,7 +146,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                     Dim contentType As XFAContentType = XFAXmlHelper.GetTypeFromValueNode(baseNode)
 
                     If contentType <> XFAContentType.Null Then
-                        numericEdit.DataType = contentType
+                        numericEdit.SetValueType(contentType)
                     End If
 
                     Dim canonicalValue As String = XFAXmlHelper.GetValueNodeValue(baseNode)
@@ -154,7 +155,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                     Dim formatList As XmlNodeList = baseNode.ChildNodes
                     For j As Integer = 0 To formatList.Count - 1
                         If formatList(j).Name = "picture" Then
-                            numericEdit.Wipe = formatList(j).InnerText
+                            numericEdit.PictureClause = formatList(j).InnerText
                         End If
                     Next j
                 End If
@@ -171,7 +172,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                 If value.Name = "value" Then
                     ' Unlike the numeric and date fields, the type is assigned here even when it
                     ' is Null.
-                    imageEdit.DataType = XFAXmlHelper.GetTypeFromValueNode(value)
+                    imageEdit.SetValueType(XFAXmlHelper.GetTypeFromValueNode(value))
                     Dim uriValue As String = XFAXmlHelper.GetValueNodeValue(value)
                     If uriValue <> "" Then
                         ' Convert.FromBase64String throws FormatException on text that is not
@@ -186,7 +187,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                         Try
                             ' Parsing ignores case. An empty or unknown aspect throws, the
                             ' exception is swallowed, and the field keeps its default.
-                            imageEdit.Aspect = CType([Enum].Parse(GetType(XFAImageAspect), imageAspect, True), XFAImageAspect)
+                            imageEdit.ImageAspect = CType([Enum].Parse(GetType(XFAImageAspect), imageAspect, True), XFAImageAspect)
                         Catch e As Exception
                         End Try
                     End If
@@ -195,7 +196,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                     Dim e_image As XmlNode = value.FirstChild
                     Dim dataAttributeValue As String = XFAXmlHelper.GetAttributeValue(e_image, "data")
                     ' Any data value other than "embed", including none, selects Export.
-                    imageEdit.StorageMode = If(dataAttributeValue = "embed", XFAImageStorageMode.Embed, XFAImageStorageMode.Export)
+                    imageEdit.ImageStorageMode = If(dataAttributeValue = "embed", XFAImageStorageMode.Embed, XFAImageStorageMode.Export)
                 End If
             Next
             Return imageEdit
@@ -212,7 +213,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                     ' parsed.
                     Dim contentType As XFAContentType = XFAXmlHelper.GetTypeFromValueNode(value)
                     If contentType <> XFAContentType.Null Then
-                        dateTimeField.DataType = contentType
+                        dateTimeField.SetValueType(contentType)
                     End If
                     ' Trimmed so whitespace around the XML text does not reach the date parsers.
                     Dim canonicalValue As String = XFAXmlHelper.GetValueNodeValue(value).Trim()
@@ -241,10 +242,10 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                     If openAttrValue.Length > 0 Then
                         ' This parse has no guard, so an unknown open value throws out of
                         ' CreateField. An empty value keeps the default mode.
-                        choiceList.DisplayMode = CType([Enum].Parse(GetType(XFAChoiceListDisplayMode), openAttrValue, True), XFAChoiceListDisplayMode)
+                        choiceList.SetDisplayMode(CType([Enum].Parse(GetType(XFAChoiceListDisplayMode), openAttrValue, True), XFAChoiceListDisplayMode))
                     End If
                     ' Only "1" allows text entry.
-                    choiceList.AllowTextEntry = XFAXmlHelper.GetAttributeValue(e_image, "textEntry") = "1"
+                    choiceList.AllowUnlistedValue = XFAXmlHelper.GetAttributeValue(e_image, "textEntry") = "1"
                 End If
 
                 If value.Name = "value" Then
@@ -298,7 +299,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                 If value.Name = "ui" Then
                     Dim e_image As XmlNode = value.FirstChild
                     Dim allowNeutralVal As String = XFAXmlHelper.GetAttributeValue(e_image, "allowNeutral")
-                    checkButton.AllowNeutral = (allowNeutralVal = "1")
+                    checkButton.SetAllowNeutral(allowNeutralVal = "1")
                 End If
                 If value.Name = "value" Then
                     canonicalValue = XFAXmlHelper.GetValueNodeValue(value, Nothing)
@@ -309,13 +310,13 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                         ' Items map by position: the first is the on value, the second off, the
                         ' third neutral. Further items are ignored.
                         If j = 0 Then
-                            checkButton.OnValue = v
+                            checkButton.CheckedValueString = v
                         End If
                         If j = 1 Then
-                            checkButton.OffValue = v
+                            checkButton.UncheckedValueString = v
                         End If
                         If j = 2 Then
-                            checkButton.NeutralValue = v
+                            checkButton.NeutralValueString = v
                         End If
                     Next
                 End If
@@ -376,9 +377,9 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                     Dim typeString As String = XFAXmlHelper.GetAttributeValue(e_image, "type")
                     Try
                         ' Parsing ignores case. An empty or unknown type becomes Unknown.
-                        barcode.Type = CType([Enum].Parse(GetType(XFABarcodeType), typeString, True), XFABarcodeType)
+                        barcode.SetBarcodeType(CType([Enum].Parse(GetType(XFABarcodeType), typeString, True), XFABarcodeType))
                     Catch
-                        barcode.Type = XFABarcodeType.Unknown
+                        barcode.SetBarcodeType(XFABarcodeType.Unknown)
                     End Try
                 End If
                 If value.Name = "value" Then
@@ -400,7 +401,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                 Dim value As XmlNode = fieldDefinition.ChildNodes(i)
                 If value.Name = "field" Then
                     Dim radio As XFACheckButtonField = CreateCheckButtonField(value, radioButtonGroup.Name)
-                    Dim groupedRadio As XFARadioButtonField = radio.ToRadio()
+                    Dim groupedRadio As XFARadioButtonField = radio.CreateRadioButtonField()
                     radioButtonGroup.Items.Add(groupedRadio)
                 End If
             Next i

@@ -174,7 +174,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                     ' path built by Read.
                     If form IsNot Nothing Then
                         ' Synchronize read only attributes with AcroForm fields
-                        Dim acroField As PDFField = form.PDFForm.Fields(Me.fieldFullPath)
+                        Dim acroField As PDFField = form.AcroForm.Fields(Me.fieldFullPath)
                         If acroField IsNot Nothing Then
                             ' If the content is open - clear the read only bit of the AcroField flags
                             ' otherwise set the read only bit of the AcroField's flags
@@ -310,7 +310,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
         ''' <returns>The newly created <see cref="GARSALIX.Components.PDF4NET.Forms.XFA.XFAField"></see>.</returns>
         Friend Shared Function Read(ByVal node As System.Xml.XmlNode, ByVal xfaForm As XFAForm, ByVal container As XFAElement) As XFAField
             ' Returns Nothing when the factory produces no field for the node.
-            Dim retVal As XFAField = Global.XFAFactories.XFAElementFactory.CreateFieldFromNode(node)
+            Dim retVal As XFAField = XFAFieldFactory.CreateField(node)
             ' Set field's properties
             If retVal IsNot Nothing Then
                 ' Form, container, name and XML node must all be set before GetFieldFullPath runs.
@@ -339,12 +339,12 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
 
                 'register the element with the XFA form. all the instances on the XFAElement
                 'have the same fulpath
-                xfaForm.AddElementToPathCollection(fieldPath, retVal)
+                xfaForm.AddIndexedField(fieldPath, retVal)
 
                 ' Barcode fields start with an empty AcroForm value, whatever the AcroForm held.
                 If TypeOf retVal Is XFABarcodeField Then
                     ' FullPath is available here because GetFieldFullPath stored the path.
-                    Dim acroField As PDFField = xfaForm.PDFForm.Fields(retVal.FullPath)
+                    Dim acroField As PDFField = xfaForm.AcroForm.Fields(retVal.FullPath)
                     If acroField IsNot Nothing Then
                         acroField.Value = Nothing
                     End If
@@ -352,7 +352,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                 ' The AcroForm text box takes its Multiline flag from the template. Other AcroForm
                 ' field kinds are left alone.
                 If TypeOf retVal Is XFATextEditField Then
-                    Dim acroField As PDFField = xfaForm.PDFForm.Fields(retVal.FullPath)
+                    Dim acroField As PDFField = xfaForm.AcroForm.Fields(retVal.FullPath)
                     If acroField IsNot Nothing Then
                         Dim textBoxField As PDFTextBoxField = TryCast(acroField, PDFTextBoxField)
                         If textBoxField IsNot Nothing Then
@@ -598,7 +598,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
             'CanSynchronize specifies whether the XFACheckButtonField has
             'updated all it's related XFARadioButtonFields
             If Not updateInProgress AndAlso form IsNot Nothing AndAlso canSynchronize Then
-                form.SynchronizeXFAField(Me)
+                form.UpdateAcrofields(Me)
             End If
         End Sub
 
@@ -623,6 +623,74 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
             valueElement.AppendChild(valueTypeElement)
             valueTypeElement.InnerText = Me.GetCanonicalValue()
         End Sub
+
+#Region "Members under the names their callers use"
+
+        ''' <summary>The accessibility note of the field (the text of assist/toolTip).</summary>
+        Private accessNoteText As String = ""
+
+        Friend Property AccessNote() As String
+            Get
+                Return accessNoteText
+            End Get
+            Set(ByVal value As String)
+                accessNoteText = If(value Is Nothing, "", value)
+            End Set
+        End Property
+
+        ''' <summary>Sets the visibility, as the presence attribute of the template gives it.</summary>
+        Friend WriteOnly Property Presence() As XFAContentVisibility
+            Set(ByVal value As XFAContentVisibility)
+                SetVisibility(value)
+            End Set
+        End Property
+
+        Friend Sub SetId(ByVal id As String)
+            Me.ID = id
+        End Sub
+
+        Friend Sub SetName(ByVal name As String)
+            Me.Name = name
+        End Sub
+
+        Friend Sub SetLocale(ByVal localeName As String)
+            Me.locale = localeName
+        End Sub
+
+        ''' <summary>The full path of the field ("form1[0].Page1[0].Total[0]"), which is also the
+        ''' name of the AcroForm field it matches.</summary>
+        Friend Function GetFieldFullName() As String
+            Return Me.fieldFullPath
+        End Function
+
+        ''' <summary>The place of the field on its page.</summary>
+        Friend Function GetFormPosition() As RectangleF
+            Return GetAbsoluteEffectiveRectangle()
+        End Function
+
+        ''' <summary>False while the data of the template itself is loaded, so that the values
+        ''' set then are not passed to the AcroForm fields; True for data set afterwards.</summary>
+        Friend Sub SetIsDynamicData(ByVal isDynamicData As Boolean)
+            canSynchronize = isDynamicData
+        End Sub
+
+        ''' <summary>Reads a field or an exclusion group (radio buttons) of the template, as Read.</summary>
+        Friend Shared Function FromXmlNode(ByVal node As System.Xml.XmlNode, ByVal xfaForm As XFAForm, ByVal container As XFAElement) As XFAField
+            Return Read(node, xfaForm, container)
+        End Function
+
+        Friend Shared Function CreateFromXmlNode(ByVal node As System.Xml.XmlNode, ByVal xfaForm As XFAForm, ByVal container As XFAElement) As XFAField
+            Return Read(node, xfaForm, container)
+        End Function
+
+        Friend Shared Function CreateField(ByVal node As System.Xml.XmlNode, ByVal xfaForm As XFAForm, ByVal container As XFAElement) As XFAField
+            Return Read(node, xfaForm, container)
+        End Function
+
+        Friend Shared Function CreateExclusionGroupFields(ByVal node As System.Xml.XmlNode, ByVal xfaForm As XFAForm, ByVal container As XFAElement) As XFAField
+            Return Read(node, xfaForm, container)
+        End Function
+#End Region
     End Class
 
     ''' <summary>This class represents field capable of entering and displaying
@@ -1195,6 +1263,24 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                 Next
             End If
         End Sub
+
+        ''' <summary>The element whose form holds the AcroForm field of the list: the list itself once
+        ''' it belongs to a form, else Nothing.</summary>
+        Friend Function GetOwnerElement() As XFAElement
+            If form Is Nothing Then Return Nothing
+            Return Me
+        End Function
+
+        ''' <summary>True while the list's value is being updated from its AcroForm field, so that
+        ''' the change is not passed back.</summary>
+        Friend Function IsQualified() As Boolean
+            Return Me.IsUpdateInProgress
+        End Function
+
+        ''' <summary>The full name of the AcroForm field that matches the list.</summary>
+        Friend Function GetQualifiedName() As String
+            Return GetFieldFullName()
+        End Function
     End Class
 
 

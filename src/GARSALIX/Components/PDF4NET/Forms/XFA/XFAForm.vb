@@ -6,6 +6,8 @@ Imports System.Runtime.InteropServices
 
 Imports GARSALIX.Components.PDF4NET.Graphics.Shapes
 Imports GARSALIX.Components.PDF4NET.PDFFile
+Imports DataTransferProperty = XFAUtilities.XFADataPath
+Imports DynamicTransferProperty = XFAUtilities.XFADataPathItem
 
 Namespace GARSALIX.Components.PDF4NET.Forms.XFA
 
@@ -36,6 +38,13 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
 
         'Gets the parent AcroForm container
         Friend ReadOnly Property AcroForm() As PDFForm
+            Get
+                Return fAcroForm
+            End Get
+        End Property
+
+        'Gets the parent AcroForm container (AcroForm)
+        Friend ReadOnly Property AssociatedPDF() As PDFForm
             Get
                 Return fAcroForm
             End Get
@@ -344,7 +353,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                 Dim ice As XFAImageEditField = CType(xfaFld, XFAImageEditField)
                 Dim field As PDFField = fAcroForm.Fields(ice.GetFieldFullName())
                 If Not field Is Nothing AndAlso TypeOf field Is PDFPushbuttonField Then
-                    CType(field, PDFPushbuttonField).NormalAppearance.ShowBorder = False
+                    CType(field, PDFPushbuttonField).NormalAppearance.Border = Nothing
                 End If
             End If
         End Sub
@@ -660,7 +669,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                     Dim fldPos As RectangleF = fld.GetFormPosition()
                     pdfFld = fAcroForm.Document.Pages(idx).GetFieldAtLocation(fldPos)
                     If Not pdfFld Is Nothing Then
-                        fld.BindRef = pdfFld.Name
+                        fld.SetBindRef(pdfFld.Name)
                     End If
                 End If
             End If

@@ -119,9 +119,9 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                     Dim pdfItem As New PDFListItem(item.Name, item.Value)
 
                     ' The flag is raised only for the duration of this one list change.
-                    acroListField.UpdatingProperties = True
+                    acroListField.UpdateInProgress = True
                     acroListField.Items.Insert(index, pdfItem)
-                    acroListField.UpdatingProperties = False
+                    acroListField.UpdateInProgress = False
                 End If
             End If
         End Sub
@@ -161,9 +161,9 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
 				If acroField IsNot Nothing AndAlso TypeOf acroField Is PDFListField Then
 					Dim acroListField As PDFListField = CType(acroField, PDFListField)
 
-					acroListField.UpdatingProperties = True
+					acroListField.UpdateInProgress = True
 					CType(acroField, PDFListField).Items.RemoveAt(index)
-					acroListField.UpdatingProperties = False
+					acroListField.UpdateInProgress = False
 				End If
 			End If
 		End Sub

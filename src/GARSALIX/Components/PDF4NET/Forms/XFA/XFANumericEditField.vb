@@ -12,7 +12,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
 		''' New fields hold Float values and use the default pattern until a picture is set.
 		''' </summary>
 		Friend Sub New()
-			Me.valueType = XFAContentType.Float
+			Me.contentValueType = XFAContentType.Float
 			Me.picture = ""
 		End Sub
 
@@ -316,7 +316,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
         ''' </summary>
         Protected Friend Overrides Function GetFormattedValue() As String
             Try
-                Dim culture As New CultureInfo(CType(Me, XFABasicContainer).GetLanguageId())
+                Dim culture As New CultureInfo(CType(Me, XFABasicContainer).GetNextLocale())
                 ' The default pattern has no grouping and up to six decimals, so 1234.5 gives
                 ' "1234.5" and 0.1234567 gives "0.123457".
                 Dim numberPattern As String = "###0.######"

@@ -336,6 +336,13 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
             Return pageSet
         End Function
 
+        ''' <summary>
+        ''' Reads a page set of the template, as CreateFromXmlNode.
+        ''' </summary>
+        Friend Shared Function FromXmlNode(ByVal pageSetNode As XmlNode, ByVal xfaForm As XFAForm, ByVal parentElement As XFAElement) As XFAPageSet
+            Return CreateFromXmlNode(pageSetNode, xfaForm, parentElement)
+        End Function
+
         Protected Friend Overrides Sub UpdateTemplateDefinition()
             For i As Integer = 0 To Me.PageSets.Count - 1
                 Me.PageSets(i).UpdateTemplateDefinition()

@@ -99,7 +99,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
             ' The button is inserted before the selection is updated, because SelectedItem looks
             ' it up with IndexOf and would find -1 otherwise.
             Me.items.Insert(index, radioButton)
-            radioButton.ParentRadioButtonListField = radioButtonListField
+            radioButton.OwnerListField = radioButtonListField
             ' A button loaded as checked becomes the list's selection. If several are checked, the
             ' last one inserted wins.
             If radioButton.CheckedState = XFACheckButtonState.Checked Then

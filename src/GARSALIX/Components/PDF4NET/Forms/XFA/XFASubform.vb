@@ -81,7 +81,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
             Dim subform As New XFASubform()
             subform.Form = form
             subform.Parent = parent
-            subform.FormDom = subformNode
+            subform.Node = subformNode
             If TypeOf parent Is XFAExtendedContainer Then
                 CType(parent, XFAExtendedContainer).Subforms.Add(subform)
             End If
@@ -197,5 +197,40 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                 xtw.WriteEndElement()
             End If
         End Sub
+
+        ''' <summary>
+        ''' Reads a subform of the template, as FromXmlNode.
+        ''' </summary>
+        Friend Shared Function CreateSubform(ByVal subformNode As XmlNode, ByVal form As XFAForm, ByVal parent As XFAElement) As XFASubform
+            Return FromXmlNode(subformNode, form, parent)
+        End Function
+
+        Friend Shared Function CreateFromXmlNode(ByVal subformNode As XmlNode, ByVal form As XFAForm, ByVal parent As XFAElement) As XFASubform
+            Return FromXmlNode(subformNode, form, parent)
+        End Function
+
+        Friend Shared Function Import(ByVal subformNode As XmlNode, ByVal form As XFAForm, ByVal parent As XFAElement) As XFASubform
+            Return FromXmlNode(subformNode, form, parent)
+        End Function
+
+        ''' <summary>
+        ''' The layout attribute of the subform ("position", "tb", "lr-tb", ...), "position" when
+        ''' absent.
+        ''' </summary>
+        Friend ReadOnly Property Layout() As String
+            Get
+                If xmlNode Is Nothing Then Return "position"
+                Return XFADomUtils.GetNodeAttributeValue(xmlNode, "layout", "position")
+            End Get
+        End Property
+
+        ''' <summary>
+        ''' True when the subform holds page sets of its own.
+        ''' </summary>
+        Friend ReadOnly Property ContainsPageSet() As Boolean
+            Get
+                Return pageSetCollection.Count > 0
+            End Get
+        End Property
     End Class
 End Namespace

@@ -14,7 +14,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
 
 #Region "constructors"
 		Friend Sub New()
-			Me.valueType = XFAContentType.Text
+			Me.contentValueType = XFAContentType.Text
 		End Sub
 #End Region
 
@@ -47,6 +47,11 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
 				Me.m_multiline = Value
 			End Set
 		End Property
+
+		''' <summary>
+		''' True when the text is aligned to the top of the field (the vAlign of its para).
+		''' </summary>
+		Friend Property VerticalAlignTop() As Boolean = True
 
 		Public Property MaxLen() As Integer
 			Get
@@ -160,7 +165,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
 
 #Region "constructors"
 		Friend Sub New()
-			Me.valueType = XFAContentType.Text
+			Me.contentValueType = XFAContentType.Text
 		End Sub
 #End Region
 
