@@ -637,11 +637,11 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
         ''' <summary>
         ''' The appearance form, as the page collection's writer reads and sets it.
         ''' </summary>
-        Friend Function pdf4net_symbol00001() As GARSALIX.Components.PDF4NET.Graphics.Shapes.PDFFormXObject
+        Friend Shadows Function pdf4net_symbol00001() As GARSALIX.Components.PDF4NET.Graphics.Shapes.PDFFormXObject
             Return m_formXObject
         End Function
 
-        Friend Sub pdf4net_symbol00001(ByVal form As GARSALIX.Components.PDF4NET.Graphics.Shapes.PDFFormXObject)
+        Friend Shadows Sub pdf4net_symbol00001(ByVal form As GARSALIX.Components.PDF4NET.Graphics.Shapes.PDFFormXObject)
             m_formXObject = form
         End Sub
 
