@@ -209,21 +209,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 						count = 4
 				End Select
 				If count > 0 AndAlso i >= count Then
-					Dim values(count - 1) As Single
-					For j As Integer = 0 To count - 1
-						values(j) = Single.Parse(tokens(i - count + j), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture)
-					Next
-					Dim r As Single, g As Single, b As Single
-					If count = 1 Then
-						r = values(0) : g = values(0) : b = values(0)
-					ElseIf count = 3 Then
-						r = values(0) : g = values(1) : b = values(2)
-					Else
-						r = (1 - values(0)) * (1 - values(3))
-						g = (1 - values(1)) * (1 - values(3))
-						b = (1 - values(2)) * (1 - values(3))
-					End If
-					Return New PDFColor(CByte(Math.Round(255 * r)), CByte(Math.Round(255 * g)), CByte(Math.Round(255 * b)))
+					Return PDFColor.CreateColorFromComponents("[" & String.Join(" ", tokens, i - count, count) & "]")
 				End If
 			Next
 			Throw New ArgumentException("The default appearance sets no color.", "defaultAppearance")

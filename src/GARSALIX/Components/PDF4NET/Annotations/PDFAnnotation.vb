@@ -442,7 +442,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 			End If
 			textAnnotation.Open = importedAnnotation.Open = "true"
 			If importedAnnotation.C <> "" Then
-				textAnnotation.BorderColor = PDFColor.Parse(importedAnnotation.C)
+				textAnnotation.BorderColor = PDFColor.CreateColorFromComponents(importedAnnotation.C)
 			End If
 			textAnnotation.Border = PDFAnnotationBorder.Import(importedAnnotation.Border)
 			If importedAnnotation.Name <> "" Then
@@ -502,7 +502,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 			' For free text, C is the fill color. The border color comes from the DA string
 			' instead.
 			If importedAnnotation.C.Length > 0 Then
-				freeTextAnnotation.FillColor = PDFColor.Parse(importedAnnotation.C)
+				freeTextAnnotation.FillColor = PDFColor.CreateColorFromComponents(importedAnnotation.C)
 			End If
 			If importedAnnotation.DA.Length > 0 Then
 				' If DA has no readable color, the border color is left unchanged and the import
@@ -555,7 +555,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 				fileAttachmentAnnotation.Opacity = importedAnnotation.CA * 100.0F
 			End If
 			If importedAnnotation.C <> "" Then
-				fileAttachmentAnnotation.BorderColor = PDFColor.Parse(importedAnnotation.C)
+				fileAttachmentAnnotation.BorderColor = PDFColor.CreateColorFromComponents(importedAnnotation.C)
 			End If
 			fileAttachmentAnnotation.Border = PDFAnnotationBorder.Import(importedAnnotation.Border)
 
@@ -602,7 +602,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 			End If
 
 			If importedAnnotation.C <> "" Then
-				linkAnnotation.BorderColor = PDFColor.Parse(importedAnnotation.C)
+				linkAnnotation.BorderColor = PDFColor.CreateColorFromComponents(importedAnnotation.C)
 			End If
 			linkAnnotation.Border = PDFAnnotationBorder.Import(importedAnnotation.Border)
 
@@ -674,7 +674,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 				markupAnnotation.Opacity = importedAnnotation.CA * 100.0F
 			End If
 			If importedAnnotation.C <> "" Then
-				markupAnnotation.BorderColor = PDFColor.Parse(importedAnnotation.C)
+				markupAnnotation.BorderColor = PDFColor.CreateColorFromComponents(importedAnnotation.C)
 			End If
 
 			markupAnnotation.QuadPoints = ArrayParser.ParseFloatArray(System.Text.Encoding.ASCII.GetBytes(importedAnnotation.QuadPoints))
