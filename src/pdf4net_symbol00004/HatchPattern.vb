@@ -63,18 +63,18 @@ Namespace pdf4net_symbol00004
             ' The background rectangle covers the whole cell and is drawn before the lines, so the
             ' lines stay on top.
             If Not (Me.m_backgroundColor Is Nothing) Then
-                c.Append(PDFContentOperators.ColorSpaceOperator(b, False))
+                c.Append(PdfContentOperators.PDFOperators.SetColorSpace(b, False))
                 c.Append(ChrW(10))
-                c.Append(PDFContentOperators.ColorOperator(Me.m_backgroundColor, b, False))
+                c.Append(PdfContentOperators.PDFOperators.SetColor(Me.m_backgroundColor, b, False))
                 c.Append(ChrW(10))
-                c.Append(PDFContentOperators.RectangleOperator(0, 0, Me.m_cellWidth, Me.m_cellHeight))
+                c.Append(PdfContentOperators.PDFOperators.RectangleOperator(0, 0, Me.m_cellWidth, Me.m_cellHeight))
                 c.Append(ChrW(10))
-                c.Append(PDFContentOperators.FillOperator())
+                c.Append(PdfContentOperators.PDFOperators.FillOperator())
                 c.Append(ChrW(10))
             End If
-            c.Append(PDFContentOperators.ColorSpaceOperator(b, True))
+            c.Append(PdfContentOperators.PDFOperators.SetColorSpace(b, True))
             c.Append(ChrW(10))
-            c.Append(PDFContentOperators.ColorOperator(Me.m_foregroundColor, b, True))
+            c.Append(PdfContentOperators.PDFOperators.SetColor(Me.m_foregroundColor, b, True))
             c.Append(ChrW(10))
             ' Line width is fixed at 0.5 pattern units whatever the cell size.
             c.Append("0.5 w" & ChrW(10))
@@ -110,48 +110,48 @@ Namespace pdf4net_symbol00004
             ' All three strokes share the slope cellHeight/cellWidth. The second and third pass
             ' through the corners (w,0) and (0,h), one cell away from the first. With an 8 by 8
             ' cell they are (0,0)-(8,8), (0,-8)-(16,8) and (-8,0)-(8,16).
-            b.Append(PDFContentOperators.LineOperator(0, 0, Me.m_cellWidth, Me.m_cellHeight))
+            b.Append(PdfContentOperators.PDFOperators.LineToOperator2(0, 0, Me.m_cellWidth, Me.m_cellHeight))
             b.Append(" S" & ChrW(10))
-            b.Append(PDFContentOperators.LineOperator(0, -Me.m_cellHeight, 2 * Me.m_cellWidth, Me.m_cellHeight))
+            b.Append(PdfContentOperators.PDFOperators.LineToOperator2(0, -Me.m_cellHeight, 2 * Me.m_cellWidth, Me.m_cellHeight))
             b.Append(" S" & ChrW(10))
-            b.Append(PDFContentOperators.LineOperator(-Me.m_cellWidth, 0, Me.m_cellWidth, 2 * Me.m_cellHeight))
+            b.Append(PdfContentOperators.PDFOperators.LineToOperator2(-Me.m_cellWidth, 0, Me.m_cellWidth, 2 * Me.m_cellHeight))
             b.Append(" S" & ChrW(10))
             Return b
         End Function
         Private Function DrawForwardDiagonal(ByVal b As System.Text.StringBuilder) As System.Text.StringBuilder
             ' This mirrors the backward case with slope -cellHeight/cellWidth. The second and
             ' third strokes pass through (0,0) and (w,h).
-            b.Append(PDFContentOperators.LineOperator(0, Me.m_cellHeight, Me.m_cellWidth, 0))
+            b.Append(PdfContentOperators.PDFOperators.LineToOperator2(0, Me.m_cellHeight, Me.m_cellWidth, 0))
             b.Append(" S" & ChrW(10))
-            b.Append(PDFContentOperators.LineOperator(-Me.m_cellWidth, Me.m_cellHeight, Me.m_cellWidth, -Me.m_cellHeight))
+            b.Append(PdfContentOperators.PDFOperators.LineToOperator2(-Me.m_cellWidth, Me.m_cellHeight, Me.m_cellWidth, -Me.m_cellHeight))
             b.Append(" S" & ChrW(10))
-            b.Append(PDFContentOperators.LineOperator(0, 2 * Me.m_cellHeight, 2 * Me.m_cellWidth, 0))
+            b.Append(PdfContentOperators.PDFOperators.LineToOperator2(0, 2 * Me.m_cellHeight, 2 * Me.m_cellWidth, 0))
             b.Append(" S" & ChrW(10))
             Return b
         End Function
         Private Function DrawCross(ByVal b As System.Text.StringBuilder) As System.Text.StringBuilder
             ' Both lines run through the cell centre, so tiled cells form a grid spaced one cell
             ' apart.
-            b.Append(PDFContentOperators.LineOperator(Me.m_cellWidth / 2, 0, Me.m_cellWidth / 2, Me.m_cellHeight))
+            b.Append(PdfContentOperators.PDFOperators.LineToOperator2(Me.m_cellWidth / 2, 0, Me.m_cellWidth / 2, Me.m_cellHeight))
             b.Append(" S" & ChrW(10))
-            b.Append(PDFContentOperators.LineOperator(0, Me.m_cellHeight / 2, Me.m_cellWidth, Me.m_cellHeight / 2))
+            b.Append(PdfContentOperators.PDFOperators.LineToOperator2(0, Me.m_cellHeight / 2, Me.m_cellWidth, Me.m_cellHeight / 2))
             b.Append(" S" & ChrW(10))
             Return b
         End Function
         Private Function DrawDiagonalCross(ByVal b As System.Text.StringBuilder) As System.Text.StringBuilder
-            b.Append(PDFContentOperators.LineOperator(0, 0, Me.m_cellWidth, Me.m_cellHeight))
+            b.Append(PdfContentOperators.PDFOperators.LineToOperator2(0, 0, Me.m_cellWidth, Me.m_cellHeight))
             b.Append(" S" & ChrW(10))
-            b.Append(PDFContentOperators.LineOperator(0, Me.m_cellHeight, Me.m_cellWidth, 0))
+            b.Append(PdfContentOperators.PDFOperators.LineToOperator2(0, Me.m_cellHeight, Me.m_cellWidth, 0))
             b.Append(" S" & ChrW(10))
             Return b
         End Function
         Private Function DrawVertical(ByVal b As System.Text.StringBuilder) As System.Text.StringBuilder
-            b.Append(PDFContentOperators.LineOperator(Me.m_cellWidth / 2, 0, Me.m_cellWidth / 2, Me.m_cellHeight))
+            b.Append(PdfContentOperators.PDFOperators.LineToOperator2(Me.m_cellWidth / 2, 0, Me.m_cellWidth / 2, Me.m_cellHeight))
             b.Append(" S" & ChrW(10))
             Return b
         End Function
         Private Function DrawHorizontal(ByVal b As System.Text.StringBuilder) As System.Text.StringBuilder
-            b.Append(PDFContentOperators.LineOperator(0, Me.m_cellHeight / 2, Me.m_cellWidth, Me.m_cellHeight / 2))
+            b.Append(PdfContentOperators.PDFOperators.LineToOperator2(0, Me.m_cellHeight / 2, Me.m_cellWidth, Me.m_cellHeight / 2))
             b.Append(" S" & ChrW(10))
             Return b
         End Function

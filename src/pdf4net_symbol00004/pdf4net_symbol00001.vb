@@ -23,7 +23,7 @@ Namespace pdf4net_symbol00004
         Private mDescendantStartOffset As Integer
         Private mToUnicodeObjectID As Integer
         Private parentDocument As PDFDocument
-        Private mFontID As String = "Font_" & dsb()
+        Private mFontID As String = "Font_" & GenerateUniqueID()
 
         Public Sub New(ByVal fontType As String, ByVal baseFont As String, ByVal firstChar As Byte, ByVal lastChar As Byte, _
                        ByVal charWidths As String, ByVal fontEncoding As String, ByVal fontDescriptor As Global.pdf4net_symbol00005.pdf4net_symbol000041)
@@ -277,7 +277,7 @@ Namespace pdf4net_symbol00004
                 'Add CIDFontType2 font definition
                 sb.AppendFormat("{0:0000000000} 00000 n " & ControlChars.Lf, Me.mDescendantStartOffset)
                 'Add ToUnicode definition
-                sb.AppendFormat("{0:0000000000} 00000 n " & ControlChars.Lf, mDescendantObject.InStreamOffset)
+                sb.AppendFormat("{0:0000000000} 00000 n " & ControlChars.Lf, mDescendantObject.StreamOffset)
 
             End If
 
@@ -496,7 +496,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
 
                 ' A bounding box that fails to parse, or has fewer than four numbers, is
                 ' swallowed. BoundingBox then stays Nothing while the other metrics remain set.
-                Dim coords() As Single = Global.pdf4net_symbol000011.pdf4net_symbol00002.PDFCoordinatesToSingle(System.Text.ASCIIEncoding.ASCII.GetBytes(bBox))
+                Dim coords() As Single = Global.GARSALIX.Components.PDF4NET.Numeric.ParseNumericArray(System.Text.ASCIIEncoding.ASCII.GetBytes(bBox))
                 mBoundingBox = New Graphics.Shapes.PDFRect(coords(0), coords(1), coords(2), coords(3))
             Catch
             End Try

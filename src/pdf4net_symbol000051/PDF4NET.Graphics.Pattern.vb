@@ -211,7 +211,7 @@ Friend Class TilingPatternObject
         Me.isXrefSaved = True
     End Sub
 
-    Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As IO.Stream)
+    Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As System.IO.Stream)
         ' The state is checked against the document's value rather than a stream, unlike the other
         ' save method.
         If Me.IsSaved(doc.pdf4net_symbol00001()) Then

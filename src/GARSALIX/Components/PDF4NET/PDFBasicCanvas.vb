@@ -422,14 +422,14 @@ Namespace GARSALIX.Components.PDF4NET
 #Region "Protected methods"
 
         'Searches the images already drawn on the canvas for an identical image
-        Friend Function CacheImage(ByVal key As String, ByVal fileName As String, ByVal stream As Stream, ByVal image As Image, ByVal activeFrame As Integer) As ImageData
-            Dim img As ImageData = Nothing
+        Friend Function CacheImage(ByVal key As String, ByVal fileName As String, ByVal stream As Stream, ByVal image As Image, ByVal activeFrame As Integer) As PDFImageStream
+            Dim img As PDFImageStream = Nothing
             For i As Integer = 0 To graphics.Count - 1
                 ' This is a linear scan of the drawn images. It returns the first image data that
                 ' matches, or Nothing when none does.
                 Dim pdfImage As PDFImage = TryCast(graphics.Item(i), PDFImage)
-                If pdfImage IsNot Nothing AndAlso pdfImage.ImageResource IsNot Nothing Then
-                    img = pdfImage.ImageResource
+                If pdfImage IsNot Nothing AndAlso pdfImage.imageDefinition IsNot Nothing Then
+                    img = pdfImage.imageDefinition
                     If img.IsSameImage(key, fileName, stream, image, activeFrame) Then
                         Return img
                     End If
@@ -456,9 +456,6 @@ Namespace GARSALIX.Components.PDF4NET
 
                     'The brush graphic is this object
                     pnBrush.FilledGraphic = graphic
-
-                    'Sets the initial graphic no.
-                    CType(pnBrush.Pattern, PatternData).GraphicNumber = CType(imgBrush.Pattern, PatternData).GraphicNumber
 
                     ' The graphic now holds the copy, so it saves with the pattern that is listed
                     ' in patterns, not with the caller's brush.
@@ -692,9 +689,9 @@ Namespace GARSALIX.Components.PDF4NET
 
                     ' The seen list is a string with "|" around each index. After indexes 3 and 7
                     ' it reads "|3|7|". The delimiters stop index 3 from matching inside 13.
-                    If pageContentIndexes.IndexOf("|" & im.ImageResource.ObjectIndex & "|") = -1 Then
-                        retval.AppendFormat("/Image_{0} {1} 0 R" & vbLf, im.ImageResource.ObjectIndex, im.ImageResource.ObjectBase)
-                        pageContentIndexes &= im.ImageResource.ObjectIndex & "|"
+                    If pageContentIndexes.IndexOf("|" & im.imageDefinition.ObjectIndex & "|") = -1 Then
+                        retval.AppendFormat("/Image_{0} {1} 0 R" & vbLf, im.imageDefinition.ObjectIndex, im.imageDefinition.ObjectBase)
+                        pageContentIndexes &= im.imageDefinition.ObjectIndex & "|"
                     End If
                 End If
 
@@ -969,7 +966,7 @@ Namespace GARSALIX.Components.PDF4NET
             If graphic.GetType() Is GetType(PDFImage) Then
                 ' An image mask gets its own image data, added to images: frame 0, quality 100,
                 ' and it uses the embedded alpha channel. The mask keeps it as AlphaMask.
-                Dim img As ImageData = Nothing
+                Dim img As PDFImageStream = Nothing
                 Dim pdfImage As PDFImage = CType(graphic, PDFImage)
 
                 'Determine if pdfImage uses an embedded alpha channel
@@ -977,7 +974,7 @@ Namespace GARSALIX.Components.PDF4NET
                     Dim imgMask As PDFImageMask = CType(pdfImage.Mask, PDFImageMask)
 
                     If img Is Nothing Then
-                        img = New ImageData(Me.ContainerPage.Document, imgMask.FileName, imgMask.Stream, imgMask.Image, Nothing, Nothing, Nothing, Nothing)
+                        img = New PDFImageStream(Me.ContainerPage.Document, imgMask.FileName, imgMask.Stream, imgMask.Image, Nothing, Nothing, Nothing, Nothing)
                         img.ActiveFrame = 0
                         img.ImageQuality = 100
                         img.UseEmbeddedAlphaChannel = True
@@ -986,21 +983,20 @@ Namespace GARSALIX.Components.PDF4NET
                     End If
                     ' IsAlphaChannel is true only for the PDFAlphaChannelMask subtype.
                     img.IsAlphaChannel = TypeOf imgMask Is PDFAlphaChannelMask
-                    imgMask.AlphaMask = img
+                    imgMask.ImageRef = img
                 End If
 
                 ' The image data of an earlier image is reused when the source and the frame match
                 ' and the mask is the same object. Otherwise new image data is made and listed.
-                img = CacheImage("", pdfImage.FileName, pdfImage.Stream, pdfImage.Image, pdfImage.ActiveFrame)
+                img = CacheImage("", pdfImage.FileName, pdfImage.Stream, pdfImage.bitmap, pdfImage.ActiveFrame)
 
                 ' The same picture with a different mask needs separate image data, because the
                 ' mask is stored on the image data.
                 If img Is Nothing OrElse img.Mask IsNot pdfImage.Mask Then
                     'Create a new	image
-                    img = New ImageData(Nothing, pdfImage.FileName, pdfImage.Stream, pdfImage.Image, pdfImage.CCITTImage, pdfImage.Width, pdfImage.Height, pdfImage.Orientation)
+                    img = pdfImage.createImageDefinition()
 
                     'Set image properties
-                    img.KeepAspectRatio = pdfImage.KeepAspectRatio
                     img.ActiveFrame = pdfImage.ActiveFrame
                     img.ImageQuality = pdfImage.ImageQuality
                     img.InvertedCMYK = pdfImage.InvertedCMYK
@@ -1014,7 +1010,7 @@ Namespace GARSALIX.Components.PDF4NET
                 ' drawing decides the compression for every image that uses it.
                 img.Compression = pdfImage.Compression
 
-                pdfImage.ImageResource = img
+                pdfImage.imageDefinition = img
             End If
 
             ' These checks compare exact types, so a subclass of one of these text types does not
@@ -1723,8 +1719,8 @@ Namespace GARSALIX.Components.PDF4NET
             Dim img As PDFImage = New PDFImage("", left, top, width, height, image.Orientation)
             img.FileName = image.FileName
             img.Stream = image.Stream
-            img.Image = image.IImage
-            img.CCITTImage = image.CCITTImage
+            img.bitmap = image.bitmap
+            img.ccittData = image.ccittData
             img.Width = image.Width
             img.Height = image.Height
             img.KeepAspectRatio = image.KeepAspectRatio

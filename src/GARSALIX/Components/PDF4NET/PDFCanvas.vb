@@ -1080,9 +1080,6 @@ Partial Public NotInheritable Class PDFCanvas
                 CacheFont(font)
             Next font
         End If
-        If graphic.GetType.Equals(GetType(PDFWatermark)) Then
-            SaveGraphics_PDFWatermark(CType(graphic, PDFWatermark))
-        End If
         'Save Clip Regions
         If graphic.GetType.Equals(GetType(PDFClippingRegion)) Then
             Dim pdfClip As PDFClippingRegion = CType(graphic, PDFClippingRegion)
@@ -1127,7 +1124,6 @@ Partial Public NotInheritable Class PDFCanvas
             'register page canvas for inline image
             form.Canvas.Page = ownerPage
             If TypeOf form.Canvas.FormContentList(i) Is PDFImage Then
-                TryCast(form.Canvas.FormContentList(i), PDFImage).Image.CheckForAlternates(ownerPage.Document)
                 SaveGraphics_PDFImage(TryCast(form.Canvas.FormContentList(i), PDFImage))
             End If
         Next i
@@ -1172,9 +1168,6 @@ Partial Public NotInheritable Class PDFCanvas
         ' lookup compares masks below.
         If image.Mask IsNot Nothing AndAlso TypeOf image.Mask Is PDFImageMask Then
             Dim pdfMask As PDFImageMask = DirectCast(image.Mask, PDFImageMask)
-            If pdfMask.BitsPerComponent IsNot Nothing Then
-                maskName = pdfMask.BitsPerComponent.PDFName
-            End If
             pdfStreamMask = Page.Document.RegisterPDFXObject(maskName, pdfMask.FileName, pdfMask.Stream, pdfMask.Image, 0)
             If pdfStreamMask Is Nothing Then
                 ' With no registered stream for this mask, a new one is made, always from frame 0
@@ -1187,17 +1180,17 @@ Partial Public NotInheritable Class PDFCanvas
                 images.Add(pdfStreamMask)
             End If
             pdfStreamMask.HasAlpha = (TypeOf image.Mask Is PDFAlphaChannelMask)
-            pdfMask.Mask = pdfStreamMask
+            pdfMask.ImageRef = pdfStreamMask
         End If
 
         maskName = ""
-        If image.BitsPerComponent IsNot Nothing Then maskName = image.BitsPerComponent.PDFName
-        Dim pdfStream As PDFImageStream = Page.Document.RegisterPDFXObject(maskName, image.FileName, image.Stream, CType(image.TransparentColor, System.Drawing.Image), image.ActiveFrame)
+        Dim pdfStream As PDFImageStream = Page.Document.RegisterPDFXObject(maskName, image.FileName, image.Stream, image.bitmap, image.ActiveFrame)
 
         ' A registered stream is reused only when it carries the same mask. The same file drawn
         ' with a different mask gets its own XObject.
         If pdfStream Is Nothing OrElse pdfStream.Mask IsNot image.Mask Then
-            pdfStream = New PDFImageStream(Page.Document, image.FileName, image.Stream, image.Image, image.BitsPerComponent, CType(image.TransparentColor, System.Drawing.Image), image.TransparentRange, image.DecodeArray)
+            pdfStream = image.createImageDefinition()
+            pdfStream.Document = Page.Document
             pdfStream.InvertedCMYK = image.InvertedCMYK
             pdfStream.ActiveFrame = image.ActiveFrame
             pdfStream.ImageQuality = image.ImageQuality
@@ -1214,7 +1207,7 @@ Partial Public NotInheritable Class PDFCanvas
         ' compression.
         pdfStream.Compression = image.Compression
         'assign XObject to pdf image
-        image.pdfXObject = pdfStream
+        image.imageDefinition = pdfStream
     End Sub
 
 #Region "public Canvas Methods"

@@ -22,7 +22,7 @@ Namespace GARSALIX.Components.PDF4NET
         Private m_imageHeight As Integer
         Private m_colorSpace As PDFColorSpace
         Private m_document As PDFDocument
-        Private m_imageMask As Transparency.PDFBaseImageMask
+        Private m_imageMask As Graphics.Shapes.Transparency.PDFBaseImageMask
         Private m_useImageMask As Boolean
         Private _fileName As String
         Private _stream As Stream
@@ -115,11 +115,11 @@ Namespace GARSALIX.Components.PDF4NET
             End Get
         End Property
 
-        Public Property ImageMask() As Transparency.PDFBaseImageMask
+        Public Property ImageMask() As Graphics.Shapes.Transparency.PDFBaseImageMask
             Get
                 Return Me.m_imageMask
             End Get
-            Set(ByVal value As Transparency.PDFBaseImageMask)
+            Set(ByVal value As Graphics.Shapes.Transparency.PDFBaseImageMask)
                 Me.m_imageMask = value
             End Set
         End Property
@@ -338,7 +338,7 @@ Namespace GARSALIX.Components.PDF4NET
                 End If
             Else
                 Dim deviceColorSpace As PDFDeviceColorSpace = TryCast(Me.m_colorSpace, PDFDeviceColorSpace)
-                csName = deviceColorSpace.ColorSpace
+                csName = deviceColorSpace.ColorSpaceName
 
                 If csName = "/DeviceCMYK" Then
                     If Me.InverseCMYKImage Then
@@ -502,9 +502,9 @@ Namespace GARSALIX.Components.PDF4NET
                 If m_imageMask IsNot Nothing Then
                     Dim maskEntry As String = ""
 
-                    If TypeOf m_imageMask Is Transparency.PDFColorImageMask Then
+                    If TypeOf m_imageMask Is Graphics.Shapes.Transparency.PDFColorImageMask Then
                         ' Color mask
-                        Dim cMask As Transparency.PDFColorImageMask = CType(m_imageMask, Transparency.PDFColorImageMask)
+                        Dim cMask As Graphics.Shapes.Transparency.PDFColorImageMask = CType(m_imageMask, Graphics.Shapes.Transparency.PDFColorImageMask)
 
                         ' Colour-key values are written in 0..255 sample units, so white in RGB
                         ' gives [255 255 255 255 255 255]. Gray and CMYK components are multiplied
@@ -522,8 +522,8 @@ Namespace GARSALIX.Components.PDF4NET
                         End If
                     End If
 
-                    If TypeOf m_imageMask Is Transparency.PDFImageMask Then
-                        Dim iMask As Transparency.PDFImageMask = CType(m_imageMask, Transparency.PDFImageMask)
+                    If TypeOf m_imageMask Is Graphics.Shapes.Transparency.PDFImageMask Then
+                        Dim iMask As Graphics.Shapes.Transparency.PDFImageMask = CType(m_imageMask, Graphics.Shapes.Transparency.PDFImageMask)
 
                         ' Image mask
                         maskEntry = iMask.ImageRef.ReferenceID & " 0 R"
@@ -531,7 +531,7 @@ Namespace GARSALIX.Components.PDF4NET
 
                     ' An alpha-channel mask also gets its reference from the image-mask branch
                     ' above; only the dictionary key differs.
-                    If TypeOf m_imageMask Is Transparency.PDFAlphaChannelMask Then
+                    If TypeOf m_imageMask Is Graphics.Shapes.Transparency.PDFAlphaChannelMask Then
                         sb.AppendFormat("/SMask {0}" & ControlChars.Lf, maskEntry)
                     Else
                         sb.AppendFormat("/Mask {0}" & ControlChars.Lf, maskEntry)
@@ -625,7 +625,7 @@ Namespace GARSALIX.Components.PDF4NET
                             ' m_smaskID is not negative, i.e. once a soft mask exists or a number
                             ' was reserved for one.
                             Dim maskColor As PDFColor = New PDFColor(cR, cG, cB)
-                            Me.m_imageMask = New Transparency.PDFColorImageMask(maskColor, maskColor)
+                            Me.m_imageMask = New Graphics.Shapes.Transparency.PDFColorImageMask(maskColor, maskColor)
                         End If
 
                         If csName = "/DeviceRGB" Then
@@ -833,11 +833,11 @@ Namespace GARSALIX.Components.PDF4NET
                                 ' Same colour-key rule as the 32-bit path, with the colour taken
                                 ' from the palette entry. No m_smaskID check is made here.
                                 Dim maskColor As PDFColor = New PDFColor(pixelColor)
-                                Me.m_imageMask = New Transparency.PDFColorImageMask(maskColor, maskColor)
+                                Me.m_imageMask = New Graphics.Shapes.Transparency.PDFColorImageMask(maskColor, maskColor)
                             End If
                         Else
-                            If Me.m_imageMask IsNot Nothing AndAlso TypeOf Me.m_imageMask Is Transparency.PDFColorImageMask Then
-                                Dim colorImageMask As Transparency.PDFColorImageMask = CType(Me.m_imageMask, Transparency.PDFColorImageMask)
+                            If Me.m_imageMask IsNot Nothing AndAlso TypeOf Me.m_imageMask Is Graphics.Shapes.Transparency.PDFColorImageMask Then
+                                Dim colorImageMask As Graphics.Shapes.Transparency.PDFColorImageMask = CType(Me.m_imageMask, Graphics.Shapes.Transparency.PDFColorImageMask)
                                 pixelColor = Color.FromArgb(colorImageMask.StartColor.R, colorImageMask.StartColor.G, colorImageMask.StartColor.B)
                             Else
                                 pixelColor = Color.White
@@ -904,11 +904,11 @@ Namespace GARSALIX.Components.PDF4NET
                                 If pixelColor.A = 0 AndAlso (Me.m_imageMask Is Nothing) Then
                                     ' Same colour-key rule as the 8-bit indexed path.
                                     Dim maskColor As PDFColor = New PDFColor(pixelColor)
-                                    Me.m_imageMask = New Transparency.PDFColorImageMask(maskColor, maskColor)
+                                    Me.m_imageMask = New Graphics.Shapes.Transparency.PDFColorImageMask(maskColor, maskColor)
                                 End If
                             Else
-                                If Me.m_imageMask IsNot Nothing AndAlso TypeOf Me.m_imageMask Is Transparency.PDFColorImageMask Then
-                                    Dim colorImageMask As Transparency.PDFColorImageMask = CType(Me.m_imageMask, Transparency.PDFColorImageMask)
+                                If Me.m_imageMask IsNot Nothing AndAlso TypeOf Me.m_imageMask Is Graphics.Shapes.Transparency.PDFColorImageMask Then
+                                    Dim colorImageMask As Graphics.Shapes.Transparency.PDFColorImageMask = CType(Me.m_imageMask, Graphics.Shapes.Transparency.PDFColorImageMask)
                                     pixelColor = Color.FromArgb(colorImageMask.StartColor.R, colorImageMask.StartColor.G, colorImageMask.StartColor.B)
                                 Else
                                     pixelColor = Color.White
@@ -1470,16 +1470,17 @@ Namespace GARSALIX.Components.PDF4NET
             ' Image masks are passed by object number: an alpha-channel mask as the soft mask, any
             ' other as /Mask. A value of 0 means none. Colour keys are already in
             ' m_imageData.Mask.
-            Dim img As Transparency.PDFImageMask = TryCast(m_imageMask, Transparency.PDFImageMask)
+            Dim img As Graphics.Shapes.Transparency.PDFImageMask = TryCast(m_imageMask, Graphics.Shapes.Transparency.PDFImageMask)
 
             If img IsNot Nothing Then
-                If TypeOf img Is Transparency.PDFAlphaChannelMask Then
+                If TypeOf img Is Graphics.Shapes.Transparency.PDFAlphaChannelMask Then
                     maskAlphaID = CInt(img.ImageRef.ReferenceID)
                 Else
                     maskID = CInt(img.ImageRef.ReferenceID)
                 End If
             End If
 
+            If Me.m_imageData Is Nothing Then CreateImageData(doc)
             Me.m_imageData.SaveObject(CInt(Me.objectID), maskID, maskAlphaID, doc, pdfStream)
         End Sub
 
@@ -1490,16 +1491,16 @@ Namespace GARSALIX.Components.PDF4NET
             Dim cs As Global.GARSALIX.Components.PDF4NET.ColorSpace = document.ColorSpace
 
             If m_colorSpace IsNot Nothing Then
-                Dim dcs As PDFDeviceColorSpace = TryCast(m_colorSpace, PDFDeviceColorSpace)
-                If dcs.ColorSpace = "/DeviceRGB" Then
+                Dim dcs As PDFColorSpace = m_colorSpace
+                If dcs.ColorSpaceName = "/DeviceRGB" Then
                     cs = Global.GARSALIX.Components.PDF4NET.ColorSpace.RGB
                 End If
 
-                If dcs.ColorSpace = "/DeviceCMYK" Then
+                If dcs.ColorSpaceName = "/DeviceCMYK" Then
                     cs = Global.GARSALIX.Components.PDF4NET.ColorSpace.CMYK
                 End If
 
-                If dcs.ColorSpace = "/DeviceGray" Then
+                If dcs.ColorSpaceName = "/DeviceGray" Then
                     cs = Global.GARSALIX.Components.PDF4NET.ColorSpace.Grayscale
                 End If
             End If
@@ -1637,7 +1638,7 @@ Namespace GARSALIX.Components.PDF4NET
 
             ' Only colour keys are stored here; image masks are passed by number in
             ' SaveObject(doc, pdfStream).
-            Dim colorMask As Transparency.PDFColorImageMask = TryCast(m_imageMask, Transparency.PDFColorImageMask)
+            Dim colorMask As Graphics.Shapes.Transparency.PDFColorImageMask = TryCast(m_imageMask, Graphics.Shapes.Transparency.PDFColorImageMask)
             If colorMask IsNot Nothing Then
                 Dim maskEntry As String = ""
 

@@ -9,7 +9,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
         ''' <summary>
         ''' pattern type used in shaded canvas
         ''' </summary>
-        Friend mPattern As pdf4net_symbol000051.pdf4net_symbol000021
+        Friend mPattern As Global.pdf4net_symbol000051.PatternObject
 
         ''' <summary>
         ''' custom brush constructor
@@ -24,7 +24,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
         ''' <summary>
         ''' the pattern that paints with this brush
         ''' </summary>
-        Friend ReadOnly Property Pattern As pdf4net_symbol000051.pdf4net_symbol000021
+        Friend ReadOnly Property Pattern As Global.pdf4net_symbol000051.PatternObject
             Get
                 ' Derived constructors must set mPattern. writeGraphicSettings reads the pattern's
                 ' name for the scn operator and dereferences it without a null check.
@@ -60,7 +60,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
         Public Sub New()
             ' The pattern is built with a reference to this brush. A derived brush such as
             ' PDFHorizontalGradientBrush therefore hands its own instance to the pattern.
-            MyBase.mPattern = New pdf4net_symbol00009.pdf4net_symbol00005(Me)
+            MyBase.mPattern = New Global.pdf4net_symbol00009.GradientPattern(Me)
         End Sub
 
         ''' <summary>
@@ -75,7 +75,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
             ' This replaces the pattern made by Me.New(). The new pattern is created after the
             ' copied fields are set, and it is bound to this brush rather than to the source
             ' brush.
-            MyBase.mPattern = New pdf4net_symbol00009.pdf4net_symbol00005(Me)
+            MyBase.mPattern = New Global.pdf4net_symbol00009.GradientPattern(Me)
         End Sub
 
         ''' <summary>

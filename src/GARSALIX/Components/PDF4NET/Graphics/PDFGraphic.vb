@@ -314,7 +314,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 ' is a different object. The brush is then recorded.
                 If currentCE.StartsWith("/Pattern") AndAlso ownerCanvas.DefaultBrush IsNot Me.Brush Then
                     Dim psb As PDFCustomBrush = CType(Me.Brush, PDFCustomBrush)
-                    content.AppendFormat("/{0} scn" & vbLf, psb.Pattern.pdf4net_symbol00001()) ' name
+                    content.AppendFormat("/{0} scn" & vbLf, psb.Pattern.Name)
                     ownerCanvas.DefaultBrush = Me.Brush
                 End If
 

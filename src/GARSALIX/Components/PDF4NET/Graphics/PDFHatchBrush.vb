@@ -16,14 +16,14 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
             Me.hatchStyle = hatchType
             ' The pattern is created before it is sized. All four size values start at 5, giving 5
             ' by 5 cells until the size properties are set.
-            MyBase.mPattern = New pdf4net_symbol00004.f()
-            Dim hatchPattern As pdf4net_symbol00004.f = CType(MyBase.mPattern, pdf4net_symbol00004.f)
+            MyBase.mPattern = New Global.pdf4net_symbol00004.HatchPattern()
+            Dim hatchPattern As Global.pdf4net_symbol00004.HatchPattern = CType(MyBase.mPattern, Global.pdf4net_symbol00004.HatchPattern)
             Dim v As Single = 5.0F
-            hatchPattern.pdf4net_symbol00007(v)
-            hatchPattern.pdf4net_symbol00006(v)
-            DirectCast(hatchPattern, pdf4net_symbol000051.pdf4net_symbol000021).pdf4net_symbol00005(v)
-            DirectCast(hatchPattern, pdf4net_symbol000051.pdf4net_symbol000021).pdf4net_symbol00001(v)
-            hatchPattern.pdf4net_symbol00001(hatchType)
+            hatchPattern.CellHeight = v
+            hatchPattern.CellWidth = v
+            hatchPattern.YStep = v
+            hatchPattern.XStep = v
+            hatchPattern.HatchStyle = hatchType
         End Sub
 
         ''' <summary>
@@ -35,6 +35,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
             End Get
             Set(ByVal value As HatchType)
                 Me.hatchStyle = value
+                HatchPattern.HatchStyle = value
             End Set
         End Property
 
@@ -45,10 +46,10 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
             Get
                 ' The hatch colour is held only by the pattern. The brush's own Color stays
                 ' Nothing.
-                Return CType(MyBase.mPattern, pdf4net_symbol00004.f).pdf4net_symbol00002()
+                Return HatchPattern.ForegroundColor
             End Get
             Set(ByVal value As PDFBaseColor)
-                CType(MyBase.mPattern, pdf4net_symbol00004.f).pdf4net_symbol00002(value)
+                HatchPattern.ForegroundColor = value
             End Set
         End Property
 
@@ -57,14 +58,14 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
         ''' </summary>
         Public Property HatchHorizontalSize As Single
             Get
-                Return DirectCast(CType(MyBase.mPattern, pdf4net_symbol00004.f), pdf4net_symbol000051.pdf4net_symbol000021).pdf4net_symbol00001()
+                Return HatchPattern.XStep
             End Get
             Set(ByVal value As Single)
                 ' The horizontal size is held twice on the pattern, once through its base pattern
                 ' type and once through the hatch type. The setter writes both so they stay equal.
                 ' The getter reads the base one.
-                DirectCast(CType(MyBase.mPattern, pdf4net_symbol00004.f), pdf4net_symbol000051.pdf4net_symbol000021).pdf4net_symbol00001(value)
-                CType(MyBase.mPattern, pdf4net_symbol00004.f).pdf4net_symbol00006(value)
+                HatchPattern.XStep = value
+                HatchPattern.CellWidth = value
             End Set
         End Property
 
@@ -74,15 +75,22 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
         ''' </summary>
         Public Property HatchVerticalSize As Single
             Get
-                Return DirectCast(CType(MyBase.mPattern, pdf4net_symbol00004.f), pdf4net_symbol000051.pdf4net_symbol000021).pdf4net_symbol00005()
+                Return HatchPattern.YStep
             End Get
             Set(ByVal value As Single)
                 ' The vertical size is held twice as well, and the setter writes both copies.
-                DirectCast(CType(MyBase.mPattern, pdf4net_symbol00004.f), pdf4net_symbol000051.pdf4net_symbol000021).pdf4net_symbol00005(value)
-                CType(MyBase.mPattern, pdf4net_symbol00004.f).pdf4net_symbol00007(value)
+                HatchPattern.YStep = value
+                HatchPattern.CellHeight = value
             End Set
         End Property
 
+
+
+        Private ReadOnly Property HatchPattern() As Global.pdf4net_symbol00004.HatchPattern
+            Get
+                Return CType(MyBase.mPattern, Global.pdf4net_symbol00004.HatchPattern)
+            End Get
+        End Property
 
     End Class
 End Namespace

@@ -40,6 +40,15 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
 			End Get
 		End Property
 
+		''' <summary>
+		''' The colour space family as written in PDF, such as "/DeviceRGB" or "/Separation".
+		''' </summary>
+		Friend Overridable ReadOnly Property ColorSpaceName() As String
+			Get
+				Return ColorSpaceString
+			End Get
+		End Property
+
 		Friend Overridable Function StrokingColorSpaceOperator() As String
 			Return "/" & m_uniqueID & " CS"
 		End Function

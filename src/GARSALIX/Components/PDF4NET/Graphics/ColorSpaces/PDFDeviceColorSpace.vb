@@ -44,6 +44,12 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
 			End Get
 		End Property
 
+		Friend Overrides ReadOnly Property ColorSpaceName() As String
+			Get
+				Return ColorSpaceString
+			End Get
+		End Property
+
 		Public Overrides Function Equals(obj As Object) As Boolean
 			Dim lobj = TryCast(obj, PDFDeviceColorSpace)
 			If lobj Is Nothing Then

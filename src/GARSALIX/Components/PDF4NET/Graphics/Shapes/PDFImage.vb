@@ -16,7 +16,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
         Private redDataValue As Byte()
         Private rawDataValue As Byte()
         Private greenDataValue As Byte()
-        Private xObjectImageDataValue As Global.pdf4net_symbol00008.pdf4net_symbol00007
+        Private xObjectImageDataValue As PDFImageStream
         Private boundingBoxValue As RectangleF
         Protected pixelWidth As Integer
         Protected pixelHeight As Integer
@@ -418,11 +418,11 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
         ''' <summary>
         ''' Returns the ImageDefinition object.
         ''' </summary>
-        Friend Property imageDefinition() As Global.pdf4net_symbol00008.pdf4net_symbol00007
+        Friend Property imageDefinition() As PDFImageStream
             Get
                 Return xObjectImageDataValue
             End Get
-            Set(ByVal value As Global.pdf4net_symbol00008.pdf4net_symbol00007)
+            Set(ByVal value As PDFImageStream)
                 xObjectImageDataValue = value
             End Set
         End Property
@@ -890,8 +890,8 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
         ''' already built. The Bitmap, the stream and the byte arrays are passed by reference, not
         ''' copied.
         ''' </summary>
-        Friend Function createImageDefinition() As Global.pdf4net_symbol00008.pdf4net_symbol00007
-            Dim definition As Global.pdf4net_symbol00008.pdf4net_symbol00007 = New Global.pdf4net_symbol00008.pdf4net_symbol00007(Nothing, fileNameValue, streamValue, bitmapValue, ccittDataValue, redDataValue, rawDataValue, greenDataValue)
+        Friend Function createImageDefinition() As PDFImageStream
+            Dim definition As PDFImageStream = New PDFImageStream(Nothing, fileNameValue, streamValue, bitmapValue, ccittDataValue, redDataValue, rawDataValue, greenDataValue)
             definition.sourceBitmap = bitmapReferenceValue
             definition.pixelWidth = pixelWidth
             definition.pixelHeight = pixelHeight

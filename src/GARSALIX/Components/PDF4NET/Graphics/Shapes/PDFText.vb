@@ -212,6 +212,37 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             writeStringToStream(stream, sb.ToString())
         End Sub
 
+
+        ''' <summary>
+        ''' The box of the text in canvas units: from the aligned start to the end of the text,
+        ''' one line high (the graphic a gradient brush fills).
+        ''' </summary>
+        Friend Overrides Function coordsGet() As PDFPoint()
+            Dim textWidth As Single = 0
+            Dim textHeight As Single = 0
+            If _font IsNot Nothing AndAlso _text IsNot Nothing Then
+                textWidth = FontExtensions.MeasureString(_font, _text)
+                textHeight = FontExtensions.GetLineHeight(_font)
+            End If
+            Dim unitX As Single = 1
+            Dim unitY As Single = 1
+            If ownerCanvas IsNot Nothing AndAlso ownerCanvas.LogicalUnit IsNot Nothing Then
+                unitX = ownerCanvas.LogicalUnit.ToPDFUnitX(1)
+                unitY = ownerCanvas.LogicalUnit.ToPDFUnitY(1)
+                If unitX = 0 Then unitX = 1
+                If unitY = 0 Then unitY = 1
+            End If
+            Dim boxTop As Single = 0
+            If (textAlign And TextAlign.Middle) = TextAlign.Middle Then boxTop = textHeight / 2.0F
+            If (textAlign And TextAlign.Bottom) = TextAlign.Bottom Then boxTop = textHeight
+            Dim dx As Single = 0
+            If (textAlign And TextAlign.Center) = TextAlign.Center Then dx = -textWidth / 2.0F
+            If (textAlign And TextAlign.Right) = TextAlign.Right Then dx = -textWidth
+            Dim left As Single = Me.X + dx / unitX
+            Dim top As Single = Me.Y - boxTop / unitY
+            Return New PDFPoint() {New PDFPoint(left, top), New PDFPoint(left + textWidth / unitX, top + textHeight / unitY)}
+        End Function
+
     End Class
 
 End Namespace

@@ -9,7 +9,7 @@ Public Class PDFAlphaChannelMask
     Public Sub New(ByVal fileName As String)
         MyBase.New(fileName)
     End Sub
-    Public Sub New(ByVal stream As IO.Stream)
+    Public Sub New(ByVal stream As System.IO.Stream)
         MyBase.New(stream)
     End Sub
     Public Sub New(ByVal image As Drawing.Image)

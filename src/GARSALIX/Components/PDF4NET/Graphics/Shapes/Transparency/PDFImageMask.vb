@@ -6,9 +6,8 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes.Transparency
 Public Class PDFImageMask
     Inherits PDFBaseImageMask
     Protected maskFileName As String
-    Protected maskStream As IO.Stream
+    Protected maskStream As System.IO.Stream
     Protected maskImage As Drawing.Image
-    Private maskData As Global.GARSALIX.Components.PDF4NET.Imaging.PDFMaskImage
     ''' <summary>
     ''' Each constructor sets one source and clears the others. The file name is cleared to ""
     ''' rather than Nothing.
@@ -18,7 +17,7 @@ Public Class PDFImageMask
         Me.maskStream = Nothing
         Me.maskImage = Nothing
     End Sub
-    Public Sub New(ByVal stream As IO.Stream)
+    Public Sub New(ByVal stream As System.IO.Stream)
         Me.maskFileName = ""
         Me.maskStream = stream
         Me.maskImage = Nothing
@@ -41,11 +40,11 @@ Public Class PDFImageMask
             Me.maskFileName = Value
         End Set
     End Property
-    Public Property Stream() As IO.Stream
+    Public Property Stream() As System.IO.Stream
         Get
             Return maskStream
         End Get
-        Set(ByVal Value As IO.Stream)
+        Set(ByVal Value As System.IO.Stream)
             Me.maskStream = Value
         End Set
     End Property
@@ -55,17 +54,6 @@ Public Class PDFImageMask
         End Get
         Set(ByVal Value As Drawing.Image)
             Me.maskImage = Value
-        End Set
-    End Property
-    ''' <summary>
-    ''' Nothing in this class sets this value, so it stays Nothing until it is assigned elsewhere.
-    ''' </summary>
-    Friend Property CompiledMask() As Global.GARSALIX.Components.PDF4NET.Imaging.PDFMaskImage
-        Get
-            Return maskData
-        End Get
-        Set(ByVal Value As Global.GARSALIX.Components.PDF4NET.Imaging.PDFMaskImage)
-            maskData = Value
         End Set
     End Property
 End Class
