@@ -678,33 +678,33 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             ' placement. With rotation 0 no transform is applied at all.
             If appearance.Rotation <> 0 Then
                 ' translate x -h
-                appearance.Canvas.Matrix(1, 0, 0, 1, 0, -height)
+                appearance.Canvas.Translate(1, 0, 0, 1, 0, -height)
             End If
 
             If appearance.Rotation = 90 Then
                 ' translate x width						
-                appearance.Canvas.Matrix(1, 0, 0, 1, width, 0)
-                appearance.Canvas.Matrix(0, 1, -1, 0, 0, 0)
+                appearance.Canvas.Translate(1, 0, 0, 1, width, 0)
+                appearance.Canvas.Translate(0, 1, -1, 0, 0, 0)
             End If
 
             If appearance.Rotation = 180 Then
                 ' translate x (width height)						
-                appearance.Canvas.Matrix(1, 0, 0, 1, width, height)
+                appearance.Canvas.Translate(1, 0, 0, 1, width, height)
                 ' flip both -w
-                appearance.Canvas.Matrix(-1, 0, 0, -1, 0, 0)
+                appearance.Canvas.Translate(-1, 0, 0, -1, 0, 0)
             End If
 
             If appearance.Rotation = 270 Then
                 ' translate x height				
-                appearance.Canvas.Matrix(1, 0, 0, 1, 0, height)
-                appearance.Canvas.Matrix(0, -1, 1, 0, 0, 0)
+                appearance.Canvas.Translate(1, 0, 0, 1, 0, height)
+                appearance.Canvas.Translate(0, -1, 1, 0, 0, 0)
             End If
 
             ' Rotations other than 0, 90, 180 and 270 only receive the two translations, with no
             ' turn.
             If appearance.Rotation <> 0 Then
                 ' translate x height
-                appearance.Canvas.Matrix(1, 0, 0, 1, 0, adjHeight)
+                appearance.Canvas.Translate(1, 0, 0, 1, 0, adjHeight)
             End If
 
             Dim size As SD.SizeF = New SD.SizeF(adjWidth, adjHeight)
@@ -1138,10 +1138,10 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                 Dim sigatureField As PDFSignatureField = DirectCast(Me, PDFSignatureField)
                 If Not sigatureField.Signature Is Nothing Then
                     ' set document because it is already cleared
-                    sigatureField.Signature.Document = Me._document
+                    sigatureField.Signature.ParentDocument = Me._document
                     sigatureField.Signature.SaveDependentObjects(pdfStream, objNum)
                     ' clear document
-                    sigatureField.Signature.Document = Nothing
+                    sigatureField.Signature.ParentDocument = Nothing
                 End If
             End If
 

@@ -39,6 +39,8 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             ' A fixed size of 10 keeps _sizeUpdated False.
             Me._font = New GARSALIX.Components.PDF4NET.Graphics.PDFFont(GARSALIX.Components.PDF4NET.Graphics.FontFace.Helvetica, 10)
             Me.appearance = New GARSALIX.Components.PDF4NET.Graphics.Shapes.PDFFormXObject()
+            ' The appearance is drawn in the space of its own XObject, origin at the bottom left.
+            Me.appearance.Canvas.FieldWidget = True
             _overrideExistingAppearance = True
             _sizeUpdated = False
         End Sub

@@ -119,7 +119,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         End Function
 
         Private Function GenerateSignatureText() As String
-            Dim dateStr As String = PdfCore.PdfUtils.ToHexString(_signature.ByteRange)
+            Dim dateStr As String = PdfCore.PdfUtils.FormatPdfDate(_signature.SigningDate)
             dateStr = dateStr.Substring(2)
 
             ' Inserting from the highest index down keeps the lower indices valid. For example,
@@ -263,9 +263,9 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             End If
 
             If Signature IsNot Nothing Then
-                Signature.Document = document
+                Signature.ParentDocument = document
                 Signature._SaveObjectInStream(output, offset)
-                Signature.Document = Nothing
+                Signature.ParentDocument = Nothing
             End If
 
             Dim sb As StringBuilder = New StringBuilder()
