@@ -611,7 +611,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 				objectBuilder.Append("]" & vbLf)
 
 				' /CO is written only if some field has a nonzero CalcOrderIndex. Those fields are
-				' ordered by page, then by that index.
+				' ordered by that index.
 				Dim arraySortedKids As ArrayList = GetSortedKids()
 				If arraySortedKids.Count > 0 Then
 					objectBuilder.Append("/CO [")
@@ -725,7 +725,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 		Private Function GetSortedKids() As ArrayList
 			Dim arrayOfKids As ArrayList = New ArrayList()
 			FindKids(arrayOfKids, m_fields.RootFields)
-			Dim comparer As WidgetComparer = New WidgetComparer()
+			Dim comparer As New PDF4NETComparers.FieldCalcOrderComparer()
 			arrayOfKids.Sort(comparer)
 			Return arrayOfKids
 		End Function

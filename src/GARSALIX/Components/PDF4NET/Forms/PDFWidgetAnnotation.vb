@@ -473,6 +473,8 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             ' Appearances take IDs first, then actions, then this annotation. The shared counter
             ' pdfObjectID advances through each, so reordering changes every number the writers
             ' reference.
+            ' The field draws its appearances first, so the fonts they use are numbered with them.
+            If field IsNot Nothing Then field.PrepareAppearancesForSave(saveSessionID)
             For i As Integer = 0 To appearances.Count - 1
                 Dim fieldApp As PDFFieldAppearance = TryCast(appearances(i), PDFFieldAppearance)
                 If fieldApp IsNot Nothing Then fieldApp.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
