@@ -1,0 +1,165 @@
+Imports System.Text.RegularExpressions
+Imports GARSALIX.Components.PDF4NET
+Imports GARSALIX.Components.PDF4NET.Forms
+
+''' <summary>
+''' Part F: form fields of a page, written with the document.
+''' </summary>
+Public Class PartFTests
+
+    ''' <summary>
+    ''' Saves a document of one A4 page carrying the fields Setup adds, and returns the bytes as
+    ''' Latin-1 text, one character a byte.
+    ''' </summary>
+    Private Shared Function SaveWithFields(ByVal Setup As Action(Of PDFDocument, PDFPage)) As String
+        Dim myDocument As New PDFDocument()
+        Dim myPage As New PDFPage()
+        myDocument.Pages.Add(myPage)
+        myPage.Size = PageSize.A4
+        Setup(myDocument, myPage)
+        Using myStream As New MemoryStream()
+            myDocument.SaveToStream(myStream)
+            myDocument.Dispose()
+            Return Text.Encoding.GetEncoding(28591).GetString(myStream.ToArray())
+        End Using
+    End Function
+
+    Private Shared Function GetObject(ByVal File As String, ByVal Number As Integer) As String
+        Dim myMatch As Match = Regex.Match(File, "(?m)^" & Number & " 0 obj.*?endobj", RegexOptions.Singleline)
+        Assert.True(myMatch.Success, "object " & Number & " is missing")
+        Return myMatch.Value
+    End Function
+
+    ''' <summary>
+    ''' The objects an array entry of an object refers to ("/Fields [4 0 R 9 0 R]").
+    ''' </summary>
+    Private Shared Function GetReferenced(ByVal File As String, ByVal Holder As String, ByVal Key As String) As List(Of String)
+        Dim myArray As Match = Regex.Match(Holder, Regex.Escape(Key) & " \[([^\]]*)\]")
+        Assert.True(myArray.Success, Key & " is missing")
+        Dim myResult As New List(Of String)
+        For Each myReference As Match In Regex.Matches(myArray.Groups(1).Value, "(\d+) 0 R")
+            myResult.Add(GetObject(File, Integer.Parse(myReference.Groups(1).Value)))
+        Next
+        Return myResult
+    End Function
+
+    Private Shared Function GetFormFields(ByVal File As String) As List(Of String)
+        Dim myForm As Match = Regex.Match(File, "/AcroForm (\d+) 0 R")
+        Assert.True(myForm.Success, "the catalog has no /AcroForm")
+        Return GetReferenced(File, GetObject(File, Integer.Parse(myForm.Groups(1).Value)), "/Fields")
+    End Function
+
+    Private Shared Function NewTextBox(ByVal Name As String, ByVal Value As String) As PDFTextBoxField
+        Dim myField As New PDFTextBoxField(Name)
+        myField.Appearance.Rectangle = New RectangleF(50, 100, 200, 20)
+        myField.Value = Value
+        Return myField
+    End Function
+
+    <Fact>
+    Public Sub PageKeepsATextFieldAndACheckBoxWithTheirValues()
+        Dim myFile As String = SaveWithFields(Sub(d, p)
+                                                  p.Fields.Add(NewTextBox("name", "Jane (Doe)"))
+                                                  Dim myCheck As New PDFCheckBoxField("agreed")
+                                                  myCheck.CheckedNormalAppearance.Rectangle = New RectangleF(50, 150, 15, 15)
+                                                  myCheck.Checked = True
+                                                  p.Fields.Add(myCheck)
+                                              End Sub)
+        Dim myFields As List(Of String) = GetFormFields(myFile)
+        Assert.Equal(2, myFields.Count)
+        Assert.Contains("/FT /Tx", myFields(0))
+        Assert.Contains("/T (name)", myFields(0))
+        Assert.Contains("/V (Jane \(Doe\))", myFields(0))
+        Assert.Contains("/FT /Btn", myFields(1))
+        Assert.Contains("/T (agreed)", myFields(1))
+        Assert.Contains("/V /Yes", myFields(1))
+        ' The widgets stand in the page's /Annots and point back at their fields.
+        Dim myPage As Match = Regex.Match(myFile, "(?m)^\d+ 0 obj\s*<<\s*/Type /Page\b.*?endobj", RegexOptions.Singleline)
+        Dim myWidgets As List(Of String) = GetReferenced(myFile, myPage.Value, "/Annots")
+        Assert.Equal(2, myWidgets.Count)
+        Assert.Contains("/Subtype /Widget", myWidgets(0))
+        Assert.Contains("/Rect [50 722 250 742]", myWidgets(0))
+        Assert.Contains("/AS /Yes", myWidgets(1))
+        Dim myTextNumber As String = Regex.Match(myFields(0), "^(\d+) 0 obj").Groups(1).Value
+        Assert.Contains("/Parent " & myTextNumber & " 0 R", myWidgets(0))
+        ' The text field's appearance draws its value.
+        Dim myAppearance As Match = Regex.Match(myWidgets(0), "/AP <</N (\d+) 0 R")
+        Assert.True(myAppearance.Success)
+        Assert.Contains("/Subtype /Form", GetObject(myFile, Integer.Parse(myAppearance.Groups(1).Value)))
+    End Sub
+
+    <Fact>
+    Public Sub AnUncheckedBoxIsOffAndShowsTheOffAppearance()
+        Dim myFile As String = SaveWithFields(Sub(d, p)
+                                                  Dim myCheck As New PDFCheckBoxField("agreed")
+                                                  myCheck.ExportValue = "Accepted"
+                                                  p.Fields.Add(myCheck)
+                                              End Sub)
+        Dim myField As String = GetFormFields(myFile)(0)
+        Assert.Contains("/V /Off", myField)
+        Dim myWidget As String = GetReferenced(myFile, myField, "/Kids")(0)
+        Assert.Contains("/AS /Off", myWidget)
+        Assert.Matches("/N <</Accepted \d+ 0 R /Off \d+ 0 R>>", myWidget)
+    End Sub
+
+    <Fact>
+    Public Sub ADottedNameMakesAGroupFieldWithTheLastPartAsKid()
+        Dim myFile As String = SaveWithFields(Sub(d, p) p.Fields.Add(NewTextBox("address.city", "Bern")))
+        Dim myGroup As String = GetFormFields(myFile)(0)
+        Assert.Contains("/T (address)", myGroup)
+        Dim myKid As String = GetReferenced(myFile, myGroup, "/Kids")(0)
+        Assert.Contains("/T (city)", myKid)
+        Assert.Contains("/V (Bern)", myKid)
+    End Sub
+
+    <Fact>
+    Public Sub TwoFieldsOfOneNameBecomeOneFieldWithTwoWidgets()
+        Dim myFile As String = SaveWithFields(Sub(d, p)
+                                                  p.Fields.Add(NewTextBox("total", "12"))
+                                                  p.Fields.Add(NewTextBox("total", "12"))
+                                              End Sub)
+        Dim myFields As List(Of String) = GetFormFields(myFile)
+        Assert.Equal(1, myFields.Count)
+        Assert.Equal(2, GetReferenced(myFile, myFields(0), "/Kids").Count)
+    End Sub
+
+    <Fact>
+    Public Sub FlagsAndMaxLenAreWrittenAndTheValueIsCut()
+        Dim myFile As String = SaveWithFields(Sub(d, p)
+                                                  Dim myField As PDFTextBoxField = NewTextBox("code", "")
+                                                  myField.MaxLen = 4
+                                                  myField.Multiline = True
+                                                  myField.Value = "abcdef"
+                                                  myField.ReadOnly = True
+                                                  p.Fields.Add(myField)
+                                              End Sub)
+        Dim myDictionary As String = GetFormFields(myFile)(0)
+        ' Read-only is 1 and multiline 4096.
+        Assert.Contains("/Ff 4097", myDictionary)
+        Assert.Contains("/MaxLen 4", myDictionary)
+        Assert.Contains("/V (abcd)", myDictionary)
+    End Sub
+
+    <Fact>
+    Public Sub AFieldCanOnlyBeAddedToTheFieldsOfAPage()
+        Dim myDocument As New PDFDocument()
+        Dim myError As PDFException = Assert.Throws(Of PDFException)(Sub() myDocument.Fields.Add(NewTextBox("name", "x")))
+        Assert.Contains("page.Fields.Add", myError.Message)
+    End Sub
+
+    <Fact>
+    Public Sub FdfDataFillsTheFieldsByTheirFullNames()
+        Dim myDocument As New PDFDocument()
+        Dim myPage As New PDFPage()
+        myDocument.Pages.Add(myPage)
+        myPage.Fields.Add(NewTextBox("person.name", ""))
+        Dim myFdf As String = "%FDF-1.2" & vbLf &
+            "1 0 obj" & vbLf & "<< /FDF << /Fields [ << /T (person) /Kids [ << /T (name) /V (Jane) >> ] >> ] >> >>" & vbLf & "endobj" & vbLf &
+            "trailer" & vbLf & "<< /Root 1 0 R >>" & vbLf & "%%EOF" & vbLf
+        Using myStream As New MemoryStream(Text.Encoding.ASCII.GetBytes(myFdf))
+            myDocument.Form.ImportData(FDFFile.FromStream(myStream))
+        End Using
+        Assert.Equal("Jane", myDocument.Fields("person.name").Value)
+    End Sub
+
+End Class
