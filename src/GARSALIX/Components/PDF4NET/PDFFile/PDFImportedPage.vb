@@ -1275,7 +1275,7 @@ Public Class PDFImportedPage
           Dim fieldFactory As New PDFFieldFactory(Me)
           Dim newField As PDFField = fieldFactory.CreateField(impWidgetAnnot)
           If Not newField Is Nothing Then
-            newField.ObjectTabOrder = tabOrderIndex
+            newField.CreationOrderIndex = tabOrderIndex
             tabOrderIndex -= 100
             Me.Fields.Add(newField)
             ' Converted widgets leave the raw list, so the raw loop that fills /Annots does not
