@@ -99,7 +99,10 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
                     Dim source As PDFFile = PDFFile.FromFile(inputFile)
                     files.Add(source)
                     For i As Integer = 0 To source.PagesCount - 1
-                        document.Pages.Add(source.ExtractPage(i))
+                        Dim page As PDFImportedPage = source.ExtractPage(i)
+                        document.Pages.Add(page)
+                        ' Widgets of form fields become fields of the new document.
+                        page.InitializeTabOrderObjects()
                     Next
                 Next
                 document.SaveToFile(outputFile)
