@@ -393,7 +393,14 @@ Namespace pdf4net_symbol00005
             Dim start As Long = pdfStream.Position
             WriteObjectToStream(pdfStream, sb)
             doc.RegisterObjectLength(objectID, pdfStream.Position - start)
-            If m_fontFile IsNot Nothing Then m_fontFile.SaveObject(doc, pdfStream)
+            If m_fontFile IsNot Nothing Then
+                ' A two-byte TrueType font embeds only the glyphs its texts use.
+                If m_font IsNot Nothing AndAlso m_font.IsUnicode AndAlso m_differentGlyphs.Count > 0 Then
+                    Dim subset As Byte() = m_font.GetSubsetData()
+                    If subset IsNot Nothing Then m_fontFile.Data = subset
+                End If
+                m_fontFile.SaveObject(doc, pdfStream)
+            End If
         End Sub
 #End Region
 

@@ -61,8 +61,8 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
 			' fontResource, and only then can the metrics be read from the dictionary.
 			Dim fontFile As PDFFileBuffer = ReadFontData()
 			Me.SetFontResource(fontFile, embed)
-			Dim fDict As FontDictionary = Me.GetFontDictionary()
-			Me.fontMetrics = New PDFFontMetrics(fDict.FirstChar, fDict.LastChar, fDict.PFirstChar, fDict.PLastChar, fDict.BBox.URY, fDict.BBox.LLY, fDict.Ascent, fDict.Descent, fDict.Leading, fDict.ItalicAngle, fDict.MaxWidth)
+			Dim fDict As pdf4net_symbol00004.pdf4net_symbol000021 = Me.FontDefinition
+			Me.fontMetrics = CreateMetrics(fDict.FontDescriptor)
 
 	   End Sub
 
@@ -82,8 +82,8 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
 			Me.drawingFont = Nothing
 			Dim fontFile As PDFFileBuffer = ReadFontData()
 			Me.SetFontResource(fontFile, embed)
-			Dim fDict As FontDictionary = Me.GetFontDictionary()
-			Me.fontMetrics = New PDFFontMetrics(fDict.FirstChar, fDict.LastChar, fDict.PFirstChar, fDict.PLastChar, fDict.BBox.URY, fDict.BBox.LLY, fDict.Ascent, fDict.Descent, fDict.Leading, fDict.ItalicAngle, fDict.MaxWidth)
+			Dim fDict As pdf4net_symbol00004.pdf4net_symbol000021 = Me.FontDefinition
+			Me.fontMetrics = CreateMetrics(fDict.FontDescriptor)
 		End Sub
 
 
@@ -114,8 +114,8 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
 				Me.Underline = True
 			End If
 
-			Dim fDict As FontDictionary = Me.GetFontDictionary()
-			Me.fontMetrics = New PDFFontMetrics(fDict.FirstChar, fDict.LastChar, fDict.PFirstChar, fDict.PLastChar, fDict.BBox.URY, fDict.BBox.LLY, fDict.Ascent, fDict.Descent, fDict.Leading, fDict.ItalicAngle, fDict.MaxWidth)
+			Dim fDict As pdf4net_symbol00004.pdf4net_symbol000021 = Me.FontDefinition
+			Me.fontMetrics = CreateMetrics(fDict.FontDescriptor)
 		End Sub
 
       ''' <summary>
@@ -132,7 +132,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
 			MyBase.Underline = font.Underline
 			MyBase.Strikethrough = font.Strikethrough
 			MyBase.Overline = font.Overline
-			Me.fontResource = font.GetFontDictionary()
+			Me.definition = font.FontDefinition
 
 			Me.dynWidth = font.dynWidth
 			Me.maxCharHeight = font.GetMaxCharHeight
@@ -140,8 +140,8 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
 			Me.cmaps = font.FontMap
 			Me.unicode = font.IsUnicode
 			Me.IsSubset = font.IsSubset
-			Dim fDict As FontDictionary = Me.GetFontDictionary()
-			Me.fontMetrics = New PDFFontMetrics(fDict.FirstChar, fDict.LastChar, fDict.PFirstChar, fDict.PLastChar, fDict.BBox.URY, fDict.BBox.LLY, fDict.Ascent, fDict.Descent, fDict.Leading, fDict.ItalicAngle, fDict.MaxWidth)
+			Dim fDict As pdf4net_symbol00004.pdf4net_symbol000021 = Me.FontDefinition
+			Me.fontMetrics = CreateMetrics(fDict.FontDescriptor)
 		End Sub
 
 		''' <summary>
@@ -185,8 +185,8 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
 			Next i
 
 			Dim f As New FontDescriptor(fontName, flags, fontBBox, italicAngle, ascent, descent, leading, capHeight, xHeight, stemV, stemH, averageWidth, maxWidth, missingWidth)
-			Me.fontResource = New FontDictionary("TrueType", fontName, CByte(firstChar), &HFF, fontWidths, fontEncoding, f)
-			Me.fontMetrics = New PDFFontMetrics(f.FirstChar, f.LastChar, f.PFirstChar, f.PLastChar, f.BBox.URY, f.BBox.LLY, f.Ascent, f.Descent, f.Leading, f.ItalicAngle, f.MaxWidth)
+			Me.definition = New pdf4net_symbol00004.pdf4net_symbol000021("TrueType", fontName, CByte(firstChar), &HFF, fontWidths, fontEncoding, f)
+			Me.fontMetrics = CreateMetrics(f)
 
 		End Sub
 
@@ -215,7 +215,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
 			' Full box height. For URY 891 and LLY -216 this is 1107.
 			Me.maxCharHeight = (fontFile.DefaultBBox.URY - fontFile.DefaultBBox.LLY)
 			Me.maxDescent = fontFile.DefaultBBox.URY
-			defFontName = Me.MakeAcceptableStreamString(defFontName)
+			defFontName = Me.EscapeName(defFontName)
 
 			' The space width at code 32 serves as both average and missing width, so the width
 			' array needs at least 33 entries.
@@ -225,7 +225,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
 			If embed Then
 				' Type 3 for Type1 programs, otherwise 2.
 				f.FontFileType = (If(Me.isType1, 3, 2))
-				f.SetFontFileData(Me.TrueTypeFontFilePath)
+				f.SetFontFileData(Me.cmaps.GetEmbeddingData())
 			End If
 
 			If Me.unicode = False Then
@@ -246,11 +246,11 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
 				Dim str As String = (If(Me.isType1, "Type1", "TrueType"))
 				' WinAnsiEncoding is named only when the font does not carry its own encoding.
 				Dim enc As String = (If(fontFile.EncodingEmbedded, "", "WinAnsiEncoding"))
-				Me.fontResource = New FontDictionary(str, defFontName, CByte(32), &HFF, sb.ToString(), enc, f)
+				Me.definition = New pdf4net_symbol00004.pdf4net_symbol000021(str, defFontName, CByte(32), &HFF, sb.ToString(), enc, f)
 				Return
 			End If
 			' Two-byte mode uses a Type0 font with Identity-H and no width array here.
-			Me.fontResource = New FontDictionary("Type0", defFontName, CByte(0), &H0, "", "Identity-H", f)
+			Me.definition = New pdf4net_symbol00004.pdf4net_symbol000021("Type0", defFontName, CByte(0), &H0, "", "Identity-H", f)
 		End Sub
 
 		Friend Function ReadFontData() As PDFFileBuffer
@@ -265,6 +265,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
 				Return f
 			Else
 				cmaps = New TrueTypeMap(drawingFont)
+				TrueTypeFontFilePath = cmaps.FileName
 				Dim f As PDFFileBuffer = cmaps.Read
 				Return f
 			End If
@@ -291,9 +292,9 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
 			End Get
 			Set(ByVal Value As Boolean)
 				subset = Value
-				If Me.fontResource IsNot Nothing AndAlso Me.fontResource.Descriptor IsNot Nothing Then
-					If Me.fontResource.Descriptor.FontFile IsNot Nothing Then
-						Me.fontResource.Descriptor.FontFile.SetSubset(subset)
+				If Me.definition IsNot Nothing AndAlso Me.definition.FontDescriptor IsNot Nothing Then
+					If Me.definition.FontDescriptor.FontFile IsNot Nothing Then
+						Me.definition.FontDescriptor.FontFile.SetSubset(subset)
 					End If
 				End If
 			End Set
@@ -355,7 +356,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
 				' Requires fontResource. Anything after the first comma is dropped and the current
 				' styles are appended, whatever value is set. With bold and italic on, "Arial"
 				' becomes "Arial,BoldItalic". Clearing bold on "Arial,Bold" gives "Arial".
-				Dim navn As String = Me.fontResource.BaseFont
+				Dim navn As String = Me.definition.BaseFont
 				Dim pos As Int32 = navn.IndexOf(",")
 				Dim val As String
 				If pos = -1 Then
@@ -370,8 +371,8 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
 				ElseIf MyBase.Italic Then
 					navn = val + ",Italic"
 				End If
-				Me.fontResource.BaseFont = navn
-				Me.fontResource.Descriptor.FontName = navn
+				Me.definition.BaseFont = navn
+				Me.definition.FontDescriptor.FontName = navn
 			End Set
 		End Property
 
@@ -381,7 +382,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
 			End Get
 			Set(ByVal value As Boolean)
 				MyBase.Italic = value
-				Dim navn As String = Me.fontResource.BaseFont
+				Dim navn As String = Me.definition.BaseFont
 				Dim pos As Int32 = navn.IndexOf(",")
 				Dim val As String
 				If pos = -1 Then
@@ -397,8 +398,8 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
 					navn = val + ",Bold"
 				End If
 
-				Me.fontResource.BaseFont = navn
-				Me.fontResource.Descriptor.FontName = navn
+				Me.definition.BaseFont = navn
+				Me.definition.FontDescriptor.FontName = navn
 			End Set
 		End Property
 
@@ -460,7 +461,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
 		End Property
 
 		Friend Sub WriteFontStream(ByVal name As String, ByVal embed As Boolean)
-			Me.fontResource.Descriptor.SetFontFileStreamName(name, embed)
+			Me.definition.FontDescriptor.SetFontFileStreamName(name, embed)
 		End Sub
 
 		Friend Function GetGlyphList(ByVal tab As Hashtable) As Hashtable

@@ -349,7 +349,7 @@ Public Class PDFHTMLTextBox
             End If
             ' Glyph widths are in thousandths of the font size: width 500 at size 12 gives 6
             ' units.
-            Dim currentWidth As Single = (usedFont.GetWidth(AscW(textToFit(iteratorNo))) * usedFont.Size) / 1000.0F
+            Dim currentWidth As Single = (usedFont.GetCJKCharWidth(AscW(textToFit(iteratorNo))) * usedFont.Size) / 1000.0F
 
             If foundLength + currentWidth > availableWidth Then
                 Exit While
@@ -396,7 +396,7 @@ Public Class PDFHTMLTextBox
     ''' Returns array of HTMLLine classes representing the formated lines.
     ''' </summary>
     ''' <returns>Array of lines representing HTMLLine classes</returns>
-    Friend Overrides Function GetAllLines(ByRef linesNo As Integer) As ArrayList
+    Friend Function GetAllLines(ByRef linesNo As Integer) As ArrayList
 
         ' Lays out the text from StartDisplayFrom onward, with the tags still open at that point
         ' put back in front. Each part's TagText is consumed in place, and iteratorNo advances
@@ -418,7 +418,7 @@ Public Class PDFHTMLTextBox
         ' The first line is narrowed by FirstLineIndent. Continuation lines get the full width.
         Dim availableWidth As Single = If(ownerCanvas Is Nothing, Width - textFormatOptions.FirstLineIndent, ownerCanvas.LogicalUnit.ToPDFUnitX(Width - textFormatOptions.FirstLineIndent))
 
-        Dim totalLineLength As Single = textToFormat.Length * (Font.GetFontFile().GetFontMetrics().GetAverageWidth() / 1000.0F) * Font.Size
+        Dim totalLineLength As Single = textToFormat.Length * (Font.Metrics.AverageWidth / 1000.0F) * Font.Size
 
         Dim brRegex As Regex = New Regex("<br/>", RegexOptions.None)
         Dim newLineNum As MatchCollection = brRegex.Matches(textToFormat)
@@ -565,8 +565,8 @@ Public Class PDFHTMLTextBox
         Dim sb As StringBuilder = New StringBuilder(1024)
         Dim clipBox As String
         If textFormatOptions.ClipText = GARSALIX.Components.PDF4NET.Graphics.Shapes.ClipText.ClipGlyphs Then
-            clipPen = New PDFPen(ownerCanvas.GetUnits())
-            clipBrush = New PDFBrush(ownerCanvas.GetUnits())
+            clipPen = New PDFPen(ownerCanvas.DefaultPen)
+            clipBrush = New PDFBrush(ownerCanvas.DefaultBrush)
             clipBox = GetClipBox(spaceInc)
             sb.Append(clipBox)
         End If
@@ -686,8 +686,8 @@ Public Class PDFHTMLTextBox
                     CJK = ttfCast.IsUnicode()
 
                     If CJK Then
-                        TextToDraw = ttfCast.TransformString(TextToDraw)
-                        spaceToDraw = ttfCast.TransformString(spaceToDraw)
+                        TextToDraw = ttfCast.EncodeString(TextToDraw)
+                        spaceToDraw = ttfCast.EncodeString(spaceToDraw)
                     End If
                 End If
                 TextToDraw = encodeStringUnicode(TextToDraw, CJK, False)
@@ -755,12 +755,12 @@ Public Class PDFHTMLTextBox
                     index = -tag.Font.Size / 4.0F
                 End If
                 Dim renderingMode As String = getTextRenderingMode()
-                writeAttributesToStream(st)
+                WriteGraphicsStateToStream(st)
 
                 If TextToDraw IsNot Nothing AndAlso TextToDraw.Length > 0 Then
                     ' Tw is left out for two-byte fonts, since their spacing is already in the TJ
                     ' array.
-                    sb.AppendFormat(CultureInfo.InvariantCulture, "q BT" & vbLf & "{0}" & vbLf & "{1}" & vbLf & "/{2} {3} Tf" & vbLf, renderingMode, If(CJK, "", spaceString), tag.Font.GetFontFile().GetResourceName(), tag.Font.Size)
+                    sb.AppendFormat(CultureInfo.InvariantCulture, "q BT" & vbLf & "{0}" & vbLf & "{1}" & vbLf & "/{2} {3} Tf" & vbLf, renderingMode, If(CJK, "", spaceString), tag.Font.GetResource().GetName(), tag.Font.Size)
                     'Calculate transformed point
                     x = ownerCanvas.LogicalUnit.ToPDFUnitX(Left) + ownerCanvas.CurrentXAxisDirection * s - ownerCanvas.CurrentXAxisDirection * (xst * cos - yst * sin)
                     ' s and s2 run along the rotated baseline, and xst and yst are rotated by the
@@ -801,7 +801,7 @@ Public Class PDFHTMLTextBox
                             tag.WebLink,
                             x,
                             y - tag.Font.Size,
-                            tag.Font,
+                            txtWidth,
                             tag.Font.Size,
                             Nothing)
                 End If
@@ -809,8 +809,8 @@ Public Class PDFHTMLTextBox
                 If tag.Font.Underline OrElse tag.Font.Strikethrough OrElse tag.Font.Overline Then
                     ' Decoration lines use a 0.5 pen in the font colour, and the part's own pen is
                     ' put back afterwards.
-                    Pen = New PDFPen(tag.Font.Color, 0.5F)
-                    writeAttributesToStream(st)
+                    Pen = New PDFPen(If(tag.Brush IsNot Nothing, tag.Brush.Color, tag.Pen.Color), 0.5F)
+                    WriteGraphicsStateToStream(st)
                     Dim symbol As StringBuilder = New StringBuilder(64)
                     If tag.Font.Underline Then
                         ' Underline 
@@ -851,10 +851,10 @@ Public Class PDFHTMLTextBox
         End While
         If textFormatOptions.ClipText = GARSALIX.Components.PDF4NET.Graphics.Shapes.ClipText.ClipGlyphs Then
             writeStringToStream(st, "Q" & vbCr)
-            ownerCanvas.SetPen(clipPen)
-            ownerCanvas.SetBrush(clipBrush)
-            ownerCanvas.SetOutlineColor("")
-            ownerCanvas.SetFillColor("")
+            ownerCanvas.DefaultPen = clipPen
+            ownerCanvas.DefaultBrush = clipBrush
+            ownerCanvas.StrokeColorspaceName = ""
+            ownerCanvas.FillColorspaceName = ""
         End If
         'Reset white spacing
         If (Align And TextAlign.Justify) = TextAlign.Justify Then

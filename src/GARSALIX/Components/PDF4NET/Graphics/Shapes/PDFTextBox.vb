@@ -513,7 +513,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 				End If
 				' Glyph widths are in thousandths of an em. A width of 500 at size 12 gives 6
 				' units.
-				Dim currentCharWidth As Single = usedFont.GetCharWidth(AscW(textToFit(fittedStringLength))) * usedFont.Size / 1000.0F
+				Dim currentCharWidth As Single = usedFont.GetCJKCharWidth(AscW(textToFit(fittedStringLength))) * usedFont.Size / 1000.0F
 				If currentStringWidth + currentCharWidth > availableWidth Then
 					' We know that this character will not fit, so stop looking.
 					Exit While
@@ -669,8 +669,8 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 			' Copies of the canvas pen and brush are taken before clipping and put back after the
 			' matching Q.
 			If formatOptions.ClipText = Shapes.ClipText.ClipGlyphs Then
-				borderPen = New PDFPen(ownerCanvas.Pen)
-				fillBrush = New PDFBrush(ownerCanvas.Brush)
+				borderPen = New PDFPen(ownerCanvas.DefaultPen)
+				fillBrush = New PDFBrush(ownerCanvas.DefaultBrush)
 
 				' The "q" written by GetClipBox is closed by the "Q" written after the decoration
 				' pass.
@@ -1012,10 +1012,10 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 				writeStringToStream(stream, "Q" & vbCr)
 
 				' Return original pen and brush back.
-				ownerCanvas.Pen = borderPen
-				ownerCanvas.Brush = fillBrush
-				ownerCanvas.PreviousTextString = ""
-				ownerCanvas.PreviousWordSpaceString = ""
+				ownerCanvas.DefaultPen = borderPen
+				ownerCanvas.DefaultBrush = fillBrush
+				ownerCanvas.StrokeColorspaceName = ""
+				ownerCanvas.FillColorspaceName = ""
 			End If
 			If (Align And TextAlign.Justify) = TextAlign.Justify AndAlso Not isCJK Then
 				' Tw stays in the text state until reset, so this clears the word spacing set for
