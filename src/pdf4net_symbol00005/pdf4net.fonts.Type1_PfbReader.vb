@@ -69,15 +69,10 @@ Namespace pdf4net_symbol00005
 
 				fs.Close()
 
-				' unpacking and converting binary to ascii
-				Dim outm As New MemoryStream()
-				Dim os As New Global.pdf4net_symbol00001.pdf4net_symbol00008(outm, New Global.pdf4net_symbol00009.pdf4net_symbol00001(1))
-				os.Write(stream.ToArray(), 0, CInt(stream.Length))
-				os.Flush()
-				os.pdf4net_symbol00001()
-
-				' return result
-				Return outm
+				' The segments are returned as they are: a PDF Type 1 font program keeps its
+				' encrypted portion binary (its length is lengths(1)).
+				stream.Position = 0
+				Return stream
 			Catch exc As Exception
 				' Callers see a plain Exception carrying only the message of the original error.
 				Throw New Exception(exc.Message)

@@ -126,38 +126,38 @@ Namespace pdf4net_symbol00007
 					Exit Do
 				End If
 
-				Dim m As New Global.pdf4net_symbol00010.pdf4net_symbol00004()
+				Dim m As New Global.pdf4net_symbol00010.CharMetric()
 
 				Dim ff As New Global.pdf4net_symbol000021.pdf4net_symbol00008(line, ";"c)
 				Dim tag1 As New Global.pdf4net_symbol000021.pdf4net_symbol00008(ff.pdf4net_symbol00001())
 				tag1.pdf4net_symbol00001()
-				m.pdf4net_symbol00001 = Integer.Parse(tag1.pdf4net_symbol00001())
+				m.Code = Integer.Parse(tag1.pdf4net_symbol00001())
 
 				tag1 = New Global.pdf4net_symbol000021.pdf4net_symbol00008(ff.pdf4net_symbol00001())
 				tag1.pdf4net_symbol00001()
-				m.xe = Single.Parse(tag1.pdf4net_symbol00001())
+				m.Width = Single.Parse(tag1.pdf4net_symbol00001())
 
 				tag1 = New Global.pdf4net_symbol000021.pdf4net_symbol00008(ff.pdf4net_symbol00001())
 				tag1.pdf4net_symbol00001()
-				m.xf = tag1.pdf4net_symbol00001()
+				m.Name = tag1.pdf4net_symbol00001()
 
 				' Entries with code -1 are still added to CharMetrics. They are left out of the
 				' code range, the space width and the max advance.
-				If m.pdf4net_symbol00001 <> -1 Then
-					If m.pdf4net_symbol00001 = 32 Then
-						w = m.xe
+				If m.Code <> -1 Then
+					If m.Code = 32 Then
+						w = m.Width
 					End If
 
-					If m.pdf4net_symbol00001 < minCode Then
-						minCode = m.pdf4net_symbol00001
+					If m.Code < minCode Then
+						minCode = m.Code
 					End If
 
-					If m.pdf4net_symbol00001 > maxCode Then
-						maxCode = m.pdf4net_symbol00001
+					If m.Code > maxCode Then
+						maxCode = m.Code
 					End If
 
-					If m.xe > maxW Then
-						maxW = m.xe
+					If m.Width > maxW Then
+						maxW = m.Width
 					End If
 				End If
 

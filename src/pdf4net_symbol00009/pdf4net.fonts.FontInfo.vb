@@ -418,9 +418,9 @@ Namespace pdf4net_symbol00009
 			' This is a linear search, and with duplicate codes the first entry wins. An unknown
 			' code returns MaxAdvance, which is 0 unless the reader set it.
 			For i As Integer = 0 To Me.CharMetrics.Count - 1
-				Dim m As Global.pdf4net_symbol00010.pdf4net_symbol00004 = DirectCast(Me.CharMetrics(i), Global.pdf4net_symbol00010.pdf4net_symbol00004)
-				If m.pdf4net_symbol00001 = code Then
-					Return m.xe
+				Dim m As Global.pdf4net_symbol00010.CharMetric = DirectCast(Me.CharMetrics(i), Global.pdf4net_symbol00010.CharMetric)
+				If m.Code = code Then
+					Return m.Width
 				End If
 			Next
 

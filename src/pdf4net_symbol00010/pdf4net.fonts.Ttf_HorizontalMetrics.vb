@@ -31,7 +31,7 @@ Namespace pdf4net_symbol00010
 			Dim header As Global.pdf4net_symbol00008.Pfm_Header = ReadHeader(reader)
 
 			' read data
-			Dim extMetrics As Global.pdf4net_symbol000021.pdf4net_symbol00006 = ReadExtMetrics(reader, CLng(header.ExtMetricsOffset))
+			Dim extMetrics As Global.pdf4net_symbol00010.PfmExtendedMetrics = ReadExtMetrics(reader, CLng(header.ExtMetricsOffset))
 			Dim fontName As String = ReadFontName(reader, CLng(header.DriverInfo))
 			' An empty name falls back to the file name without directory or extension:
 			' "C:\fonts\Foo.pfm" gives "Foo".
@@ -55,19 +55,19 @@ Namespace pdf4net_symbol00010
 			fi.IsFixedPitch = (header.PitchAndFamily And 1) = 1 OrElse header.AvgWidth = header.MaxWidth
 
 			fi.Ascender = CSng(header.Ascent)
-			fi.CapHeight = CSng(extMetrics.pdf4net_symbol00002)
+			fi.CapHeight = CSng(extMetrics.CapHeight)
 
-			fi.Descender = CSng(extMetrics.pdf4net_symbol00005)
+			fi.Descender = CSng(extMetrics.LowerCaseDescent)
 			' The bounding box is derived, not read. Example: MaxWidth 1000, Ascent 900 and a
 			' field value of 210 give LLX -100 (-20 if fixed pitch), LLY -215, URX 1010, URY 905.
 			fi.FontBBox.LLX = If(fi.IsFixedPitch, -20, -100)
-			fi.FontBBox.LLY = -(extMetrics.pdf4net_symbol00005 + 5)
+			fi.FontBBox.LLY = -(extMetrics.LowerCaseDescent + 5)
 			fi.FontBBox.URX = header.MaxWidth + 10
 			fi.FontBBox.URY = header.Ascent + 5
 			' A stored 120 becomes 12.0.
-			fi.ItalicAngle = extMetrics.za / 10.0F
+			fi.ItalicAngle = extMetrics.Slant / 10.0F
 			fi.StdVW = 80.0F
-			fi.XHeight = CSng(extMetrics.pdf4net_symbol00003)
+			fi.XHeight = CSng(extMetrics.XHeight)
 			fi.FirstChar = CInt(header.FirstChar)
 			fi.LastChar = CInt(header.LastChar)
 
@@ -76,12 +76,12 @@ Namespace pdf4net_symbol00010
 			' indexed from 0. SpaceWidth stays 0 when code 32 is outside the range, and MaxAdvance
 			' is never set here.
 			For charCode As Integer = header.FirstChar To header.LastChar
-				Dim m As New Global.pdf4net_symbol00010.pdf4net_symbol00004()
-				m.pdf4net_symbol00001 = charCode
-				m.xe = widths(charCode - header.FirstChar)
+				Dim m As New Global.pdf4net_symbol00010.CharMetric()
+				m.Code = charCode
+				m.Width = widths(charCode - header.FirstChar)
 				fi.CharMetrics.Add(m)
 				If charCode = &H20 Then
-					w = m.xe
+					w = m.Width
 				End If
 			Next
 			fi.SpaceWidth = w
@@ -133,22 +133,22 @@ Namespace pdf4net_symbol00010
 			Return h
 		End Function
 
-		Private Function ReadExtMetrics(reader As BinaryReader, offset As Long) As Global.pdf4net_symbol000021.pdf4net_symbol00006
+		Private Function ReadExtMetrics(reader As BinaryReader, offset As Long) As Global.pdf4net_symbol00010.PfmExtendedMetrics
 			reader.BaseStream.Seek(offset, SeekOrigin.Begin)
-			Dim h As New Global.pdf4net_symbol000021.pdf4net_symbol00006()
-			h.pdf4net_symbol00001 = reader.ReadUInt16()
-			h.yz = reader.ReadBytes(12)
-			h.pdf4net_symbol00002 = reader.ReadUInt16()
-			h.pdf4net_symbol00003 = reader.ReadUInt16()
-			h.pdf4net_symbol00004 = reader.ReadUInt16()
-			h.pdf4net_symbol00005 = reader.ReadUInt16()
-			h.za = reader.ReadInt16()
-			h.zb = reader.ReadInt16()
-			h.zc = reader.ReadInt16()
-			h.zd = reader.ReadInt16()
-			h.ze = reader.ReadInt16()
-			h.zf = reader.ReadInt16()
-			h.pdf4net_symbol00007 = reader.ReadInt16()
+			Dim h As New Global.pdf4net_symbol00010.PfmExtendedMetrics()
+			h.Size = reader.ReadUInt16()
+			h.ScaleData = reader.ReadBytes(12)
+			h.CapHeight = reader.ReadUInt16()
+			h.XHeight = reader.ReadUInt16()
+			h.LowerCaseAscent = reader.ReadUInt16()
+			h.LowerCaseDescent = reader.ReadUInt16()
+			h.Slant = reader.ReadInt16()
+			h.SuperScript = reader.ReadInt16()
+			h.SubScript = reader.ReadInt16()
+			h.SuperScriptSize = reader.ReadInt16()
+			h.SubScriptSize = reader.ReadInt16()
+			h.UnderlineOffset = reader.ReadInt16()
+			h.UnderlineWidth = reader.ReadInt16()
 			Return h
 		End Function
 

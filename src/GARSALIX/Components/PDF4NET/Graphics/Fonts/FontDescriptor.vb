@@ -324,6 +324,14 @@ Namespace pdf4net_symbol00005
         ''' <summary>
         ''' The glyphs used, glyph id to character code, for the ToUnicode map.
         ''' </summary>
+        ''' <summary>
+        ''' The lengths of the clear-text, encrypted and trailing parts of a Type 1 font program
+        ''' (/Length1, /Length2, /Length3 of its stream).
+        ''' </summary>
+        Friend Sub SetSegmentLengths(ByVal lengths As Integer())
+            If m_fontFile IsNot Nothing Then m_fontFile.SegmentLengths = lengths
+        End Sub
+
         Friend Function GetGlypsToChars() As Hashtable
             Return m_differentGlyphs
         End Function
@@ -433,6 +441,19 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
         Private m_type As Integer
         Private m_subset As Boolean
         Private m_saveFullFont As Boolean = True
+        Private m_segmentLengths As Integer()
+
+        ''' <summary>
+        ''' The lengths of the three parts of a Type 1 program; Nothing for other programs.
+        ''' </summary>
+        Friend Property SegmentLengths() As Integer()
+            Get
+                Return m_segmentLengths
+            End Get
+            Set(ByVal value As Integer())
+                m_segmentLengths = value
+            End Set
+        End Property
 
         Friend Sub New(ByVal data As Byte(), ByVal type As Integer)
             m_data = data
@@ -486,6 +507,10 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
             Dim extra As String = ""
             If m_type = 2 AndAlso m_data IsNot Nothing Then extra = "/Length1 " & m_data.Length.ToString(CultureInfo.InvariantCulture) & vbLf
             If m_type = 3 Then extra = "/Subtype /Type1C" & vbLf
+            If m_type = 1 AndAlso m_segmentLengths IsNot Nothing AndAlso m_segmentLengths.Length >= 3 AndAlso m_data IsNot Nothing Then
+                Dim length3 As Integer = Math.Max(0, m_data.Length - m_segmentLengths(0) - m_segmentLengths(1))
+                extra = String.Format(CultureInfo.InvariantCulture, "/Length1 {0}" & vbLf & "/Length2 {1}" & vbLf & "/Length3 {2}" & vbLf, m_segmentLengths(0), m_segmentLengths(1), length3)
+            End If
             Dim start As Long = pdfStream.Position
             WriteObjectToStream(pdfStream, String.Format(CultureInfo.InvariantCulture, "{0} 0 obj" & vbLf & "<<" & vbLf & "/Length {1}" & vbLf & "{2}{3}>>" & vbLf & "stream" & vbLf, objectID, bytes.Length, filter, extra))
             pdfStream.Write(bytes, 0, bytes.Length)

@@ -26,16 +26,16 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
             mMetricsFile = metricsFile
             mFontDataFile = fontDataFile
 
-            Dim metrics As pdf4net_symbol00009.pdf4net_symbol00004
-            Dim pfmReader As pdf4net_symbol00010.pdf4net_symbol00001
+            Dim metrics As Global.pdf4net_symbol00009.FontInfo
+            Dim pfmReader As Global.pdf4net_symbol00010.Pfm_FontReader
 
             ' The metrics reader is chosen by file extension, ignoring case. Any extension other
             ' than .afm or .pfm throws after only size and the two paths are stored.
             If metricsFile.ToLower().EndsWith(".afm") Then
-                metrics = pdf4net_symbol00007.pdf4net_symbol00006.pdf4net_symbol00001(metricsFile)
+                metrics = Global.pdf4net_symbol00007.Afm_FontReader.Read(metricsFile)
             ElseIf metricsFile.ToLower().EndsWith(".pfm") Then
-                pfmReader = New pdf4net_symbol00010.pdf4net_symbol00001(metricsFile)
-                metrics = pfmReader.zh()
+                pfmReader = New Global.pdf4net_symbol00010.Pfm_FontReader(metricsFile)
+                metrics = pfmReader.Read()
             Else
                 Throw New Exception("File """ & metricsFile & """ is not valid Type1 metrics file.")
             End If
@@ -43,18 +43,18 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
             ' The bounding box uses the invariant culture with up to four decimals. The separator
             ' is therefore always '.', as PDF requires. For example, -166.25 stays -166.25 and
             ' 1000 prints as 1000.
-            Dim bbox As String = "[" & metrics.pdf4net_symbol00001().LLX.ToString("0.####", NumberFormatInfo.InvariantInfo) & " " & metrics.pdf4net_symbol00001().LLY.ToString("0.####", NumberFormatInfo.InvariantInfo) & " " & metrics.pdf4net_symbol00001().URX.ToString("0.####", NumberFormatInfo.InvariantInfo) & " " & metrics.pdf4net_symbol00001().URY.ToString("0.####", NumberFormatInfo.InvariantInfo) & "]"
+            Dim bbox As String = "[" & metrics.FontBBox.LLX.ToString("0.####", NumberFormatInfo.InvariantInfo) & " " & metrics.FontBBox.LLY.ToString("0.####", NumberFormatInfo.InvariantInfo) & " " & metrics.FontBBox.URX.ToString("0.####", NumberFormatInfo.InvariantInfo) & " " & metrics.FontBBox.URY.ToString("0.####", NumberFormatInfo.InvariantInfo) & "]"
 
-            Dim fontName As String = dws(metrics.pdf4net_symbol00001())
+            Dim fontName As String = Me.EscapeName(metrics.FontName)
             ' creates a FontDescriptor for metrics info
 
-            Dim desc As New Global.pdf4net_symbol00005.pdf4net_symbol000041(fontName, metrics.pdf4net_symbol00001(), bbox, metrics.pdf4net_symbol00001(), metrics.pdf4net_symbol00006(), metrics.pdf4net_symbol00007(), 0.0F, metrics.yc(), metrics.pdf4net_symbol00005(), metrics.pdf4net_symbol00009(), metrics.pdf4net_symbol00008(), metrics.pdf4net_symbol00010(), metrics.pdf4net_symbol000011(), metrics.pdf4net_symbol00010())
+            Dim desc As New Global.pdf4net_symbol00005.pdf4net_symbol000041(fontName, metrics.Flags, bbox, metrics.ItalicAngle, metrics.Ascender, metrics.Descender, 0.0F, metrics.CapHeight, metrics.XHeight, metrics.StdVW, metrics.StdHW, metrics.SpaceWidth, metrics.MaxAdvance, metrics.SpaceWidth)
             ' fontDataFile is read only when embed is True.
             If embed Then
                 ' FontFile for Type 1 fonts
-                desc.pdf4net_symbol00001(1)
-                desc.pdf4net_symbol00001(Global.pdf4net_symbol00005.pdf4net_symbol000051.pdf4net_symbol00001(fontDataFile, differences))
-                desc.pdf4net_symbol00001(differences)
+                desc.FontFileType = 1
+                desc.SetFontFileData(Global.pdf4net_symbol00005.Type1_PfbReader.Read(fontDataFile, differences).ToArray())
+                desc.SetSegmentLengths(differences)
             End If
 
             ' loop through the font's characters and build the width table
@@ -73,8 +73,8 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
 
             Dim i As Integer
             For i = 0 To 255
-                If i >= metrics.pdf4net_symbol00002() AndAlso i <= metrics.pdf4net_symbol00003() Then
-                    widths(i) = metrics.dye(i)
+                If i >= metrics.FirstChar AndAlso i <= metrics.LastChar Then
+                    widths(i) = metrics.GetCharAdvance(i)
                     sb.Append(widths(i).ToString("0", NumberFormatInfo.InvariantInfo) & " ")
                     j += 1
                     If j > 20 Then
@@ -82,21 +82,21 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
                         j = 0
                     End If
                 Else
-                    widths(i) = metrics.pdf4net_symbol00010()
+                    widths(i) = metrics.SpaceWidth
                 End If
             Next
             sb.Append(" ]")
 
 
             Dim encNm As String = "WinAnsiEncoding"
-            If metrics.pdf4net_symbol00006() = "AdobeStandardEncoding" OrElse metrics.pdf4net_symbol00006() = "StandardEncoding" Then
+            If metrics.EncodingScheme = "AdobeStandardEncoding" OrElse metrics.EncodingScheme = "StandardEncoding" Then
                 encNm = "WinAnsiEncoding"
             End If
 
             ' CByte throws OverflowException if the first or last code falls outside 0 to 255.
-            Me.re = New pdf4net_symbol00004.pdf4net_symbol000021("Type1", fontName, CByte(metrics.pdf4net_symbol00002()), CByte(metrics.pdf4net_symbol00003()), sb.ToString(), encNm, desc)
+            Me.definition = New pdf4net_symbol00004.pdf4net_symbol000021("Type1", fontName, CByte(metrics.FirstChar), CByte(metrics.LastChar), sb.ToString(), encNm, desc)
             Dim fontObject As pdf4net_symbol00004.pdf4net_symbol000021 = Me.pdf4net_symbol00005()
-            Me.fontMetrics = New PDFFontMetrics(fontObject.pdf4net_symbol00001().pdf4net_symbol00006(), fontObject.pdf4net_symbol00001().pdf4net_symbol00001(), fontObject.pdf4net_symbol00001().pdf4net_symbol00002(), fontObject.pdf4net_symbol00001().pdf4net_symbol00005(), fontObject.pdf4net_symbol00001().pdf4net_symbol00008(), fontObject.pdf4net_symbol00001().pdf4net_symbol00009(), fontObject.pdf4net_symbol00001().pdf4net_symbol00010(), fontObject.pdf4net_symbol00001().pdf4net_symbol000011(), fontObject.pdf4net_symbol00001().pdf4net_symbol00006(), fontObject.pdf4net_symbol00001().pdf4net_symbol00007(), fontObject.pdf4net_symbol00001().pdf4net_symbol00005())
+            Me.fontMetrics = MetricsOf(fontObject.FontDescriptor)
         End Sub
 
         ''' <summary>
@@ -112,12 +112,12 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
             strikethrough = font.Strikethrough
             overline = font.Overline
 
-            Me.re = font.pdf4net_symbol00005()
+            Me.definition = font.FontDefinition
             ' The clone shares the widths array with the source font.
             Me.widths = font.widths
 
             Dim fontObject As pdf4net_symbol00004.pdf4net_symbol000021 = Me.pdf4net_symbol00005()
-            Me.fontMetrics = New PDFFontMetrics(fontObject.pdf4net_symbol00001().pdf4net_symbol00006(), fontObject.pdf4net_symbol00001().pdf4net_symbol00001(), fontObject.pdf4net_symbol00001().pdf4net_symbol00002(), fontObject.pdf4net_symbol00001().pdf4net_symbol00005(), fontObject.pdf4net_symbol00001().pdf4net_symbol00008(), fontObject.pdf4net_symbol00001().pdf4net_symbol00009(), fontObject.pdf4net_symbol00001().pdf4net_symbol00010(), fontObject.pdf4net_symbol00001().pdf4net_symbol000011(), fontObject.pdf4net_symbol00001().pdf4net_symbol00006(), fontObject.pdf4net_symbol00001().pdf4net_symbol00007(), fontObject.pdf4net_symbol00001().pdf4net_symbol00005())
+            Me.fontMetrics = MetricsOf(fontObject.FontDescriptor)
 
         End Sub
         ''' <summary>
@@ -152,7 +152,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
                 MyBase.bold = value
 
                 ' construct base name
-                Dim baseName As String = re.pdf4net_symbol00005()
+                Dim baseName As String = definition.BaseFont
                 ' Any ",suffix" is stripped from the base name and rebuilt from the style flags.
                 ' For example, "Foo,Italic" with bold and italic set gives "Foo,BoldItalic". If
                 ' the stem already contains BOLD, ignoring case, only ",Italic" is added when
@@ -174,10 +174,10 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
                 End If
 
                 ' update the base font name
-                re.pdf4net_symbol00005(baseName)
+                definition.BaseFont = baseName
                 ' The font object and its descriptor both carry the base name, so both are updated
                 ' to keep them equal.
-                re.pdf4net_symbol00001().pdf4net_symbol00005(baseName)
+                definition.FontDescriptor.FontName = baseName
 
             End Set
         End Property
@@ -195,7 +195,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
 
 
                 ' construct base name
-                Dim baseName As String = re.pdf4net_symbol00005()
+                Dim baseName As String = definition.BaseFont
                 ' This mirrors the Bold setter. A stem that already contains ITALIC gets only
                 ' ",Bold" when bold is set.
                 Dim index As Integer = baseName.IndexOf(",")
@@ -215,8 +215,8 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
                 End If
 
                 ' update the base font name
-                re.pdf4net_symbol00005(baseName)
-                re.pdf4net_symbol00001().pdf4net_symbol00005(baseName)
+                definition.BaseFont = baseName
+                definition.FontDescriptor.FontName = baseName
 
             End Set
 
