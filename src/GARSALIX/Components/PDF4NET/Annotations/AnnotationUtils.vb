@@ -183,6 +183,28 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 		End Function
 
 		''' <summary>
+		''' The content of an appearance stream copied from a source file, with its resources and
+		''' its /BBox as the box it draws in, as a form takes imported content.
+		''' </summary>
+		Friend Shared Function ImportContent(ByVal appearance As PDFFile.PDFImportedAppearanceStream) As PDFFile.PDFImportedContent
+			Dim content As New PDFFile.PDFImportedContent()
+			Dim data As New GARSALIX.Components.PDF4NET.PDFStream()
+			data.contents = appearance.Content
+			content.ContentStreams = New ArrayList()
+			content.ContentStreams.Add(data)
+			If appearance.SourceFile IsNot Nothing Then
+				content.Resources = appearance.SourceFile.ImportResources(appearance.GetEntry("/Resources"))
+			End If
+			Dim llx As Single, lly As Single, urx As Single, ury As Single
+			Dim bbox As Byte() = appearance.GetEntry("/BBox")
+			If bbox IsNot Nothing Then pdf4net_symbol000011.PDFSyntacticParser.ParseRectangle(bbox, llx, lly, urx, ury)
+			content.MediaBox = New PDFRect(llx, lly, urx, ury)
+			content.CropBox = New PDFRect(llx, lly, urx, ury)
+			content.FixClipBox()
+			Return content
+		End Function
+
+		''' <summary>
 		''' The bytes of data from start on.
 		''' </summary>
 		Friend Shared Function ExtractBytes(ByVal data As Byte(), ByVal start As Integer) As Byte()

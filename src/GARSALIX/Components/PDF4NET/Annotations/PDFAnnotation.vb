@@ -516,12 +516,9 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 			freeTextAnnotation.Border = PDFAnnotationBorder.Import(importedAnnotation.Border)
 
 			If importedAnnotation.APNormal IsNot Nothing AndAlso importedAnnotation.APNormal.N IsNot Nothing Then
-				freeTextAnnotation.FormXObject = New PDFFormXObject()
-				' The start state is set before the content and the end state after it, so the
-				' canvas state around the inserted content follows the source stream.
-				freeTextAnnotation.FormXObject.Canvas.SetState(importedAnnotation.APNormal.N.StartState)
-				freeTextAnnotation.FormXObject.Canvas.InsertContent(ImportUtils.ImportContent(importedAnnotation.APNormal.N.Content, importedAnnotation.APNormal.N.Resources))
-				freeTextAnnotation.FormXObject.Canvas.SetState(importedAnnotation.APNormal.N.EndState)
+				' The form draws the source appearance between q and Q, so the canvas state around it
+				' is as it was.
+				freeTextAnnotation.FormXObject = New PDFFormXObject(ImportUtils.ImportContent(importedAnnotation.APNormal.N))
 			End If
 
 			freeTextAnnotation.DefaultAppearance = importedAnnotation.DA
