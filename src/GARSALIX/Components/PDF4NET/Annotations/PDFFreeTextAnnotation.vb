@@ -8,6 +8,7 @@ Imports GARSALIX.Components.PDF4NET.Graphics.Shapes
 Imports GARSALIX.Components.PDF4NET.Graphics.Fonts
 Imports GARSALIX.Components.PDF4NET.IO
 Imports System.Globalization
+Imports FormXObjectStyle = GARSALIX.Components.PDF4NET.PDFFontResource
 #End Region
 
 Namespace GARSALIX.Components.PDF4NET.Annotations
@@ -295,8 +296,8 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             'write annotation's AP
             If Not Me.FormXObject Is Nothing Then
                 ' AndAlso binds tighter than OrElse. /AP is written when there is no rich content,
-                ' or when there is rich content and the form's canvas holds annotations.
-                If (m_richContent.Length > 0 AndAlso Not FormXObject.Canvas.Annotations Is Nothing OrElse m_richContent.Length = 0) Then
+                ' or when there is rich content and the form's canvas holds drawn objects.
+                If (m_richContent.Length > 0 AndAlso FormXObject.Canvas.FormContentList.Count > 0 OrElse m_richContent.Length = 0) Then
                     'there is no objects for freeText annotation with rich content
                     sb.AppendFormat("/AP <</N {0} 0 R>>" & vbLf, Me.FormXObject.XObject.ObjectID)
                 End If
@@ -351,10 +352,10 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
                 End If
 
                 If Not m_formXObject Is Nothing Then
-                    ' Only the first style in XFormStyles is used, and its name becomes the font
+                    ' Only the first font of the form's canvas is used, and its name becomes the font
                     ' resource in Tf. m_font must be set whenever the form has a style, because
                     ' its size is read. Style N and size 12 append "/N 12 Tf".
-                    enumerator = Me.FormXObject.Canvas.XFormStyles.GetEnumerator()
+                    enumerator = Me.FormXObject.Canvas.FontTable.GetEnumerator()
                     If enumerator.MoveNext() Then
                         layerStyle = CType(enumerator.Value, FormXObjectStyle)
 
@@ -463,7 +464,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 
             'write annotation's AP
             If Not Me.FormXObject Is Nothing Then
-                If (m_richContent.Length > 0 AndAlso Not FormXObject.Canvas.Annotations Is Nothing OrElse m_richContent.Length = 0) Then
+                If (m_richContent.Length > 0 AndAlso FormXObject.Canvas.FormContentList.Count > 0 OrElse m_richContent.Length = 0) Then
                     'there is no objects for freeText annotation with rich content
                     sb.AppendFormat("/AP <</N {0} 0 R>>" & vbLf, Me.FormXObject.XObject.ObjectID)
                 End If
@@ -511,7 +512,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
                     Me.m_defaultAppearance = String.Format("{0:0.####} {1:0.####} {2:0.####} rg ", Me.borderColor.R / 255, Me.borderColor.G / 255, Me.borderColor.B / 255)
                 End If
                 If Not m_formXObject Is Nothing Then
-                    enumerator = Me.FormXObject.Canvas.XFormStyles.GetEnumerator()
+                    enumerator = Me.FormXObject.Canvas.FontTable.GetEnumerator()
                     If enumerator.MoveNext() Then
                         layerStyle = CType(enumerator.Value, FormXObjectStyle)
 
