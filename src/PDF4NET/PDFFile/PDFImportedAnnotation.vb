@@ -36,7 +36,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 		''' <summary>
 		''' The text of a string entry, "" when the key is absent or holds no string.
 		''' </summary>
-		Protected Function GetText(ByVal key As String) As String
+		Friend Function GetText(ByVal key As String) As String
 			Dim value As Byte() = GetEntry(key)
 			If value Is Nothing OrElse value.Length = 0 OrElse (value(0) <> AscW("("c) AndAlso value(0) <> AscW("<"c)) Then Return ""
 			Return PdfCore.PdfUtils.DecodeText(PdfCore.PdfUtils.DecodeStringToken(value))
@@ -45,13 +45,13 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 		''' <summary>
 		''' The value of an entry as written, such as "[0 0 1]" or "/Note"; "" when absent.
 		''' </summary>
-		Protected Function GetRaw(ByVal key As String) As String
+		Friend Function GetRaw(ByVal key As String) As String
 			Dim value As Byte() = GetEntry(key)
 			If value Is Nothing Then Return ""
 			Return Encoding.ASCII.GetString(value).Trim()
 		End Function
 
-		Protected Function GetNumber(ByVal key As String, ByVal absent As Single) As Single
+		Friend Function GetNumber(ByVal key As String, ByVal absent As Single) As Single
 			Dim result As Single
 			If Single.TryParse(GetRaw(key), NumberStyles.Float, CultureInfo.InvariantCulture, result) Then Return result
 			Return absent
@@ -60,7 +60,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 		''' <summary>
 		''' The source object number an entry refers to ("12 0 R" gives 12), or -1.
 		''' </summary>
-		Protected Function GetReference(ByVal key As String) As Integer
+		Friend Function GetReference(ByVal key As String) As Integer
 			Dim entries As pdf4net_symbol000041.pdf4net_symbol00005 = Me.Dictionary
 			If entries Is Nothing OrElse entries(key) Is Nothing OrElse Not PDFParser.IsIndirectReference(entries(key)) Then Return -1
 			Dim number As Integer, generation As Integer
@@ -71,7 +71,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 		''' <summary>
 		''' The value an entry holds or refers to, copied as an object of kind; Nothing when absent.
 		''' </summary>
-		Protected Function GetView(ByVal key As String, ByVal kind As Type) As PDFImportedStream
+		Friend Function GetView(ByVal key As String, ByVal kind As Type) As PDFImportedStream
 			If SourceFile Is Nothing Then Return Nothing
 			Dim number As Integer = GetReference(key)
 			If number <> -1 Then Return SourceFile.ImportObject(number, kind)
@@ -83,7 +83,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 		''' <summary>
 		''' The elements of an array entry, each copied as an object of kind.
 		''' </summary>
-		Protected Function GetViews(ByVal key As String, ByVal kind As Type) As ArrayList
+		Friend Function GetViews(ByVal key As String, ByVal kind As Type) As ArrayList
 			Dim result As New ArrayList()
 			Dim value As Byte() = GetEntry(key)
 			If SourceFile Is Nothing OrElse value Is Nothing OrElse PDFParser.GetTokenType(value) <> Global.pdf4net_symbol00006.PdfTokenType.Array Then Return result
@@ -109,7 +109,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 		''' A view that stands for the object an entry refers to, by its number only (a page is
 		''' not copied with the objects that refer to it).
 		''' </summary>
-		Protected Function GetReferenceView(ByVal key As String) As PDFImportedDictionaryType
+		Friend Function GetReferenceView(ByVal key As String) As PDFImportedDictionaryType
 			Dim number As Integer = GetReference(key)
 			If number = -1 Then Return Nothing
 			Dim view As New PDFImportedDictionaryType()
@@ -230,7 +230,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 		''' </summary>
 		Friend ReadOnly Property Border() As PDFBorderStyleDictionary
 			Get
-				Dim style As PDFImportedAnnotation = CType(GetView("/BS", GetType(PDFImportedAnnotation)), PDFImportedAnnotation)
+				Dim style As PDFImportedDictionaryType = CType(GetView("/BS", GetType(PDFImportedDictionaryType)), PDFImportedDictionaryType)
 				If style Is Nothing Then Return Nothing
 				Dim result As New PDFBorderStyleDictionary()
 				result.Width = style.GetNumber("/W", 1.0F)
@@ -1025,7 +1025,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 		End Property
 
 		Private Function Param(ByVal key As String) As String
-			Dim params As PDFImportedEmbeddedFileStream = CType(GetView("/Params", GetType(PDFImportedEmbeddedFileStream)), PDFImportedEmbeddedFileStream)
+			Dim params As PDFImportedDictionaryType = CType(GetView("/Params", GetType(PDFImportedDictionaryType)), PDFImportedDictionaryType)
 			If params Is Nothing Then Return ""
 			Return params.GetText(key)
 		End Function
