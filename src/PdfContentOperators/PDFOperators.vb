@@ -71,7 +71,7 @@ Namespace PdfContentOperators
                 Dim extColor As PDFExtendedColor = TryCast(col, PDFExtendedColor)
                 ' Colors other than PDFColor produce their own operator strings for stroke or
                 ' fill.
-                str.Append(If(forStroking, extColor.GetStrokeOpValue(), extColor.GetFillOpValue()))
+                str.Append(If(forStroking, extColor.StrokeColorCommand(), extColor.FillColorCommand()))
             End If
             Return str
         End Function

@@ -109,6 +109,37 @@ Namespace GARSALIX.Components.PDF4NET.Functions
         ''' <param name="pdfElement">pdfElement to be translated</param>
         ''' <returns>initialized PDFFunction object or null
         ''' if pdfElement does not represent a function</returns>
+        ''' <summary>
+        ''' The outputs of the function for the inputs (one value an input dimension).
+        ''' </summary>
+        Friend MustOverride Function CalculateOutputs(ByVal inputs As Single()) As Single()
+
+        ''' <summary>
+        ''' Sets the document the function is written with (its security and compression).
+        ''' </summary>
+        Friend Overrides Sub pdf4net_symbol00001(ByVal doc As PDFDocument)
+            document = doc
+        End Sub
+
+        ''' <summary>
+        ''' The stream-order writer: numbers the function with objectNumber and writes it.
+        ''' </summary>
+        Friend Overrides Sub pdf4net_symbol00003(ByVal outStream As System.IO.Stream, ByRef objectNumber As Integer)
+            WriteObjectToStream(outStream, objectNumber)
+        End Sub
+
+        Friend Overrides Sub pdf4net_symbol00004(ByVal outStream As System.IO.Stream)
+            WriteXrefToStream(outStream)
+        End Sub
+
+        Friend Overrides Sub Save(ByVal outStream As System.IO.Stream, ByRef objectNumber As Integer)
+            WriteObjectToStream(outStream, objectNumber)
+        End Sub
+
+        Friend Overrides Sub WriteTrailer(ByVal outStream As System.IO.Stream)
+            WriteXrefToStream(outStream)
+        End Sub
+
         Friend Shared Function FromPDFObject(ByVal pdfElement As PDFItem) As PDFFunction
             ' Accepts a bare dictionary or a stream, and reads /FunctionType from the dictionary.
             ' A missing type reads as -1, and any type other than 0, 2 or 4 returns Nothing.

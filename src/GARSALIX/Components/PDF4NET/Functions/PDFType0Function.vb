@@ -345,7 +345,7 @@ Namespace GARSALIX.Components.PDF4NET.Functions
             ' pdfElement must be a PDFStream with a /Size array, or the first access fails.
             ' Missing /BitsPerSample and /Order both default to 1.
             Dim pdfStream As PDFStream = TryCast(pdfElement, PDFStream)
-            Dim uncompStream As Byte() = Utils.GetStreamBytes(pdfStream.Dictionary, pdfStream.Dictionary.GetStringValue("/Filter", ""))
+            Dim uncompStream As Byte() = Utils.GetStreamBytes(pdfStream.contents, pdfStream.Dictionary.GetStringValue("/Filter", ""))
             Dim size As Integer() = (TryCast(pdfStream.Dictionary("/Size"), PDFArray)).ToInt32Array()
             Dim bitsPerSample As Integer = pdfStream.Dictionary.GetIntValue("/BitsPerSample", 1)
             Dim order As Integer = pdfStream.Dictionary.GetIntValue("/Order", 1)
@@ -380,6 +380,10 @@ Namespace GARSALIX.Components.PDF4NET.Functions
         ''' samples. Domain and Range must be set, and malformed settings throw ArgumentException.
         ''' The clamped inputs are written back into arr, so the caller's array changes.
         ''' </summary>
+        Friend Overrides Function CalculateOutputs(ByVal inputs As Single()) As Single()
+            Return Evaluate(inputs)
+        End Function
+
         Friend Overridable Function Evaluate(ByVal arr As Single()) As Single()
             Dim domainCount As Integer = Domain.Length \ 2
             Dim rangeCount As Integer = Range.Length \ 2
@@ -543,7 +547,7 @@ Namespace GARSALIX.Components.PDF4NET.Functions
                 result.Dictionary.SetValue("/Decode", _decode)
             End If
 
-            result.Stream = m_stream
+            result.contents = m_stream
             Return result
         End Function
     End Class

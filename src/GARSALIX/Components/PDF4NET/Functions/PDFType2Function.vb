@@ -271,6 +271,10 @@ Namespace GARSALIX.Components.PDF4NET.Functions
         ''' 2 entries. Example: C0 [0], C1 [1], N 2 and x 0.5 give 0.25. A negative x with a
         ''' fractional N gives NaN from Math.Pow.
         ''' </summary>
+        Friend Overrides Function CalculateOutputs(ByVal inputs As Single()) As Single()
+            Return Evaluate(inputs)
+        End Function
+
         Friend Overridable Function Evaluate(ByVal arr As Single()) As Single()
             Dim rangeCount As Integer = Range.Length \ 2
             Dim result As Single() = New Single(rangeCount - 1) {}

@@ -39,17 +39,17 @@ Namespace GARSALIX.Components.PDF4NET.Functions
 			End Set
 		End Property
 
-		Friend Overrides Sub WriteContentTo(ByVal pdfStream As System.IO.Stream, ByRef lenObj As Integer)
+		Friend Overrides Sub WriteObjectToStream(ByVal pdfStream As System.IO.Stream, ByRef lenObj As Integer)
 			If isObjectSaved AndAlso lastSaveObjectStream Is pdfStream Then Return
 			isObjectSaved = True
 			lastSaveObjectStream = pdfStream
 			Dim i As Integer
 			For i = 0 To Me.functions_Renamed.Count - 1
-				Me.functions_Renamed(i).AssignToDocument(Me.document)
-				Me.functions_Renamed(i).WriteContentTo(pdfStream, lenObj)
+				Me.functions_Renamed(i).PDFDocument = Me.document
+				Me.functions_Renamed(i).WriteObjectToStream(pdfStream, lenObj)
 			Next
 
-			MyBase.WriteContentTo(pdfStream, lenObj)
+			MyBase.WriteObjectToStream(pdfStream, lenObj)
 
 			Dim sb As New System.Text.StringBuilder
 			sb.AppendFormat("{0} 0 obj" & ControlChars.Lf & "<</FunctionType 3" & ControlChars.Lf, Me.objectID)
@@ -93,14 +93,14 @@ Namespace GARSALIX.Components.PDF4NET.Functions
 			WriteStringToStream(pdfStream, sb.ToString())
 		End Sub
 
-		Friend Overrides Sub WriteContentTo(ByVal pdfStream As System.IO.Stream)
+		Friend Overrides Sub WriteXrefToStream(ByVal pdfStream As System.IO.Stream)
 			If isXrefSaved AndAlso lastSaveXrefStream Is pdfStream Then Return
 			isXrefSaved = True
 			lastSaveXrefStream = pdfStream
 			For i As Integer = 0 To Me.functions_Renamed.Count - 1
-				Me.functions_Renamed(i).WriteContentTo(pdfStream)
+				Me.functions_Renamed(i).WriteXrefToStream(pdfStream)
 			Next
-			MyBase.WriteContentTo(pdfStream)
+			MyBase.WriteXrefToStream(pdfStream)
 		End Sub
 
 		Protected Friend Overrides Sub AssignObjectToFirstPage(ByVal firstPageID As Integer)
@@ -167,14 +167,47 @@ Namespace GARSALIX.Components.PDF4NET.Functions
 			doc.SetOffset(objectID, endPos - startPos)
 		End Sub
 
+		''' <summary>
+		''' The stitching: the input (clipped to the domain) selects the function of its
+		''' subdomain by Bounds, is mapped by Encode onto that function's domain, and that function
+		''' gives the outputs.
+		''' </summary>
+		Friend Overrides Function CalculateOutputs(ByVal inputs As Single()) As Single()
+			If Me.functions_Renamed.Count = 0 Then Return New Single() {}
+			Dim d0 As Single = 0
+			Dim d1 As Single = 1
+			If Me.Domain IsNot Nothing AndAlso Me.Domain.Length >= 2 Then
+				d0 = Me.Domain(0)
+				d1 = Me.Domain(1)
+			End If
+			Dim x As Single = Math.Min(Math.Max(inputs(0), d0), d1)
+			Dim k As Integer = 0
+			If Me.bounds_Renamed IsNot Nothing Then
+				While k < Me.bounds_Renamed.Length AndAlso x >= Me.bounds_Renamed(k)
+					k += 1
+				End While
+			End If
+			k = Math.Min(k, Me.functions_Renamed.Count - 1)
+			Dim low As Single = If(k = 0, d0, Me.bounds_Renamed(k - 1))
+			Dim high As Single = If(Me.bounds_Renamed Is Nothing OrElse k >= Me.bounds_Renamed.Length, d1, Me.bounds_Renamed(k))
+			Dim e0 As Single = 0
+			Dim e1 As Single = 1
+			If Me.encode_Renamed IsNot Nothing AndAlso Me.encode_Renamed.Length >= 2 * k + 2 Then
+				e0 = Me.encode_Renamed(2 * k)
+				e1 = Me.encode_Renamed(2 * k + 1)
+			End If
+			Dim mapped As Single = If(high = low, e0, e0 + (x - low) * (e1 - e0) / (high - low))
+			Return Me.functions_Renamed(k).CalculateOutputs(New Single() {mapped})
+		End Function
+
 		Public Overrides Function Equals(ByVal obj As Object) As Boolean
 			Dim other As PDFType3Function = TryCast(obj, PDFType3Function)
 			If other Is Nothing Then Return False
 			Dim ret As Boolean = MyBase.Equals(obj)
 			If Not ret Then Return False
-			ret = Global.pdf4net.Utils.ArraysEqual(Me.bounds_Renamed, other.Bounds)
+			ret = Utils.Equals(Me.bounds_Renamed, other.Bounds)
 			If Not ret Then Return False
-			ret = Global.pdf4net.Utils.ArraysEqual(Me.encode_Renamed, other.Encode)
+			ret = Utils.Equals(Me.encode_Renamed, other.Encode)
 			If Not ret Then Return False
 			If Me.functions_Renamed.Count <> other.Functions.Count Then Return False
 			For i As Integer = 0 To Me.functions_Renamed.Count - 1
@@ -183,28 +216,5 @@ Namespace GARSALIX.Components.PDF4NET.Functions
 			Return True
 		End Function
 
-		Friend Overrides Function ToIndirectObject() As Global.pdf4net.PdfIndirectObject
-			Dim ret As Global.pdf4net.PdfIndirectObject = New Global.pdf4net.PdfIndirectObject()
-			If Me.domain IsNot Nothing Then
-				ret.ObjectBody.AddArray("/Domain", Me.domain)
-			End If
-			If Me.range IsNot Nothing Then
-				ret.ObjectBody.AddArray("/Range", Me.range)
-			End If
-			If Me.functions_Renamed.Count > 0 Then
-				Dim arr As Global.pdf4net.PdfArrayOfObjects = New Global.pdf4net.PdfArrayOfObjects()
-				For i As Integer = 0 To Me.functions_Renamed.Count - 1
-					arr.Items().Add(CType(Me.functions_Renamed(i).ToIndirectObject(), Global.pdf4net.PdfBaseObject))
-				Next
-				ret.ObjectBody.Dictionary()("/Functions") = arr
-			End If
-			If Me.encode_Renamed IsNot Nothing Then
-				ret.ObjectBody.AddArray("/Encode", Me.encode_Renamed)
-			End If
-			If Me.bounds_Renamed IsNot Nothing Then
-				ret.ObjectBody.AddArray("/Bounds", Me.bounds_Renamed)
-			End If
-			Return ret
-		End Function
 	End Class
 End Namespace

@@ -9,23 +9,23 @@ Namespace GARSALIX.Components.PDF4NET.Functions
 		End Sub
 
 		Public Sub New(ByVal code() As Byte)
-			MyBase.stream_Renamed = code
+			MyBase.m_stream = code
 		End Sub
 
 		Public Property Stream() As Byte()
 			Get
-				Return stream_Renamed
+				Return m_stream
 			End Get
 			Set(ByVal Value() As Byte)
-				stream_Renamed = Value
+				m_stream = Value
 			End Set
 		End Property
 
-		Friend Overrides Sub WriteContentTo(ByVal pdfStream As System.IO.Stream, ByRef lenObj As Integer)
+		Friend Overrides Sub WriteObjectToStream(ByVal pdfStream As System.IO.Stream, ByRef lenObj As Integer)
 			If isObjectSaved AndAlso lastSaveObjectStream Is pdfStream Then Return
 			isObjectSaved = True
 			lastSaveObjectStream = pdfStream
-			MyBase.WriteContentTo(pdfStream, lenObj)
+			MyBase.WriteObjectToStream(pdfStream, lenObj)
 
 			Dim sb As New System.Text.StringBuilder
 			sb.AppendFormat("{0} 0 obj" & ControlChars.Lf & "<</FunctionType 4" & ControlChars.Lf, Me.objectID)
@@ -44,7 +44,7 @@ Namespace GARSALIX.Components.PDF4NET.Functions
 				sb.Append("]" & ControlChars.Lf)
 			End If
 
-			Dim dcont As Byte() = Global.pdf4net.Utils.FlateEncode(Me.stream_Renamed, Me.document.SecurityManager, CInt(Me.objectID))
+			Dim dcont As Byte() = PDFObject.CompressStream(Me.m_stream, Me.document.SecurityManager, CInt(Me.objectID))
 			If dcont IsNot Nothing Then
 				sb.Append("/Filter /FlateDecode" & ControlChars.Lf)
 				sb.AppendFormat("/Length {0}" & ControlChars.Lf, dcont.Length)
@@ -52,7 +52,7 @@ Namespace GARSALIX.Components.PDF4NET.Functions
 			sb.Append(">>" & ControlChars.Lf)
 			WriteStringToStream(pdfStream, sb.ToString())
 
-			If Me.stream_Renamed IsNot Nothing Then
+			If Me.m_stream IsNot Nothing Then
 				WriteStringToStream(pdfStream, "stream" & ControlChars.Lf)
 				pdfStream.Write(dcont, 0, dcont.Length)
 				WriteStringToStream(pdfStream, ControlChars.Lf & "endstream" & ControlChars.Lf)
@@ -60,11 +60,11 @@ Namespace GARSALIX.Components.PDF4NET.Functions
 			WriteStringToStream(pdfStream, "endobj" & ControlChars.Lf)
 		End Sub
 
-		Friend Overrides Sub WriteContentTo(ByVal pdfStream As System.IO.Stream)
+		Friend Overrides Sub WriteXrefToStream(ByVal pdfStream As System.IO.Stream)
 			If isXrefSaved AndAlso lastSaveXrefStream Is pdfStream Then Return
 			isXrefSaved = True
 			lastSaveXrefStream = pdfStream
-			MyBase.WriteContentTo(pdfStream)
+			MyBase.WriteXrefToStream(pdfStream)
 		End Sub
 
 		Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As System.IO.Stream)
@@ -87,7 +87,7 @@ Namespace GARSALIX.Components.PDF4NET.Functions
 				sb.Append("]" & ControlChars.Lf)
 			End If
 
-			Dim dcont As Byte() = Global.pdf4net.Utils.FlateEncode(Me.stream_Renamed, doc.SecurityManager, CInt(Me.objectID))
+			Dim dcont As Byte() = PDFObject.CompressStream(Me.m_stream, doc.SecurityManager, CInt(Me.objectID))
 			If dcont IsNot Nothing Then
 				sb.Append("/Filter /FlateDecode" & ControlChars.Lf)
 				sb.AppendFormat("/Length {0}" & ControlChars.Lf, dcont.Length)
@@ -95,7 +95,7 @@ Namespace GARSALIX.Components.PDF4NET.Functions
 			sb.Append(">>" & ControlChars.Lf)
 			Dim startPos As Long = pdfStream.Position
 			WriteObjectToStream(pdfStream, sb)
-			If Me.stream_Renamed IsNot Nothing Then
+			If Me.m_stream IsNot Nothing Then
 				WriteObjectToStream(pdfStream, "stream" & ControlChars.Lf)
 				pdfStream.Write(dcont, 0, dcont.Length)
 				WriteObjectToStream(pdfStream, ControlChars.Lf & "endstream" & ControlChars.Lf)
@@ -110,32 +110,33 @@ Namespace GARSALIX.Components.PDF4NET.Functions
 			If other Is Nothing Then Return False
 			Dim ret As Boolean = MyBase.Equals(obj)
 			If Not ret Then Return False
-			ret = Global.pdf4net.Utils.ArraysEqual(Me.stream_Renamed, other.Stream)
+			ret = Utils.Equals(Me.m_stream, other.Stream)
 			If Not ret Then Return False
 			Return True
 		End Function
 
-		Friend Shared Function Create(ByVal obj As Global.pdf4net.PdfBaseObject) As PDFFunction
-			Dim indObj As Global.pdf4net.PdfIndirectObject = TryCast(obj, Global.pdf4net.PdfIndirectObject)
-			Dim cont As Byte() = Global.pdf4net.Utils.FilterStream(indObj.ObjectBody, indObj.ObjectBody.GetString("/Filter", ""))
-			Dim type4Func As PDFType4Function = New PDFType4Function(cont)
-			Return type4Func
+		Friend Shared Shadows Function FromPDFObject(ByVal pdfElement As PDFItem) As PDFFunction
+			' The program is the decoded data of the function stream.
+			Dim pdfStream As PDFStream = TryCast(pdfElement, PDFStream)
+			If pdfStream Is Nothing Then Return Nothing
+			Dim cont As Byte() = Utils.GetStreamBytes(pdfStream.contents, pdfStream.Dictionary.GetStringValue("/Filter", ""))
+			Return New PDFType4Function(cont)
 		End Function
 
 		Friend Overrides Function CalculateOutputs(ByVal inputs() As Single) As Single()
 			Dim inputsLen As Integer = Me.Domain.Length \ 2
 			Dim outputsLen As Integer = Me.Range.Length \ 2
-			Dim engine As Global.pdf4net.type4.ExecuteEngine = New Global.pdf4net.type4.ExecuteEngine(128, True)
+			Dim engine As FunctionStack = New FunctionStack(128, True)
 			Dim bufNew() As Single = New Single(outputsLen - 1) {}
 			Dim i As Integer = 0
 			While i < inputs.Length
 				engine.Push(inputs(i))
 				i = i + 1
 			End While
-			Dim cont() As Byte = Me.stream_Renamed
+			Dim cont() As Byte = Me.m_stream
 			Dim offs As Integer = 0
 			'skip ws and {
-			While offs < cont.Length AndAlso Global.pdf4net.ParserUtils.IsWs(cont(offs))
+			While offs < cont.Length AndAlso IsWhiteSpace(cont(offs))
 				offs += 1
 			End While
 			If offs < cont.Length Then
@@ -154,7 +155,7 @@ Namespace GARSALIX.Components.PDF4NET.Functions
 		End Function
 
 		'Simple PostScript calculator parser
-		Private Sub Execute(ByVal buf() As Byte, ByVal o As Integer, ByVal engine As Global.pdf4net.type4.ExecuteEngine)
+		Private Sub Execute(ByVal buf() As Byte, ByVal o As Integer, ByVal engine As FunctionStack)
 			Dim procedures As System.Collections.Specialized.StringCollection = New System.Collections.Specialized.StringCollection()
 			Dim token As String = ReadToken(buf, o)
 			While token.Length > 0
@@ -404,29 +405,24 @@ Namespace GARSALIX.Components.PDF4NET.Functions
 		End Sub
 
 		Private Function ReadToken(ByVal buf() As Byte, ByRef o As Integer) As String
-			While o < buf.Length AndAlso Global.pdf4net.ParserUtils.IsWs(buf(o))
+			While o < buf.Length AndAlso IsWhiteSpace(buf(o))
 				o = o + 1
 			End While
 			If o >= buf.Length Then
 				Return ""
 			End If
 			Dim o1 As Integer = o
-			While o < buf.Length AndAlso Not Global.pdf4net.ParserUtils.IsWs(buf(o))
+			While o < buf.Length AndAlso Not IsWhiteSpace(buf(o))
 				o = o + 1
 			End While
 			Return System.Text.Encoding.ASCII.GetString(buf, o1, o - o1)
 		End Function
 
-		Friend Overrides Function ToIndirectObject() As Global.pdf4net.PdfIndirectObject
-			Dim ret As New Global.pdf4net.PdfIndirectObject()
-			If Me.domain IsNot Nothing Then
-				ret.ObjectBody.AddArray("/Domain", Me.domain)
-			End If
-			If Me.range IsNot Nothing Then
-				ret.ObjectBody.AddArray("/Range", Me.range)
-			End If
-			ret.SetStream(Me.stream_Renamed)
-			Return ret
+		''' <summary>
+		''' PostScript white space: space, tab, CR, LF, form feed and NUL.
+		''' </summary>
+		Private Shared Function IsWhiteSpace(ByVal b As Byte) As Boolean
+			Return b = 32 OrElse b = 9 OrElse b = 10 OrElse b = 13 OrElse b = 12 OrElse b = 0
 		End Function
 	End Class
 End Namespace

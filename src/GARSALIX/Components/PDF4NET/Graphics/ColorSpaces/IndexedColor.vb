@@ -64,13 +64,13 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
             End Set
         End Property
 
-        Friend Overrides Function GetStrokeColorText() As String
+        Friend Overrides Function StrokeColorCommand() As String
             ' An indexed color has one operand, the table index, written as an integer. The same
             ' index serves for stroke (SC) and fill (sc).
             Return String.Format("{0} SC", _colorIndex)
         End Function
 
-        Friend Overrides Function GetFillColorText() As String
+        Friend Overrides Function FillColorCommand() As String
             Return String.Format("{0} sc", _colorIndex)
         End Function
 
@@ -166,7 +166,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
             End Get
         End Property
 
-        Friend Overrides Sub SaveOnDemand(ByVal ntentsEndOffset As System.IO.Stream, _
+        Friend Overrides Sub Save(ByVal ntentsEndOffset As System.IO.Stream, _
                 ByRef offsetOfEndPrecedingObject As Integer)
 
             ' if object is saved yet
@@ -183,9 +183,9 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
             ' exists for the "n 0 R" reference, while a device base is written inline by its name.
             If dSpace Is Nothing Then
                 ' The document is attached only for the nested save and cleared right after it.
-                _baseColorSpace.SetDocument(document)
-                _baseColorSpace.SaveOnDemand(ntentsEndOffset, offsetOfEndPrecedingObject)
-                _baseColorSpace.SetDocument(Nothing)
+                _baseColorSpace.Document = document
+                _baseColorSpace.Save(ntentsEndOffset, offsetOfEndPrecedingObject)
+                _baseColorSpace.Document = Nothing
                 baseColorSpaceText = _baseColorSpace.GetObjectID() & " 0 R"
             Else
                 baseColorSpaceText = dSpace.ColorSpaceName
@@ -193,11 +193,11 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
 
             ' The lookup table is its own object, so it must be written before the array that
             ' refers to it by ID.
-            Me._lookupTable.SetDocument(document)
-            Me._lookupTable.SaveOnDemand(ntentsEndOffset, offsetOfEndPrecedingObject)
-            Me._lookupTable.SetDocument(Nothing)
+            Me._lookupTable.Document = document
+            Me._lookupTable.Save(ntentsEndOffset, offsetOfEndPrecedingObject)
+            Me._lookupTable.Document = Nothing
 
-            MyBase.SaveOnDemand(ntentsEndOffset, offsetOfEndPrecedingObject)
+            MyBase.Save(ntentsEndOffset, offsetOfEndPrecedingObject)
 
             Dim value As New StringBuilder
 
@@ -211,15 +211,15 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
             writeStringToStream(ntentsEndOffset, value.ToString())
         End Sub
 
-        Friend Overrides Sub DoContentStreamPostProcessing(ByVal ntentsEndOffset As System.IO.Stream)
+        Friend Overrides Sub WriteTrailer(ByVal ntentsEndOffset As System.IO.Stream)
             ' if base color space is not a device color space
             If Not TypeOf _baseColorSpace Is PDFDeviceColorSpace Then
-                _baseColorSpace.DoContentStreamPostProcessing(ntentsEndOffset)
+                _baseColorSpace.WriteTrailer(ntentsEndOffset)
             End If
 
-            Me._lookupTable.DoContentStreamPostProcessing(ntentsEndOffset)
+            Me._lookupTable.WriteTrailer(ntentsEndOffset)
 
-            MyBase.DoContentStreamPostProcessing(ntentsEndOffset)
+            MyBase.WriteTrailer(ntentsEndOffset)
         End Sub
 
         '''<summary>
@@ -379,7 +379,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
                 Return False
             End If
 
-            If Not Utils.ObjectUtils.AreEqual(ColorTable, other.ColorTable) Then
+            If Not Global.GARSALIX.Components.PDF4NET.Util.PDFUtil.ArraysEqual(ColorTable, other.ColorTable) Then
                 Return False
             End If
 

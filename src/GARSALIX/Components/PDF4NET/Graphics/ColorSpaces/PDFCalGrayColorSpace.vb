@@ -90,14 +90,14 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
 			End Get
 		End Property
 
-		Friend Overrides Sub SaveObjectToMemoryInternal(pdfMemoryStream As IO.Stream, ByRef streamOffset As Integer)
+		Friend Overrides Sub Save(pdfMemoryStream As System.IO.Stream, ByRef streamOffset As Integer)
 			' Already written to this same memory stream, so it is not written twice. A different
 			' stream gets a fresh copy.
 			If isObjectSaved AndAlso lastSaveObjectStream Is pdfMemoryStream Then
 				Return
 			End If
 
-			MyBase.SaveObjectToMemoryInternal(pdfMemoryStream, streamOffset)
+			MyBase.Save(pdfMemoryStream, streamOffset)
 
 			Dim sb = New StringBuilder()
 			' Output shape: "N 0 obj", then "[/CalGray << ... >>]", then "endobj", with the
@@ -120,9 +120,9 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
 			writeStringToStream(pdfMemoryStream, sb.ToString())
 		End Sub
 
-		Protected Friend Overrides Sub SaveObject(doc As PDFDocument, pdfStream As IO.Stream)
+		Protected Friend Overrides Sub SaveObject(doc As PDFDocument, pdfStream As System.IO.Stream)
 			' Each color space is written at most once per document ID.
-			If IsSaved(doc.DocumentID()) Then
+			If IsSaved(doc.SaveSessionID) Then
 				Return
 			End If
 
@@ -162,11 +162,11 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
 				Return False
 			End If
 
-			If Not StrUtil.ArraysEqual(m_whitePoint, cs.WhitePoint) Then
+			If Not Global.GARSALIX.Components.PDF4NET.Util.PDFUtil.ArraysEqual(m_whitePoint, cs.WhitePoint) Then
 				Return False
 			End If
 
-			If Not StrUtil.ArraysEqual(m_blackPoint, cs.BlackPoint) Then
+			If Not Global.GARSALIX.Components.PDF4NET.Util.PDFUtil.ArraysEqual(m_blackPoint, cs.BlackPoint) Then
 				Return False
 			End If
 

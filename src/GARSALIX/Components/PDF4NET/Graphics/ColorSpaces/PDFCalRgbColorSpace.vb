@@ -120,13 +120,13 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
 			End Get
 		End Property
 
-		Friend Overrides Sub SaveObjectToMemoryInternal(pdfMemoryStream As IO.Stream, ByRef streamOffset As Integer)
+		Friend Overrides Sub Save(pdfMemoryStream As System.IO.Stream, ByRef streamOffset As Integer)
 			' Already written to this same memory stream, so it is not written twice.
 			If isObjectSaved AndAlso lastSaveObjectStream Is pdfMemoryStream Then
 				Return
 			End If
 
-			MyBase.SaveObjectToMemoryInternal(pdfMemoryStream, streamOffset)
+			MyBase.Save(pdfMemoryStream, streamOffset)
 
 			Dim sb = New StringBuilder()
 			' Output shape: "N 0 obj", then "[/CalRGB << ... >>]", then "endobj". Optional entries
@@ -155,9 +155,9 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
 			writeStringToStream(pdfMemoryStream, sb.ToString())
 		End Sub
 
-		Protected Friend Overrides Sub SaveObject(doc As PDFDocument, pdfStream As IO.Stream)
+		Protected Friend Overrides Sub SaveObject(doc As PDFDocument, pdfStream As System.IO.Stream)
 			' Each color space is written at most once per document ID.
-			If IsSaved(doc.DocumentID()) Then
+			If IsSaved(doc.SaveSessionID) Then
 				Return
 			End If
 
@@ -202,19 +202,19 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
 				Return False
 			End If
 
-			If Not StrUtil.ArraysEqual(m_whitePoint, cs.WhitePoint) Then
+			If Not Global.GARSALIX.Components.PDF4NET.Util.PDFUtil.ArraysEqual(m_whitePoint, cs.WhitePoint) Then
 				Return False
 			End If
 
-			If Not StrUtil.ArraysEqual(m_blackPoint, cs.BlackPoint) Then
+			If Not Global.GARSALIX.Components.PDF4NET.Util.PDFUtil.ArraysEqual(m_blackPoint, cs.BlackPoint) Then
 				Return False
 			End If
 
-			If Not StrUtil.ArraysEqual(m_gamma, cs.Gamma) Then
+			If Not Global.GARSALIX.Components.PDF4NET.Util.PDFUtil.ArraysEqual(m_gamma, cs.Gamma) Then
 				Return False
 			End If
 
-			If Not StrUtil.ArraysEqual(m_matrix, cs.Matrix) Then
+			If Not Global.GARSALIX.Components.PDF4NET.Util.PDFUtil.ArraysEqual(m_matrix, cs.Matrix) Then
 				Return False
 			End If
 

@@ -147,13 +147,13 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
 			Return (m_c * 1000 + m_m * 100 + m_y * 10 + m_k).GetHashCode()
 		End Function
 
-		Friend Overrides Function StrokingColorOperator() As String
+		Friend Overrides Function StrokeColorCommand() As String
 			' The operands come from ToString, so changing ToString also changes the content
 			' stream.
 			Return Me.ToString() & " SC"
 		End Function
 
-		Friend Overrides Function NonStrokingColorOperator() As String
+		Friend Overrides Function FillColorCommand() As String
 			Return Me.ToString() & " sc"
 		End Function
 	End Class

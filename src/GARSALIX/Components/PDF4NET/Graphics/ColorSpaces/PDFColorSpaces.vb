@@ -90,12 +90,12 @@ Public Overrides Function GetHashCode() As Integer
     Return (CInt(Me.redComponent) << (16 + Me.greenComponent) << (8 + Me.blueComponent)).GetHashCode
 End Function
 
-Friend Overrides Function pdf4net_symbol00001() As String
+Friend Overrides Function StrokeColorCommand() As String
     ' In PDF, SC sets the stroking colour, giving text such as "1 0 0 SC".
     Return (Me.ToString + " SC")
 End Function
 
-Friend Overrides Function pdf4net_symbol00002() As String
+Friend Overrides Function FillColorCommand() As String
     ' In PDF, sc sets the non-stroking (fill) colour, using the same component text as SC.
     Return (Me.ToString + " sc")
 End Function

@@ -50,7 +50,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
 			End Set
 		End Property
 
-		Friend Overrides Function StrokingColorOperator() As String
+		Friend Overrides Function StrokeColorCommand() As String
 			Dim sb = New StringBuilder()
 			' Each value is followed by a space, so {0.2, 1} gives "0.2 1 SCN".
 			For i = 0 To m_colorComponents.Length - 1
@@ -61,7 +61,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
 			Return sb.ToString()
 		End Function
 
-		Friend Overrides Function NonStrokingColorOperator() As String
+		Friend Overrides Function FillColorCommand() As String
 			Dim sb = New StringBuilder()
 			For i = 0 To m_colorComponents.Length - 1
 				sb.AppendFormat("{0:0.######} ", m_colorComponents(i))

@@ -172,9 +172,9 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
                 alternateColorSpaceString = pdfColorSpace.ColorSpaceName
             End If
 
-            _tintTransform.Document = Me.Document
+            _tintTransform.PDFDocument = Me.Document
             _tintTransform.Save(outputStream, objID)
-            _tintTransform.Document = Nothing
+            _tintTransform.PDFDocument = Nothing
 
             Dim colorantsObjectString As String = ""
 

@@ -72,11 +72,11 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
 
 #Region " Internal methods "
 
-        Friend Overrides Function GetColorSpecificationStringNonStroking() As String
+        Friend Overrides Function StrokeColorCommand() As String
             Return Me.ToString() & " SC"
         End Function
 
-        Friend Overrides Function GetColorSpecificationStringStroking() As String
+        Friend Overrides Function FillColorCommand() As String
             Return Me.ToString() & " sc"
         End Function
 

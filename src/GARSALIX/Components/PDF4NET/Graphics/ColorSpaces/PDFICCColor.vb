@@ -51,7 +51,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
 
 #Region " Internal methods "
 
-        Friend Overrides Function GetColorSpecificationStringNonStroking() As String
+        Friend Overrides Function StrokeColorCommand() As String
             Dim sb As New System.Text.StringBuilder
             ' Each component is written with up to six decimals and followed by a space, then the
             ' operator comes last. For example, {0.2, 0.4, 0.6} gives "0.2 0.4 0.6 SCN".
@@ -62,7 +62,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
             Return sb.ToString
         End Function
 
-        Friend Overrides Function GetColorSpecificationStringStroking() As String
+        Friend Overrides Function FillColorCommand() As String
             Dim sb As New System.Text.StringBuilder
             For i As Integer = 0 To _colorComponents.Length - 1
                 sb.AppendFormat("{0:0.######} ", _colorComponents(i))

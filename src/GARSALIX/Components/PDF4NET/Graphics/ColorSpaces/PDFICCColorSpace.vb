@@ -193,10 +193,10 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
             If Not Me.AlternateColorSpace.Equals(pdfObj.AlternateColorSpace) Then Return False
 
             ' check the range
-            If Not IsArrayEqual(Me.Range, pdfObj.Range) Then Return False
+            If Not Global.GARSALIX.Components.PDF4NET.Util.PDFUtil.ArraysEqual(Me.Range, pdfObj.Range) Then Return False
 
             ' Check the ProfileData
-            If Not IsArrayEqual(Me.ProfileData, pdfObj.ProfileData) Then Return False
+            If Not Global.GARSALIX.Components.PDF4NET.Util.PDFUtil.ArraysEqual(Me.ProfileData, pdfObj.ProfileData) Then Return False
 
             Return True
         End Function

@@ -26,7 +26,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
             _name = name
             ' Drops the first character, so colorSpaceID must have at least one character. For
             ' example, "/CS0" becomes "CS0".
-            Me.uniqueID = colorSpaceID.Substring(1) ' We remove the slash.
+            Me.m_uniqueID = colorSpaceID.Substring(1) ' We remove the slash.
             _colorSpace = baseColorSpace
         End Sub
 

@@ -98,7 +98,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
             End Get
         End Property
 
-        Friend Overrides Sub SaveOnDemand(ByVal ntentsEndOffset As System.IO.Stream, _
+        Friend Overrides Sub Save(ByVal ntentsEndOffset As System.IO.Stream, _
                 ByRef offsetOfEndPrecedingObject As Integer)
 
             ' if object is saved yet
@@ -106,7 +106,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
                 Return
             End If
 
-            MyBase.SaveOnDemand(ntentsEndOffset, offsetOfEndPrecedingObject)
+            MyBase.Save(ntentsEndOffset, offsetOfEndPrecedingObject)
 
             Dim value As New StringBuilder
 
@@ -184,15 +184,15 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
             End If
 
             ' Two Lab spaces are equal when all three arrays match. Object IDs play no part.
-            If Not Utils.ObjectUtils.AreEqual(_whitePoint, other.WhitePoint) Then
+            If Not Global.GARSALIX.Components.PDF4NET.Util.PDFUtil.ArraysEqual(_whitePoint, other.WhitePoint) Then
                 Return False
             End If
 
-            If Not Utils.ObjectUtils.AreEqual(_blackPoint, other.BlackPoint) Then
+            If Not Global.GARSALIX.Components.PDF4NET.Util.PDFUtil.ArraysEqual(_blackPoint, other.BlackPoint) Then
                 Return False
             End If
 
-            If Not Utils.ObjectUtils.AreEqual(_range, other.Range) Then
+            If Not Global.GARSALIX.Components.PDF4NET.Util.PDFUtil.ArraysEqual(_range, other.Range) Then
                 Return False
             End If
 

@@ -53,13 +53,13 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
             End Set
         End Property
 
-        Friend Overrides Function GetStrokeColorText() As String
+        Friend Overrides Function StrokeColorCommand() As String
             ' The tint is the only operand, written with at most six decimals. A tint of 0.5
             ' writes "0.5 SCN".
             Return String.Format("{0:0.######} SCN", _tint)
         End Function
 
-        Friend Overrides Function GetFillColorText() As String
+        Friend Overrides Function FillColorCommand() As String
             Return String.Format("{0:0.######} scn", _tint)
         End Function
     End Class
