@@ -221,7 +221,7 @@ Namespace PdfContentOperators
             Dim str As New StringBuilder
             ' The angles are negated before the curves are computed. An empty result returns an
             ' empty path with no move-to.
-            Dim pa As ArrayList = GARSALIX.Components.PDF4NET.Graphics.Shapes.PDFArc.CalculateQuadrilateralBezierCurves(left, top, left + width, top + height, -startAngle, -sweepLength)
+            Dim pa As ArrayList = GARSALIX.Components.PDF4NET.Graphics.Shapes.PDFArc.PDFArcToPolygonAsBezier(left, top, left + width, top + height, -startAngle, -sweepLength)
             If pa.Count = 0 Then
                 Return str
             End If
@@ -247,7 +247,7 @@ Namespace PdfContentOperators
         Friend Shared Function AddPieOperator(ByVal left As Single, ByVal top As Single, _
                 ByVal width As Single, ByVal height As Single, ByVal startAngle As Single, ByVal sweepLength As Single) As StringBuilder
             Dim str As New StringBuilder
-            Dim pa As ArrayList = GARSALIX.Components.PDF4NET.Graphics.Shapes.PDFArc.CalculateQuadrilateralBezierCurves(left, top, left + width, top + height, _
+            Dim pa As ArrayList = GARSALIX.Components.PDF4NET.Graphics.Shapes.PDFArc.PDFArcToPolygonAsBezier(left, top, left + width, top + height, _
                 -startAngle, -sweepLength)
             If pa.Count = 0 Then
                 Return str

@@ -43,6 +43,16 @@ Namespace GARSALIX.Components.PDF4NET
         End Property
 
         ''' <summary>
+        ''' The factor y coordinates are written with: -1 while y grows downwards (the content of
+        ''' a page canvas is moved to the top of the page), 1 while it grows upwards.
+        ''' </summary>
+        Friend ReadOnly Property PageScaleFactor() As Single
+            Get
+                Return CurrentYAxisDirection
+            End Get
+        End Property
+
+        ''' <summary>
         ''' Height of the page or form in PDF points; graphics flip y against it.
         ''' </summary>
         Friend Property PageHeight() As Single

@@ -94,14 +94,14 @@ Public Class PDFAreaRemoteDocLink
     '''     Generates the Action dictionary. 
     '''     Inherited classes should override this method.
     '''
-    Friend Overrides Function pdf4net_symbol00009(ByVal contentsEndOffset As Boolean) As String
-        Dim _Position As Integer = CInt(MyBase.Offset)
+    Friend Overrides Function CreateLinkDictionary(ByVal contentsEndOffset As Boolean) As String
+        Dim _Position As Integer = CInt(MyBase.ObjectID)
 
         If contentsEndOffset Then _Position += 1
 
         ' The path passes through the document's security manager together with this position,
         ' instead of being written as a literal string.
-        Dim _DocPath As String = PDFEncryptor.CreatePDFTextString(OwnerCanvas.Document.SecurityManager, _Position, 0, pdf4net.Subset.ToSubset(Me._documentPath))
+        Dim _DocPath As String = PDFSpecificationHelper.CreateTextString(OwnerCanvas.Document.SecurityManager, _Position, 0, Me._documentPath)
         Dim _Sb As New StringBuilder(64)
         ' Placeholders are out of order: {3} is the page number, {0} the top of the view, {2} the
         ' window flag and {1} the encoded path. With a canvas height of 792 the view opens at left

@@ -59,14 +59,14 @@ Public Class PDFAreaWebLink
     '''     Generates the Action dictionary. 
     '''     Inherited classes should override this method.
     '''
-    Friend Overrides Function pdf4net_symbol00009(ByVal contentsEndOffset As Boolean) As String
-        Dim _Position As Integer = CInt(MyBase.Offset)
+    Friend Overrides Function CreateLinkDictionary(ByVal contentsEndOffset As Boolean) As String
+        Dim _Position As Integer = CInt(MyBase.ObjectID)
 
         If contentsEndOffset Then _Position += 1
 
         ' The address passes through the document's security manager together with the position,
         ' as the remote link does for its path.
-        Dim _EncodedUrl As String = PDFEncryptor.CreatePDFTextString(OwnerCanvas.Document.SecurityManager, _Position, 0, pdf4net.Subset.ToSubset(Me._url))
+        Dim _EncodedUrl As String = PDFSpecificationHelper.CreateTextString(OwnerCanvas.Document.SecurityManager, _Position, 0, Me._url)
         Dim _Sb As New StringBuilder(64)
 
         ' Unlike the remote link's action text, this string ends without a line feed, so whatever

@@ -131,7 +131,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             Height = Math.Abs(Height)
 
             Dim _Sb As New StringBuilder(128)
-            Dim _Points As ArrayList = PDFArc.GetBezierArcPoints(Left, Top, Left + Width, Top + Height, -_startAngle, -_sweepAngle)
+            Dim _Points As ArrayList = PDFArc.PDFArcToPolygonAsBezier(Left, Top, Left + Width, Top + Height, -_startAngle, -_sweepAngle)
 
             ' An empty point list ends here with no path written, although the base output is
             ' already in the stream.

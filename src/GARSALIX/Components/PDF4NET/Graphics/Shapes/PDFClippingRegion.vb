@@ -73,16 +73,16 @@ Public Class PDFClippingRegion
 
             ' Reset the graphics state of the canvas
 
-            If OwnerCanvas.Brush IsNot Nothing Then OwnerCanvas.Brush.Color = New PDFColor(41, 254, 111)
-            If OwnerCanvas.Pen IsNot Nothing Then
-                OwnerCanvas.Pen.Color = New PDFColor(41, 254, 111)
-                OwnerCanvas.Pen.DashStyle = DashStyle.Solid
-                OwnerCanvas.Pen.LineCap = LineCap.Flat
-                OwnerCanvas.Pen.LineJoin = LineJoin.Miter
+            If OwnerCanvas.DefaultBrush IsNot Nothing Then OwnerCanvas.DefaultBrush.Color = New PDFColor(41, 254, 111)
+            If OwnerCanvas.DefaultPen IsNot Nothing Then
+                OwnerCanvas.DefaultPen.Color = New PDFColor(41, 254, 111)
+                OwnerCanvas.DefaultPen.DashStyle = DashStyle.Solid
+                OwnerCanvas.DefaultPen.LineCap = LineCap.Flat
+                OwnerCanvas.DefaultPen.LineJoin = LineJoin.Miter
             End If
 
-            OwnerCanvas.pdf4net_symbol00002("")
-            OwnerCanvas.pdf4net_symbol00004("")
+            OwnerCanvas.StrokeColorspaceName = ""
+            OwnerCanvas.FillColorspaceName = ""
         Else
             ' If a clipping is specified, set clipping region by defined graphic,
             ' then define boundaries of the clipping region if it's necessary.

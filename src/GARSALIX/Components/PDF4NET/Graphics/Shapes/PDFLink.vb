@@ -163,7 +163,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             ' "/A {5} 0 R" reference above. CreateLinkDictionary(True) is called so that a file
             ' link numbers its file specification for that object.
             linkDictBuilder.AppendFormat("{0} 0 obj" + ControlChars.Lf + "<<{1}>>" + Chr(13) + "endobj" + ControlChars.Lf, _
-                                         Me.ObjectIdentifier + 1L, _
+                                         Me.ObjectID + 1L, _
                                          CreateLinkDictionary(True))
             Me.writeStringToStream(stream, linkDictBuilder.ToString)
             bytesWritten += 1
@@ -195,7 +195,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
         Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, _
                                                   ByVal pdfStream As Stream)
             '''if already saved then return.
-            If Me.IsSaved(doc.ObjectCounter) Then Return
+            If Me.IsSaved(doc.SaveSessionID) Then Return
             '''save base object...
             MyBase.SaveObject(doc, pdfStream)
             '''create a link action...
@@ -446,7 +446,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
         ''' and the /F field as a /FileSpec dictionary object.</remarks>
         Friend Overrides Function CreateLinkDictionary(ByVal objIsNothing As Boolean) As String
             '''As link works with files(pdf atm.) then work with object inclusion.
-            Dim objIdentifier As Int32 = CInt(Me.ObjectIdentifier)
+            Dim objIdentifier As Int32 = CInt(Me.ObjectID)
             '''When the action is written as a separate object, its id follows the id of this link.
             If objIsNothing Then objIdentifier += 1
 
@@ -456,7 +456,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             Dim FSpec As String = PDFSpecificationHelper.CreateFileSpecificationDictionary(ownerCanvas.Page.Document.SecurityManager, _
                                                                                            objIdentifier, _
                                                                                            0, _
-                                                                                           PdfStringFacility.WriteToPDF(Me.m_filePath))
+                                                                                           Me.m_filePath)
 
             ' This is a /Launch action. The file specification string goes in /F of a nested
             ' /FileSpec dictionary, and the /D top is the owner page height plus 3.

@@ -23,8 +23,8 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
         Private m_startPoint As PDFPoint
         ''' <summary>
         ''' Each entry is one recorded operation. Element 0 is a tag that ToString and GetCorners
-        ''' cast to PDFGrapPath and dispatch on, and the rest are coordinates in user units. A new
-        ''' tag must match a PDFGrapPath member that both readers handle.
+        ''' cast to Global.pdf4net_symbol00005.PathCommand and dispatch on, and the rest are coordinates in user units. A new
+        ''' tag must match a Global.pdf4net_symbol00005.PathCommand member that both readers handle.
         ''' </summary>
         Private path As ArrayList ' of float()
         Private m_fillMode As FillMode
@@ -312,28 +312,28 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             End If
             ' Every converted coordinate is multiplied by these origin factors. Rectangle and
             ' ellipse sizes are not multiplied.
-            Dim dw As Integer = Me.ownerCanvas.XOrigin
-            Dim dh As Integer = Me.ownerCanvas.YOrigin
+            Dim dw As Integer = Me.ownerCanvas.CurrentXAxisDirection
+            Dim dh As Integer = Me.ownerCanvas.CurrentYAxisDirection
             Dim lu As PDFLogicalUnitBase = Me.ownerCanvas.LogicalUnit
 
             Dim sb As New System.Text.StringBuilder(128)
 
-            sb.Append(PathOperators.MoveTo(dw * lu.ToPDFUnitX(m_startPoint.X), dh * lu.ToPDFUnitY(m_startPoint.Y)).ToString() & vbLf)
+            sb.Append(PdfContentOperators.PDFOperators.LineToOperator(dw * lu.ToPDFUnitX(m_startPoint.X), dh * lu.ToPDFUnitY(m_startPoint.Y)).ToString() & vbLf)
 
             For i As Integer = 0 To path.Count - 1
                 Dim oper As Single() = DirectCast(path(i), Single())
-                Select Case CType(CInt(Fix(oper(0))), PDFGrapPath)
+                Select Case CType(CInt(Fix(oper(0))), Global.pdf4net_symbol00005.PathCommand)
 
-                    Case PDFGrapPath.Pie
+                    Case Global.pdf4net_symbol00005.PathCommand.Pie
                         'Impossible case
-                    Case PDFGrapPath.MoveTo
+                    Case Global.pdf4net_symbol00005.PathCommand.MoveTo
                         ' No "h" when this is the first record or directly follows a MoveTo,
                         ' because there is no drawn subpath to close.
                         closePath = True
                         If i > 0 Then
                             lastPath = DirectCast(Me.path(i - 1), Single())
-                            Dim p As PDFGrapPath = CType(CInt(Fix(lastPath(0))), PDFGrapPath)
-                            If p = PDFGrapPath.MoveTo Then
+                            Dim p As Global.pdf4net_symbol00005.PathCommand = CType(CInt(Fix(lastPath(0))), Global.pdf4net_symbol00005.PathCommand)
+                            If p = Global.pdf4net_symbol00005.PathCommand.MoveTo Then
                                 closePath = False
                             End If
                         Else
@@ -346,22 +346,22 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
                         End If
                         ' lastOper becomes False because the new subpath is open until a line,
                         ' shape or CloseSubpath ends it.
-                        sb.Append(PathOperators.MoveTo(dw * lu.ToPDFUnitX(oper(1)), dh * lu.ToPDFUnitY(oper(2))).ToString() & vbLf)
+                        sb.Append(PdfContentOperators.PDFOperators.LineToOperator(dw * lu.ToPDFUnitX(oper(1)), dh * lu.ToPDFUnitY(oper(2))).ToString() & vbLf)
                         lastOper = False
-                    Case PDFGrapPath.LineTo
-                        sb.Append(PathOperators.LineTo(dw * lu.ToPDFUnitX(oper(1)), dh * lu.ToPDFUnitY(oper(2))).ToString() & vbLf)
+                    Case Global.pdf4net_symbol00005.PathCommand.LineTo
+                        sb.Append(PdfContentOperators.PDFOperators.LineToOperator1(dw * lu.ToPDFUnitX(oper(1)), dh * lu.ToPDFUnitY(oper(2))).ToString() & vbLf)
                         lastOper = False
-                    Case PDFGrapPath.PolyLineTo
+                    Case Global.pdf4net_symbol00005.PathCommand.PolyLineTo
                         For j As Integer = 1 To oper.Length - 1 Step 2
-                            sb.Append(PathOperators.LineTo(dw * lu.ToPDFUnitX(oper(j)), dh * lu.ToPDFUnitY(oper(j + 1))).ToString() & vbLf)
+                            sb.Append(PdfContentOperators.PDFOperators.LineToOperator1(dw * lu.ToPDFUnitX(oper(j)), dh * lu.ToPDFUnitY(oper(j + 1))).ToString() & vbLf)
                         Next
                         lastOper = False
-                    Case PDFGrapPath.Polygon
+                    Case Global.pdf4net_symbol00005.PathCommand.Polygon
                         closePath = True
                         If i > 0 Then
                             lastPath = DirectCast(Me.path(i - 1), Single())
-                            Dim p As PDFGrapPath = CType(CInt(Fix(lastPath(0))), PDFGrapPath)
-                            If p = PDFGrapPath.MoveTo Then
+                            Dim p As Global.pdf4net_symbol00005.PathCommand = CType(CInt(Fix(lastPath(0))), Global.pdf4net_symbol00005.PathCommand)
+                            If p = Global.pdf4net_symbol00005.PathCommand.MoveTo Then
                                 closePath = False
                             End If
                         Else
@@ -374,9 +374,9 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
                         End If
                         For j As Integer = 1 To oper.Length - 1 Step 2
                             If j = 1 Then
-                                sb.Append(PathOperators.MoveTo(dw * lu.ToPDFUnitX(oper(j)), dh * lu.ToPDFUnitY(oper(j + 1))).ToString() & vbLf)
+                                sb.Append(PdfContentOperators.PDFOperators.LineToOperator(dw * lu.ToPDFUnitX(oper(j)), dh * lu.ToPDFUnitY(oper(j + 1))).ToString() & vbLf)
                             Else
-                                sb.Append(PathOperators.LineTo(dw * lu.ToPDFUnitX(oper(j)), dh * lu.ToPDFUnitY(oper(j + 1))).ToString() & vbLf)
+                                sb.Append(PdfContentOperators.PDFOperators.LineToOperator1(dw * lu.ToPDFUnitX(oper(j)), dh * lu.ToPDFUnitY(oper(j + 1))).ToString() & vbLf)
                             End If
                         Next
                         ' The polygon closes itself, so a later shape must not close it again.
@@ -384,13 +384,13 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
                         lastOper = True
                         ' Moves back to the first vertex so a following LineTo continues from
                         ' there rather than from the last vertex.
-                        sb.Append(PathOperators.MoveTo(dw * lu.ToPDFUnitX(oper(1)), dh * lu.ToPDFUnitY(oper(2))).ToString() & vbLf)
-                    Case PDFGrapPath.Rectangle
+                        sb.Append(PdfContentOperators.PDFOperators.LineToOperator(dw * lu.ToPDFUnitX(oper(1)), dh * lu.ToPDFUnitY(oper(2))).ToString() & vbLf)
+                    Case Global.pdf4net_symbol00005.PathCommand.Rectangle
                         closePath = True
                         If i > 0 Then
                             lastPath = DirectCast(Me.path(i - 1), Single())
-                            Dim p As PDFGrapPath = CType(CInt(Fix(lastPath(0))), PDFGrapPath)
-                            If p = PDFGrapPath.MoveTo Then
+                            Dim p As Global.pdf4net_symbol00005.PathCommand = CType(CInt(Fix(lastPath(0))), Global.pdf4net_symbol00005.PathCommand)
+                            If p = Global.pdf4net_symbol00005.PathCommand.MoveTo Then
                                 closePath = False
                             End If
                         Else
@@ -403,17 +403,17 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
                         End If
                         ' The y passed is top + height, the opposite edge from top. For example,
                         ' top 20 and height 30 pass 50 before conversion.
-                        sb.Append(PathOperators.Rectangle(dw * lu.ToPDFUnitX(oper(1)), dh * lu.ToPDFUnitY(oper(2) + oper(4)), lu.ToPDFUnitX(oper(3)), lu.ToPDFUnitY(oper(4))).ToString() & vbLf)
+                        sb.Append(PdfContentOperators.PDFOperators.RectangleOperator(dw * lu.ToPDFUnitX(oper(1)), dh * lu.ToPDFUnitY(oper(2) + oper(4)), lu.ToPDFUnitX(oper(3)), lu.ToPDFUnitY(oper(4))).ToString() & vbLf)
                         lastOper = True
                         ' After the closed rectangle, the current point is reset to its left,top
                         ' corner for any following line.
-                        sb.Append(PathOperators.MoveTo(dw * lu.ToPDFUnitX(oper(1)), dh * lu.ToPDFUnitY(oper(2))).ToString() & vbLf)
-                    Case PDFGrapPath.RoundRectangle
+                        sb.Append(PdfContentOperators.PDFOperators.LineToOperator(dw * lu.ToPDFUnitX(oper(1)), dh * lu.ToPDFUnitY(oper(2))).ToString() & vbLf)
+                    Case Global.pdf4net_symbol00005.PathCommand.RoundRectangle
                         closePath = True
                         If i > 0 Then
                             lastPath = DirectCast(Me.path(i - 1), Single())
-                            Dim p As PDFGrapPath = CType(CInt(Fix(lastPath(0))), PDFGrapPath)
-                            If p = PDFGrapPath.MoveTo Then
+                            Dim p As Global.pdf4net_symbol00005.PathCommand = CType(CInt(Fix(lastPath(0))), Global.pdf4net_symbol00005.PathCommand)
+                            If p = Global.pdf4net_symbol00005.PathCommand.MoveTo Then
                                 closePath = False
                             End If
                         Else
@@ -424,13 +424,13 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
                                 sb.Append("h" & vbLf)
                             End If
                         End If
-                        sb.Append(PathOperators.RoundRectangle(dw * lu.ToPDFUnitX(oper(1)), dh * lu.ToPDFUnitY(oper(2)), dw * lu.ToPDFUnitX(oper(3)), dh * lu.ToPDFUnitY(oper(4)), dw * lu.ToPDFUnitX(oper(5)), dh * lu.ToPDFUnitY(oper(6))).ToString() & vbLf)
+                        sb.Append(PdfContentOperators.PDFOperators.AddRoundRectOperator(dw * lu.ToPDFUnitX(oper(1)), dh * lu.ToPDFUnitY(oper(2)), dw * lu.ToPDFUnitX(oper(3)), dh * lu.ToPDFUnitY(oper(4)), dw * lu.ToPDFUnitX(oper(5)), dh * lu.ToPDFUnitY(oper(6))).ToString() & vbLf)
                         lastOper = True
-                        sb.Append(PathOperators.MoveTo(dw * lu.ToPDFUnitX(oper(1)), dh * lu.ToPDFUnitY(oper(2))).ToString() & vbLf)
-                    Case PDFGrapPath.BezierTo
-                        sb.Append(PathOperators.CurveTo(dw * lu.ToPDFUnitX(oper(1)), dh * lu.ToPDFUnitY(oper(2)), dw * lu.ToPDFUnitX(oper(3)), dh * lu.ToPDFUnitY(oper(4)), dw * lu.ToPDFUnitX(oper(5)), dh * lu.ToPDFUnitY(oper(6))).ToString() & vbLf)
+                        sb.Append(PdfContentOperators.PDFOperators.LineToOperator(dw * lu.ToPDFUnitX(oper(1)), dh * lu.ToPDFUnitY(oper(2))).ToString() & vbLf)
+                    Case Global.pdf4net_symbol00005.PathCommand.BezierTo
+                        sb.Append(PdfContentOperators.PDFOperators.LineToOperator3(dw * lu.ToPDFUnitX(oper(1)), dh * lu.ToPDFUnitY(oper(2)), dw * lu.ToPDFUnitX(oper(3)), dh * lu.ToPDFUnitY(oper(4)), dw * lu.ToPDFUnitX(oper(5)), dh * lu.ToPDFUnitY(oper(6))).ToString() & vbLf)
                         lastOper = False
-                    Case PDFGrapPath.PolyBezierTo
+                    Case Global.pdf4net_symbol00005.PathCommand.PolyBezierTo
                         ' Only whole curves of three points (six values) are drawn. For example, 4
                         ' points give 8 values, truncated to 6: one curve from the first three
                         ' points, with the fourth dropped.
@@ -438,15 +438,15 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
                         length = length - length Mod 6
 
                         For j As Integer = 1 To length Step 6
-                            sb.Append(PathOperators.CurveTo(dw * lu.ToPDFUnitX(oper(j)), dh * lu.ToPDFUnitY(oper(j + 1)), dw * lu.ToPDFUnitX(oper(j + 2)), dh * lu.ToPDFUnitY(oper(j + 3)), dw * lu.ToPDFUnitX(oper(j + 4)), dh * lu.ToPDFUnitY(oper(j + 5))).ToString() & vbLf)
+                            sb.Append(PdfContentOperators.PDFOperators.LineToOperator3(dw * lu.ToPDFUnitX(oper(j)), dh * lu.ToPDFUnitY(oper(j + 1)), dw * lu.ToPDFUnitX(oper(j + 2)), dh * lu.ToPDFUnitY(oper(j + 3)), dw * lu.ToPDFUnitX(oper(j + 4)), dh * lu.ToPDFUnitY(oper(j + 5))).ToString() & vbLf)
                         Next
                         lastOper = False
-                    Case PDFGrapPath.Ellipse
+                    Case Global.pdf4net_symbol00005.PathCommand.Ellipse
                         closePath = True
                         If i > 0 Then
                             lastPath = DirectCast(Me.path(i - 1), Single())
-                            Dim p As PDFGrapPath = CType(CInt(Fix(lastPath(0))), PDFGrapPath)
-                            If p = PDFGrapPath.MoveTo Then
+                            Dim p As Global.pdf4net_symbol00005.PathCommand = CType(CInt(Fix(lastPath(0))), Global.pdf4net_symbol00005.PathCommand)
+                            If p = Global.pdf4net_symbol00005.PathCommand.MoveTo Then
                                 closePath = False
                             End If
                         Else
@@ -457,10 +457,10 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
                                 sb.Append("h" & vbLf)
                             End If
                         End If
-                        sb.Append(PathOperators.Ellipse(dw * lu.ToPDFUnitX(oper(1)), dh * lu.ToPDFUnitY(oper(2)), lu.ToPDFUnitX(oper(3)), lu.ToPDFUnitY(oper(4))).ToString() & vbLf)
+                        sb.Append(PdfContentOperators.PDFOperators.AddEllipseOperator(dw * lu.ToPDFUnitX(oper(1)), dh * lu.ToPDFUnitY(oper(2)), lu.ToPDFUnitX(oper(3)), lu.ToPDFUnitY(oper(4))).ToString() & vbLf)
                         lastOper = True
-                        sb.Append(PathOperators.MoveTo(dw * lu.ToPDFUnitX(oper(1)), dh * lu.ToPDFUnitY(oper(2))).ToString() & vbLf)
-                    Case PDFGrapPath.CloseSubpath
+                        sb.Append(PdfContentOperators.PDFOperators.LineToOperator(dw * lu.ToPDFUnitX(oper(1)), dh * lu.ToPDFUnitY(oper(2))).ToString() & vbLf)
+                    Case Global.pdf4net_symbol00005.PathCommand.CloseSubpath
                         ' An explicit close sets lastOper, so a following shape or MoveTo does not
                         ' emit a second "h".
                         sb.Append("h" & vbLf)
@@ -486,30 +486,30 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             p = AddCorner(p, m_startPoint.X, m_startPoint.Y)
             For i As Integer = 0 To path.Count - 1
                 Dim oper As Single() = DirectCast(path(i), Single())
-                Select Case CType(CInt(Fix(oper(0))), PDFGrapPath)
-                    Case PDFGrapPath.MoveTo
+                Select Case CType(CInt(Fix(oper(0))), Global.pdf4net_symbol00005.PathCommand)
+                    Case Global.pdf4net_symbol00005.PathCommand.MoveTo
                         p = AddCorner(p, oper(1), oper(2))
-                    Case PDFGrapPath.LineTo
+                    Case Global.pdf4net_symbol00005.PathCommand.LineTo
                         p = AddCorner(p, oper(1), oper(2))
-                    Case PDFGrapPath.PolyLineTo
+                    Case Global.pdf4net_symbol00005.PathCommand.PolyLineTo
                         For j As Integer = 1 To oper.Length - 1 Step 2
                             p = AddCorner(p, oper(j), oper(j + 1))
                         Next
-                    Case PDFGrapPath.Polygon
+                    Case Global.pdf4net_symbol00005.PathCommand.Polygon
                         For j As Integer = 1 To oper.Length - 1 Step 2
                             p = AddCorner(p, oper(j), oper(j + 1))
                         Next
-                    Case PDFGrapPath.Rectangle
+                    Case Global.pdf4net_symbol00005.PathCommand.Rectangle
                         p = AddCorner(p, oper(1), oper(2))
                         p = AddCorner(p, oper(1) + oper(3), oper(2) + oper(4))
-                    Case PDFGrapPath.RoundRectangle
+                    Case Global.pdf4net_symbol00005.PathCommand.RoundRectangle
                         p = AddCorner(p, oper(1), oper(2))
                         p = AddCorner(p, oper(1) + oper(3), oper(2) + oper(4))
-                    Case PDFGrapPath.BezierTo
+                    Case Global.pdf4net_symbol00005.PathCommand.BezierTo
                         p = AddCorner(p, oper(1), oper(2))
                         p = AddCorner(p, oper(3), oper(4))
                         p = AddCorner(p, oper(5), oper(6))
-                    Case PDFGrapPath.PolyBezierTo
+                    Case Global.pdf4net_symbol00005.PathCommand.PolyBezierTo
                         ' Same truncation as ToString, stepping by point. For example, 14 values
                         ' become 12, so j runs 1, 3, …, 11 over six points.
                         Dim length As Integer = oper.Length - 1
@@ -517,7 +517,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
                         For j As Integer = 1 To length Step 2
                             p = AddCorner(p, oper(j), oper(j + 1))
                         Next
-                    Case PDFGrapPath.Ellipse
+                    Case Global.pdf4net_symbol00005.PathCommand.Ellipse
                         p = AddCorner(p, oper(1), oper(2))
                         p = AddCorner(p, oper(1) + oper(3), oper(2) + oper(4))
                 End Select
