@@ -236,12 +236,9 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                         End Select
                         Dim trueFont As TrueTypeFont = TryCast(font, TrueTypeFont)
 
-                        ' A TrueType font with a regular subset is rebuilt from that subset's
-                        ' outlines and cached before drawing.
-                        If TypeOf (trueFont) Is TrueTypeFont AndAlso trueFont.GetSubset.GetRegularSubset IsNot Nothing Then
-                            Dim bytes As Byte() = OutlineTableModifier.EmbedOutlines(trueFont.GetSubset.GetRegularSubset.GetOutlines, trueFont.GetSubset.GetRegularSubset.GetOutlineIndexes)
-                            Dim ms As MemoryStream = New MemoryStream(bytes)
-                            font = New TrueTypeFont(ms, trueFont.Size, True, True)
+                        ' A TrueType font is copied from its own data and cached before drawing.
+                        If TypeOf (trueFont) Is TrueTypeFont Then
+                            font = New TrueTypeFont(trueFont, trueFont.Size)
 
                             da.Canvas.CacheFont(font)
                         End If

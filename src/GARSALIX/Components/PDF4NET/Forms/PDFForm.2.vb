@@ -751,21 +751,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                             Case Util.PDFFontCharset.Western
                                 Dim ttf As TrueTypeFont = TryCast(font, TrueTypeFont)
                                 If ttf IsNot Nothing Then
-                                    If ttf.TypeFace.CmpSubtable.CmpTable IsNot Nothing Then
-                                        Dim hibyte As Byte() = PDFUtils.ArraySlice(ttf.TypeFace.CmpSubtable.CmpTable.Data, ttf.TypeFace.CmpSubtable.CmpTable.FirstAvailable)
-                                        Dim ms As MemoryStream = New MemoryStream(hibyte)
-                                        font = New TrueTypeFont(ms, ttf.Size, True, True)
-                                    ElseIf ttf.TypeFaceBuf Is Nothing Then
-                                        If ttf.TypeFaceStream Is Nothing Then
-                                            If ttf.TypeFaceData IsNot Nothing AndAlso ttf.TypeFaceData.Length > 0 Then
-                                                font = New TrueTypeFont(ttf.TypeFaceData, ttf.Size, True, True)
-                                            End If
-                                        Else
-                                            font = New TrueTypeFont(ttf.TypeFaceStream, ttf.Size, True, True)
-                                        End If
-                                    Else
-                                        font = New TrueTypeFont(ttf.TypeFaceBuf, True, True)
-                                    End If
+                                    font = New TrueTypeFont(ttf, ttf.Size)
                                     widgetAppearance.Canvas.CacheFont(font)
                                 End If
                             Case Else

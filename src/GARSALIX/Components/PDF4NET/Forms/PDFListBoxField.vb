@@ -237,7 +237,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 
 					Dim font As PDFFont = appearance.Font
 					' When the item text needs Unicode, a CJK font is chosen by character set. For
-					' Western text, an embedded TrueType font file is decrypted, reloaded as a new
+					' Western text, a TrueType font is copied as a new
 					' font and cached on the page canvas.
 					If (PdfCore.PdfUtils.IsUnicode(lineText)) Then
 						Select Case Util.PDFUtil.GetFontLanguage(lineText)
@@ -250,10 +250,8 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 							Case Util.PDFFontCharset.Western
 								Dim trueTypeFont As GARSALIX.Components.PDF4NET.Graphics.Fonts.TrueTypeFont = TryCast(font, GARSALIX.Components.PDF4NET.Graphics.Fonts.TrueTypeFont)
 
-								If Not trueTypeFont Is Nothing AndAlso (Not trueTypeFont.PDFFontDictionary.FontDescriptor.FontFile2 Is Nothing) Then
-									Dim binaryFontData As Byte() = PdfUtils.DecryptData(document.SecurityManager, CInt(trueTypeFont.PDFFontDictionary.FontDescriptor.FontFile2.ObjectID), 0, trueTypeFont.PDFFontDictionary.FontDescriptor.FontFile2.GetData())
-									Dim inputStream As MemoryStream = New MemoryStream(binaryFontData)
-									font = New GARSALIX.Components.PDF4NET.Graphics.Fonts.TrueTypeFont(inputStream, trueTypeFont.Size, True, True)
+								If Not trueTypeFont Is Nothing Then
+									font = New GARSALIX.Components.PDF4NET.Graphics.Fonts.TrueTypeFont(trueTypeFont, trueTypeFont.Size)
 									appearance.Canvas.CacheFont(font)
 								End If
 						End Select
