@@ -1096,6 +1096,14 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         End Function
 
         ''' <summary>
+        ''' True when one of the field's widgets lies on the given bounds within the tolerances
+        ''' of HasSimilarWidgetAnnotation (the page's GetFieldAt asks this).
+        ''' </summary>
+        Friend Function HitTest(ByVal bounds As SD.RectangleF) As Boolean
+            Return HasSimilarWidgetAnnotation(bounds)
+        End Function
+
+        ''' <summary>
         ''' Order: kids, actions, signature, object container, base class, then this dictionary.
         ''' Each dependent object is written before the field that refers to it.
         ''' </summary>
