@@ -214,6 +214,42 @@ Namespace GARSALIX.Components.PDF4NET
             SaveCanvas(stream, objID)
         End Sub
 
+        ''' <summary>
+        ''' The stream-order save of the resources of the canvas: its fonts, images and graphic
+        ''' states, numbered from objID (patterns and colour spaces are written by their own
+        ''' passes).
+        ''' </summary>
+        Friend Sub SaveResourceObjects(ByVal stream As Stream, ByRef objID As Integer)
+            For Each entry As DictionaryEntry In usedFonts
+                Dim font As PDFFontResource = TryCast(entry.Value, PDFFontResource)
+                If font Is Nothing Then Continue For
+                If Page IsNot Nothing Then font.Definition.Document = Page.Document
+                font.pdf4net_symbol00003(stream, objID)
+            Next
+            For Each image As PDFImageData In images
+                image.SaveObject(stream, objID)
+            Next
+            For Each state As PDFObject In graphicStates
+                state.pdf4net_symbol00003(stream, objID)
+            Next
+        End Sub
+
+        ''' <summary>
+        ''' The cross-reference entries of the objects SaveResourceObjects wrote, in its order.
+        ''' </summary>
+        Friend Sub SaveResourceObjectsXRef(ByVal stream As Stream)
+            For Each entry As DictionaryEntry In usedFonts
+                Dim font As PDFFontResource = TryCast(entry.Value, PDFFontResource)
+                If font IsNot Nothing Then font.pdf4net_symbol00004(stream)
+            Next
+            For Each image As PDFImageData In images
+                image.SaveXRefStream(stream)
+            Next
+            For Each state As PDFObject In graphicStates
+                state.pdf4net_symbol00004(stream)
+            Next
+        End Sub
+
         Friend Sub SaveContentXRef(ByVal stream As Stream)
             InsertContentsStreamToXrefTable(stream)
             InsertContentsEndStreamToXrefTable(stream)

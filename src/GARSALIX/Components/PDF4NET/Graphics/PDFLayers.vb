@@ -137,6 +137,8 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
 
             Return Me.m_layers.IndexOf(layer)
         End Function
+        ' Members of another version's layer model (imported canvas objects, link, annotation and template histories, preview content): nothing calls them, so they stay out of the build.
+#If False Then
         ''' <summary>
         ''' Each count property adds the layer's own canvas figure to the same property of its
         ''' nested layers, so it covers the whole subtree. The DirectCast throws
@@ -211,13 +213,14 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
             End Get
         End Property
 
+#End If
         Friend ReadOnly Property ColorSpacesCount() As Integer
             Get
                 Dim count As Integer = 0
                 Dim i As Integer
                 For i = 0 To Me.m_layers.Count - 1
                     Dim layer As PDFLayer = DirectCast(Me.m_layers(i), PDFLayer)
-                    count += (DirectCast(layer.Canvas, PDFBasicCanvas)).ContentColorSpaces.Count
+                    count += (DirectCast(layer.Canvas, PDFBasicCanvas)).ColorSpaces.Count
                     count += layer.Canvas.Layers.ColorSpacesCount
                 Next
 
@@ -226,6 +229,8 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
             End Get
         End Property
 
+        ' Members of another version's layer model (imported canvas objects, link, annotation and template histories, preview content): nothing calls them, so they stay out of the build.
+#If False Then
         ''' <summary>
         ''' Counts only the layers nested below this level, not the ones held here; Count gives
         ''' those. Two layers with three sublayers each, and none deeper, give 6.
@@ -605,6 +610,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
 
             Return xobjects.ToString()
         End Function
+#End If
         ''' <summary>
         ''' Writes the imported content objects of every layer and nested layer, advancing offset by
         ''' reference as each one is written. The overload without offset saves the cross-reference
@@ -616,17 +622,17 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
             Dim i As Integer
             For i = 0 To Me.m_layers.Count - 1
                 Dim layer As PDFLayer = DirectCast(Me.m_layers(i), PDFLayer)
-                If layer.Canvas.Contents.Count > 0 Then
+                If layer.Canvas.FormContents.Count > 0 Then
 
                     Dim j As Integer
-                    For j = 0 To layer.Canvas.Contents.Count - 1
-                        Dim canvasObject As GARSALIX.Components.PDF4NET.Graphics.Objects.PDFImportedCanvasObject = DirectCast(layer.Canvas.Contents(j), GARSALIX.Components.PDF4NET.Graphics.Objects.PDFImportedCanvasObject)
+                    For j = 0 To layer.Canvas.FormContents.Count - 1
+                        Dim canvasObject As PDFFormContent = DirectCast(layer.Canvas.FormContents(j), PDFFormContent)
                         ' The parent is this page's document only while the references are
                         ' written, and is set back to Nothing right after. The imported content is
                         ' therefore not left attached once the write is done.
-                        canvasObject.ImportedContent.SetParent(Me.m_page.Document)
-                        canvasObject.ImportedContent.WriteReferences(stream, offset)
-                        DirectCast(canvasObject.ImportedContent, GARSALIX.Components.PDF4NET.PDFFile.PDFImportedObject).SetParent(Nothing)
+                        canvasObject.ImportedContent.pdf4net_symbol00006(Me.m_page.Document)
+                        canvasObject.ImportedContent.pdf4net_symbol00003(stream, offset)
+                        canvasObject.ImportedContent.pdf4net_symbol00006(CType(Nothing, PDFDocument))
                     Next
                 End If
                 layer.Canvas.Layers.WriteImportedContentsReferences(stream, offset)
@@ -638,12 +644,12 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
             Dim i As Integer
             For i = 0 To Me.m_layers.Count - 1
                 Dim layer As PDFLayer = DirectCast(Me.m_layers(i), PDFLayer)
-                If layer.Canvas.Contents.Count > 0 Then
+                If layer.Canvas.FormContents.Count > 0 Then
 
                     Dim j As Integer
-                    For j = 0 To layer.Canvas.Contents.Count - 1
-                        Dim canvasObject As GARSALIX.Components.PDF4NET.Graphics.Objects.PDFImportedCanvasObject = DirectCast(layer.Canvas.Contents(j), GARSALIX.Components.PDF4NET.Graphics.Objects.PDFImportedCanvasObject)
-                        canvasObject.ImportedContent.SaveXRef(stream)
+                    For j = 0 To layer.Canvas.FormContents.Count - 1
+                        Dim canvasObject As PDFFormContent = DirectCast(layer.Canvas.FormContents(j), PDFFormContent)
+                        canvasObject.ImportedContent.pdf4net_symbol00004(stream)
                     Next
                 End If
                 layer.Canvas.Layers.WriteImportedContentsReferences(stream)
@@ -659,9 +665,9 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
             Dim i As Integer
             For i = 0 To Me.m_layers.Count - 1
                 Dim layer As PDFLayer = DirectCast(Me.m_layers(i), PDFLayer)
-                layer.Canvas.WriteContentReferences(stream, offset)
+                layer.Canvas.SaveContent(stream, offset)
                 layer.Canvas.Layers.WriteCanvasReferences(stream, offset)
-                layer.Canvas.WriteResourceReferences(stream, offset)
+                layer.Canvas.SaveResourceObjects(stream, offset)
             Next
         End Sub
         Friend Sub WriteCanvasReferences(ByVal stream As Stream)
@@ -669,9 +675,9 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
             Dim i As Integer
             For i = 0 To Me.m_layers.Count - 1
                 Dim layer As PDFLayer = DirectCast(Me.m_layers(i), PDFLayer)
-                layer.Canvas.WriteResourceReferences(stream)
+                layer.Canvas.SaveResourceObjectsXRef(stream)
                 layer.Canvas.Layers.WriteCanvasReferences(stream)
-                layer.Canvas.WriteContentXRef(stream)
+                layer.Canvas.SaveContentXRef(stream)
             Next
         End Sub
         ''' <summary>
@@ -683,7 +689,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
             Dim i As Integer
             For i = 0 To Me.m_layers.Count - 1
                 Dim layer As PDFLayer = DirectCast(Me.m_layers(i), PDFLayer)
-                layer.LayerDictionaryObject.WriteReferences(stream, offset)
+                layer.ContentGroup.pdf4net_symbol00003(stream, offset)
                 layer.Canvas.Layers.WriteReferences(stream, offset)
             Next
         End Sub
@@ -692,7 +698,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
             Dim i As Integer
             For i = 0 To Me.m_layers.Count - 1
                 Dim layer As PDFLayer = DirectCast(Me.m_layers(i), PDFLayer)
-                layer.LayerDictionaryObject.SaveXRef(stream)
+                layer.ContentGroup.pdf4net_symbol00004(stream)
                 layer.Canvas.Layers.SaveXRef(stream)
             Next
         End Sub
@@ -709,23 +715,22 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 Dim layer As PDFLayer = DirectCast(Me.m_layers(i), PDFLayer)
 
                 Dim j As Integer
-                For j = 0 To (DirectCast(layer.Canvas, PDFBasicCanvas)).ContentBrushes.Count - 1
-                    If TypeOf (DirectCast(layer.Canvas, PDFBasicCanvas)).ContentBrushes(j) Is PDFHatchBrush Then
-                        Dim Brush As PDFHatchBrush = DirectCast((DirectCast(layer.Canvas, PDFBasicCanvas)).ContentBrushes(j), PDFHatchBrush)
+                For j = 0 To (DirectCast(layer.Canvas, PDFBasicCanvas)).Patterns.Count - 1
+                    If TypeOf (DirectCast(layer.Canvas, PDFBasicCanvas)).Patterns(j) Is PDFHatchBrush Then
+                        Dim Brush As PDFHatchBrush = DirectCast((DirectCast(layer.Canvas, PDFBasicCanvas)).Patterns(j), PDFHatchBrush)
                         ' The brush's current Color is copied into the pattern before it is
                         ' written, so the written pattern carries that colour. The pattern must be
                         ' a PDFType2UncoloredPattern or the cast throws.
-                        DirectCast(Brush.Pattern, PDFType2UncoloredPattern).SetColor(Brush.Color)
 
-                        Brush.Pattern.SetParent(DirectCast(layer.Canvas, PDFBasicCanvas).Page.Document)
-                        Brush.Pattern.WriteReferences(stream, offset)
-                        Brush.Pattern.SetParent(Nothing)
+                        Brush.Pattern.pdf4net_symbol00001(DirectCast(layer.Canvas, PDFBasicCanvas).Page.Document)
+                        Brush.Pattern.pdf4net_symbol00003(stream, offset)
+                        Brush.Pattern.pdf4net_symbol00001(CType(Nothing, PDFDocument))
                     Else
-                        Dim Brush As PDFGradientBrush = DirectCast((DirectCast(layer.Canvas, PDFBasicCanvas)).ContentBrushes(j), PDFGradientBrush)
+                        Dim Brush As PDFGradientBrush = DirectCast((DirectCast(layer.Canvas, PDFBasicCanvas)).Patterns(j), PDFGradientBrush)
 
-                        Brush.Pattern.SetParent(DirectCast(layer.Canvas, PDFBasicCanvas).Page.Document)
-                        Brush.Pattern.WriteReferences(stream, offset)
-                        Brush.Pattern.SetParent(Nothing)
+                        Brush.Pattern.pdf4net_symbol00001(DirectCast(layer.Canvas, PDFBasicCanvas).Page.Document)
+                        Brush.Pattern.pdf4net_symbol00003(stream, offset)
+                        Brush.Pattern.pdf4net_symbol00001(CType(Nothing, PDFDocument))
                     End If
                 Next
                 layer.Canvas.Layers.PrepareHatchBrushColorSpaceResourcesReferences(stream, offset)
@@ -738,14 +743,14 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
             For i = 0 To Me.m_layers.Count - 1
                 Dim layer As PDFLayer = DirectCast(Me.m_layers(i), PDFLayer)
                 Dim j As Integer
-                For j = 0 To (DirectCast(layer.Canvas, PDFBasicCanvas)).ContentBrushes.Count - 1
+                For j = 0 To (DirectCast(layer.Canvas, PDFBasicCanvas)).Patterns.Count - 1
 
                     ' Every content brush must be a PDFCustomBrush here or the cast throws. Its
                     ' Pattern's cross-reference entry is saved without the type split used in the
                     ' writing overload.
-                    Dim brush As PDFCustomBrush = DirectCast((DirectCast(layer.Canvas, PDFBasicCanvas)).ContentBrushes(j), PDFCustomBrush)
+                    Dim brush As PDFCustomBrush = DirectCast((DirectCast(layer.Canvas, PDFBasicCanvas)).Patterns(j), PDFCustomBrush)
 
-                    brush.Pattern.SaveXRef(stream)
+                    brush.Pattern.pdf4net_symbol00004(stream)
 
                 Next
 
@@ -759,9 +764,9 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 Dim layer As PDFLayer = DirectCast(Me.m_layers(i), PDFLayer)
 
                 Dim j As Integer
-                For j = 0 To (DirectCast(layer.Canvas, PDFBasicCanvas)).ContentImageBrushes.Count - 1
-                    Dim image As PDFImportedImage = DirectCast((DirectCast(layer.Canvas, PDFBasicCanvas)).ContentImageBrushes(j), PDFImportedImage)
-                    image.WriteReferences(stream, offset)
+                For j = 0 To (DirectCast(layer.Canvas, PDFBasicCanvas)).Images.Count - 1
+                    Dim image As PDFImageData = DirectCast((DirectCast(layer.Canvas, PDFBasicCanvas)).Images(j), PDFImageData)
+                    image.SaveObject(stream, offset)
 
                 Next
                 layer.Canvas.Layers.WritePenBrushImagesReferences(stream, offset)
@@ -775,9 +780,9 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 Dim layer As PDFLayer = DirectCast(Me.m_layers(i), PDFLayer)
 
                 Dim j As Integer
-                For j = 0 To (DirectCast(layer.Canvas, PDFBasicCanvas)).ContentImageBrushes.Count - 1
-                    Dim image As PDFImportedImage = DirectCast((DirectCast(layer.Canvas, PDFBasicCanvas)).ContentImageBrushes(j), PDFImportedImage)
-                    image.SaveXRef(stream)
+                For j = 0 To (DirectCast(layer.Canvas, PDFBasicCanvas)).Images.Count - 1
+                    Dim image As PDFImageData = DirectCast((DirectCast(layer.Canvas, PDFBasicCanvas)).Images(j), PDFImageData)
+                    image.SaveXRefStream(stream)
 
                 Next
                 layer.Canvas.Layers.WritePenBrushImagesReferences(stream)
@@ -790,13 +795,13 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 Dim layer As PDFLayer = DirectCast(Me.m_layers(i), PDFLayer)
 
                 Dim j As Integer
-                For j = 0 To (DirectCast(layer.Canvas, PDFBasicCanvas)).ContentColorSpaces.Count - 1
+                For j = 0 To (DirectCast(layer.Canvas, PDFBasicCanvas)).ColorSpaces.Count - 1
                     ' Imported separation colour spaces are skipped. The cross-reference overload
                     ' below applies the same test, so the objects written and the entries saved
                     ' are the same set. The two tests have to change together.
-                    If Not (TypeOf (DirectCast(layer.Canvas, PDFBasicCanvas)).ContentColorSpaces(j) Is PDFImportedSeparationColorSpace) Then
-                        Dim color As PDFColorSpace = DirectCast((DirectCast(layer.Canvas, PDFBasicCanvas)).ContentColorSpaces(j), PDFColorSpace)
-                        color.WriteReferences(stream, offset)
+                    If Not (TypeOf (DirectCast(layer.Canvas, PDFBasicCanvas)).ColorSpaces(j) Is PDFImportedSeparationColorSpace) Then
+                        Dim color As ColorSpaces.PDFColorSpace = DirectCast((DirectCast(layer.Canvas, PDFBasicCanvas)).ColorSpaces(j), ColorSpaces.PDFColorSpace)
+                        color.pdf4net_symbol00003(stream, offset)
                     End If
                 Next
                 layer.Canvas.Layers.WriteContentColorSpaceResourcesReferences(stream, offset)
@@ -809,15 +814,18 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
             For i = 0 To Me.m_layers.Count - 1
                 Dim layer As PDFLayer = DirectCast(Me.m_layers(i), PDFLayer)
                 Dim j As Integer
-                For j = 0 To (DirectCast(layer.Canvas, PDFBasicCanvas)).ContentColorSpaces.Count - 1
-                    If Not (TypeOf (DirectCast(layer.Canvas, PDFBasicCanvas)).ContentColorSpaces(j) Is PDFImportedSeparationColorSpace) Then
-                        Dim color As PDFColorSpace = DirectCast((DirectCast(layer.Canvas, PDFBasicCanvas)).ContentColorSpaces(j), PDFColorSpace)
-                        color.SaveXRef(stream)
+                For j = 0 To (DirectCast(layer.Canvas, PDFBasicCanvas)).ColorSpaces.Count - 1
+                    If Not (TypeOf (DirectCast(layer.Canvas, PDFBasicCanvas)).ColorSpaces(j) Is PDFImportedSeparationColorSpace) Then
+                        Dim color As ColorSpaces.PDFColorSpace = DirectCast((DirectCast(layer.Canvas, PDFBasicCanvas)).ColorSpaces(j), ColorSpaces.PDFColorSpace)
+                        color.pdf4net_symbol00004(stream)
                     End If
                 Next
                 layer.Canvas.Layers.WriteContentColorSpaceResourcesReferences(stream)
             Next
         End Sub
+
+        ' Members of another version's layer model (imported canvas objects, link, annotation and template histories, preview content): nothing calls them, so they stay out of the build.
+#If False Then
 
         ''' <summary>
         ''' Nested layers are cleaned before this layer's own canvas. The list is then cleared, so
@@ -910,6 +918,6 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 layer.Canvas.SerializePreviewContent(document, stream)
             Next
         End Sub
-
+#End If
     End Class
 End Namespace

@@ -77,6 +77,19 @@ Namespace GARSALIX.Components.PDF4NET
             m_definition.SaveObject(doc, pdfStream)
         End Sub
 
+        ''' <summary>
+        ''' The stream-order writer: the definition writes its objects numbered from objectNumber
+        ''' (its Document must be set); the resource carries the font's number.
+        ''' </summary>
+        Friend Overrides Sub pdf4net_symbol00003(ByVal outStream As Stream, ByRef objectNumber As Integer)
+            m_definition.pdf4net_symbol00003(outStream, objectNumber)
+            objectID = m_definition.ObjectNumber
+        End Sub
+
+        Friend Overrides Sub pdf4net_symbol00004(ByVal outStream As Stream)
+            m_definition.pdf4net_symbol00004(outStream)
+        End Sub
+
     End Class
 End Namespace
 
