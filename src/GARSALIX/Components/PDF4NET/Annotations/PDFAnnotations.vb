@@ -167,15 +167,13 @@ Public NotInheritable Class PDFAnnotations
 		arrayAnnots.Insert(index, annotation)
 
 		' A movie poster is registered as a new image in the document's XObject collection and
-		' linked back to the poster. This needs an owner page that has a document.
+		' kept by the movie annotation. This needs an owner page that has a document.
 		If TypeOf annotation Is PDFMovieAnnotation AndAlso (TryCast(annotation, PDFMovieAnnotation)).Poster IsNot Nothing Then
 			Dim poster As PDFImage = (TryCast(annotation, PDFMovieAnnotation)).Poster
-			Dim posterImage As New PDFImage(page.Document, poster.FileName, poster.Width, poster.Height, Nothing, Nothing, Nothing, Nothing)
-			posterImage.SetTypeID(1)
-			posterImage.SmoothData = True
-			posterImage.InterpolateColor = False
+			Dim posterImage As New PDFImageData(page.Document, poster.FileName, poster.stream, poster.bitmap, Nothing, Nothing, Nothing, Nothing)
+			posterImage.Interpolate = False
 			page.Document.XObjectCollection.Add(posterImage)
-			poster.AssignPDFImage(posterImage)
+			TryCast(annotation, PDFMovieAnnotation).PosterImage = posterImage
 		End If
 	End Sub
 

@@ -45,13 +45,10 @@ Namespace PdfStreams
 		Friend Property DoNotCompress() As Boolean
 
 		''' <summary>
-		''' The output stream and the length of the object the stream stands for, and the output
-		''' stream its cross-reference entry is in.
+		''' Whether the cross-reference entry of the object the stream stands for is written
+		''' already.
 		''' </summary>
-		Friend Property SourceStream() As Stream
-		Friend Property Length() As Integer
 		Friend Property HasOffset() As Boolean
-		Friend Property XRefStream() As Stream
 
 		Friend Sub SetData(ByVal data As Byte())
 			m_data = data

@@ -24,6 +24,18 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
         ''' The appearance (/AP) and appearance characteristics (/MK) made from the poster.
         ''' </summary>
         Friend AP As PdfAppearances.PDFAppearance
+        ''' <summary>
+        ''' The image XObject made in the document for the poster.
+        ''' </summary>
+        Friend Property PosterImage() As PDFImageData
+            Get
+                Return _posterImage
+            End Get
+            Set(ByVal value As PDFImageData)
+                _posterImage = value
+            End Set
+        End Property
+        Private _posterImage As PDFImageData
         Friend MK As PdfDictionaries.PDFAppearanceCharacteristics
         ''' <summary>
         ''' The dictionary the movie was imported from, by its number in the source file.
@@ -114,15 +126,13 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
                     If Not page Is Nothing Then
                         If Not page.Document Is Nothing Then
                             ' When the page already belongs to a document, the poster is
-                            ' registered at once as an uncompressed image XObject and stored in N.
-                            ' Later writes read the poster's object ID and length from N. Without
-                            ' a page or document, this setter leaves N untouched.
-                            Dim imageXObject As PdfImages.PDFImageXObject = New PdfImages.PDFImageXObject(page.Document, _poster.FileName, _poster.OriginalImageWidth, _poster.OriginalImageHeight, Nothing, Nothing, Nothing, Nothing)
-                            imageXObject.FilterType = PdfImages.PDFImageXObject.ImageFilterType.None
-                            imageXObject.LastModified = 100
-                            imageXObject.IsTransparent = False
+                            ' registered at once as an image XObject and kept in PosterImage.
+                            ' Later writes read the poster's object ID from it. Without a page or
+                            ' document, this setter leaves PosterImage untouched.
+                            Dim imageXObject As New PDFImageData(page.Document, _poster.FileName, _poster.stream, _poster.bitmap, Nothing, Nothing, Nothing, Nothing)
+                            imageXObject.Interpolate = False
                             page.Document.Objects.Add(imageXObject)
-                            _poster.N = imageXObject
+                            _posterImage = imageXObject
                         End If
                     End If
                 End If
@@ -225,7 +235,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             ' The 1x1 default keeps the divisions below finite if neither source is set.
             Dim rect As RectangleF = New RectangleF(0, 0, 1, 1)
             If Not _poster Is Nothing Then
-                rect = _poster.ContentRectangle
+                rect = New RectangleF(0, 0, _poster.Width, _poster.Height)
             ElseIf Not _posterContents Is Nothing Then
                 rect = New RectangleF(0, 0, _posterContents.Width, _posterContents.Height)
             End If
@@ -270,7 +280,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
         Private Sub CreateMK()
             Dim rect As RectangleF = New RectangleF(0, 0, 1, 1)
             If Not _poster Is Nothing Then
-                rect = _poster.ContentRectangle
+                rect = New RectangleF(0, 0, _poster.Width, _poster.Height)
             ElseIf Not _posterContents Is Nothing Then
                 rect = New RectangleF(0, 0, _posterContents.Width, _posterContents.Height)
             End If
@@ -351,13 +361,10 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 
                 If Not Me._poster Is Nothing Then
                     ' The /Poster resource is pointed at the poster image object, taking its
-                    ' number and length and reading from the same output stream, and is left
-                    ' uncompressed. This needs Poster.N to be set, which the Poster setter does
-                    ' when a document is attached.
-                    CType(MK.FormStream.Resources.StreamList(0), PdfDictionaries.PDFDictionaryEntry).Value.ObjNum = CInt(Me._poster.N.PDFObjectID)
+                    ' number, and is left uncompressed. This needs PosterImage to be set, which
+                    ' the Poster setter does when a document is attached.
+                    CType(MK.FormStream.Resources.StreamList(0), PdfDictionaries.PDFDictionaryEntry).Value.ObjNum = CInt(Me._posterImage.PDFObjectID)
                     CType(MK.FormStream.Resources.StreamList(0), PdfDictionaries.PDFDictionaryEntry).Value.DoNotCompress = True
-                    CType(MK.FormStream.Resources.StreamList(0), PdfDictionaries.PDFDictionaryEntry).Value.SourceStream = objectStream
-                    CType(MK.FormStream.Resources.StreamList(0), PdfDictionaries.PDFDictionaryEntry).Value.Length = CInt(Me._poster.N.ObjectLength)
                 End If
                 ' Each child object holds the document only for its own write and has it cleared
                 ' afterwards.
@@ -449,7 +456,6 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
                     ' Flags the poster resource as having an offset in this output stream before
                     ' the child objects update their own offsets.
                     CType(MK.FormStream.Resources.StreamList(0), PdfDictionaries.PDFDictionaryEntry).Value.HasOffset = True
-                    CType(MK.FormStream.Resources.StreamList(0), PdfDictionaries.PDFDictionaryEntry).Value.XRefStream = objectStream
                 End If
                 MK.UpdateStreamOffsets(objectStream)
             End If
@@ -469,7 +475,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             OpenObject()
             MyBase.AssignObjectToFirstPage(firstPageID)
             If Not _poster Is Nothing Then
-                _poster.N.AssignObjectToFirstPage(firstPageID)
+                _posterImage.AssignObjectToFirstPage(firstPageID)
             End If
             If Not Me.MK Is Nothing Then
                 Me.MK.AssignObjectToFirstPage(firstPageID)
@@ -486,7 +492,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             ' The order fixes the numbering: the poster image, MK, AP and action receive IDs from
             ' pdfObjectID before the annotation itself does.
             If Not _poster Is Nothing Then
-                _poster.N.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
+                _posterImage.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
             End If
             If Not Me.MK Is Nothing Then
                 Me.MK.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
@@ -508,11 +514,11 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             If Not _poster Is Nothing Then
                 ' The poster image is saved before MK, whose /Poster resource takes the image's
                 ' object ID and this save session ID.
-                _poster.N.SaveObject(doc, pdfStream)
+                _posterImage.SaveObject(doc, pdfStream)
             End If
             If Not Me.MK Is Nothing Then
                 If Not _poster Is Nothing Then
-                    CType(MK.FormStream.Resources.StreamList(0), PdfDictionaries.PDFDictionaryEntry).Value.ObjNum = CInt(_poster.N.PDFObjectID)
+                    CType(MK.FormStream.Resources.StreamList(0), PdfDictionaries.PDFDictionaryEntry).Value.ObjNum = CInt(_posterImage.PDFObjectID)
                     CType(MK.FormStream.Resources.StreamList(0), PdfDictionaries.PDFDictionaryEntry).Value.SaveSessionID = doc.NextSaveSessionID
                 End If
                 MK.SaveObject(doc, pdfStream)
