@@ -851,9 +851,9 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 		Friend Sub New()
 		End Sub
 
-		Friend ReadOnly Property Font() As PDFImportedFont
+		Friend ReadOnly Property Font() As PDFFontObject
 			Get
-				Return TryCast(GetView("/Font", GetType(PDFImportedFont)), PDFImportedFont)
+				Return CType(GetView("/Font", GetType(PDFFontObject)), PDFFontObject)
 			End Get
 		End Property
 	End Class

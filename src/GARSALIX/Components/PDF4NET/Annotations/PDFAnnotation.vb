@@ -15,6 +15,7 @@ Imports PDFArrays
 Imports PDFAppearanceDictionary = GARSALIX.Components.PDF4NET.PDFFile.PDFImportedAppearance
 Imports PDFUnparsedContent = pdf4net_symbol00003.RawContentStreamObject
 Imports ArrayParser = pdf4net_symbol000011.PDFSyntacticParser
+Imports PDFImportedFont = GARSALIX.Components.PDF4NET.PDFFile.PDFFontObject
 
 Namespace GARSALIX.Components.PDF4NET.Annotations
 	''' <summary>

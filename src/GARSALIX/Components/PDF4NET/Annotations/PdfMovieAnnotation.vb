@@ -174,6 +174,21 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             End Set
         End Property
 
+        ''' <summary>
+        ''' The font of the title the source annotation's appearance showed, kept with the movie
+        ''' imported from it.
+        ''' </summary>
+        Friend Sub SetAppearanceTitle(ByVal font As PDFFontObject)
+            _appearanceTitleFont = font
+        End Sub
+
+        Friend ReadOnly Property AppearanceTitleFont() As PDFFontObject
+            Get
+                Return _appearanceTitleFont
+            End Get
+        End Property
+        Private _appearanceTitleFont As PDFFontObject
+
         Friend ReadOnly Property Dictionary() As PDFImportedDictionaryType
             Get
                 Return _dictionary
