@@ -8,6 +8,10 @@ Imports System.Runtime.InteropServices
 Imports GARSALIX.Components.PDF4NET
 Imports GARSALIX.Components.PDF4NET.Graphics
 Imports GARSALIX.Components.PDF4NET.Graphics.Fonts
+Imports BgMode = pdf4net_symbol00005.BackgroundMode
+Imports BrushStyle = pdf4net_symbol000051.BrushStyle
+Imports StockObject = pdf4net_symbol00006.StockObject
+Imports MODIFY_WORLD_TRANSFORM_MODE = pdf4net_symbol00006.WorldTransformMode
 
 #End Region ' Imports
 
@@ -742,18 +746,18 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
                 If TypeOf m_font Is GARSALIX.Components.PDF4NET.Graphics.Fonts.TrueTypeFont Then
                     tfont = CType(m_font, GARSALIX.Components.PDF4NET.Graphics.Fonts.TrueTypeFont)
 
-                    If tfont.Size <> size OrElse CType(tfont, PDFFont).Angle <> angle Then
+                    If tfont.Size <> size OrElse CType(tfont, PDFFont).TextOrientation <> angle Then
                         m_font = New GARSALIX.Components.PDF4NET.Graphics.Fonts.TrueTypeFont(tfont, size)
-                        m_font.Angle = angle
+                        m_font.TextOrientation = angle
                     End If
                 ElseIf ((m_font.Size <> size) OrElse _
                         (m_font.Bold <> Bold) OrElse _
                         (m_font.Italic <> Italic) OrElse _
                         (m_font.Underline <> Underline) OrElse _
-                        (m_font.Angle <> angle)) Then
+                        (m_font.TextOrientation <> angle)) Then
                     m_font = New PDFFont(m_font)
                     m_font.Size = size
-                    m_font.Angle = angle
+                    m_font.TextOrientation = angle
                 End If
                 m_font.Bold = Bold
                 m_font.Italic = Italic
@@ -772,7 +776,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
                     descriptor.IndexOf("terminal") <> -1 Then
 
                     m_font = New PDFFont(FontFace.Courier, size)
-                    m_font.Angle = angle
+                    m_font.TextOrientation = angle
                     found = True
                 End If
 
@@ -786,7 +790,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
                         Bold = True
                         m_font.Bold = True
                     End If
-                    m_font.Angle = angle
+                    m_font.TextOrientation = angle
                     found = True
                 End If
 
@@ -795,13 +799,13 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
                     descriptor.IndexOf("roman") <> -1) Then
 
                     m_font = New PDFFont(FontFace.TimesRoman, size)
-                    m_font.Angle = angle
+                    m_font.TextOrientation = angle
                     found = True
                 End If
 
                 If (descriptor.IndexOf("symbol") <> -1) Then
                     m_font = New PDFFont(FontFace.Symbol, size)
-                    m_font.Angle = angle
+                    m_font.TextOrientation = angle
                     found = True
                 End If
 
@@ -828,7 +832,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 
                 Dim netfont As New System.Drawing.Font(descriptor, size, fontstyle)
                 m_font = New GARSALIX.Components.PDF4NET.Graphics.Fonts.TrueTypeFont(netfont, True, m_useUnicode)
-                m_font.Angle = angle
+                m_font.TextOrientation = angle
             End If
 
             m_fontCache(key) = m_font
@@ -1947,18 +1951,18 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
                 Dim text As String = System.Text.Encoding.GetEncoding("windows-1252").GetString(output, 0, count)
                 Dim bounds As PDFRectangle
                 If (options And 4) <> 0 AndAlso left <> 0.0F AndAlso top <> 0.0F AndAlso right <> 0.0F AndAlso bottom <> 0.0F Then
-                    bounds = New PDFRectangle(CType(Nothing, PDFPen), CType(Nothing, PDFBrush), p0.Y, p0.X, p1.X - p0.X, p1.Y - p0.Y, m_selectedFont.Angle)
+                    bounds = New PDFRectangle(CType(Nothing, PDFPen), CType(Nothing, PDFBrush), p0.Y, p0.X, p1.X - p0.X, p1.Y - p0.Y, m_selectedFont.TextOrientation)
                     PDFCanvas.SetClipRegion(bounds)
                 End If
                 Dim bk As PDFBrush
                 If (options And 2) <> 0 OrElse m_bgmode = BgMode.Opaque Then
                     If left <> 0.0F AndAlso top <> 0.0F AndAlso right <> 0.0F AndAlso bottom <> 0.0F Then
                         bk = New PDFBrush(m_bgcolor)
-                        PDFCanvas.DrawRectangle2(bk, p0.X, p0.Y, p1.X - p0.X, p1.Y - p0.Y, m_selectedFont.Angle)
+                        PDFCanvas.DrawRectangle2(bk, p0.X, p0.Y, p1.X - p0.X, p1.Y - p0.Y, m_selectedFont.TextOrientation)
                     End If
                 End If
                 Dim textBrush As New PDFBrush(m_textcolor)
-                PDFCanvas.DrawText(text, m_selectedFont, CType(Nothing, PDFPen), textBrush, reference.X, reference.Y, m_selectedFont.Angle, m_textalign)
+                PDFCanvas.DrawText(text, m_selectedFont, CType(Nothing, PDFPen), textBrush, reference.X, reference.Y, m_selectedFont.TextOrientation, m_textalign)
                 If (options And 4) <> 0 AndAlso left <> 0.0F AndAlso top <> 0.0F AndAlso right <> 0.0F AndAlso bottom <> 0.0F Then
                     PDFCanvas.ResetClipRegion()
                 End If
@@ -2010,14 +2014,14 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
                 Dim text As String = System.Text.Encoding.Unicode.GetString(output, 0, count)
                 Dim bounds As PDFRectangle
                 If (options And 4) <> 0 AndAlso left <> 0.0F AndAlso top <> 0.0F AndAlso right <> 0.0F AndAlso bottom <> 0.0F Then
-                    bounds = New PDFRectangle(CType(Nothing, PDFPen), CType(Nothing, PDFBrush), p0.Y, p0.X, p1.X - p0.X, p1.Y - p0.Y, m_selectedFont.Angle)
+                    bounds = New PDFRectangle(CType(Nothing, PDFPen), CType(Nothing, PDFBrush), p0.Y, p0.X, p1.X - p0.X, p1.Y - p0.Y, m_selectedFont.TextOrientation)
                     PDFCanvas.SetClipRegion(bounds)
                 End If
                 Dim bk As PDFBrush
                 If (options And 2) <> 0 OrElse m_bgmode = BgMode.Opaque Then
                     If left <> 0.0F AndAlso top <> 0.0F AndAlso right <> 0.0F AndAlso bottom <> 0.0F Then
                         bk = New PDFBrush(m_bgcolor)
-                        PDFCanvas.DrawRectangle2(bk, p0.X, p0.Y, p1.X - p0.X, p1.Y - p0.Y, m_selectedFont.Angle)
+                        PDFCanvas.DrawRectangle2(bk, p0.X, p0.Y, p1.X - p0.X, p1.Y - p0.Y, m_selectedFont.TextOrientation)
                     End If
                 End If
                 Dim textBk As PDFBrush
@@ -2025,10 +2029,10 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
                 If m_bgmode = BgMode.Opaque Then
                     textBk = New PDFBrush(m_bgcolor)
                     ascent = m_selectedFont.Size * m_selectedFont.Metrics.Ascent / 1000.0F
-                    PDFCanvas.DrawRectangle2(textBk, reference.X, reference.Y - (m_selectedFont.Size - ascent) / 2.0F, m_selectedFont.MeasureString(text), m_selectedFont.Size, m_selectedFont.Angle)
+                    PDFCanvas.DrawRectangle2(textBk, reference.X, reference.Y - (m_selectedFont.Size - ascent) / 2.0F, m_selectedFont.MeasureString(text), m_selectedFont.Size, m_selectedFont.TextOrientation)
                 End If
                 Dim textBrush As New PDFBrush(m_textcolor)
-                PDFCanvas.DrawText(text, m_selectedFont, CType(Nothing, PDFPen), textBrush, reference.X, reference.Y, m_selectedFont.Angle, m_textalign)
+                PDFCanvas.DrawText(text, m_selectedFont, CType(Nothing, PDFPen), textBrush, reference.X, reference.Y, m_selectedFont.TextOrientation, m_textalign)
                 If (options And 4) <> 0 AndAlso left <> 0.0F AndAlso top <> 0.0F AndAlso right <> 0.0F AndAlso bottom <> 0.0F Then
                     PDFCanvas.ResetClipRegion()
                 End If
@@ -2084,18 +2088,18 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             End If
             Dim bounds As PDFRectangle
             If (options And 256) = 0 Then
-                bounds = New PDFRectangle(CType(Nothing, PDFPen), CType(Nothing, PDFBrush), p0.Y, p0.X, p1.X - p0.X, p1.Y - p0.Y, m_selectedFont.Angle)
+                bounds = New PDFRectangle(CType(Nothing, PDFPen), CType(Nothing, PDFBrush), p0.Y, p0.X, p1.X - p0.X, p1.Y - p0.Y, m_selectedFont.TextOrientation)
                 PDFCanvas.SetClipRegion(bounds)
             End If
             Dim bk As PDFBrush
             If (options And 256) = 0 OrElse m_bgmode = BgMode.Opaque Then
                 If left <> 0.0F AndAlso top <> 0.0F AndAlso right <> 0.0F AndAlso bottom <> 0.0F Then
                     bk = New PDFBrush(m_bgcolor)
-                    PDFCanvas.DrawRectangle2(bk, p0.X, p0.Y, p1.X - p0.X, p1.Y - p0.Y, m_selectedFont.Angle)
+                    PDFCanvas.DrawRectangle2(bk, p0.X, p0.Y, p1.X - p0.X, p1.Y - p0.Y, m_selectedFont.TextOrientation)
                 End If
             End If
             Dim textBrush As New PDFBrush(m_textcolor)
-            PDFCanvas.DrawText(text, m_selectedFont, CType(Nothing, PDFPen), textBrush, reference.X, reference.Y, m_selectedFont.Angle, m_textalign)
+            PDFCanvas.DrawText(text, m_selectedFont, CType(Nothing, PDFPen), textBrush, reference.X, reference.Y, m_selectedFont.TextOrientation, m_textalign)
             If (options And 256) = 0 Then
                 PDFCanvas.ResetClipRegion()
             End If
