@@ -250,6 +250,24 @@ Namespace GARSALIX.Components.PDF4NET
             Next
         End Sub
 
+        ''' <summary>
+        ''' Writes the closing content streams of the canvas (the EMC that ends the marked content
+        ''' of its layers), after its content streams.
+        ''' </summary>
+        Friend Sub CommitFormContentToFile(ByVal stream As Stream)
+            If Page Is Nothing OrElse Page.Document Is Nothing Then Return
+            SaveStreamEndToObject(Page.Document, stream)
+        End Sub
+
+        ''' <summary>
+        ''' Makes a form XObject drawn elsewhere (a field's appearance) part of the page: the
+        ''' document and the page keep it, its fonts are registered with the document.
+        ''' </summary>
+        Friend Sub RegisterFormXObject(ByVal form As PDFFormXObject)
+            If form Is Nothing OrElse Page Is Nothing Then Return
+            SaveGraphics_PDFFormXObject_Inner(form)
+        End Sub
+
         Friend Sub SaveContentXRef(ByVal stream As Stream)
             InsertContentsStreamToXrefTable(stream)
             InsertContentsEndStreamToXrefTable(stream)
