@@ -1319,7 +1319,7 @@ Namespace GARSALIX.Components.PDF4NET
                     Dim c As Integer
                     For c = 0 To importedContent.SharedResources.Patterns.Count - 1
                         Dim refContent As PDFReferencedContent = CType(importedContent.SharedResources.Patterns(c), PDFReferencedContent)
-                        Dim pattern As PDFPattern = CType(refContent.Content, PDFPattern)
+                        Dim pattern As PDFImportedObject = CType(refContent.Content, PDFImportedObject)
                         pattern.AssignObjectToFirstPage(firstPageID)
                     Next
                 End If
@@ -1527,7 +1527,7 @@ Namespace GARSALIX.Components.PDF4NET
                         Dim c As Integer
                         For c = 0 To importedContent.SharedResources.Patterns.Count - 1
                             Dim refContent As PDFReferencedContent = CType(importedContent.SharedResources.Patterns(c), PDFReferencedContent)
-                            Dim pattern As PDFPattern = CType(refContent.Content, PDFPattern)
+                            Dim pattern As PDFImportedObject = CType(refContent.Content, PDFImportedObject)
                             If pattern.MatchesSaveMode(saveMode) Then
                                 pattern.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
                             End If
@@ -1843,7 +1843,7 @@ Namespace GARSALIX.Components.PDF4NET
                     If Not importedContent.SharedResources.Patterns Is Nothing Then
                         For j As Integer = 0 To importedContent.SharedResources.Patterns.Count - 1
                             Dim refContent As PDFReferencedContent = CType(importedContent.SharedResources.Patterns(j), PDFReferencedContent)
-                            Dim pattern As PDFPattern = CType(refContent.Content, PDFPattern)
+                            Dim pattern As PDFImportedObject = CType(refContent.Content, PDFImportedObject)
                             If pattern.MatchesSaveMode(saveMode) Then
                                 pattern.SaveObject(doc, pdfStream)
                             End If

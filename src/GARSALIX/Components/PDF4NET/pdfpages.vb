@@ -436,16 +436,16 @@ Namespace GARSALIX.Components.PDF4NET
                 If TypeOf m_pagesArray(co) Is PDFImportedPage Then
                     Dim clouserObject2 As PDFImportedPage = CType(m_pagesArray(co), PDFImportedPage)
                     Dim i As Integer = 0
-                    Do While (i < CType(clouserObject2.UnderCanvas, PDFBasicCanvas).ContentImageBrushes.Count)
-                        CType(CType(clouserObject2.UnderCanvas, PDFBasicCanvas).ContentImageBrushes.Item(i), pdf4net_symbol00004.PDFImportedImage).pdf4net_symbol00003(outputStream, objectId)
+                    Do While (i < CType(clouserObject2.UnderCanvas, PDFBasicCanvas).Images.Count)
+                        CType(CType(clouserObject2.UnderCanvas, PDFBasicCanvas).Images.Item(i), PDFImageData).SaveObject(outputStream, objectId)
                         i = (i + 1)
                     Loop
                     clouserObject2.UnderCanvas.Layers.WritePenBrushImagesReferences(outputStream, objectId)
                 End If
                 Dim clouserObject3 As PDFPage = CType(m_pagesArray(co), PDFPage)
                 Dim j As Integer = 0
-                Do While (j < CType(clouserObject3.Canvas, PDFBasicCanvas).ContentImageBrushes.Count)
-                    CType(CType(clouserObject3.Canvas, PDFBasicCanvas).ContentImageBrushes.Item(j), pdf4net_symbol00004.PDFImportedImage).pdf4net_symbol00003(outputStream, objectId)
+                Do While (j < CType(clouserObject3.Canvas, PDFBasicCanvas).Images.Count)
+                    CType(CType(clouserObject3.Canvas, PDFBasicCanvas).Images.Item(j), PDFImageData).SaveObject(outputStream, objectId)
                     j = (j + 1)
                 Loop
                 clouserObject3.Canvas.Layers.WritePenBrushImagesReferences(outputStream, objectId)
@@ -458,9 +458,9 @@ Namespace GARSALIX.Components.PDF4NET
                 If (TypeOf m_pagesArray(i) Is PDFImportedPage) Then
                     Dim underpage As PDFImportedPage = CType(m_pagesArray(i), PDFImportedPage)
                     Dim j As Integer = 0
-                    Do While j < CType(underpage.UnderCanvas, PDFBasicCanvas).ContentImageBrushes.Count
-                        Dim annot As pdf4net_symbol00004.PDFImportedImage = CType(CType(underpage.UnderCanvas, PDFBasicCanvas).ContentImageBrushes.Item(j), pdf4net_symbol00004.PDFImportedImage)
-                        annot.pdf4net_symbol00004(outputStream)
+                    Do While j < CType(underpage.UnderCanvas, PDFBasicCanvas).Images.Count
+                        Dim annot As PDFImageData = CType(CType(underpage.UnderCanvas, PDFBasicCanvas).Images.Item(j), PDFImageData)
+                        annot.SaveXRefStream(outputStream)
 
                         j = j + 1
                     Loop
@@ -468,9 +468,9 @@ Namespace GARSALIX.Components.PDF4NET
                 End If
                 Dim clouserObject2 As PDFPage = CType(m_pagesArray(i), PDFPage)
                 Dim k As Integer = 0
-                Do While k < CType(clouserObject2.Canvas, PDFBasicCanvas).ContentImageBrushes.Count
-                    Dim clouserObject3 As pdf4net_symbol00004.PDFImportedImage = CType(CType(clouserObject2.Canvas, PDFBasicCanvas).ContentImageBrushes.Item(k), pdf4net_symbol00004.PDFImportedImage)
-                    clouserObject3.pdf4net_symbol00004(outputStream)
+                Do While k < CType(clouserObject2.Canvas, PDFBasicCanvas).Images.Count
+                    Dim clouserObject3 As PDFImageData = CType(CType(clouserObject2.Canvas, PDFBasicCanvas).Images.Item(k), PDFImageData)
+                    clouserObject3.SaveXRefStream(outputStream)
 
                     k = k + 1
                 Loop
