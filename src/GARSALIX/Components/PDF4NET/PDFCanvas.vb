@@ -459,7 +459,7 @@ Partial Public NotInheritable Class PDFCanvas
     Friend Sub CreateContentStream()
         ' Rebuilt on every call, so streams from an earlier call are discarded.
         streams.Clear()
-        If TypeOf ownerPage Is PDFImportedPage AndAlso Not isTemplateOverlay AndAlso Not isLayer Then
+        If TypeOf ownerPage Is PDFImportedPage AndAlso Not IsUnderCanvas() AndAlso Not isTemplateOverlay AndAlso Not isLayer Then
 
             Dim importedPage As PDFImportedPage = DirectCast(ownerPage, PDFImportedPage)
             If importedPage.PageContentsArray Is Nothing Then
@@ -495,7 +495,7 @@ Partial Public NotInheritable Class PDFCanvas
         Dim streamContents As New MemoryStream
         Dim content As New StringBuilder(32)
 
-        If TypeOf ownerPage Is PDFImportedPage AndAlso Not isTemplateOverlay AndAlso Not isLayer Then
+        If TypeOf ownerPage Is PDFImportedPage AndAlso Not IsUnderCanvas() AndAlso Not isTemplateOverlay AndAlso Not isLayer Then
             ' Paired with the placeholder stream added at the top of this method under the same
             ' condition; change both together.
             content.Append(" Q " & ControlChars.Lf)
@@ -667,7 +667,7 @@ Partial Public NotInheritable Class PDFCanvas
     Friend Overrides Sub SaveCanvas(ByVal outputStream As Stream, ByRef gen As Integer)
         ' Rebuilt on every save, so triples from an earlier save are discarded.
         streams.Clear()
-        If TypeOf ownerPage Is PDFImportedPage AndAlso Not isTemplateOverlay AndAlso Not isLayer Then
+        If TypeOf ownerPage Is PDFImportedPage AndAlso Not IsUnderCanvas() AndAlso Not isTemplateOverlay AndAlso Not isLayer Then
 
             Dim importedPage As PDFImportedPage = DirectCast(ownerPage, PDFImportedPage)
             If importedPage.PageContentsArray Is Nothing Then
@@ -724,7 +724,7 @@ Partial Public NotInheritable Class PDFCanvas
 
         ' This Q must stay in step with the placeholder stream written above, which is also
         ' written only when graphics.Count > 0.
-        If TypeOf ownerPage Is PDFImportedPage AndAlso graphics.Count > 0 AndAlso Not isTemplateOverlay AndAlso Not isLayer Then
+        If TypeOf ownerPage Is PDFImportedPage AndAlso Not IsUnderCanvas() AndAlso graphics.Count > 0 AndAlso Not isTemplateOverlay AndAlso Not isLayer Then
             content.Append(" Q " & ControlChars.Lf)
         End If
 

@@ -268,6 +268,15 @@ Namespace GARSALIX.Components.PDF4NET
             SaveGraphics_PDFFormXObject_Inner(form)
         End Sub
 
+        ''' <summary>
+        ''' Whether this is the under-canvas of an imported page (drawn beneath it): the imported
+        ''' page's own content belongs to its page canvas only.
+        ''' </summary>
+        Private Function IsUnderCanvas() As Boolean
+            Dim imported As PDFImportedPage = TryCast(ownerPage, PDFImportedPage)
+            Return imported IsNot Nothing AndAlso imported.UnderCanvas Is Me
+        End Function
+
         Friend Sub SaveContentXRef(ByVal stream As Stream)
             InsertContentsStreamToXrefTable(stream)
             InsertContentsEndStreamToXrefTable(stream)

@@ -374,16 +374,22 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
         Private m_markedContent As New PDFMarkedContent
         Private m_resources As New PDFResourceContainer
 
-        Friend ReadOnly Property MarkedContent() As PDFMarkedContent
+        Friend Property MarkedContent() As PDFMarkedContent
             Get
                 Return m_markedContent
             End Get
+            Set(ByVal value As PDFMarkedContent)
+                m_markedContent = value
+            End Set
         End Property
 
-        Friend ReadOnly Property PropertyResources() As PDFResourceContainer
+        Friend Property PropertyResources() As PDFResourceContainer
             Get
                 Return m_resources
             End Get
+            Set(ByVal value As PDFResourceContainer)
+                m_resources = value
+            End Set
         End Property
     End Class
 
