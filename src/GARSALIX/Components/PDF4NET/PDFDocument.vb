@@ -820,11 +820,17 @@ Namespace GARSALIX.Components.PDF4NET
             If m_ViewerPreferences.DisplayMode <> DisplayMode.DisplayNone Then
                 sb.AppendFormat("/PageMode /{0}" & vbLf, pageModes(CInt(m_ViewerPreferences.DisplayMode)))
             End If
-            ' Page backgrounds are optional content groups: printed ones before the bar, others after.
+            ' Optional content: page backgrounds (printed ones before the bar, others after; all
+            ' shown) and the pages' layers, shown or hidden as each layer is visible.
             Dim backgrounds() As String = m_PageTree.Collection.egr().Split("|"c)
-            Dim groups As String = (backgrounds(0) & backgrounds(1)).Trim()
+            Dim groupsOn As New StringBuilder(backgrounds(0) & backgrounds(1))
+            Dim groupsOff As New StringBuilder
+            For Each page As PDFPage In GetPagesArray()
+                CollectContentGroups(page.Canvas.Layers, groupsOn, groupsOff)
+            Next
+            Dim groups As String = (groupsOn.ToString() & groupsOff.ToString()).Trim()
             If groups.Length > 0 Then
-                sb.AppendFormat("/OCProperties << /OCGs [{0}] /D << /ON [{0}] /AS [<< /Event /View /OCGs [{0}] /Category [/View] >> << /Event /Print /OCGs [{0}] /Category [/Print] >> << /Event /Export /OCGs [{0}] /Category [/Export] >>] >> >>" & vbLf, groups)
+                sb.AppendFormat("/OCProperties << /OCGs [{0}] /D << /ON [{1}] /OFF [{2}] /AS [<< /Event /View /OCGs [{0}] /Category [/View] >> << /Event /Print /OCGs [{0}] /Category [/Print] >> << /Event /Export /OCGs [{0}] /Category [/Export] >>] >> >>" & vbLf, groups, groupsOn.ToString().Trim(), groupsOff.ToString().Trim())
             End If
             If m_PageLabels.Count > 0 Then
                 Dim styles() As String = {"/R", "/r", "/A", "/a", "/D"}
@@ -842,6 +848,22 @@ Namespace GARSALIX.Components.PDF4NET
             sb.Append(">>" & vbLf & "endobj" & vbLf)
             m_Offsets(catalogID) = stream.Position
             WriteText(stream, sb.ToString())
+        End Sub
+
+        ''' <summary>
+        ''' Adds the optional content group of each layer, and of the layers within it, to the shown
+        ''' or the hidden ones.
+        ''' </summary>
+        Private Shared Sub CollectContentGroups(ByVal layers As Graphics.PDFLayers, ByVal groupsOn As StringBuilder, ByVal groupsOff As StringBuilder)
+            For i As Integer = 0 To layers.Count - 1
+                Dim layer As Graphics.PDFLayer = layers(i)
+                If layer.Visible Then
+                    groupsOn.AppendFormat("{0} 0 R ", layer.ContentGroup.ObjectNumber)
+                Else
+                    groupsOff.AppendFormat("{0} 0 R ", layer.ContentGroup.ObjectNumber)
+                End If
+                CollectContentGroups(layer.Canvas.Layers, groupsOn, groupsOff)
+            Next
         End Sub
 
         ''' <summary>
