@@ -1,0 +1,141 @@
+Imports System.Text.RegularExpressions
+Imports GARSALIX.Components.PDF4NET
+Imports GARSALIX.Components.PDF4NET.Graphics
+Imports GARSALIX.Components.PDF4NET.Graphics.Shapes
+
+''' <summary>
+''' Part D: the canvas of a page writes the page's content and resources.
+''' </summary>
+Public Class PartDTests
+
+    ''' <summary>
+    ''' A new A4 document whose page Draw fills, saved without compression unless compress is set;
+    ''' the bytes as Latin-1 text, one character a byte.
+    ''' </summary>
+    Private Shared Function SavePage(ByVal Draw As Action(Of PDFCanvas), Optional ByVal Compress As Boolean = False) As String
+        Dim myDocument As New PDFDocument()
+        myDocument.UseCompression = Compress
+        Dim myPage As New PDFPage()
+        myDocument.Pages.Add(myPage)
+        myPage.Size = PageSize.A4
+        Draw(myPage.Canvas)
+        Using myStream As New MemoryStream()
+            myDocument.SaveToStream(myStream)
+            myDocument.Dispose()
+            Return Text.Encoding.GetEncoding(28591).GetString(myStream.ToArray())
+        End Using
+    End Function
+
+    ''' <summary>
+    ''' The data of every stream object of the file, inflated when it is Flate-compressed.
+    ''' </summary>
+    Private Shared Function StreamData(ByVal File As String) As String
+        Dim myAll As New Text.StringBuilder()
+        For Each myMatch As Match In Regex.Matches(File, "<<((?:(?!>>\s*stream).)*?)>>\s*stream\r?\n", RegexOptions.Singleline)
+            Dim myLength As Integer = Integer.Parse(Regex.Match(myMatch.Groups(1).Value, "/Length (\d+)").Groups(1).Value)
+            Dim myData As String = File.Substring(myMatch.Index + myMatch.Length, myLength)
+            If myMatch.Groups(1).Value.Contains("/FlateDecode") Then
+                Dim myBytes As Byte() = Text.Encoding.GetEncoding(28591).GetBytes(myData)
+                Using myInput As New MemoryStream(myBytes, 2, myBytes.Length - 2)
+                    Using myInflater As New Compression.DeflateStream(myInput, Compression.CompressionMode.Decompress)
+                        Using myOutput As New MemoryStream()
+                            myInflater.CopyTo(myOutput)
+                            myData = Text.Encoding.GetEncoding(28591).GetString(myOutput.ToArray())
+                        End Using
+                    End Using
+                End Using
+            End If
+            myAll.Append(myData).Append(vbLf)
+        Next
+        Return myAll.ToString()
+    End Function
+
+    <Fact>
+    Public Sub LineRectangleAndTextOfAPageAreItsContentOperators()
+        Dim myFile As String = SavePage(Sub(myCanvas)
+                                            Dim myPen As New PDFPen(New PDFColor(CByte(0), CByte(0), CByte(0)), 1)
+                                            myCanvas.DrawLine(myPen, 50, 100, 200, 100)
+                                            myCanvas.DrawRectangle2(myPen, 50, 150, 100, 50)
+                                            myCanvas.DrawText("Hello PDF", New PDFFont(FontFace.Helvetica, 12), Nothing, New PDFBrush(New PDFColor(CByte(0), CByte(0), CByte(0))), 50, 300)
+                                        End Sub)
+        Dim myContent As String = StreamData(myFile)
+        ' The content runs from the top of the page, y downwards.
+        Assert.Contains("1 0 0 1 0 842 cm", myContent)
+        Assert.Contains("50 -100 m", myContent)
+        Assert.Contains("200 -100 l", myContent)
+        Assert.Matches("50 -200 100 50 re\s+S", myContent)
+        Assert.Contains("/Helvetica 12 Tf", myContent)
+        Assert.Contains("<48656C6C6F20504446> Tj", myContent)
+        ' The standard font is a resource of the page, written as a Type 1 font.
+        Assert.Matches("/Font\s*<<\s*/Helvetica \d+ 0 R", myFile)
+        Assert.Matches("/Subtype /Type1\s+/BaseFont /Helvetica\s", myFile)
+    End Sub
+
+    <Fact>
+    Public Sub ABlankPageWritesNoDrawing()
+        Dim myFile As String = SavePage(Sub(myCanvas)
+                                        End Sub)
+        Dim myContent As String = StreamData(myFile)
+        Assert.DoesNotContain(" re", myContent)
+        Assert.DoesNotContain("Tj", myContent)
+        Assert.DoesNotContain("/Font", myFile)
+    End Sub
+
+    <Fact>
+    Public Sub PenSettingsAreWrittenOnlyWhenTheyChange()
+        Dim myContent As String = StreamData(SavePage(Sub(myCanvas)
+                                                          Dim myRed As New PDFPen(New PDFColor(CByte(255), CByte(0), CByte(0)), 2)
+                                                          myCanvas.DrawLine(myRed, 10, 10, 100, 10)
+                                                          myCanvas.DrawLine(myRed, 10, 20, 100, 20)
+                                                          myCanvas.DrawLine(New PDFPen(New PDFColor(CByte(0), CByte(0), CByte(255)), 2), 10, 30, 100, 30)
+                                                      End Sub))
+        Assert.Equal(1, Regex.Matches(myContent, "(?m)^2 w").Count)
+        Assert.Equal(1, Regex.Matches(myContent, "1 0 0 RG").Count)
+        Assert.Equal(1, Regex.Matches(myContent, "0 0 1 RG").Count)
+    End Sub
+
+    <Fact>
+    Public Sub CompressedContentInflatesToTheSameText()
+        Dim myFile As String = SavePage(Sub(myCanvas) myCanvas.DrawText("abc", New PDFFont(FontFace.Courier, 10), Nothing, New PDFBrush(New PDFColor(CByte(0), CByte(0), CByte(0))), 20, 20), True)
+        Assert.Contains("/FlateDecode", myFile)
+        Assert.Contains("<616263> Tj", StreamData(myFile))
+    End Sub
+
+    <Fact>
+    Public Sub TextIsWrittenInWinAnsiCodes()
+        Dim myContent As String = StreamData(SavePage(Sub(myCanvas) myCanvas.DrawText("é€", New PDFFont(FontFace.TimesRoman, 10), Nothing, New PDFBrush(New PDFColor(CByte(0), CByte(0), CByte(0))), 20, 20)))
+        Assert.Contains("<E980> Tj", myContent)
+    End Sub
+
+    <Fact>
+    Public Sub HtmlBoldTextIsDrawnWithTheBoldFont()
+        Dim myFile As String = SavePage(Sub(myCanvas) myCanvas.DrawHTMLText("<b>Bold</b> plain", New PDFFont(FontFace.Helvetica, 10), Nothing, New PDFBrush(New PDFColor(CByte(0), CByte(0), CByte(0))), 50, 50))
+        Dim myContent As String = StreamData(myFile)
+        Assert.Contains("/Helvetica-Bold 10 Tf", myContent)
+        Assert.Contains("/Helvetica 10 Tf", myContent)
+        Assert.Contains("<426F6C64> Tj", myContent)
+        Assert.Matches("/BaseFont /Helvetica-Bold\s", myFile)
+    End Sub
+
+    <Fact>
+    Public Sub HatchBrushFillsThroughATilingPattern()
+        Dim myFile As String = SavePage(Sub(myCanvas) myCanvas.DrawRectangle2(Nothing, 10, 10, 100, 100))
+        Dim myHatched As String = SavePage(Sub(myCanvas) myCanvas.DrawRectangle(New PDFHatchBrush(HatchType.Cross), 10, 10, 100, 100))
+        Dim myContent As String = StreamData(myHatched)
+        Assert.Contains("/Pattern cs", myContent)
+        Assert.Matches("/Pattern_\w+ scn", myContent)
+        Assert.Matches("/Type /Pattern\s[\s\S]*?/PatternType 1\s+/PaintType 1\s+/TilingType 2", myHatched)
+        Assert.DoesNotContain("/Pattern", myFile)
+    End Sub
+
+    <Fact>
+    Public Sub ABitmapIsAnImageXObjectDrawnWithDo()
+        Dim myBitmap As New Drawing.Bitmap(2, 2, Drawing.Imaging.PixelFormat.Format24bppRgb)
+        myBitmap.SetPixel(0, 0, Drawing.Color.Red)
+        Dim myFile As String = SavePage(Sub(myCanvas) myCanvas.DrawImage(myBitmap, 100, 100, 50, 50))
+        Assert.Matches("/Subtype /Image\s+/Width 2\s+/Height 2", myFile)
+        Assert.Matches("/XObject\s*<<\s*/Image_\w+ \d+ 0 R", myFile)
+        Assert.Matches("/Image_\w+ Do", StreamData(myFile))
+    End Sub
+
+End Class
