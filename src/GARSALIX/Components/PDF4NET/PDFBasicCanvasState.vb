@@ -33,12 +33,14 @@ Namespace GARSALIX.Components.PDF4NET
         End Property
 
         ''' <summary>
-        ''' The document of the owner page, or Nothing when the canvas has no page.
+        ''' The document of the owner page; for the canvas of a form without a page, the form's
+        ''' document (Nothing when it has none).
         ''' </summary>
         Friend ReadOnly Property Document() As PDFDocument
             Get
-                If ownerPage Is Nothing Then Return Nothing
-                Return ownerPage.Document
+                If ownerPage IsNot Nothing Then Return ownerPage.Document
+                If xObjectData IsNot Nothing AndAlso xObjectData.FormXObject IsNot Nothing Then Return xObjectData.FormXObject.Document
+                Return Nothing
             End Get
         End Property
 

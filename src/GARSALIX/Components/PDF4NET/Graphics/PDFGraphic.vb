@@ -227,17 +227,17 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                     currentCS = ec.ColorSpace.StrokingColorSpaceOperator()
                 Else
                     ' use regular colors
-                    If ownerCanvas.ContainerPage.Document.ColorSpace = ColorSpace.Grayscale Then
+                    If ownerCanvas.ColorSpace = ColorSpace.Grayscale Then
                         ' Grayscale is mapped by hand because its enum name is not the PDF name
                         ' DeviceGray. Every other value is written as "/Device" followed by its
                         ' enum name.
                         currentCS = "/DeviceGray CS"
                     Else
-                        currentCS = "/Device" & ownerCanvas.ContainerPage.Document.ColorSpace.ToString() & " CS"
+                        currentCS = "/Device" & ownerCanvas.ColorSpace.ToString() & " CS"
                     End If
                     ' The last argument is True for the stroke colour here and False for the fill
                     ' colour below.
-                    scstroke = Global.pdf4net_symbol00004.pdf4net_symbol00002.pdf4net_symbol00001(TryCast(Me.Pen.Color, PDFColor), ownerCanvas.ContainerPage.Document.ColorSpace, True).ToString()
+                    scstroke = Global.pdf4net_symbol00004.pdf4net_symbol00002.pdf4net_symbol00001(TryCast(Me.Pen.Color, PDFColor), ownerCanvas.ColorSpace, True).ToString()
                 End If
             End If
 
@@ -251,12 +251,12 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                     currentCE = ec.ColorSpace.NonStrokingColorSpaceOperator()
                 Else
                     ' use regular colors
-                    If ownerCanvas.ContainerPage.Document.ColorSpace = ColorSpace.Grayscale Then
+                    If ownerCanvas.ColorSpace = ColorSpace.Grayscale Then
                         currentCE = "/DeviceGray cs"
                     Else
-                        currentCE = "/Device" & ownerCanvas.ContainerPage.Document.ColorSpace.ToString() & " cs"
+                        currentCE = "/Device" & ownerCanvas.ColorSpace.ToString() & " cs"
                     End If
-                    scfill = Global.pdf4net_symbol00004.pdf4net_symbol00002.pdf4net_symbol00001(TryCast(Me.Brush.Color, PDFColor), ownerCanvas.ContainerPage.Document.ColorSpace, False).ToString()
+                    scfill = Global.pdf4net_symbol00004.pdf4net_symbol00002.pdf4net_symbol00001(TryCast(Me.Brush.Color, PDFColor), ownerCanvas.ColorSpace, False).ToString()
                 End If
             End If
 

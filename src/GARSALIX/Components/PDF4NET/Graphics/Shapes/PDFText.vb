@@ -204,7 +204,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
                     Dim ec As ColorSpaces.PDFExtendedColor = CType(Me.Brush.Color, ColorSpaces.PDFExtendedColor)
                     sb.Append(ec.ColorSpace.StrokingColorSpaceOperator() & vbLf & ec.StrokeColorCommand() & vbLf)
                 Else
-                    sb.Append(Global.pdf4net_symbol00004.pdf4net_symbol00002.pdf4net_symbol00001(TryCast(Me.Brush.Color, PDFColor), ownerCanvas.ContainerPage.Document.ColorSpace, True).ToString() & vbLf)
+                    sb.Append(Global.pdf4net_symbol00004.pdf4net_symbol00002.pdf4net_symbol00001(TryCast(Me.Brush.Color, PDFColor), ownerCanvas.ColorSpace, True).ToString() & vbLf)
                 End If
                 sb.AppendFormat(CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} m {2:0.####} {3:0.####} l S" & vbLf & "Q" & vbLf, x0, y0, x1, y1)
             End If
