@@ -55,7 +55,7 @@ Namespace PDFImport
         ''' Writes nothing. Output comes only from WriteBeginContent and WriteEndContent around the
         ''' imported content.
         ''' </summary>
-        Friend Overrides Sub Draw(ByVal outputStream As Stream, ByRef objectId As Integer)
+        Friend Overrides Sub pdf4net_symbol00003(ByVal outputStream As Stream, ByRef objectId As Integer)
         End Sub
 
         ''' <summary>
