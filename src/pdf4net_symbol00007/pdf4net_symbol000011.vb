@@ -85,7 +85,7 @@ Friend Class pdf4net_symbol000011
       ' pdf4net_symbol00006.
       maskObject.pdf4net_symbol00001(Me.document)
       maskObject.pdf4net_symbol00003(stream, b)
-      maskObject.pdf4net_symbol00001(CType(Nothing, PDFDocument))
+      maskObject.pdf4net_symbol00001(CType(Nothing, GARSALIX.Components.PDF4NET.PDFDocument))
     End If
 
     If IsNothing(form) = False Then
