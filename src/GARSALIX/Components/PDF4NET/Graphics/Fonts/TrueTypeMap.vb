@@ -379,7 +379,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts.TrueType
             Dim lineGap As Integer = S16(hhea + 8)
             result.DefaultMaxWidth = Scale(U16(hhea + 10))
 
-            Dim capHeight As Integer = ascent
+            Dim capHeight As Integer = -1
             Dim xHeight As Integer = CInt(ascent * 0.5)
             Dim weight As Integer = If((m_macStyle And 1) <> 0, 700, 400)
             Dim serif As Boolean = False
@@ -400,6 +400,8 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts.TrueType
                     If S16(os2 + 88) > 0 Then capHeight = S16(os2 + 88)
                 End If
             End If
+            ' Without a cap height in OS/2 (version 2 and later) the ascent stands for it.
+            If capHeight < 0 Then capHeight = ascent
             result.DefaultAscent = Scale(ascent)
             result.DefaultDescent = Scale(descent)
             result.DefaultLeading = Scale(lineGap)
