@@ -119,7 +119,7 @@ Public Class PartDTests
 
     <Fact>
     Public Sub HatchBrushFillsThroughATilingPattern()
-        Dim myFile As String = SavePage(Sub(myCanvas) myCanvas.DrawRectangle2(Nothing, 10, 10, 100, 100))
+        Dim myFile As String = SavePage(Sub(myCanvas) myCanvas.DrawRectangle2(CType(Nothing, PDFPen), 10, 10, 100, 100))
         Dim myHatched As String = SavePage(Sub(myCanvas) myCanvas.DrawRectangle(New PDFHatchBrush(HatchType.Cross), 10, 10, 100, 100))
         Dim myContent As String = StreamData(myHatched)
         Assert.Contains("/Pattern cs", myContent)
