@@ -170,8 +170,8 @@ Public NotInheritable Class PDFAnnotations
 		' kept by the movie annotation. This needs an owner page that has a document.
 		If TypeOf annotation Is PDFMovieAnnotation AndAlso (TryCast(annotation, PDFMovieAnnotation)).Poster IsNot Nothing Then
 			Dim poster As PDFImage = (TryCast(annotation, PDFMovieAnnotation)).Poster
-			Dim posterImage As New PDFImageData(page.Document, poster.FileName, poster.stream, poster.bitmap, Nothing, Nothing, Nothing, Nothing)
-			posterImage.Interpolate = False
+			Dim posterImage As PDFImageStream = poster.createImageDefinition()
+			posterImage.Document = page.Document
 			page.Document.XObjectCollection.Add(posterImage)
 			TryCast(annotation, PDFMovieAnnotation).PosterImage = posterImage
 		End If

@@ -129,8 +129,8 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
                             ' registered at once as an image XObject and kept in PosterImage.
                             ' Later writes read the poster's object ID from it. Without a page or
                             ' document, this setter leaves PosterImage untouched.
-                            Dim imageXObject As New PDFImageData(page.Document, _poster.FileName, _poster.stream, _poster.bitmap, Nothing, Nothing, Nothing, Nothing)
-                            imageXObject.Interpolate = False
+                            Dim imageXObject As PDFImageStream = _poster.createImageDefinition()
+                            imageXObject.Document = page.Document
                             page.Document.Objects.Add(imageXObject)
                             _posterImage = imageXObject
                         End If
