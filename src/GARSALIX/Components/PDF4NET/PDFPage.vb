@@ -640,7 +640,7 @@ Namespace GARSALIX.Components.PDF4NET
                         ' object number as imported. An entry that FromImported cannot convert
                         ' also stays raw.
                         If (importedAnnotation.Subtype Is Nothing) OrElse _
-                           Not (importedAnnotation.Subtype.Value <> "/Text") Then
+                           Not (importedAnnotation.Subtype <> "/Text") Then
                             Dim annot As PDFAnnotation = PDFAnnotation.FromImported(importedAnnotation, Me)
                             If Not annot Is Nothing Then
                                 rawAnnotations.Remove(importedAnnotation)
