@@ -645,13 +645,13 @@ Namespace GARSALIX.Components.PDF4NET
                 sb.AppendFormat("1 0 0 1 0 {0:0.0000} cm" & vbLf, Me.xObjectData.FormXObject.Height)
 
                 'Set the color space
-                If ownerPage.ColorSpace = ColorSpace.RGB Then
+                If Me.ColorSpace = Global.GARSALIX.Components.PDF4NET.ColorSpace.RGB Then
                     sb.Append("/DeviceRGB CS" & vbLf & "/DeviceRGB cs" & vbLf)
                 End If
-                If ownerPage.ColorSpace = ColorSpace.CMYK Then
+                If Me.ColorSpace = Global.GARSALIX.Components.PDF4NET.ColorSpace.CMYK Then
                     sb.Append("/DeviceCMYK CS" & vbLf & "/DeviceCMYK cs" & vbLf)
                 End If
-                If ownerPage.ColorSpace = ColorSpace.Grayscale Then
+                If Me.ColorSpace = Global.GARSALIX.Components.PDF4NET.ColorSpace.Grayscale Then
                     sb.Append("/DeviceGray CS" & vbLf & "/DeviceGray cs" & vbLf)
                 End If
             End If
