@@ -974,7 +974,7 @@ Namespace GARSALIX.Components.PDF4NET
                     Dim imgMask As PDFImageMask = CType(pdfImage.Mask, PDFImageMask)
 
                     If img Is Nothing Then
-                        img = New PDFImageStream(Me.ContainerPage.Document, imgMask.FileName, imgMask.Stream, imgMask.Image, Nothing, Nothing, Nothing, Nothing)
+                        img = New PDFImageStream(Me.Document, imgMask.FileName, imgMask.Stream, imgMask.Image, Nothing, Nothing, Nothing, Nothing)
                         img.ActiveFrame = 0
                         img.ImageQuality = 100
                         img.UseEmbeddedAlphaChannel = True
