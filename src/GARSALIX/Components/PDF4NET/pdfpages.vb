@@ -365,7 +365,7 @@ Namespace GARSALIX.Components.PDF4NET
                     Do While (i < CType(clouserObject2.UnderCanvas, PDFBasicCanvas).Patterns.Count)
                         If (TypeOf CType(clouserObject2.UnderCanvas, PDFBasicCanvas).Patterns.Item(i) Is PDFHatchBrush) Then
                             brush = CType(CType(clouserObject2.UnderCanvas, PDFBasicCanvas).Patterns.Item(i), PDFHatchBrush)
-                            CType(brush.Pattern, pdf4net_symbol00004.HatchPattern).ForegroundColor = brush.Color
+                            CType(brush.Pattern, pdf4net_symbol00004.HatchPattern).ForegroundColor = brush.HatchColor
                             brush.Pattern.pdf4net_symbol00001(clouserObject2.Document)
                             brush.Pattern.pdf4net_symbol00003(outputStream, objectId)
                         Else
@@ -384,7 +384,7 @@ Namespace GARSALIX.Components.PDF4NET
                 Do While (j < CType(page.Canvas, PDFBasicCanvas).Patterns.Count)
                     If (TypeOf CType(page.Canvas, PDFBasicCanvas).Patterns.Item(j) Is PDFHatchBrush) Then
                         Dim brush3 As PDFHatchBrush = CType(CType(page.Canvas, PDFBasicCanvas).Patterns.Item(j), PDFHatchBrush)
-                        CType(brush3.Pattern, pdf4net_symbol00004.HatchPattern).ForegroundColor = brush3.Color
+                        CType(brush3.Pattern, pdf4net_symbol00004.HatchPattern).ForegroundColor = brush3.HatchColor
                         brush3.Pattern.pdf4net_symbol00001(page.Document)
                         brush3.Pattern.pdf4net_symbol00003(outputStream, objectId)
                     Else
