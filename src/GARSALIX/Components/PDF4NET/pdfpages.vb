@@ -724,13 +724,13 @@ Namespace GARSALIX.Components.PDF4NET
                         If annot.Font IsNot Nothing Then
                             ' An appearance object still held in the document's list is detached
                             ' from the document and removed from that list first.
-                            If annot.pdf4net_symbol00001() IsNot Nothing AndAlso page.Document.pdfFormObjects.IndexOf(annot.pdf4net_symbol00001().pdf4net_symbol00001()) <> -1 Then
-                                annot.pdf4net_symbol00001().pdf4net_symbol00001().pdf4net_symbol00001(CType(Nothing, PDFDocument))
-                                page.Document.pdfFormObjects.Remove(annot.pdf4net_symbol00001().pdf4net_symbol00001())
+                            If annot.pdf4net_symbol00001() IsNot Nothing AndAlso page.Document.pdfFormObjects.IndexOf(annot.pdf4net_symbol00001().XObject) <> -1 Then
+                                annot.pdf4net_symbol00001().XObject.pdf4net_symbol00001(CType(Nothing, PDFDocument))
+                                page.Document.pdfFormObjects.Remove(annot.pdf4net_symbol00001().XObject)
                             End If
                             ' A new appearance is built when there is none, or when its canvas has
                             ' no content object. Otherwise the existing one is only resized.
-                            If annot.pdf4net_symbol00001() Is Nothing OrElse annot.pdf4net_symbol00001().Canvas.pdf4net_symbol00001() Is Nothing Then
+                            If annot.pdf4net_symbol00001() Is Nothing OrElse annot.pdf4net_symbol00001().Canvas.IsEmpty Then
                                 ' Text falls back to the border color when no TextColor is set.
                                 Dim color As PDFColor = If(annot.TextColor IsNot Nothing, annot.TextColor, annot.BorderColor)
                                 Dim brush As Brush = New Brush(color)
