@@ -114,7 +114,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
             Next
 
             If dataDisplayLocation <> BarcodeTextLocation.None Then
-                Dim align As TextAlign = If((dataDisplayLocation = BarcodeTextLocation.AboveEmbedded OrElse dataDisplayLocation = BarcodeTextLocation.Above), TextAlign.BottomCenter, TextAlign.TopCenter)
+                Dim align As TextAlign = If((dataDisplayLocation = BarcodeTextLocation.AboveEmbedded OrElse dataDisplayLocation = BarcodeTextLocation.Above), TextAlign.TopCenter, TextAlign.BottomCenter)
                 ' Text is laid out in the area between the quiet zones.
                 canvas.DrawText(text, font, left, top + topQuietZone * xDimension, barcodeWidth, actualHeight, _
                    textWidth, align, Me.textColor, Me.backColor)

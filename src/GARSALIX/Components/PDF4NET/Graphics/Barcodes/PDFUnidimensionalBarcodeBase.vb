@@ -410,9 +410,9 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
                 Dim _align As GARSALIX.Components.PDF4NET.Graphics.Shapes.TextAlign
 
                 If m_dataDisplayLocation = BarcodeTextLocation.Above OrElse m_dataDisplayLocation = BarcodeTextLocation.AboveEmbedded Then
-                    _align = GARSALIX.Components.PDF4NET.Graphics.Shapes.TextAlign.BottomCenter
-                Else
                     _align = GARSALIX.Components.PDF4NET.Graphics.Shapes.TextAlign.TopCenter
+                Else
+                    _align = GARSALIX.Components.PDF4NET.Graphics.Shapes.TextAlign.BottomCenter
                 End If
 
                 ' The text box spans the full barcode width, quiet zones included, and the height
