@@ -60,7 +60,7 @@ Public Class PartDTests
                                         End Sub)
         Dim myContent As String = StreamData(myFile)
         ' The content runs from the top of the page, y downwards.
-        Assert.Contains("1 0 0 1 0 842 cm", myContent)
+        Assert.Matches("1 0 0 1 0 842(\.0+)? cm", myContent)
         Assert.Contains("50 -100 m", myContent)
         Assert.Contains("200 -100 l", myContent)
         Assert.Matches("50 -200 100 50 re\s+S", myContent)

@@ -884,6 +884,8 @@ Namespace GARSALIX.Components.PDF4NET
 
             For Each f As DictionaryEntry In Me.usedFonts
                 Dim pdf As PDFFont = TryCast(f.Value, PDFFont)
+                ' A page canvas lists font resources, which hold no glyph tables of their own.
+                If pdf Is Nothing Then Continue For
                 If pdf.FontDescriptor IsNot Nothing Then
                     pdf.FontDescriptor.ReleaseMemory(True)
                 End If
