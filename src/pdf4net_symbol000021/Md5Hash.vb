@@ -51,6 +51,13 @@ Friend Class Md5Hash
         Return (y Xor (x Or (Not z)))
     End Function
 
+    ''' <summary>
+    ''' x + y modulo 2^32.
+    ''' </summary>
+    Private Shared Function Add(ByVal x As UInt32, ByVal y As UInt32) As UInt32
+        Return CUInt((CULng(x) + CULng(y)) And &HFFFFFFFFUL)
+    End Function
+
     Private Shared Function RotateLeft(ByVal value As UInt32, ByVal shift As Byte) As UInt32
         Return ((value << shift) Or (value >> (32 - shift)))
     End Function
@@ -58,37 +65,36 @@ Friend Class Md5Hash
     Private Shared Sub FF(ByRef a As UInt32, ByVal b As UInt32, ByVal c As UInt32,
                           ByVal d As UInt32, ByVal x As UInt32, ByVal s As Byte, ByVal ac As UInt32)
 
-        ' These UInt32 additions must wrap modulo 2^32. Under Visual Basic's default integer
-        ' overflow checking they would throw instead.
-        a += (F(b, c, d) + x + ac)
+        ' The additions wrap modulo 2^32 (Add), as MD5 needs.
+        a = Add(a, Add(Add(F(b, c, d), x), ac))
         a = RotateLeft(a, s)
-        a += b
+        a = Add(a, b)
 
     End Sub
 
     Private Shared Sub GG(ByRef a As UInt32, ByVal b As UInt32, ByVal c As UInt32,
                           ByVal d As UInt32, ByVal x As UInt32, ByVal s As Byte, ByVal ac As UInt32)
 
-        a += (G(b, c, d) + x + ac)
+        a = Add(a, Add(Add(G(b, c, d), x), ac))
         a = RotateLeft(a, s)
-        a += b
+        a = Add(a, b)
 
     End Sub
 
     Private Shared Sub HH(ByRef a As UInt32, ByVal b As UInt32, ByVal c As UInt32,
                           ByVal d As UInt32, ByVal x As UInt32, ByVal s As Byte, ByVal ac As UInt32)
 
-        a += (H(b, c, d) + x + ac)
+        a = Add(a, Add(Add(H(b, c, d), x), ac))
         a = RotateLeft(a, s)
-        a += b
+        a = Add(a, b)
     End Sub
 
     Private Shared Sub II(ByRef a As UInt32, ByVal b As UInt32, ByVal c As UInt32,
                           ByVal d As UInt32, ByVal x As UInt32, ByVal s As Byte, ByVal ac As UInt32)
 
-        a += (I(b, c, d) + x + ac)
+        a = Add(a, Add(Add(I(b, c, d), x), ac))
         a = RotateLeft(a, s)
-        a += b
+        a = Add(a, b)
     End Sub
 
 
@@ -295,10 +301,10 @@ Friend Class Md5Hash
         II(c, d, a, b, x(2), S43, &H2AD7D2BBUL)
         II(b, c, d, a, x(9), S44, &HEB86D391UL)
 
-        state(0) += a
-        state(1) += b
-        state(2) += c
-        state(3) += d
+        state(0) = Add(state(0), a)
+        state(1) = Add(state(1), b)
+        state(2) = Add(state(2), c)
+        state(3) = Add(state(3), d)
 
         Dim k As Integer = 0
 
