@@ -27,7 +27,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 			End Set
 		End Property
 
-		Friend ReadOnly Property ObjectID() As Integer
+		Friend Shadows ReadOnly Property ObjectID() As Integer
 			Get
 				Return SourceObjectNumber
 			End Get
@@ -452,7 +452,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 			End Get
 		End Property
 
-		Friend ReadOnly Property ID() As Integer
+		Friend Shadows ReadOnly Property ID() As Integer
 			Get
 				Return SourceObjectNumber
 			End Get

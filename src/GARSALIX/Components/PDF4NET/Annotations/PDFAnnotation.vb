@@ -764,19 +764,6 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 		End Sub
 
 		''' <summary>
-		''' The object number of the annotation, as the annotations' writers name it.
-		''' </summary>
-		Friend ReadOnly Property PDFObjectID() As Long
-			Get
-				Return objectID
-			End Get
-		End Property
-
-		Friend Function GetObjID() As Long
-			Return objectID
-		End Function
-
-		''' <summary>
 		''' The page of the annotation, as the form fields reach it through a widget.
 		''' </summary>
 		Friend Overloads Function pdf4net_symbol00001() As PDFPage

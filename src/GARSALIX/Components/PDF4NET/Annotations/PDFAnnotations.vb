@@ -66,7 +66,7 @@ Public NotInheritable Class PDFAnnotations
 	''' <summary>
 	''' The annotations as a list, for the page collection's writer.
 	''' </summary>
-	Friend Function pdf4net_symbol00001() As ArrayList
+	Friend Overloads Function pdf4net_symbol00001() As ArrayList
 		Return arrayAnnots
 	End Function
 

@@ -71,12 +71,12 @@ Namespace PdfStreams
 		''' <summary>
 		''' The save session the stand-in's object is written in.
 		''' </summary>
-		Friend Property SaveSessionID() As Integer
+		Friend Shadows Property SaveSessionID() As Integer
 			Get
-				Return saveSessionID
+				Return MyBase.saveSessionID
 			End Get
 			Set(ByVal value As Integer)
-				saveSessionID = value
+				MyBase.saveSessionID = value
 			End Set
 		End Property
 
