@@ -504,6 +504,12 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
         End Sub
 
         Protected Friend Overrides Sub AssignObjectID(ByVal saveSessionID As Integer, ByRef pdfObjectID As Long, ByVal assignMode As Integer)
+            ' The movie data, MK and AP are built from the current settings before they are
+            ' numbered, as for the first page.
+            If Me.assignSessionID <> saveSessionID Then
+                PrepareData()
+                OpenObject()
+            End If
             ' The order fixes the numbering: the poster image, MK, AP and action receive IDs from
             ' pdfObjectID before the annotation itself does.
             If Not _poster Is Nothing Then
