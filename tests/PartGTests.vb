@@ -143,4 +143,28 @@ Public Class PartGTests
         Assert.Matches("/URI <[0-9A-F]+>", myFile)
     End Sub
 
+    <Fact>
+    Public Sub AMovieIsEmbeddedAndPlayedByARenditionAction()
+        Dim myFile As String = SaveWithAnnotations(Sub(d, p)
+                                                       Dim myMovie As New PDFMovieAnnotation()
+                                                       myMovie.MovieFile = "clip.mpg"
+                                                       myMovie.MovieData = New Byte() {0, 0, 1, 186}
+                                                       myMovie.MovieType = MovieType.Video_Mpeg
+                                                       myMovie.Duration = 5
+                                                       p.Annotations.Add(myMovie)
+                                                   End Sub)
+        Dim myScreen As String = GetPageAnnotations(myFile)(0)
+        Assert.Contains("/Subtype /Screen", myScreen)
+        Dim myScreenNumber As String = Regex.Match(myScreen, "^(\d+) 0 obj").Groups(1).Value
+        Dim myAction As String = GetObject(myFile, Integer.Parse(Regex.Match(myScreen, "/A (\d+) 0 R").Groups(1).Value))
+        Assert.Contains("/S /Rendition", myAction)
+        Assert.Contains("/AN " & myScreenNumber & " 0 R", myAction)
+        Dim myRendition As String = GetObject(myFile, Integer.Parse(Regex.Match(myAction, "/R (\d+) 0 R").Groups(1).Value))
+        Assert.Contains("/CT (video/mpeg)", myRendition)
+        Assert.Contains("/F (clip.mpg)", myRendition)
+        Assert.Contains("/V 5", myRendition)
+        Dim myClip As String = GetObject(myFile, Integer.Parse(Regex.Match(myRendition, "/EF <</F (\d+) 0 R>>").Groups(1).Value))
+        Assert.Contains("/Subtype /video#2Fmpeg", myClip)
+    End Sub
+
 End Class
