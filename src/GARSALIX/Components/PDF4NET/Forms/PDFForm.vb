@@ -101,9 +101,13 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 		End Property
 
 		''' <summary>
-		''' 	Flatten form fields on the page.
+		''' 	Flatten form fields on the page. The fields' appearances are drawn first, as a save
+		''' 	would draw them, so the page shows what the widgets showed.
 		''' </summary>
 		Public Sub FlattenFormFields()
+			For Each field As PDFField In m_document.GetFields(Nothing)
+				field.PrepareAppearances(False)
+			Next
 			m_document.FlattenFormFields()
 		End Sub
 
