@@ -162,4 +162,70 @@ Public Class PartFTests
         Assert.Equal("Jane", myDocument.Fields("person.name").Value)
     End Sub
 
+    <Fact>
+    Public Sub ChoiceFieldsKeepTheirItemsAndSelection()
+        Dim myFile As String = SaveWithFields(Sub(d, p)
+                                                  Dim myList As New PDFListBoxField("fruit")
+                                                  myList.Appearance.Rectangle = New RectangleF(50, 100, 150, 60)
+                                                  myList.Items.Add(New PDFListItem("Apple", "a"))
+                                                  myList.Items.Add(New PDFListItem("Pear", "p"))
+                                                  myList.SelectedIndex = 1
+                                                  p.Fields.Add(myList)
+                                                  Dim myCombo As New PDFDropDownListField("city")
+                                                  myCombo.Appearance.Rectangle = New RectangleF(50, 200, 150, 20)
+                                                  myCombo.Items.Add(New PDFListItem("Paris", "PA"))
+                                                  myCombo.SelectedIndex = 0
+                                                  p.Fields.Add(myCombo)
+                                              End Sub)
+        Dim myFields As List(Of String) = GetFormFields(myFile)
+        ' A list box has no flag bits here; a combo box has Combo, 1 << 17.
+        Assert.Contains("/Ff 0", myFields(0))
+        Assert.Contains("/V (p)", myFields(0))
+        Assert.Contains("/I [1]", myFields(0))
+        Assert.Contains("/Opt [[(a)(Apple)]", myFields(0))
+        Assert.Contains("/Ff 131072", myFields(1))
+        Assert.Contains("/V (PA)", myFields(1))
+        Assert.Contains("/Opt [[(PA)(Paris)]", myFields(1))
+    End Sub
+
+    <Fact>
+    Public Sub ARadioFieldKeepsItsCheckedItem()
+        Dim myFile As String = SaveWithFields(Sub(d, p)
+                                                  Dim myRadio As New PDFRadioButtonListField("color")
+                                                  For i As Integer = 0 To 2
+                                                      Dim myItem As New PDFRadioButtonItem()
+                                                      myItem.Value = "c" & i
+                                                      myItem.CheckedNormalAppearance.Rectangle = New RectangleF(50 + i * 30, 100, 15, 15)
+                                                      myRadio.Items.Add(myItem)
+                                                  Next
+                                                  myRadio.Items(1).Checked = True
+                                                  p.Fields.Add(myRadio)
+                                              End Sub)
+        Dim myField As String = GetFormFields(myFile)(0)
+        ' Radio 1 << 15 and NoToggleToOff 1 << 14.
+        Assert.Contains("/Ff 49152", myField)
+        Assert.Contains("/V /c1", myField)
+        Dim myWidgets As List(Of String) = GetReferenced(myFile, myField, "/Kids")
+        Assert.Equal(3, myWidgets.Count)
+        Assert.Contains("/AS /c1", myWidgets(1))
+        Assert.Contains("/AS /Off", myWidgets(2))
+    End Sub
+
+    <Fact>
+    Public Sub TheBackgroundAndTheTextStayInsideTheWidgetsBox()
+        Dim myFile As String = SaveWithFields(Sub(d, p)
+                                                  d.UseCompression = False
+                                                  Dim myField As PDFTextBoxField = NewTextBox("name", "Jane")
+                                                  myField.Appearance.BackColor = New GARSALIX.Components.PDF4NET.Graphics.PDFColor(CByte(220), CByte(220), CByte(255))
+                                                  p.Fields.Add(myField)
+                                              End Sub)
+        Dim myWidget As String = GetReferenced(myFile, GetFormFields(myFile)(0), "/Kids")(0)
+        Dim myForm As String = GetObject(myFile, Integer.Parse(Regex.Match(myWidget, "/AP <</N (\d+) 0 R").Groups(1).Value))
+        ' The form's content moves the origin to the top edge (20 high), the background is
+        ' drawn down from there, and the text is placed after moving the origin back down.
+        Assert.Contains("1 0 0 1 0 20.0000 cm", myForm)
+        Assert.Matches("0 -20 200 20 re", myForm)
+        Assert.Matches("1 0 0 1 0 -20 cm\s*/Tx BMC", myForm)
+    End Sub
+
 End Class

@@ -361,8 +361,10 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 
                     ' The Cross style is stored as "8" but drawn as "5". GetSymbolValue keeps
                     ' returning "8" so that GetSymbolStyle maps it back to Cross.
+                    BeginFieldText(checkAppearance.Canvas, boundaries.Height)
                     checkAppearance.Canvas.DrawText(If(fontSymbol = "8", "5", fontSymbol), font, fBrush, symbolAlign,
                      checkAppearance.Width, checkAppearance.Height, 0, dwz, dxa, dxb, dxc, checkAppearance.Rotation, pageRotation, fontBuilder.ToString, False)
+                    EndFieldText(checkAppearance.Canvas, boundaries.Height)
                 End If
             End If
         End Sub

@@ -246,9 +246,11 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                     ' No text is drawn for an empty name, but the XObject is still placed and the
                     ' font cached.
                     If Not selectedItemName Is Nothing AndAlso selectedItemName.Length > 0 Then
+                        BeginFieldText(da.Canvas, boundaries.Height)
                         da.Canvas.DrawText(selectedItemName, font, foreBrush, textAlignment, da.Width, da.Height, 0, dwz, dxa, dxb, dxc, da.Rotation, _
                                            pageRotation, _
                                            backXObjDAString, False)
+                        EndFieldText(da.Canvas, boundaries.Height)
                     End If
                     da.FormXObject.Document = document
                     da.Canvas.CacheFont(da.Font)

@@ -655,6 +655,23 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 
         End Sub
 
+        ''' <summary>
+        ''' The text of a field (the canvas's DrawText and DrawTextBox with a box, margins and a
+        ''' default appearance) is placed from the bottom-left corner of its box, while the
+        ''' shapes of an appearance are drawn from the top-left corner: the form's content first
+        ''' moves the origin up by the form's height, and AdjustAppearanceCoordinateSystem does
+        ''' the same in a rotated box. BeginFieldText moves the origin down by the height of the
+        ''' box AdjustAppearanceCoordinateSystem returned; EndFieldText moves it up again for
+        ''' what is drawn after the text.
+        ''' </summary>
+        Friend Shared Sub BeginFieldText(ByVal canvas As PDFBasicCanvas, ByVal boxHeight As Single)
+            canvas.Translate(1, 0, 0, 1, 0, -boxHeight)
+        End Sub
+
+        Friend Shared Sub EndFieldText(ByVal canvas As PDFBasicCanvas, ByVal boxHeight As Single)
+            canvas.Translate(1, 0, 0, 1, 0, boxHeight)
+        End Sub
+
         '<summary>
         ' Adjusts Y coordinate system to be top left and 
         ' takes in account rotation, etc.			
@@ -1530,7 +1547,6 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         Friend Function CloneWithoutChildren() As PDFField
             Dim field As PDFField = Me.Clone()
             field.Kids.Clear()
-            field.Document = Me._document
             field.CreationOrderIndex = Me._creationOrderIndex
             For i = 0 To Me._kids.Count - 1
                 Dim widget As PDFWidgetAnnotation = TryCast(Me._kids(i), PDFWidgetAnnotation)
@@ -1539,9 +1555,19 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                     widget.Field = field
                 End If
             Next
+            field.TakeContentOf(Me)
+            field.Document = Me._document
             field.ActivateFirstWidget()
             Return field.CreateFieldHierarchyFromName()
         End Function
+
+        ''' <summary>
+        ''' Takes over what the original field holds besides its settings and widgets (the items
+        ''' and the selection of a choice or radio field), once the widgets have moved to this
+        ''' clone. The base field has nothing more to take.
+        ''' </summary>
+        Friend Overridable Sub TakeContentOf(ByVal original As PDFField)
+        End Sub
 
         ''' <summary>
         ''' Returns a new field of the same kind and settings as this one, without widgets, that a

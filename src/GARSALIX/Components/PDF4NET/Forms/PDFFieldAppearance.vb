@@ -39,8 +39,6 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             ' A fixed size of 10 keeps _sizeUpdated False.
             Me._font = New GARSALIX.Components.PDF4NET.Graphics.PDFFont(GARSALIX.Components.PDF4NET.Graphics.FontFace.Helvetica, 10)
             Me.appearance = New GARSALIX.Components.PDF4NET.Graphics.Shapes.PDFFormXObject()
-            ' The appearance is drawn in the space of its own XObject, origin at the bottom left.
-            Me.appearance.Canvas.FieldWidget = True
             _overrideExistingAppearance = True
             _sizeUpdated = False
         End Sub
@@ -165,8 +163,9 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             Set(ByVal value As GARSALIX.Components.PDF4NET.Graphics.PDFFont)
 
                 ' The fonts are compared by reference, so assigning a new font with identical
-                ' settings still forces a redraw.
-                If TypeOf Me._widgetAnnotation.Field Is PDFTextBoxField AndAlso Not (_font Is value) Then
+                ' settings still forces a redraw. A constructor sets the font before the widget
+                ' is bound.
+                If Me._widgetAnnotation IsNot Nothing AndAlso TypeOf Me._widgetAnnotation.Field Is PDFTextBoxField AndAlso Not (_font Is value) Then
                     _overrideExistingAppearance = True
                 End If
 

@@ -761,8 +761,10 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 
                     ' Multiline fields ignore Comb here.
                     If _multiline Then
+                        BeginFieldText(widgetAppearance.Canvas, newSize.Height)
                         widgetAppearance.Canvas.DrawTextBox(text, font, ab, wa, widgetAppearance.Width, widgetAppearance.Height, _
                             ba, ca, bc, bg, widgetAppearance.Rotation, pageRotation, ta, False, _usedSpaceForBorderWidth)
+                        EndFieldText(widgetAppearance.Canvas, newSize.Height)
                     Else
                         ' The comb prefix carries MaxLen into DrawText. For example, MaxLen 5 and
                         ' "abc" become "PDF4NETComb|||5###abc". A single-line comb with MaxLen 0
@@ -776,7 +778,9 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                             End If
 
                         End If
+                        BeginFieldText(widgetAppearance.Canvas, newSize.Height)
                         widgetAppearance.Canvas.DrawText(text, font, ab, wa, widgetAppearance.Width, widgetAppearance.Height, 0, ba, ca, bc, bg, widgetAppearance.Rotation, pageRotation, ta, False)
+                        EndFieldText(widgetAppearance.Canvas, newSize.Height)
                     End If
 
                     ' The font actually used, which may be a substituted CJK or TrueType font, is

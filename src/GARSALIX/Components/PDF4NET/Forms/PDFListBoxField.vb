@@ -76,7 +76,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 		End Property
 
 		Friend Overrides Function Clone() As PDFField
-			Dim listBox As PDFDropDownListField = New PDFDropDownListField(name)
+			Dim listBox As PDFListBoxField = New PDFListBoxField(name)
 			listBox.Kids.Clear()
 			listBox.Align = align
 			listBox.MappingName = mappingName
@@ -258,7 +258,14 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 
 					End If
 
-					appearance.Canvas.DrawText(lineText, font, brushText, textAlign, canvasSize.Width, canvasSize.Height, 0, borderLeft, borderRight, borderTop, borderBottom, appearance.Rotation, 0, defaultAppearance, False)
+					' Each visible item is drawn in its own row, the rows spaced as the highlight
+					' above: row k runs from borderTop + k * itemHeight * 1.1 down by itemHeight.
+					For iItem As Integer = m_firstItemIndex To lastItemIndex
+						Dim rowBottom As Single = borderTop + (iItem - m_firstItemIndex) * itemHeight * 1.1F + itemHeight
+						BeginFieldText(appearance.Canvas, rowBottom)
+						appearance.Canvas.DrawText(items(iItem).Name, font, brushText, textAlign, canvasSize.Width, itemHeight, 0, borderLeft, borderRight, 0, 0, appearance.Rotation, 0, defaultAppearance, False)
+						EndFieldText(appearance.Canvas, rowBottom)
+					Next
 					appearance.FormXObject.Document = document
 				End If
 			Next

@@ -25,6 +25,23 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         End Sub
 #End Region
 
+        ''' <summary>
+        ''' A clone of a choice field takes the original's items, its selection and its unlisted
+        ''' value. The clone has no document yet, so the items are not mirrored into XFA data a
+        ''' second time.
+        ''' </summary>
+        Friend Overrides Sub TakeContentOf(ByVal original As PDFField)
+            Dim list As PDFListField = TryCast(original, PDFListField)
+            If list Is Nothing Then Return
+            For i As Integer = 0 To list._items.Count - 1
+                Me._items.Add(list._items(i))
+            Next
+            Me._selectedIndex = list._selectedIndex
+            Me.isUnlistedValue = list.isUnlistedValue
+            Me._value = list._value
+            Me.edit = list.edit
+        End Sub
+
 #Region "Public properties"
         Public ReadOnly Property Items() As PDFListItemCollection
             Get

@@ -660,8 +660,10 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 			If pbAppearance.IconLayout = IconLayoutMode.NoIcon Then
 
 				' Draw text 
+				BeginFieldText(pbAppearance.Canvas, bounds.Height)
 				pbAppearance.Canvas.DrawText(pbAppearance.Caption, pbAppearance.Font, brush, alignX, pbAppearance.Width, pbAppearance.Height, 0.0F, paddingLeft, paddingRight, paddingTop, paddingBottom, pbAppearance.Rotation, _
 				 pageRotation, appearanceString, False)
+				EndFieldText(pbAppearance.Canvas, bounds.Height)
 			Else
 				' Check if icon is present
 				If pbAppearance.Icon IsNot Nothing Then
@@ -749,8 +751,10 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 
 					' Draw text 
 					If textExists Then
+						BeginFieldText(pbAppearance.Canvas, bounds.Height)
 						pbAppearance.Canvas.DrawText(pbAppearance.Caption, pbAppearance.Font, brush, alignX, textWidth, textHeight, offsetX, paddingLeft, paddingRight, paddingTop, paddingBottom, pbAppearance.Rotation, _
 						 pageRotation, appearanceString, False)
+						EndFieldText(pbAppearance.Canvas, bounds.Height)
 					End If
 
 				End If

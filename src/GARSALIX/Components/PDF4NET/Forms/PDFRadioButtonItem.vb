@@ -460,6 +460,19 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         ''' <summary>
         ''' Returns a PDFRadioButtonListField object with same properties.
         ''' </summary>
+        ''' <summary>
+        ''' A clone takes the original's items (the widgets it already holds), so the checked
+        ''' item is selected again, and the export values.
+        ''' </summary>
+        Friend Overrides Sub TakeContentOf(ByVal original As PDFField)
+            Dim radio As PDFRadioButtonListField = TryCast(original, PDFRadioButtonListField)
+            If radio Is Nothing Then Return
+            For i As Integer = 0 To radio._items.Count - 1
+                Me._items.Add(radio._items(i))
+            Next
+            Me.exportValuesList = radio.exportValuesList
+        End Sub
+
         Friend Overrides Function Clone() As PDFField
             Dim result As New PDFRadioButtonListField(name)
             ' The clone starts with no kids, no items and no selection. Only settings and actions
@@ -610,8 +623,10 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                         appearanceCode.AppendFormat("/{0} {1:0.###} Tf", font.FontObject.Name, font.Size)
                         appearanceCode.AppendFormat(" {0:0.###} {1:0.###} {2:0.###} rg", backColor.R / 255.0F, backColor.G / 255.0F, backColor.B / 255.0F)
 
+                        PDFField.BeginFieldText(appearance.Canvas, newSize.Height)
                         appearance.Canvas.DrawText(symbol, font, brush, alignment, appearance.Width, _
                                 appearance.Height, 0.0F, borderLeft, borderBottom, borderRight, borderTop, appearance.Rotation, FContent, appearanceCode.ToString(), False)
+                        PDFField.EndFieldText(appearance.Canvas, newSize.Height)
                     End If
                 End If
 
