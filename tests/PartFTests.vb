@@ -211,6 +211,55 @@ Public Class PartFTests
         Assert.Contains("/AS /Off", myWidgets(2))
     End Sub
 
+    ''' <summary>
+    ''' A PDF file of the given objects (numbered from 1, the first the catalog) with its
+    ''' cross-reference table.
+    ''' </summary>
+    Private Shared Function ClassicPdf(ByVal Objects As String()) As Byte()
+        Dim myText As New Text.StringBuilder("%PDF-1.7" & vbLf)
+        Dim myOffsets As New List(Of Integer)
+        For i As Integer = 0 To Objects.Length - 1
+            myOffsets.Add(myText.Length)
+            myText.Append(i + 1).Append(" 0 obj" & vbLf).Append(Objects(i)).Append(vbLf & "endobj" & vbLf)
+        Next
+        Dim myXref As Integer = myText.Length
+        myText.Append("xref" & vbLf & "0 " & (Objects.Length + 1) & vbLf & "0000000000 65535 f " & vbLf)
+        For Each myOffset As Integer In myOffsets
+            myText.Append(myOffset.ToString("0000000000")).Append(" 00000 n " & vbLf)
+        Next
+        myText.Append("trailer" & vbLf & "<< /Size " & (Objects.Length + 1) & " /Root 1 0 R >>" & vbLf & "startxref" & vbLf & myXref & vbLf & "%%EOF" & vbLf)
+        Return Text.Encoding.GetEncoding(28591).GetBytes(myText.ToString())
+    End Function
+
+    <Fact>
+    Public Sub MergedWidgetsOfAnotherFileBecomeFieldsOfTheForm()
+        Dim myFolder As String = Path.Combine(Path.GetTempPath(), "partf_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(myFolder)
+        Dim mySource As String = Path.Combine(myFolder, "form.pdf")
+        Dim myMerged As String = Path.Combine(myFolder, "merged.pdf")
+        Dim myState As String = "/Type /XObject /Subtype /Form /BBox [0 0 15 15] /Length 0 >>" & vbLf & "stream" & vbLf & vbLf & "endstream"
+        File.WriteAllBytes(mySource, ClassicPdf(New String() {
+            "<< /Type /Catalog /Pages 2 0 R /AcroForm << /Fields [4 0 R 5 0 R 6 0 R 7 0 R] /DA (/Helv 0 Tf 0 g) >> >>",
+            "<< /Type /Pages /Kids [3 0 R] /Count 1 >>",
+            "<< /Type /Page /Parent 2 0 R /MediaBox [0 0 612 792] /Annots [4 0 R 5 0 R 6 0 R 8 0 R 9 0 R] >>",
+            "<< /Type /Annot /Subtype /Widget /FT /Tx /T (fullname) /V (Ada) /Rect [100 700 300 720] /DA (/Helv 12 Tf 0 g) >>",
+            "<< /Type /Annot /Subtype /Widget /FT /Btn /T (subscribe) /V /Yes /AS /Yes /Rect [100 650 115 665] /AP << /N << /Yes 10 0 R /Off 10 0 R >> >> >>",
+            "<< /Type /Annot /Subtype /Widget /FT /Ch /Ff 131072 /T (country) /V (CH) /Opt [[(DE)(Germany)] [(CH)(Switzerland)]] /Rect [100 600 250 620] >>",
+            "<< /FT /Btn /Ff 49152 /T (size) /V /M /Kids [8 0 R 9 0 R] >>",
+            "<< /Type /Annot /Subtype /Widget /Parent 7 0 R /Rect [100 550 115 565] /AS /Off /AP << /N << /S 10 0 R /Off 10 0 R >> >> >>",
+            "<< /Type /Annot /Subtype /Widget /Parent 7 0 R /Rect [130 550 145 565] /AS /M /AP << /N << /M 10 0 R /Off 10 0 R >> >> >>",
+            "<< " & myState}))
+        PDFFile.PDFFile.MergeFiles(myMerged, New String() {mySource})
+        Dim myFields As List(Of String) = GetFormFields(Text.Encoding.GetEncoding(28591).GetString(File.ReadAllBytes(myMerged)))
+        Directory.Delete(myFolder, True)
+        Assert.Equal(4, myFields.Count)
+        Assert.Contains(myFields, Function(f) f.Contains("/T (fullname)") AndAlso f.Contains("/V (Ada)"))
+        Assert.Contains(myFields, Function(f) f.Contains("/T (subscribe)") AndAlso f.Contains("/V /Yes"))
+        Assert.Contains(myFields, Function(f) f.Contains("/T (country)") AndAlso f.Contains("/V (CH)") AndAlso f.Contains("/Ff 131072"))
+        ' The two widgets of the radio field come back as one field with both kids.
+        Assert.Contains(myFields, Function(f) f.Contains("/T (size)") AndAlso f.Contains("/V /M") AndAlso Regex.IsMatch(f, "/Kids \[\d+ 0 R \d+ 0 R \]"))
+    End Sub
+
     <Fact>
     Public Sub TheBackgroundAndTheTextStayInsideTheWidgetsBox()
         Dim myFile As String = SaveWithFields(Sub(d, p)

@@ -220,6 +220,8 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                     Else
                         selectedItemName = SelectedItem.Name
                     End If
+                    FitAutoFontSize(da, selectedItemName, boundaries.Width, boundaries.Height, False)
+                    backXObjDAString = GetContentAppearanceString(da, backXObjDAString)
                     Dim font = da.Font
                     ' Double-byte text switches to a CJK font chosen by the detected language.
                     ' Western text keeps the appearance font.

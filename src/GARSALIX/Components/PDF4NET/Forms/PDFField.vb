@@ -672,6 +672,40 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             canvas.Translate(1, 0, 0, 1, 0, boxHeight)
         End Sub
 
+        ''' <summary>
+        ''' A font of size 0 in /DA is auto-sized (ISO 32000-1, 12.7.3.3): the appearance is drawn
+        ''' at a size that fits the box. Multiline text and list items get 12; a single line gets
+        ''' the size whose ascent-to-descent height fits the box less 2 points above and below
+        ''' (about 0.76 of it), made smaller when the text is wider than the box less 2 points on
+        ''' each side. The appearance's font takes that size; /DA keeps 0 (SizeUpdated).
+        ''' </summary>
+        Protected Shared Sub FitAutoFontSize(ByVal appearance As PDFFieldAppearance, ByVal text As String, ByVal boxWidth As Single, ByVal boxHeight As Single, ByVal multiline As Boolean)
+            If Not appearance.SizeUpdated OrElse appearance.Font Is Nothing Then Return
+            Dim font As PDFFont = appearance.Font
+            If multiline Then
+                font.Size = 12
+                Return
+            End If
+            Dim size As Single = Math.Max(1.0F, (boxHeight - 4) * 0.76F)
+            If Not String.IsNullOrEmpty(text) Then
+                font.Size = 1
+                Dim unitWidth As Single = font.MeasureString(text)
+                If unitWidth > 0 Then size = Math.Max(1.0F, Math.Min(size, (boxWidth - 4) / unitWidth))
+            End If
+            font.Size = size
+        End Sub
+
+        ''' <summary>
+        ''' The text state for an appearance's content: the /DA string, with an auto-sized font's
+        ''' "0 Tf" replaced by the size FitAutoFontSize gave the font, as text drawn at size 0
+        ''' would not show.
+        ''' </summary>
+        Protected Shared Function GetContentAppearanceString(ByVal appearance As PDFFieldAppearance, ByVal defaultAppearance As String) As String
+            If Not appearance.SizeUpdated OrElse appearance.Font Is Nothing OrElse appearance.Font.Size <= 0 Then Return defaultAppearance
+            Dim name As String = "/" & appearance.Font.FontObject.Name & " "
+            Return defaultAppearance.Replace(name & "0 Tf", name & appearance.Font.Size.ToString("0.###", Globalization.CultureInfo.InvariantCulture) & " Tf")
+        End Function
+
         '<summary>
         ' Adjusts Y coordinate system to be top left and 
         ' takes in account rotation, etc.			

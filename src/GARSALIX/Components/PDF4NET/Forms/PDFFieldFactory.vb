@@ -13,9 +13,11 @@ Namespace GARSALIX.Components.PDF4NET.Forms
     ''' read from the widget and the field dictionaries above it (/Parent), where the entries
     ''' /FT, /Ff, /V, /DV, /DA, /Q, /MaxLen and /Opt are inherited (ISO 32000-1, 12.7.3.1) and the
     ''' partial names /T make the full name, as "form.address.city". Text fields, check boxes,
-    ''' push buttons, combo boxes and list boxes are built; their appearances are drawn again
-    ''' from the value when the document is saved. Radio buttons, signatures and widgets without
-    ''' a field type give Nothing, so they stay copied annotations.
+    ''' radio buttons, push buttons, combo boxes and list boxes are built; their appearances are
+    ''' drawn again from the value when the document is saved. Each widget of a radio field
+    ''' gives a radio field of one item (its on state); the page's fields join those of one name
+    ''' into one field. Signatures and widgets without a field type give Nothing, so they stay
+    ''' copied annotations.
     ''' </summary>
     Friend Class PDFFieldFactory
 
@@ -62,6 +64,16 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                         If onState.Length > 0 Then checkBox.ExportValue = onState
                         appearance = checkBox.CheckedNormalAppearance
                         field = checkBox
+                    Else
+                        Dim onState As String = GetOnState(annotation)
+                        If onState.Length = 0 Then Return Nothing
+                        Dim radio As New PDFRadioButtonListField(fullName)
+                        radio.NoToggleToOff = (flags And 16384) = 16384
+                        Dim item As New PDFRadioButtonItem()
+                        item.Value = onState
+                        radio.Items.Add(item)
+                        appearance = item.CheckedNormalAppearance
+                        field = radio
                     End If
                 Case "/Ch"
                     Dim listField As PDFListField
@@ -104,6 +116,13 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                     checkBoxField.Checked = True
                     checkBoxField.ReadOnly = isReadOnly
                 End If
+            End If
+            Dim radioField As PDFRadioButtonListField = TryCast(field, PDFRadioButtonListField)
+            If Not radioField Is Nothing AndAlso GetStateName(annotation) = radioField.Items(0).Value Then
+                Dim isReadOnly As Boolean = radioField.ReadOnly
+                radioField.ReadOnly = False
+                radioField.Items(0).Checked = True
+                radioField.ReadOnly = isReadOnly
             End If
             Return field
         End Function
@@ -172,7 +191,18 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                     appearance.ForeColor = New PDFColor(ToColorByte(tokens(i - 3)), ToColorByte(tokens(i - 2)), ToColorByte(tokens(i - 1)))
                 End If
             Next
-            If TypeOf field Is PDFCheckBoxField Then face = FontFace.ZapfDingbats
+            If TypeOf field Is PDFCheckBoxField OrElse TypeOf field Is PDFRadioButtonListField Then
+                ' The symbol of /MK /CA in ZapfDingbats: "4" check, "l" circle, "8" cross, ...
+                face = FontFace.ZapfDingbats
+                Dim symbol As String = GetCaption(annotation)
+                If symbol.Length = 1 AndAlso PDFCheckBoxField.GetSymbolStyle(symbol(0)) <> SymbolStyle.Custom Then
+                    If TypeOf field Is PDFCheckBoxField Then
+                        CType(field, PDFCheckBoxField).Style = PDFCheckBoxField.GetSymbolStyle(symbol(0))
+                    Else
+                        CType(field, PDFRadioButtonListField).Style = PDFCheckBoxField.GetSymbolStyle(symbol(0))
+                    End If
+                End If
+            End If
             appearance.Font = New PDFFont(face, size)
             If size = 0 Then
                 appearance.Font.Size = If(TypeOf field Is PDFTextBoxField AndAlso CType(field, PDFTextBoxField).Multiline, Math.Min(12.0F, rect.Height * 0.76F), rect.Height * 0.76F)

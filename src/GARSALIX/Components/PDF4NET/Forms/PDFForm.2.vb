@@ -734,6 +734,8 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                     If text Is Nothing Then
                         text = _defaultValue
                     End If
+                    FitAutoFontSize(widgetAppearance, text, newSize.Width, newSize.Height, _multiline)
+                    ta = GetContentAppearanceString(widgetAppearance, ta)
 
                     Dim font As PDFFont = widgetAppearance.Font
 

@@ -193,6 +193,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 					' selection 6 show items 3 to 6.
 					m_firstItemIndex = 0
 					Dim lastItemIndex As Integer = items.Count - 1
+					FitAutoFontSize(appearance, Nothing, canvasSize.Width, canvasSize.Height, True)
 					' Line height is the font bounding box height, in 1/1000 units, scaled by
 					' size; e.g. size 10 with box height 1200 gives 12. If that is below the size
 					' it becomes size + 1, so a box height of 900 gives 11.
@@ -232,7 +233,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 
 					Dim brushText As PDFBrush = Nothing
 					Dim textAlign As Shapes.TextAlign = Shapes.TextAlign.TopLeft
-					Dim defaultAppearance As String = CreateDefaultAppearanceString(appearance, brushText, textAlign)
+					Dim defaultAppearance As String = GetContentAppearanceString(appearance, CreateDefaultAppearanceString(appearance, brushText, textAlign))
 					Dim lineText As String = text.ToString
 
 					Dim font As PDFFont = appearance.Font

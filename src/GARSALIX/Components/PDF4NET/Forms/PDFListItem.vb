@@ -655,6 +655,8 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 			Dim alignX As Shapes.TextAlign = Shapes.TextAlign.TopLeft
 
 			Dim appearanceString As String = Me.CreateDefaultAppearanceString(pbAppearance, brush, alignX)
+			FitAutoFontSize(pbAppearance, pbAppearance.Caption, bounds.Width, bounds.Height, False)
+			appearanceString = GetContentAppearanceString(pbAppearance, appearanceString)
 
 			' Check icon state
 			If pbAppearance.IconLayout = IconLayoutMode.NoIcon Then
