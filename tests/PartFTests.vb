@@ -261,6 +261,57 @@ Public Class PartFTests
     End Sub
 
     <Fact>
+    Public Sub AFieldSignedBeforeItIsAddedIsSignedWhenSaved()
+        ' A self-signed test certificate (RSA 1024, CN=Part F test signer) with its key, password "partf".
+        Dim myPfx As String = "MIIGEQIBAzCCBdcGCSqGSIb3DQEHAaCCBcgEggXEMIIFwDCCAr8GCSqGSIb3DQEHBqCCArAwggKsAgEAMIICpQYJKoZIhvcN" &
+            "AQcBMBwGCiqGSIb3DQEMAQMwDgQIKZ7kcfBCQHACAggAgIICeLaRfzmgL3o3sAjoPZKTVFRDMMliHpfpMAA2sB5QkibYXwoS" &
+            "JPnneuPwiLW588HpekOLkLkTHZDSoaBKcozqep/dvhGSvHdJ2+e0v2eeFTmU7f6sepb7THV37F1vcxx6G+b1WyrUAZWADsXA" &
+            "IQV2VJaWGNQ9do4iumBn8WS7UpgRMVDOxZKFTdEjIAb/6ttzN3ltfNvgfxFfl01gz5FiDo3y2QmHbGfYn44eWwXpk6dX72xa" &
+            "2FkzczFiyiQuEwmswSArZCfJxXHy1Y0SIHL88ecdYFmviwaCloF7Sn8ybg/tJuSzDbJl/y/NCTYE795cQepdptLHQr8N9CzI" &
+            "+NLsMzyeytFAujP3edDEdIeA7mZqtyIsd81vF1UnJ6rtPnNp4GJiqU6a5ygV5Fl7lcZJe9HKyHqYfQ9dsyH4sNF2aVk1S7Xn" &
+            "8Jf3oS9VlWCWo4q618XUDr+i1BJQoo7kzYX3zxMQ+5BW5hpWQVOCdzBJ/GqNv9nWL7whMNT4H0IMV76fU2sc11+KmTmvDagh" &
+            "gBKR/kC5CUkxbFYsnZLMbYiUEozCCi6Aacdv4VSnNo5G2sKRqUXF7FPphvfMBqpeZoeVG82ediloBzF+CQS8S2VRxMgu1GxT" &
+            "c/7r6Fg3UKy+q1aU81f3Rtyzn8rc9eN82nwqKVhKVTr31LcGgLWKkHvbzpWqFMmMweqhIFZkdkd1PoqfRWKWhqhwba+rF7NB" &
+            "i7KKOp+qQ7bVkpiVVOyjWbEMmyVW0D+wn0VaedXeq2ngUfT5YIWIu6vfBJy1TboOf6+p9T3Uil1v4CGXIxVT7iec7WYppzIu" &
+            "oA+qfMyKbZ1nfPd3UTy6cjdlg1uPMIIC+QYJKoZIhvcNAQcBoIIC6gSCAuYwggLiMIIC3gYLKoZIhvcNAQwKAQKgggKmMIIC" &
+            "ojAcBgoqhkiG9w0BDAEDMA4ECMWXFqCBlywOAgIIAASCAoBrlfyAdE/s65iY7BeJ4+8hFQ7sX7vZZpZJr9vP4ve5xpEdfBCA" &
+            "+kaL4/xzR9sZA5UjeO8sv9B9CVLhu6ARMJ3YSyA7MXQ4TWEH1K2KLlvYBxaMkP3DSHl/o3ytyymIdU/FQOs+oSO7Owana6C9" &
+            "jO1S2tBorP57stVTtPF50TTeqLpH9RcHb8CmZYUQfLzO+ggdcJNNIhSneC3Fgnu/raye2P6RV8KPPSviTehHj37grmO1BDfj" &
+            "P1lKzwhx/sOTLbOaTU90Bz/KruHYRx1V6WBpUMoNlClvH2BehsDBgmx0TLtbUTfrWL+xgSaR19xVtJBnjULLsYiX34fIJEhp" &
+            "h0UbubLxUyugbCAT+Gb9ouCp7MEli9QGxab5Lymk36r8XIbY1/5IRhegAkmJ7TstpeUsBSMERhlwFbR0YUNig6t+8vQzRzfF" &
+            "0XY1/juBGS3r3vihrk4G4jAFbvkKol4Xt0GITK4K+1Ecxs/PS9RfdeXe9ll9+18WT2w/axjbOZJrUUw7d8UAhwa0EClgguzq" &
+            "znSxioP72Ndt5l/mRNKV9asOaR7Oo8DIT0VoNbsgWqE9TdB8DgMN9b6tbWzlmGVy6ecEnZkDOovrnmYmaAnRawpkDh6djSPj" &
+            "nt2MgRrgnAQvEllFafaMOCB0yI59yEnv837Xe3QdlWh2lOpnetkMKs7qdF83YK0AB0WPIGcgX/Gnasbk4zvVziEVv2SzgcZM" &
+            "bJFVazQ7c7WSGmun1oCKP8Z+9SW9Ma9tcz+tYwDHYRXbO7a5Q6E24nS3eGT1Frye4aKYQpBjK+atlb3qC1K/afammo+e1hlF" &
+            "65tCxIc53ruuEM49Smqi8fmbQ5YsIJCSo9TdMSUwIwYJKoZIhvcNAQkVMRYEFELAVwHB7R/GIqmkY2jw6RUOcTkXMDEwITAJ" &
+            "BgUrDgMCGgUABBRQAt9BbgPzh0pWJMLBbUD6ih48hAQIs7vaORhzz7wCAggA"
+        Dim mySignature As New GARSALIX.Components.PDF4NET.Security.PDFDigitalSignature()
+        mySignature.Certificate = New Global.System.Security.Cryptography.X509Certificates.X509Certificate2(Convert.FromBase64String(myPfx), "partf", Global.System.Security.Cryptography.X509Certificates.X509KeyStorageFlags.Exportable)
+        mySignature.Reason = "Test"
+        Dim myFile As String = SaveWithFields(Sub(d, p)
+                                                  Dim mySigned As New PDFSignatureField("signature")
+                                                  mySigned.Appearance.Rectangle = New RectangleF(50, 100, 150, 40)
+                                                  mySigned.Signature = mySignature
+                                                  p.Fields.Add(mySigned)
+                                              End Sub)
+        Dim myField As String = GetFormFields(myFile)(0)
+        Assert.Contains("/FT /Sig", myField)
+        Dim myValue As String = GetObject(myFile, Integer.Parse(Regex.Match(myField, "/V (\d+) 0 R").Groups(1).Value))
+        Assert.Contains("/Type /Sig", myValue)
+        ' adbe.pkcs7.sha1: the signed data holds the SHA-1 digest of the bytes /ByteRange names.
+        Dim myRange As Match = Regex.Match(myValue, "/ByteRange \[\s*(\d+)\s+(\d+)\s+(\d+)\s+(\d+)\s*\]")
+        Assert.True(myRange.Success)
+        Dim myBytes As Byte() = Text.Encoding.GetEncoding(28591).GetBytes(myFile)
+        Dim myData As New List(Of Byte)
+        myData.AddRange(myBytes.Skip(Integer.Parse(myRange.Groups(1).Value)).Take(Integer.Parse(myRange.Groups(2).Value)))
+        myData.AddRange(myBytes.Skip(Integer.Parse(myRange.Groups(3).Value)).Take(Integer.Parse(myRange.Groups(4).Value)))
+        Dim myDigest As String = BitConverter.ToString(Global.System.Security.Cryptography.SHA1.Create().ComputeHash(myData.ToArray())).Replace("-", "").ToLowerInvariant()
+        Dim myContents As String = myFile.Substring(Integer.Parse(myRange.Groups(2).Value), Integer.Parse(myRange.Groups(3).Value) - Integer.Parse(myRange.Groups(2).Value)).ToLowerInvariant()
+        Assert.StartsWith("<3082", myContents)
+        Assert.Contains("0414" & myDigest, myContents)
+    End Sub
+
+    <Fact>
     Public Sub TheBackgroundAndTheTextStayInsideTheWidgetsBox()
         Dim myFile As String = SaveWithFields(Sub(d, p)
                                                   d.UseCompression = False

@@ -67,6 +67,15 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         End Property
 
         ''' <summary>
+        ''' The clone a page's fields keep takes the signature of the field that was added, so a
+        ''' field signed before it is added is signed when the document is saved.
+        ''' </summary>
+        Friend Overrides Sub TakeContentOf(ByVal original As PDFField)
+            Dim signatureField As PDFSignatureField = TryCast(original, PDFSignatureField)
+            If Not signatureField Is Nothing Then Me._signature = signatureField._signature
+        End Sub
+
+        ''' <summary>
         ''' Kids are cleared, so the clone has no widgets. The signature object is not copied.
         ''' </summary>
         Friend Overrides Function Clone() As PDFField
