@@ -128,7 +128,7 @@ Public Class PartETests
         Assert.Throws(Of ArgumentOutOfRangeException)(Function() New PDFEAN13Barcode("59012341234"))
         Assert.Throws(Of ArgumentOutOfRangeException)(Function() New PDFEAN13Barcode("59012341234A"))
         Assert.Throws(Of ArgumentOutOfRangeException)(Function() New PDFCode128Barcode("Grüße"))
-        Assert.Throws(Of ArgumentOutOfRangeException)(Function() New PDFCode39Barcode("abc"))
+        Assert.Throws(Of ArgumentOutOfRangeException)(Function() New PDFCode39Barcode() With {.Data = "abc"})
     End Sub
 
 End Class

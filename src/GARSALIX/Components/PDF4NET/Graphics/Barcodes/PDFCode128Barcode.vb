@@ -102,46 +102,46 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
 			' Empty input produces no data characters. Only the start, stop and ChrW(0) patterns
 			' are registered, and an empty string is returned.
 			If String.IsNullOrEmpty(originalData) Then
-				MyBase.startSymbol = C128A.GetStartSymbol()
-				MyBase.barcodeSymbols(C128A.GetStartSymbol()) = C128A.GetSymbolTable()(C128A.GetStartSymbol())
-				MyBase.stopSymbol = C128A.GetStopSymbol()
-				MyBase.barcodeSymbols(C128A.GetStopSymbol()) = C128A.GetSymbolTable()(C128A.GetStopSymbol())
-				MyBase.barcodeSymbols(ChrW(0)) = C128A.GetSymbolTable()(ChrW(0))
+				MyBase.startSymbol = C128A.BarcodeStartSymbol
+				MyBase.barcodeSymbols(C128A.BarcodeStartSymbol) = C128A.SymbolTable(C128A.BarcodeStartSymbol)
+				MyBase.stopSymbol = C128A.BarcodeStopSymbol
+				MyBase.barcodeSymbols(C128A.BarcodeStopSymbol) = C128A.SymbolTable(C128A.BarcodeStopSymbol)
+				MyBase.barcodeSymbols(ChrW(0)) = C128A.SymbolTable(ChrW(0))
 
 				Return ""
 			ElseIf originalData.Length = 1 Then
 				'try A first
-				If C128A.GetAllowedSymbols().IndexOf(originalData.Chars(0)) <> -1 Then
+				If C128A.AllowedCharacters.IndexOf(originalData.Chars(0)) <> -1 Then
 					enc128Index = 103
-					MyBase.startSymbol = C128A.GetStartSymbol()
-					MyBase.barcodeSymbols(C128A.GetStartSymbol()) = C128A.GetSymbolTable()(C128A.GetStartSymbol())
-					MyBase.stopSymbol = C128A.GetStopSymbol()
-					MyBase.barcodeSymbols(C128A.GetStopSymbol()) = C128A.GetSymbolTable()(C128A.GetStopSymbol())
-					MyBase.barcodeSymbols(originalData.Chars(0)) = C128A.GetSymbolTable()(originalData.Chars(0))
-					symbolUsed = DirectCast(C128A.GetSymbolTable()(originalData.Chars(0)), PDFCodeSymbol)
+					MyBase.startSymbol = C128A.BarcodeStartSymbol
+					MyBase.barcodeSymbols(C128A.BarcodeStartSymbol) = C128A.SymbolTable(C128A.BarcodeStartSymbol)
+					MyBase.stopSymbol = C128A.BarcodeStopSymbol
+					MyBase.barcodeSymbols(C128A.BarcodeStopSymbol) = C128A.SymbolTable(C128A.BarcodeStopSymbol)
+					MyBase.barcodeSymbols(originalData.Chars(0)) = C128A.SymbolTable(originalData.Chars(0))
+					symbolUsed = DirectCast(C128A.SymbolTable(originalData.Chars(0)), PDFCodeSymbol)
 					' The A start contributes 103, so (103 + v) Mod 103 = v. The check symbol is
 					' the data symbol's own value, and its pattern is registered so it can be
 					' drawn.
 					enc128Index = (enc128Index + symbolUsed.Value) Mod 103
 
 					Dim checkSumSymbol As Char = C128A.GetSymbolByValue(enc128Index)
-					MyBase.barcodeSymbols(checkSumSymbol) = C128A.GetSymbolTable()(checkSumSymbol)
+					MyBase.barcodeSymbols(checkSumSymbol) = C128A.SymbolTable(checkSumSymbol)
 					Return originalData
 				Else
 					enc128Index = 104
-					MyBase.startSymbol = C128B.GetStartSymbol()
-					MyBase.barcodeSymbols(C128B.GetStartSymbol()) = C128B.GetSymbolTable()(C128B.GetStartSymbol())
-					MyBase.stopSymbol = C128B.GetStopSymbol()
-					MyBase.barcodeSymbols(C128B.GetStopSymbol()) = C128B.GetSymbolTable()(C128B.GetStopSymbol())
+					MyBase.startSymbol = C128B.BarcodeStartSymbol
+					MyBase.barcodeSymbols(C128B.BarcodeStartSymbol) = C128B.SymbolTable(C128B.BarcodeStartSymbol)
+					MyBase.stopSymbol = C128B.BarcodeStopSymbol
+					MyBase.barcodeSymbols(C128B.BarcodeStopSymbol) = C128B.SymbolTable(C128B.BarcodeStopSymbol)
 
-					MyBase.barcodeSymbols(originalData.Chars(0)) = C128B.GetSymbolTable()(originalData.Chars(0))
-					symbolUsed = DirectCast(C128B.GetSymbolTable()(originalData.Chars(0)), PDFCodeSymbol)
+					MyBase.barcodeSymbols(originalData.Chars(0)) = C128B.SymbolTable(originalData.Chars(0))
+					symbolUsed = DirectCast(C128B.SymbolTable(originalData.Chars(0)), PDFCodeSymbol)
 					' With the B start value 104, (104 + v) Mod 103 gives (v + 1) Mod 103. For
 					' example, v = 102 gives 0.
 					enc128Index = (enc128Index + symbolUsed.Value) Mod 103
 
 					Dim checkSumSymbol As Char = C128B.GetSymbolByValue(enc128Index)
-					MyBase.barcodeSymbols(checkSumSymbol) = C128B.GetSymbolTable()(checkSumSymbol)
+					MyBase.barcodeSymbols(checkSumSymbol) = C128B.SymbolTable(checkSumSymbol)
 
 					Return originalData
 				End If
@@ -160,73 +160,73 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
 			If Char.IsDigit(originalData.Chars(0)) AndAlso Char.IsDigit(originalData.Chars(1)) Then
 				tableUsed = "C"
 				enc128Index = 105
-				MyBase.startSymbol = C128C.GetStartSymbol()
-				MyBase.barcodeSymbols(C128C.GetStartSymbol()) = C128C.GetSymbolTable()(C128C.GetStartSymbol())
+				MyBase.startSymbol = C128C.BarcodeStartSymbol
+				MyBase.barcodeSymbols(C128C.BarcodeStartSymbol) = C128C.SymbolTable(C128C.BarcodeStartSymbol)
 				' Two ASCII digits become one character whose code is 0..99. For example, "42"
 				' gives (52-48)*10 + (50-48) = 42, so ChrW(42), which is then looked up in the C
 				' table.
 				Dim newChar As Char = ChrW((AscW(originalData.Chars(0)) - 48) * 10 + (AscW(originalData.Chars(1)) - 48))
-				MyBase.barcodeSymbols(newChar) = C128C.GetSymbolTable()(newChar)
+				MyBase.barcodeSymbols(newChar) = C128C.SymbolTable(newChar)
 				resultEncoded.Append(newChar)
 				i = i + 2
-				symbolUsed = DirectCast(C128C.GetSymbolTable()(newChar), PDFCodeSymbol)
+				symbolUsed = DirectCast(C128C.SymbolTable(newChar), PDFCodeSymbol)
 				enc128Index += (symbolUsed.Value * usedIdx)
 				usedIdx = usedIdx + 1
 				'check if we should try first if the string is B
-			ElseIf (C128B.GetAllowedSymbols().IndexOf(originalData.Chars(0)) <> -1) AndAlso (C128B.GetAllowedSymbols().IndexOf(originalData.Chars(1)) <> -1) Then
+			ElseIf (C128B.AllowedCharacters.IndexOf(originalData.Chars(0)) <> -1) AndAlso (C128B.AllowedCharacters.IndexOf(originalData.Chars(1)) <> -1) Then
 				tableUsed = "B"
 				enc128Index = 104
 				'try first char B
-				MyBase.startSymbol = C128B.GetStartSymbol()
-				MyBase.barcodeSymbols(C128B.GetStartSymbol()) = C128B.GetSymbolTable()(C128B.GetStartSymbol())
-				MyBase.barcodeSymbols(originalData.Chars(0)) = C128B.GetSymbolTable()(originalData.Chars(0))
+				MyBase.startSymbol = C128B.BarcodeStartSymbol
+				MyBase.barcodeSymbols(C128B.BarcodeStartSymbol) = C128B.SymbolTable(C128B.BarcodeStartSymbol)
+				MyBase.barcodeSymbols(originalData.Chars(0)) = C128B.SymbolTable(originalData.Chars(0))
 				resultEncoded.Append(originalData.Chars(0))
-				MyBase.barcodeSymbols(originalData.Chars(1)) = C128B.GetSymbolTable()(originalData.Chars(1))
+				MyBase.barcodeSymbols(originalData.Chars(1)) = C128B.SymbolTable(originalData.Chars(1))
 				resultEncoded.Append(originalData.Chars(1))
 				i = i + 2
-				symbolUsed = DirectCast(C128B.GetSymbolTable()(originalData.Chars(0)), PDFCodeSymbol)
+				symbolUsed = DirectCast(C128B.SymbolTable(originalData.Chars(0)), PDFCodeSymbol)
 				enc128Index += (symbolUsed.Value * usedIdx)
 				usedIdx = usedIdx + 1
-				symbolUsed = DirectCast(C128B.GetSymbolTable()(originalData.Chars(1)), PDFCodeSymbol)
+				symbolUsed = DirectCast(C128B.SymbolTable(originalData.Chars(1)), PDFCodeSymbol)
 				enc128Index += (symbolUsed.Value * usedIdx)
 				usedIdx = usedIdx + 1
-			ElseIf (C128A.GetAllowedSymbols().IndexOf(originalData.Chars(0)) <> -1) AndAlso (C128A.GetAllowedSymbols().IndexOf(originalData.Chars(1)) <> -1) Then
+			ElseIf (C128A.AllowedCharacters.IndexOf(originalData.Chars(0)) <> -1) AndAlso (C128A.AllowedCharacters.IndexOf(originalData.Chars(1)) <> -1) Then
 				'check first char A
 				tableUsed = "A"
 				enc128Index = 103
-				MyBase.startSymbol = C128A.GetStartSymbol()
-				MyBase.barcodeSymbols(C128A.GetStartSymbol()) = C128A.GetSymbolTable()(C128A.GetStartSymbol())
-				MyBase.barcodeSymbols(originalData.Chars(0)) = C128A.GetSymbolTable()(originalData.Chars(0))
-				MyBase.barcodeSymbols(originalData.Chars(1)) = C128A.GetSymbolTable()(originalData.Chars(1))
+				MyBase.startSymbol = C128A.BarcodeStartSymbol
+				MyBase.barcodeSymbols(C128A.BarcodeStartSymbol) = C128A.SymbolTable(C128A.BarcodeStartSymbol)
+				MyBase.barcodeSymbols(originalData.Chars(0)) = C128A.SymbolTable(originalData.Chars(0))
+				MyBase.barcodeSymbols(originalData.Chars(1)) = C128A.SymbolTable(originalData.Chars(1))
 				resultEncoded.Append(originalData.Chars(0))
 				resultEncoded.Append(originalData.Chars(1))
 				i = i + 2
-				symbolUsed = DirectCast(C128A.GetSymbolTable()(originalData.Chars(0)), PDFCodeSymbol)
+				symbolUsed = DirectCast(C128A.SymbolTable(originalData.Chars(0)), PDFCodeSymbol)
 				enc128Index += (symbolUsed.Value * usedIdx)
 				usedIdx = usedIdx + 1
-				symbolUsed = DirectCast(C128A.GetSymbolTable()(originalData.Chars(1)), PDFCodeSymbol)
+				symbolUsed = DirectCast(C128A.SymbolTable(originalData.Chars(1)), PDFCodeSymbol)
 				enc128Index += (symbolUsed.Value * usedIdx)
 				usedIdx = usedIdx + 1
-			ElseIf C128B.GetAllowedSymbols().IndexOf(originalData.Chars(0)) <> -1 Then
+			ElseIf C128B.AllowedCharacters.IndexOf(originalData.Chars(0)) <> -1 Then
 				tableUsed = "B"
 				enc128Index = 104
-				MyBase.startSymbol = C128B.GetStartSymbol()
-				MyBase.barcodeSymbols(C128B.GetStartSymbol()) = C128B.GetSymbolTable()(C128B.GetStartSymbol())
-				MyBase.barcodeSymbols(originalData.Chars(0)) = C128B.GetSymbolTable()(originalData.Chars(0))
+				MyBase.startSymbol = C128B.BarcodeStartSymbol
+				MyBase.barcodeSymbols(C128B.BarcodeStartSymbol) = C128B.SymbolTable(C128B.BarcodeStartSymbol)
+				MyBase.barcodeSymbols(originalData.Chars(0)) = C128B.SymbolTable(originalData.Chars(0))
 				resultEncoded.Append(originalData.Chars(0))
 				i += 1
-				symbolUsed = DirectCast(C128B.GetSymbolTable()(originalData.Chars(0)), PDFCodeSymbol)
+				symbolUsed = DirectCast(C128B.SymbolTable(originalData.Chars(0)), PDFCodeSymbol)
 				enc128Index += (symbolUsed.Value * usedIdx)
 				usedIdx = usedIdx + 1
 			Else
 				tableUsed = "A"
 				enc128Index = 103
-				MyBase.startSymbol = C128A.GetStartSymbol()
-				MyBase.barcodeSymbols(C128A.GetStartSymbol()) = C128A.GetSymbolTable()(C128A.GetStartSymbol())
-				MyBase.barcodeSymbols(originalData.Chars(0)) = C128A.GetSymbolTable()(originalData.Chars(0))
+				MyBase.startSymbol = C128A.BarcodeStartSymbol
+				MyBase.barcodeSymbols(C128A.BarcodeStartSymbol) = C128A.SymbolTable(C128A.BarcodeStartSymbol)
+				MyBase.barcodeSymbols(originalData.Chars(0)) = C128A.SymbolTable(originalData.Chars(0))
 				resultEncoded.Append(originalData.Chars(0))
 				i += 1
-				symbolUsed = DirectCast(C128A.GetSymbolTable()(originalData.Chars(0)), PDFCodeSymbol)
+				symbolUsed = DirectCast(C128A.SymbolTable(originalData.Chars(0)), PDFCodeSymbol)
 				enc128Index += (symbolUsed.Value * usedIdx)
 				usedIdx = usedIdx + 1
 
@@ -254,35 +254,35 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
 					If numeric >= 4 Then
 						tableUsed = "C"
 						resultEncoded.Append(ChrW(&HFC))
-						MyBase.barcodeSymbols(ChrW(&HFC)) = C128A.GetSymbolTable()(ChrW(&HFC))
-						symbolUsed = DirectCast(C128A.GetSymbolTable()(ChrW(&HFC)), PDFCodeSymbol)
+						MyBase.barcodeSymbols(ChrW(&HFC)) = C128A.SymbolTable(ChrW(&HFC))
+						symbolUsed = DirectCast(C128A.SymbolTable(ChrW(&HFC)), PDFCodeSymbol)
 						enc128Index += (symbolUsed.Value * usedIdx)
 						usedIdx += 1
-					ElseIf C128A.GetAllowedSymbols().IndexOf(originalData.Chars(i)) <> -1 Then
+					ElseIf C128A.AllowedCharacters.IndexOf(originalData.Chars(i)) <> -1 Then
 						resultEncoded.Append(originalData.Chars(i))
-						MyBase.barcodeSymbols(originalData.Chars(i)) = C128A.GetSymbolTable()(originalData.Chars(i))
-						symbolUsed = DirectCast(C128A.GetSymbolTable()(originalData.Chars(i)), PDFCodeSymbol)
+						MyBase.barcodeSymbols(originalData.Chars(i)) = C128A.SymbolTable(originalData.Chars(i))
+						symbolUsed = DirectCast(C128A.SymbolTable(originalData.Chars(i)), PDFCodeSymbol)
 						enc128Index += (symbolUsed.Value * usedIdx)
 						usedIdx += 1
 						i += 1
-					ElseIf C128B.GetAllowedSymbols().IndexOf(originalData.Chars(i)) <> -1 Then
+					ElseIf C128B.AllowedCharacters.IndexOf(originalData.Chars(i)) <> -1 Then
 						'to B
-						If i + 1 < originalData.Length AndAlso C128B.GetAllowedSymbols().IndexOf(originalData.Chars(i + 1)) <> -1 Then
+						If i + 1 < originalData.Length AndAlso C128B.AllowedCharacters.IndexOf(originalData.Chars(i + 1)) <> -1 Then
 							tableUsed = "B"
 							resultEncoded.Append(ChrW(&HFB))
-							MyBase.barcodeSymbols(ChrW(&HFB)) = C128A.GetSymbolTable()(ChrW(&HFB))
-							symbolUsed = DirectCast(C128A.GetSymbolTable()(ChrW(&HFB)), PDFCodeSymbol)
+							MyBase.barcodeSymbols(ChrW(&HFB)) = C128A.SymbolTable(ChrW(&HFB))
+							symbolUsed = DirectCast(C128A.SymbolTable(ChrW(&HFB)), PDFCodeSymbol)
 							enc128Index += (symbolUsed.Value * usedIdx)
 							usedIdx += 1
 						Else
 							resultEncoded.Append(ChrW(&HF4))
-							MyBase.barcodeSymbols(ChrW(&HF4)) = C128A.GetSymbolTable()(ChrW(&HF4))
+							MyBase.barcodeSymbols(ChrW(&HF4)) = C128A.SymbolTable(ChrW(&HF4))
 							resultEncoded.Append(originalData.Chars(i))
-							MyBase.barcodeSymbols(originalData.Chars(i)) = C128B.GetSymbolTable()(originalData.Chars(i))
-							symbolUsed = DirectCast(C128A.GetSymbolTable()(ChrW(&HF4)), PDFCodeSymbol)
+							MyBase.barcodeSymbols(originalData.Chars(i)) = C128B.SymbolTable(originalData.Chars(i))
+							symbolUsed = DirectCast(C128A.SymbolTable(ChrW(&HF4)), PDFCodeSymbol)
 							enc128Index += (symbolUsed.Value * usedIdx)
 							usedIdx += 1
-							symbolUsed = DirectCast(C128B.GetSymbolTable()(originalData.Chars(i)), PDFCodeSymbol)
+							symbolUsed = DirectCast(C128B.SymbolTable(originalData.Chars(i)), PDFCodeSymbol)
 							enc128Index += (symbolUsed.Value * usedIdx)
 							usedIdx += 1
 							i += 1
@@ -305,37 +305,37 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
 					If numeric >= 4 Then
 						tableUsed = "C"
 						resultEncoded.Append(ChrW(&HFC))
-						MyBase.barcodeSymbols(ChrW(&HFC)) = C128B.GetSymbolTable()(ChrW(&HFC))
-						symbolUsed = DirectCast(C128B.GetSymbolTable()(ChrW(&HFC)), PDFCodeSymbol)
+						MyBase.barcodeSymbols(ChrW(&HFC)) = C128B.SymbolTable(ChrW(&HFC))
+						symbolUsed = DirectCast(C128B.SymbolTable(ChrW(&HFC)), PDFCodeSymbol)
 						enc128Index += (symbolUsed.Value * usedIdx)
 						usedIdx += 1
-					ElseIf C128B.GetAllowedSymbols().IndexOf(originalData.Chars(i)) <> -1 Then
+					ElseIf C128B.AllowedCharacters.IndexOf(originalData.Chars(i)) <> -1 Then
 						resultEncoded.Append(originalData.Chars(i))
-						MyBase.barcodeSymbols(originalData.Chars(i)) = C128B.GetSymbolTable()(originalData.Chars(i))
-						symbolUsed = DirectCast(C128B.GetSymbolTable()(originalData.Chars(i)), PDFCodeSymbol)
+						MyBase.barcodeSymbols(originalData.Chars(i)) = C128B.SymbolTable(originalData.Chars(i))
+						symbolUsed = DirectCast(C128B.SymbolTable(originalData.Chars(i)), PDFCodeSymbol)
 						enc128Index += (symbolUsed.Value * usedIdx)
 						usedIdx += 1
 						i += 1
 
-					ElseIf C128A.GetAllowedSymbols().IndexOf(originalData.Chars(i)) <> -1 Then
+					ElseIf C128A.AllowedCharacters.IndexOf(originalData.Chars(i)) <> -1 Then
 						'to A
-						If (i + 1 < originalData.Length AndAlso C128A.GetAllowedSymbols().IndexOf(originalData.Chars(i + 1)) <> -1) Then
+						If (i + 1 < originalData.Length AndAlso C128A.AllowedCharacters.IndexOf(originalData.Chars(i + 1)) <> -1) Then
 							tableUsed = "A"
 							resultEncoded.Append(ChrW(&HFA))
 
-							MyBase.barcodeSymbols(ChrW(&HFA)) = C128B.GetSymbolTable()(ChrW(&HFA))
-							symbolUsed = DirectCast(C128B.GetSymbolTable()(ChrW(&HFA)), PDFCodeSymbol)
+							MyBase.barcodeSymbols(ChrW(&HFA)) = C128B.SymbolTable(ChrW(&HFA))
+							symbolUsed = DirectCast(C128B.SymbolTable(ChrW(&HFA)), PDFCodeSymbol)
 							enc128Index += (symbolUsed.Value * usedIdx)
 							usedIdx += 1
 						Else
 							resultEncoded.Append(ChrW(&HF4))
-							MyBase.barcodeSymbols(ChrW(&HF4)) = C128B.GetSymbolTable()(ChrW(&HF4))
+							MyBase.barcodeSymbols(ChrW(&HF4)) = C128B.SymbolTable(ChrW(&HF4))
 							resultEncoded.Append(originalData.Chars(i))
-							MyBase.barcodeSymbols(originalData.Chars(i)) = C128A.GetSymbolTable()(originalData.Chars(i))
-							symbolUsed = DirectCast(C128B.GetSymbolTable()(ChrW(&HF4)), PDFCodeSymbol)
+							MyBase.barcodeSymbols(originalData.Chars(i)) = C128A.SymbolTable(originalData.Chars(i))
+							symbolUsed = DirectCast(C128B.SymbolTable(ChrW(&HF4)), PDFCodeSymbol)
 							enc128Index += (symbolUsed.Value * usedIdx)
 							usedIdx += 1
-							symbolUsed = DirectCast(C128A.GetSymbolTable()(originalData.Chars(i)), PDFCodeSymbol)
+							symbolUsed = DirectCast(C128A.SymbolTable(originalData.Chars(i)), PDFCodeSymbol)
 							enc128Index += (symbolUsed.Value * usedIdx)
 							usedIdx += 1
 							i += 1
@@ -350,38 +350,38 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
 					' lone 5 falls through to a switch to B or A.
 					If (i + 1 < originalData.Length) AndAlso Char.IsDigit(originalData.Chars(i)) AndAlso Char.IsDigit(originalData.Chars(i + 1)) Then
 						Dim newChar As Char = ChrW((AscW(originalData.Chars(i)) - 48) * 10 + (AscW(originalData.Chars(i + 1)) - 48))
-						MyBase.barcodeSymbols(newChar) = C128C.GetSymbolTable()(newChar)
+						MyBase.barcodeSymbols(newChar) = C128C.SymbolTable(newChar)
 						resultEncoded.Append(newChar)
 						i = i + 2
-						symbolUsed = DirectCast(C128C.GetSymbolTable()(newChar), PDFCodeSymbol)
+						symbolUsed = DirectCast(C128C.SymbolTable(newChar), PDFCodeSymbol)
 						enc128Index += (symbolUsed.Value * usedIdx)
 						usedIdx += 1
-					ElseIf (i + 1 < originalData.Length) AndAlso (C128B.GetAllowedSymbols().IndexOf(originalData.Chars(i)) <> -1) AndAlso (C128B.GetAllowedSymbols().IndexOf(originalData.Chars(i + 1)) <> -1) Then
+					ElseIf (i + 1 < originalData.Length) AndAlso (C128B.AllowedCharacters.IndexOf(originalData.Chars(i)) <> -1) AndAlso (C128B.AllowedCharacters.IndexOf(originalData.Chars(i + 1)) <> -1) Then
 						tableUsed = "B"
 						resultEncoded.Append(ChrW(&HFB))
-						MyBase.barcodeSymbols(ChrW(&HFB)) = C128C.GetSymbolTable()(ChrW(&HFB))
-						symbolUsed = DirectCast(C128C.GetSymbolTable()(ChrW(&HFB)), PDFCodeSymbol)
+						MyBase.barcodeSymbols(ChrW(&HFB)) = C128C.SymbolTable(ChrW(&HFB))
+						symbolUsed = DirectCast(C128C.SymbolTable(ChrW(&HFB)), PDFCodeSymbol)
 						enc128Index += (symbolUsed.Value * usedIdx)
 						usedIdx += 1
-					ElseIf (i + 1 < originalData.Length) AndAlso (C128A.GetAllowedSymbols().IndexOf(originalData.Chars(i)) <> -1) AndAlso (C128A.GetAllowedSymbols().IndexOf(originalData.Chars(i)) <> -1) Then
+					ElseIf (i + 1 < originalData.Length) AndAlso (C128A.AllowedCharacters.IndexOf(originalData.Chars(i)) <> -1) AndAlso (C128A.AllowedCharacters.IndexOf(originalData.Chars(i)) <> -1) Then
 						tableUsed = "A"
 						resultEncoded.Append(ChrW(&HFA))
-						MyBase.barcodeSymbols(ChrW(&HFA)) = C128C.GetSymbolTable()(ChrW(&HFA))
-						symbolUsed = DirectCast(C128C.GetSymbolTable()(ChrW(&HFA)), PDFCodeSymbol)
+						MyBase.barcodeSymbols(ChrW(&HFA)) = C128C.SymbolTable(ChrW(&HFA))
+						symbolUsed = DirectCast(C128C.SymbolTable(ChrW(&HFA)), PDFCodeSymbol)
 						enc128Index += (symbolUsed.Value * usedIdx)
 						usedIdx += 1
-					ElseIf C128B.GetAllowedSymbols().IndexOf(originalData.Chars(i)) <> -1 Then
+					ElseIf C128B.AllowedCharacters.IndexOf(originalData.Chars(i)) <> -1 Then
 						tableUsed = "B"
 						resultEncoded.Append(ChrW(&HFB))
-						MyBase.barcodeSymbols(ChrW(&HFB)) = C128C.GetSymbolTable()(ChrW(&HFB))
-						symbolUsed = DirectCast(C128C.GetSymbolTable()(ChrW(&HFB)), PDFCodeSymbol)
+						MyBase.barcodeSymbols(ChrW(&HFB)) = C128C.SymbolTable(ChrW(&HFB))
+						symbolUsed = DirectCast(C128C.SymbolTable(ChrW(&HFB)), PDFCodeSymbol)
 						enc128Index += (symbolUsed.Value * usedIdx)
 						usedIdx += 1
 					Else
 						tableUsed = "A"
 						resultEncoded.Append(ChrW(&HFA))
-						MyBase.barcodeSymbols(ChrW(&HFA)) = C128C.GetSymbolTable()(ChrW(&HFA))
-						symbolUsed = DirectCast(C128C.GetSymbolTable()(ChrW(&HFA)), PDFCodeSymbol)
+						MyBase.barcodeSymbols(ChrW(&HFA)) = C128C.SymbolTable(ChrW(&HFA))
+						symbolUsed = DirectCast(C128C.SymbolTable(ChrW(&HFA)), PDFCodeSymbol)
 						enc128Index += (symbolUsed.Value * usedIdx)
 						usedIdx += 1
 					End If
@@ -396,10 +396,10 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
 
 			Dim dataCheckSumSymbol As Char = C128A.GetSymbolByValue(enc128Index)
 
-			MyBase.barcodeSymbols(dataCheckSumSymbol) = C128A.GetSymbolTable()(dataCheckSumSymbol)
+			MyBase.barcodeSymbols(dataCheckSumSymbol) = C128A.SymbolTable(dataCheckSumSymbol)
 			' The stop symbol comes from the A table whichever set the data started in.
-			MyBase.stopSymbol = C128A.GetStopSymbol()
-			MyBase.barcodeSymbols(C128A.GetStopSymbol()) = C128A.GetSymbolTable()(C128A.GetStopSymbol())
+			MyBase.stopSymbol = C128A.BarcodeStopSymbol
+			MyBase.barcodeSymbols(C128A.BarcodeStopSymbol) = C128A.SymbolTable(C128A.BarcodeStopSymbol)
 
 
 			Return resultEncoded.ToString()

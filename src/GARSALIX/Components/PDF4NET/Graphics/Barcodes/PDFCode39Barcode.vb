@@ -12,18 +12,6 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
     Public Class PDFCode39Barcode
         Inherits PDFUnidimensionalBarcode
 
-        Public Sub New()
-            MyBase.New()
-        End Sub
-
-        Public Sub New(ByVal data As String, ByVal left As Single, ByVal top As Single)
-            MyBase.New(data, left, top)
-        End Sub
-
-        Public Sub New(ByVal data As String)
-            Me.New(data, 0F, 0F)
-        End Sub
-
         Protected Overrides Sub Initialize()
             startSymbol = "*"c
             stopSymbol = "*"c
