@@ -5,7 +5,7 @@ Namespace pdf4net_symbol00004
     ''' high byte and the column in the low byte of the check character table.
     ''' </summary>
     Friend Class d
-        Inherits GARSALIX.Components.PDF4NET.Graphics.Barcodes.HeightModulatedDigitPattern
+        Inherits GARSALIX.Components.PDF4NET.Graphics.Barcodes.HeightModulatedSymbol
 
         Public Sub New(ByVal symbol As Char, ByVal value As Integer, ByVal lines() As Byte)
             MyBase.New(symbol, value, lines)

@@ -115,7 +115,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
     ''' its value gives the bar's height (see PDFHeightModulatedBarcode.RenderSymbol); a space of
     ''' one module follows every bar but the last.
     ''' </summary>
-    Friend Class HeightModulatedDigitPattern
+    Friend Class HeightModulatedSymbol
         Inherits BarcodeEncoding.UnidimensionalBarcodeSymbol
 
         Public Sub New(ByVal symbol As Char, ByVal value As Integer, ByVal lines() As Byte)
@@ -125,17 +125,6 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
         Public Overrides Function GetWidth(ByVal dimension As Single) As Single
             Return (2 * Me.Lines.Length - 1) * dimension
         End Function
-    End Class
-
-    ''' <summary>
-    ''' A symbol of the PostNet table.
-    ''' </summary>
-    Friend Class HeightModulatedSymbol
-        Inherits HeightModulatedDigitPattern
-
-        Public Sub New(ByVal symbol As Char, ByVal value As Integer, ByVal lines() As Byte)
-            MyBase.New(symbol, value, lines)
-        End Sub
     End Class
 
 End Namespace

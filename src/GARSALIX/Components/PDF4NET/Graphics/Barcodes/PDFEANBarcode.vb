@@ -863,7 +863,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
 
         ' Renders the digit to the PDFContents stream.
         Friend Overrides Function RenderSymbol(digit As Char, symbolLeft As Single, barTop As Single, barHeight As Single, moduleWidth As Single) As Single
-            Dim digitPattern As HeightModulatedDigitPattern = CType(barcodeSymbols(digit), HeightModulatedDigitPattern)
+            Dim digitPattern As HeightModulatedSymbol = CType(barcodeSymbols(digit), HeightModulatedSymbol)
 
             Dim startLeft As Single = symbolLeft
             ' mantain the digit left position
