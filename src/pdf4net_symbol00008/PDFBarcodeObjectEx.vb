@@ -214,7 +214,7 @@ Namespace pdf4net_symbol00008
 		' </summary>
 		' <param name="doc">pdf document</param>
 		Protected Friend Overrides Sub SaveObject(ByVal doc As GARSALIX.Components.PDF4NET.PDFDocument, ByVal pdfStream As Stream)
-			If Me.IsSaved(doc.pdf4net_symbol00001()) Then
+			If Me.IsSaved(doc.GetSaveSessionID()) Then
 				Return
 			End If
 		End Sub
