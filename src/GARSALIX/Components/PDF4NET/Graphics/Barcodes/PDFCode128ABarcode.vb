@@ -17,12 +17,9 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
 		''' </summary>
 		Protected Overrides Sub Initialize()
 			MyBase.Initialize()
-			Dim characters As New System.Text.StringBuilder()
-			For i As Integer = 0 To 95
-				characters.Append(ChrW((i + 32) Mod 96))
-			Next
-			' Value 100 is CODE B, 101 FNC4; the start A is value 103.
-			Me.SetSubsetSymbols(characters.ToString(), ChrW(&HFB) & ChrW(&HF3), 103, New [Byte]() {2, 1, 1, 4, 1, 2})
+			' The base allows ASCII 0 to 127, each at its own index. Value 100 is CODE B, 101 FNC4;
+			' the start A is value 103.
+			Me.SetSubsetSymbols(Me.allowedSymbols.Substring(32, 64) & Me.allowedSymbols.Substring(0, 32), ChrW(&HFB) & ChrW(&HF3), 103, New [Byte]() {2, 1, 1, 4, 1, 2})
 		End Sub
 
 		''' <summary>

@@ -17,12 +17,9 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
 		''' </summary>
 		Protected Overrides Sub Initialize()
 			MyBase.Initialize()
-			Dim characters As New System.Text.StringBuilder()
-			For i As Integer = 32 To 127
-				characters.Append(ChrW(i))
-			Next
-			' Value 100 is FNC4, 101 CODE A; the start B is value 104.
-			Me.SetSubsetSymbols(characters.ToString(), ChrW(&HF3) & ChrW(&HFA), 104, New [Byte]() {2, 1, 1, 2, 1, 4})
+			' The base allows ASCII 0 to 127, each at its own index. Value 100 is FNC4, 101 CODE A;
+			' the start B is value 104.
+			Me.SetSubsetSymbols(Me.allowedSymbols.Substring(32, 96), ChrW(&HF3) & ChrW(&HFA), 104, New [Byte]() {2, 1, 1, 2, 1, 4})
 		End Sub
 
 		''' <summary>
