@@ -70,7 +70,7 @@ Friend NotInheritable Class PDFPagesNode
 #Region "Version2: with internal enumerator"
     Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As Stream)
         ' Each node is written only once per document, identified by its UniqueID.
-        If MyBase.IsSaved(doc.UniqueID) Then
+        If MyBase.IsSaved(doc.GetSaveSessionID()) Then
             Return
         End If
 
@@ -92,7 +92,7 @@ Friend NotInheritable Class PDFPagesNode
         Dim stopPos As Long = pdfStream.Position
 
         'record the length of the current object in the cross reference table
-        doc.UpdateXRefTable(objectID, stopPos - startPos)
+        doc.UpdateCrossRefList(objectID, stopPos - startPos)
     End Sub
 #End Region
 

@@ -112,7 +112,7 @@ Friend Class PDFNamesDictionary
       ' Line feeds are removed from each key, so breaks come only from the rule below: after the
       ' entries at indices 2, 4, 6 and so on.
       destString = destString.Replace(vbLf, "")
-      resultBuilder.AppendFormat("{0} {1} 0 R ", destString, DirectCast(result, PDFBaseObject).pdf4net_symbol00001())
+      resultBuilder.AppendFormat("{0} {1} 0 R ", destString, DirectCast(result, PDFBaseObject).ObjectNumber)
       If i Mod 2 = 0 AndAlso i <> 0 Then resultBuilder.Append(vbLf)
     Next
     resultBuilder.Append("]" & vbLf & ">>" & vbLf & "endobj" & vbLf)
@@ -152,7 +152,7 @@ Friend Class PDFNamesDictionary
         DestinationName))
 
       destString = destString.Replace(vbLf, "")
-      resultBuilder.AppendFormat("{0} {1} 0 R ", destString, DirectCast(result, PDFBaseObject).pdf4net_symbol00001())
+      resultBuilder.AppendFormat("{0} {1} 0 R ", destString, DirectCast(result, PDFBaseObject).ObjectNumber)
       If i Mod 2 = 0 AndAlso i <> 0 Then resultBuilder.Append(vbLf)
     Next
     resultBuilder.Append("]" & vbLf & ">>" & vbLf & "endobj" & vbLf)
@@ -161,7 +161,7 @@ Friend Class PDFNamesDictionary
     WriteObjectToStream(stream, resultBuilder)
     Dim saveEndOffset As Long = stream.Position
     ' The byte length of the name tree is reported under destinationsReference.
-    doc.pdf4net_symbol00001(destinationsReference, saveEndOffset - saveStartOffset)
+    doc.UpdateCrossRefList(destinationsReference, saveEndOffset - saveStartOffset)
   End Sub
 
   Private Sub WriteJavaScript(ByVal stream As Stream, ByRef pdfObjCnt As Integer)
@@ -198,11 +198,11 @@ Friend Class PDFNamesDictionary
       End If
 
       If javascriptCollection.Count > 0 Then
-        resultBuilder.AppendFormat("/JavaScript {0} 0 R" & vbLf, javascriptCollection.pdf4net_symbol00001())
+        resultBuilder.AppendFormat("/JavaScript {0} 0 R" & vbLf, javascriptCollection.ObjectNumber)
       End If
 
       If _attachments.Count > 0 Then
-        resultBuilder.AppendFormat("/EmbeddedFiles {0} 0 R" & vbLf, DirectCast(_attachments, PDFBaseObject).pdf4net_symbol00001())
+        resultBuilder.AppendFormat("/EmbeddedFiles {0} 0 R" & vbLf, DirectCast(_attachments, PDFBaseObject).ObjectNumber)
       End If
 
       resultBuilder.Append(">>" & vbLf & "endobj" & vbLf)
@@ -350,7 +350,7 @@ Friend Class PDFNamesDictionary
   Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As Stream)
     ' Nothing is written if the dictionary is already saved for this doc.pdf4net_symbol00001()
     ' value.
-    If Not IsSaved(doc.pdf4net_symbol00001()) Then
+    If Not IsSaved(doc.GetSaveSessionID()) Then
       ' Children are saved before the dictionary that refers to them.
       If Not _dests Is Nothing AndAlso _dests.Count > 0 Then
         WriteDestinations(doc, pdfStream)
@@ -378,12 +378,12 @@ Friend Class PDFNamesDictionary
 
       If javascriptCollection.Count > 0 Then
         resultBuilder.AppendFormat( _
-              "/JavaScript {0} 0 R" & vbLf, javascriptCollection.pdf4net_symbol00001())
+              "/JavaScript {0} 0 R" & vbLf, javascriptCollection.ObjectNumber)
       End If
 
       If _attachments.Count > 0 Then
         resultBuilder.AppendFormat( _
-          "/EmbeddedFiles {0} 0 R" & vbLf, DirectCast(_attachments, PDFBaseObject).pdf4net_symbol00001())
+          "/EmbeddedFiles {0} 0 R" & vbLf, DirectCast(_attachments, PDFBaseObject).ObjectNumber)
       End If
 
       resultBuilder.Append(">>" & vbLf & "endobj" & vbLf)
@@ -393,7 +393,7 @@ Friend Class PDFNamesDictionary
       Dim saveEndOffset As Long = pdfStream.Position
 
       ' The byte length of the dictionary is reported under its objectID.
-      doc.pdf4net_symbol00001(Me.objectID, saveEndOffset - saveStartOffset)
+      doc.UpdateCrossRefList(Me.objectID, saveEndOffset - saveStartOffset)
     End If
   End Sub
 

@@ -40,7 +40,7 @@ Friend Class MetadataStreamObject
         Dim data As Byte() =
             Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(
             securityManager,
-         CInt(Me.pdf4net_symbol00001()), 0, metadataStream.ToArray)
+         CInt(Me.ObjectNumber), 0, metadataStream.ToArray)
         metadataStream.Close()
         metadataStream = Nothing
         ' /Length comes from the bytes actually written, after any encryption, not from the size
@@ -49,7 +49,7 @@ Friend Class MetadataStreamObject
          "/Type /Metadata" &
          ControlChars.Lf & "/Subtype /XML" & ControlChars.Lf & "/Length {1}" & ">>" & ControlChars.Lf & "stream" &
          ControlChars.Lf,
-               Me.pdf4net_symbol00001(), data.Length)
+               Me.ObjectNumber, data.Length)
         writeStringToStream(pdfStream, str.ToString())
         pdfStream.Write(data, 0, data.Length)
         writeStringToStream(pdfStream, ControlChars.Lf & "endstream" & ControlChars.Lf & "endobj" & ControlChars.Lf)
@@ -58,7 +58,7 @@ Friend Class MetadataStreamObject
     Protected Friend Overrides Sub SaveObject(ByVal doc As GARSALIX.Components.PDF4NET.PDFDocument, ByVal pdfStream As IO.Stream)
         ' Returns early when IsSaved reports the object as already written, so a repeated call
         ' writes nothing.
-        If IsSaved(doc.pdf4net_symbol00001()) Then
+        If IsSaved(doc.GetSaveSessionID()) Then
             Return
         End If
 
@@ -92,7 +92,7 @@ Friend Class MetadataStreamObject
         WriteObjectToStream(pdfStream,
                             ControlChars.Lf & "endstream" & ControlChars.Lf & "endobj" & ControlChars.Lf)
         Dim endPos As Long = pdfStream.Position
-        doc.pdf4net_symbol00001(objectID, endPos - startPos)
+        doc.UpdateCrossRefList(objectID, endPos - startPos)
     End Sub
 End Class
 

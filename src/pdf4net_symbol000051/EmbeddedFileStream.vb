@@ -109,7 +109,7 @@ Inherits PDFImportedObject
 
 
 	Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As Stream)
-		If Me.IsSaved(doc.pdf4net_symbol00001()) Then Return
+		If Me.IsSaved(doc.GetSaveSessionID()) Then Return
 		MyBase.SaveObject(doc, pdfStream)
 
 		Dim data As Byte() = Me.m_StreamData
@@ -143,7 +143,7 @@ Inherits PDFImportedObject
 		Me.WriteObjectToStream(pdfStream, ChrW(10) & "endstream" & ChrW(10) & "endobj" & ChrW(10))
 
 		Dim endPos As Long = pdfStream.Position
-		doc.pdf4net_symbol00001(Me.objectID, endPos - startPos)
+		doc.UpdateCrossRefList(Me.objectID, endPos - startPos)
 	End Sub
 
 End Class

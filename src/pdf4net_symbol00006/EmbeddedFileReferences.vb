@@ -82,16 +82,16 @@ Inherits PDFImportedObject
         Dim sb As New StringBuilder
         sb.AppendFormat("{0} 0 obj" & ChrW(10) & "<<" & ChrW(10), Me.objectID)
         If Me.m_windows IsNot Nothing Then
-            sb.AppendFormat("/F {0} 0 R" & ChrW(10), DirectCast(m_windows, PDFBaseObject).pdf4net_symbol00001())
+            sb.AppendFormat("/F {0} 0 R" & ChrW(10), DirectCast(m_windows, PDFBaseObject).ObjectNumber)
         End If
         If Me.m_dos IsNot Nothing Then
-            sb.AppendFormat("/DOS {0} 0 R" & ChrW(10), DirectCast(m_dos, PDFBaseObject).pdf4net_symbol00001())
+            sb.AppendFormat("/DOS {0} 0 R" & ChrW(10), DirectCast(m_dos, PDFBaseObject).ObjectNumber)
         End If
         If Me.m_mac IsNot Nothing Then
-            sb.AppendFormat("/Mac {0} 0 R" & ChrW(10), DirectCast(m_mac, PDFBaseObject).pdf4net_symbol00001())
+            sb.AppendFormat("/Mac {0} 0 R" & ChrW(10), DirectCast(m_mac, PDFBaseObject).ObjectNumber)
         End If
         If Me.m_unix IsNot Nothing Then
-            sb.AppendFormat("/Unix {0} 0 R" & ChrW(10), DirectCast(m_unix, PDFBaseObject).pdf4net_symbol00001())
+            sb.AppendFormat("/Unix {0} 0 R" & ChrW(10), DirectCast(m_unix, PDFBaseObject).ObjectNumber)
         End If
 
         sb.Append(">>" & ChrW(10) & "endobj" & ChrW(10))
@@ -164,7 +164,7 @@ Inherits PDFImportedObject
     ''' for this document, so a stream shared between references is written once.
     ''' </summary>
     Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As Stream)
-        If Me.IsSaved(doc.pdf4net_symbol00001()) Then Return
+        If Me.IsSaved(doc.GetSaveSessionID()) Then Return
         If Me.m_windows IsNot Nothing Then Me.m_windows.SaveObject(doc, pdfStream)
         If Me.m_dos IsNot Nothing Then Me.m_dos.SaveObject(doc, pdfStream)
         If Me.m_mac IsNot Nothing Then Me.m_mac.SaveObject(doc, pdfStream)
@@ -173,16 +173,16 @@ Inherits PDFImportedObject
         Dim sb As New StringBuilder
         sb.AppendFormat("{0} 0 obj" & ChrW(10) & "<<" & ChrW(10), Me.objectID)
         If Me.m_windows IsNot Nothing Then
-            sb.AppendFormat("/F {0} 0 R" & ChrW(10), DirectCast(m_windows, PDFBaseObject).pdf4net_symbol00001())
+            sb.AppendFormat("/F {0} 0 R" & ChrW(10), DirectCast(m_windows, PDFBaseObject).ObjectNumber)
         End If
         If Me.m_dos IsNot Nothing Then
-            sb.AppendFormat("/DOS {0} 0 R" & ChrW(10), DirectCast(m_dos, PDFBaseObject).pdf4net_symbol00001())
+            sb.AppendFormat("/DOS {0} 0 R" & ChrW(10), DirectCast(m_dos, PDFBaseObject).ObjectNumber)
         End If
         If Me.m_mac IsNot Nothing Then
-            sb.AppendFormat("/Mac {0} 0 R" & ChrW(10), DirectCast(m_mac, PDFBaseObject).pdf4net_symbol00001())
+            sb.AppendFormat("/Mac {0} 0 R" & ChrW(10), DirectCast(m_mac, PDFBaseObject).ObjectNumber)
         End If
         If Me.m_unix IsNot Nothing Then
-            sb.AppendFormat("/Unix {0} 0 R" & ChrW(10), DirectCast(m_unix, PDFBaseObject).pdf4net_symbol00001())
+            sb.AppendFormat("/Unix {0} 0 R" & ChrW(10), DirectCast(m_unix, PDFBaseObject).ObjectNumber)
         End If
         sb.Append(">>" & ChrW(10) & "endobj" & ChrW(10))
 		' Size is measured around this dictionary only; the streams saved above record their own
@@ -190,7 +190,7 @@ Inherits PDFImportedObject
 		Dim startPos As Long = pdfStream.Position
 		Me.WriteObjectToStream(pdfStream, sb)
 		Dim endPos As Long = pdfStream.Position
-		doc.pdf4net_symbol00001(Me.objectID, endPos - startPos)
+		doc.UpdateCrossRefList(Me.objectID, endPos - startPos)
 	End Sub
 
 End Class

@@ -141,7 +141,7 @@ Namespace pdf4net_symbol00010
 		''' _document.
 		''' </summary>
 		Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As System.IO.Stream)
-			If IsSaved(doc.pdf4net_symbol00001()) Then Return
+			If IsSaved(doc.GetSaveSessionID()) Then Return
 
 			MyBase.SaveObject(doc, pdfStream)
 
@@ -190,7 +190,7 @@ Namespace pdf4net_symbol00010
 			WriteObjectToStream(pdfStream, vbLf & "endstream" & vbLf & "endobj" & vbLf)
 			Dim objectEndOffset As Long = pdfStream.Position
 
-			doc.pdf4net_symbol00001(objectID, objectEndOffset - objectStartOffset)
+			doc.UpdateCrossRefList(objectID, objectEndOffset - objectStartOffset)
 
 		End Sub
 	End Class

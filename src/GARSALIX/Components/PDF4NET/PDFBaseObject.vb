@@ -348,14 +348,14 @@ Public Class PDFDocumentInformation
         ' Chr(47) is the slash that starts a PDF name. The 0 passed with the object id is the
         ' generation, and it has to match the "0 obj" header for the per-object encryption to line
         ' up.
-        sb.AppendFormat(Chr(47) & "Title {0}" & vbLf, PdfUtils.PdfStringUtil.GetSecureString(Document.SecurityManager, GetBaseObjectSecObjID(), 0, DateUtils.DateUtil.ToUTF16String(m_Title)))
-        sb.AppendFormat(Chr(47) & "Author {0}" & vbLf, PdfUtils.PdfStringUtil.GetSecureString(Document.SecurityManager, GetBaseObjectSecObjID(), 0, DateUtils.DateUtil.ToUTF16String(m_Author)))
-        sb.AppendFormat(Chr(47) & "Keywords {0}" & vbLf, PdfUtils.PdfStringUtil.GetSecureString(Document.SecurityManager, GetBaseObjectSecObjID(), 0, DateUtils.DateUtil.ToUTF16String(m_Keywords)))
-        sb.AppendFormat(Chr(47) & "Subject {0}" & vbLf, PdfUtils.PdfStringUtil.GetSecureString(Document.SecurityManager, GetBaseObjectSecObjID(), 0, DateUtils.DateUtil.ToUTF16String(m_Subject)))
-        sb.AppendFormat(Chr(47) & "Creator {0}" & vbLf, PdfUtils.PdfStringUtil.GetSecureString(Document.SecurityManager, GetBaseObjectSecObjID(), 0, DateUtils.DateUtil.ToUTF16String(m_Creator)))
-        sb.AppendFormat(Chr(47) & "Producer {0}" & vbLf, PdfUtils.PdfStringUtil.GetSecureString(Document.SecurityManager, GetBaseObjectSecObjID(), 0, DateUtils.DateUtil.ToUTF16String(m_Producer)))
-        sb.AppendFormat(Chr(47) & "CreationDate {0}" & vbLf, PdfUtils.PdfStringUtil.GetSecureString(Document.SecurityManager, GetBaseObjectSecObjID(), 0, DateUtils.DateUtil.ToUTF16String(creationDateStr)))
-        sb.AppendFormat(Chr(47) & "ModDate {0}" & vbLf, PdfUtils.PdfStringUtil.GetSecureString(Document.SecurityManager, GetBaseObjectSecObjID(), 0, DateUtils.DateUtil.ToUTF16String(modDateStr)))
+        sb.AppendFormat(Chr(47) & "Title {0}" & vbLf, PdfUtils.PdfStringUtil.GetSecureString(Document.SecurityManager, ObjectNumber, 0, DateUtils.DateUtil.ToUTF16String(m_Title)))
+        sb.AppendFormat(Chr(47) & "Author {0}" & vbLf, PdfUtils.PdfStringUtil.GetSecureString(Document.SecurityManager, ObjectNumber, 0, DateUtils.DateUtil.ToUTF16String(m_Author)))
+        sb.AppendFormat(Chr(47) & "Keywords {0}" & vbLf, PdfUtils.PdfStringUtil.GetSecureString(Document.SecurityManager, ObjectNumber, 0, DateUtils.DateUtil.ToUTF16String(m_Keywords)))
+        sb.AppendFormat(Chr(47) & "Subject {0}" & vbLf, PdfUtils.PdfStringUtil.GetSecureString(Document.SecurityManager, ObjectNumber, 0, DateUtils.DateUtil.ToUTF16String(m_Subject)))
+        sb.AppendFormat(Chr(47) & "Creator {0}" & vbLf, PdfUtils.PdfStringUtil.GetSecureString(Document.SecurityManager, ObjectNumber, 0, DateUtils.DateUtil.ToUTF16String(m_Creator)))
+        sb.AppendFormat(Chr(47) & "Producer {0}" & vbLf, PdfUtils.PdfStringUtil.GetSecureString(Document.SecurityManager, ObjectNumber, 0, DateUtils.DateUtil.ToUTF16String(m_Producer)))
+        sb.AppendFormat(Chr(47) & "CreationDate {0}" & vbLf, PdfUtils.PdfStringUtil.GetSecureString(Document.SecurityManager, ObjectNumber, 0, DateUtils.DateUtil.ToUTF16String(creationDateStr)))
+        sb.AppendFormat(Chr(47) & "ModDate {0}" & vbLf, PdfUtils.PdfStringUtil.GetSecureString(Document.SecurityManager, ObjectNumber, 0, DateUtils.DateUtil.ToUTF16String(modDateStr)))
 
         ' Only schemas flagged StoreSchemaInDocInfo add entries here. A key that is also in
         ' CustomProperties is written twice, because nothing removes duplicates.
@@ -365,13 +365,13 @@ Public Class PDFDocumentInformation
                 For Each aa As DictionaryEntry In schema.Properties
                     ' ConvertName turns the key into a PDF name; the value is encoded as UTF-16
                     ' and then secured like the standard entries.
-                    sb.AppendFormat(Chr(47) & "{0} {1}" & vbLf, PdfUtils.PdfStringUtil.ConvertName(CType(aa.Key, String)), PdfUtils.PdfStringUtil.GetSecureString(Document.SecurityManager, GetBaseObjectSecObjID(), 0, DateUtils.DateUtil.ToUTF16String(CType(aa.Value, String))))
+                    sb.AppendFormat(Chr(47) & "{0} {1}" & vbLf, PdfUtils.PdfStringUtil.ConvertName(CType(aa.Key, String)), PdfUtils.PdfStringUtil.GetSecureString(Document.SecurityManager, ObjectNumber, 0, DateUtils.DateUtil.ToUTF16String(CType(aa.Value, String))))
                 Next
             End If
         Next
 
         For Each de As DictionaryEntry In m_Metadata
-            sb.AppendFormat(Chr(47) & "{0} {1}" & vbLf, PdfUtils.PdfStringUtil.ConvertName(CType(de.Key, String)), PdfUtils.PdfStringUtil.GetSecureString(Document.SecurityManager, GetBaseObjectSecObjID(), 0, DateUtils.DateUtil.ToUTF16String(CType(de.Value, String))))
+            sb.AppendFormat(Chr(47) & "{0} {1}" & vbLf, PdfUtils.PdfStringUtil.ConvertName(CType(de.Key, String)), PdfUtils.PdfStringUtil.GetSecureString(Document.SecurityManager, ObjectNumber, 0, DateUtils.DateUtil.ToUTF16String(CType(de.Value, String))))
         Next
         sb.Append(">>" & vbLf & "endobj" & vbLf)
 
@@ -381,7 +381,7 @@ Public Class PDFDocumentInformation
     Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As System.IO.Stream)
         ' Once this object has been saved for the current master saver, a repeat call returns at
         ' once, so the object and its cross-reference length are recorded only once per save.
-        If IsSaved(doc.MasterPDFSaver) Then
+        If IsSaved(doc.GetSaveSessionID()) Then
             Return
         End If
         ' The base save runs before this dictionary is written, so whatever it emits comes first
@@ -395,14 +395,14 @@ Public Class PDFDocumentInformation
         Dim modDateStr As String = DateUtils.DateUtil.FormatDate(m_ModDate)
         Dim sb As New StringBuilder
         sb.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf, objectID)
-        sb.AppendFormat(Chr(47) & "Title {0}" & vbLf, PdfUtils.PdfStringUtil.GetSecureString(doc.SecurityManager, GetBaseObjectSecObjID(), 0, DateUtils.DateUtil.ToUTF16String(m_Title)))
-        sb.AppendFormat(Chr(47) & "Author {0}" & vbLf, PdfUtils.PdfStringUtil.GetSecureString(doc.SecurityManager, GetBaseObjectSecObjID(), 0, DateUtils.DateUtil.ToUTF16String(m_Author)))
-        sb.AppendFormat(Chr(47) & "Keywords {0}" & vbLf, PdfUtils.PdfStringUtil.GetSecureString(doc.SecurityManager, GetBaseObjectSecObjID(), 0, DateUtils.DateUtil.ToUTF16String(m_Keywords)))
-        sb.AppendFormat(Chr(47) & "Subject {0}" & vbLf, PdfUtils.PdfStringUtil.GetSecureString(doc.SecurityManager, GetBaseObjectSecObjID(), 0, DateUtils.DateUtil.ToUTF16String(m_Subject)))
-        sb.AppendFormat(Chr(47) & "Creator {0}" & vbLf, PdfUtils.PdfStringUtil.GetSecureString(doc.SecurityManager, GetBaseObjectSecObjID(), 0, DateUtils.DateUtil.ToUTF16String(m_Creator)))
-        sb.AppendFormat(Chr(47) & "Producer {0}" & vbLf, PdfUtils.PdfStringUtil.GetSecureString(doc.SecurityManager, GetBaseObjectSecObjID(), 0, DateUtils.DateUtil.ToUTF16String(m_Producer)))
-        sb.AppendFormat(Chr(47) & "CreationDate {0}" & vbLf, PdfUtils.PdfStringUtil.GetSecureString(doc.SecurityManager, GetBaseObjectSecObjID(), 0, DateUtils.DateUtil.ToUTF16String(creationDateStr)))
-        sb.AppendFormat(Chr(47) & "ModDate {0}" & vbLf, PdfUtils.PdfStringUtil.GetSecureString(doc.SecurityManager, GetBaseObjectSecObjID(), 0, DateUtils.DateUtil.ToUTF16String(modDateStr)))
+        sb.AppendFormat(Chr(47) & "Title {0}" & vbLf, PdfUtils.PdfStringUtil.GetSecureString(doc.SecurityManager, ObjectNumber, 0, DateUtils.DateUtil.ToUTF16String(m_Title)))
+        sb.AppendFormat(Chr(47) & "Author {0}" & vbLf, PdfUtils.PdfStringUtil.GetSecureString(doc.SecurityManager, ObjectNumber, 0, DateUtils.DateUtil.ToUTF16String(m_Author)))
+        sb.AppendFormat(Chr(47) & "Keywords {0}" & vbLf, PdfUtils.PdfStringUtil.GetSecureString(doc.SecurityManager, ObjectNumber, 0, DateUtils.DateUtil.ToUTF16String(m_Keywords)))
+        sb.AppendFormat(Chr(47) & "Subject {0}" & vbLf, PdfUtils.PdfStringUtil.GetSecureString(doc.SecurityManager, ObjectNumber, 0, DateUtils.DateUtil.ToUTF16String(m_Subject)))
+        sb.AppendFormat(Chr(47) & "Creator {0}" & vbLf, PdfUtils.PdfStringUtil.GetSecureString(doc.SecurityManager, ObjectNumber, 0, DateUtils.DateUtil.ToUTF16String(m_Creator)))
+        sb.AppendFormat(Chr(47) & "Producer {0}" & vbLf, PdfUtils.PdfStringUtil.GetSecureString(doc.SecurityManager, ObjectNumber, 0, DateUtils.DateUtil.ToUTF16String(m_Producer)))
+        sb.AppendFormat(Chr(47) & "CreationDate {0}" & vbLf, PdfUtils.PdfStringUtil.GetSecureString(doc.SecurityManager, ObjectNumber, 0, DateUtils.DateUtil.ToUTF16String(creationDateStr)))
+        sb.AppendFormat(Chr(47) & "ModDate {0}" & vbLf, PdfUtils.PdfStringUtil.GetSecureString(doc.SecurityManager, ObjectNumber, 0, DateUtils.DateUtil.ToUTF16String(modDateStr)))
 
         ' The schema entries follow the standard keys and come before the custom properties,
         ' matching the order in PrepareForSave.
@@ -410,13 +410,13 @@ Public Class PDFDocumentInformation
             Dim schema As PDFMetadataSchema = doc.MetadataSchemas(i)
             If schema.StoreSchemaInDocInfo Then
                 For Each aa As DictionaryEntry In schema.Properties
-                    sb.AppendFormat(Chr(47) & "{0} {1}" & vbLf, PdfUtils.PdfStringUtil.ConvertName(CType(aa.Key, String)), PdfUtils.PdfStringUtil.GetSecureString(doc.SecurityManager, GetBaseObjectSecObjID(), 0, DateUtils.DateUtil.ToUTF16String(CType(aa.Value, String))))
+                    sb.AppendFormat(Chr(47) & "{0} {1}" & vbLf, PdfUtils.PdfStringUtil.ConvertName(CType(aa.Key, String)), PdfUtils.PdfStringUtil.GetSecureString(doc.SecurityManager, ObjectNumber, 0, DateUtils.DateUtil.ToUTF16String(CType(aa.Value, String))))
                 Next
             End If
         Next
 
         For Each de As DictionaryEntry In m_Metadata
-            sb.AppendFormat(Chr(47) & "{0} {1}" & vbLf, PdfUtils.PdfStringUtil.ConvertName(CType(de.Key, String)), PdfUtils.PdfStringUtil.GetSecureString(doc.SecurityManager, GetBaseObjectSecObjID(), 0, DateUtils.DateUtil.ToUTF16String(CType(de.Value, String))))
+            sb.AppendFormat(Chr(47) & "{0} {1}" & vbLf, PdfUtils.PdfStringUtil.ConvertName(CType(de.Key, String)), PdfUtils.PdfStringUtil.GetSecureString(doc.SecurityManager, ObjectNumber, 0, DateUtils.DateUtil.ToUTF16String(CType(de.Value, String))))
         Next
         sb.Append(">>" & vbLf & "endobj" & vbLf)
 

@@ -208,7 +208,7 @@ Namespace GARSALIX.Components.PDF4NET
 			"<</Type /Filespec /F {1} /Desc {2}" & vbLf & _
 			"/EF <</F {3} 0 R>> >>" & vbLf & _
 			"endobj" & vbLf, _
-			objectID, sFn, sDesc, embeddedFile.pdf4net_symbol00001())
+			objectID, sFn, sDesc, embeddedFile.ObjectNumber)
 
 			writeStringToStream(s, sb.ToString())
 		End Sub
@@ -227,7 +227,7 @@ Namespace GARSALIX.Components.PDF4NET
 		''' When IsSaved reports this object as saved, the embedded file is skipped as well.
 		''' </summary>
 		Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As System.IO.Stream)
-			If IsSaved(doc.pdf4net_symbol00001()) Then Return
+			If IsSaved(doc.GetSaveSessionID()) Then Return
 
 			embeddedFile.FileData = GetRawFileData()
 			embeddedFile.Subtype = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwh(_mimeType)
@@ -258,7 +258,7 @@ Namespace GARSALIX.Components.PDF4NET
 			"<</Type /Filespec /F {1} /Desc {2}" & vbLf & _
 			"/EF <</F {3} 0 R>> >>" & vbLf & _
 			"endobj" & vbLf, _
-			objectID, sFn, sDesc, embeddedFile.pdf4net_symbol00001())
+			objectID, sFn, sDesc, embeddedFile.ObjectNumber)
 
 			' The measured length covers only the file specification object. The embedded file
 			' records its own length in its SaveObject.
@@ -266,7 +266,7 @@ Namespace GARSALIX.Components.PDF4NET
 			WriteObjectToStream(pdfStream, sb)
 
 			Dim objectEndOffset As Long = pdfStream.Position
-			doc.pdf4net_symbol00001(objectID, objectEndOffset - objectStartOffset)
+			doc.UpdateCrossRefList(objectID, objectEndOffset - objectStartOffset)
 		End Sub
 
 #End Region

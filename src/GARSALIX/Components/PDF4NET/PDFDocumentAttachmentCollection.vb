@@ -168,7 +168,7 @@ Namespace GARSALIX.Components.PDF4NET
 			For i = 0 To attachmentsList.Count - 1
 				Dim currentName() As Byte = enc.GetBytes(namesArray(i))
 				nameMD5 = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwd(_document.SecurityManager, CInt(objectID), 0, currentName)
-				sb.AppendFormat("{0} {1} 0 R " & vbLf, nameMD5, Item(i).pdf4net_symbol00001())
+				sb.AppendFormat("{0} {1} 0 R " & vbLf, nameMD5, Item(i).ObjectNumber)
 				' An extra line break follows indexes 5, 10, 15 and so on. It affects only layout.
 				If (i Mod 5 = 0) AndAlso (i <> 0) Then sb.Append(vbLf)
 			Next
@@ -217,7 +217,7 @@ Namespace GARSALIX.Components.PDF4NET
 		End Sub
 
 		Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As System.IO.Stream)
-			If IsSaved(doc.pdf4net_symbol00001()) Then Return
+			If IsSaved(doc.GetSaveSessionID()) Then Return
 
 			Dim rand As New Random()
 			Dim namesArray(attachmentsList.Count - 1) As String
@@ -249,7 +249,7 @@ Namespace GARSALIX.Components.PDF4NET
 			For i = 0 To attachmentsList.Count - 1
 				Dim currentName() As Byte = enc.GetBytes(namesArray(i))
 				nameMD5 = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwd(doc.SecurityManager, CInt(objectID), 0, currentName)
-				sb.AppendFormat("{0} {1} 0 R " & vbLf, nameMD5, Item(i).pdf4net_symbol00001())
+				sb.AppendFormat("{0} {1} 0 R " & vbLf, nameMD5, Item(i).ObjectNumber)
 				If (i Mod 5 = 0) AndAlso (i <> 0) Then sb.Append(vbLf)
 			Next
 
@@ -259,7 +259,7 @@ Namespace GARSALIX.Components.PDF4NET
 
 			WriteObjectToStream(pdfStream, sb)
 			Dim objectEndOffset As Long = pdfStream.Position
-			doc.pdf4net_symbol00001(objectID, objectEndOffset - objectStartOffset)
+			doc.UpdateCrossRefList(objectID, objectEndOffset - objectStartOffset)
 		End Sub
 #End Region
 

@@ -130,7 +130,7 @@ Namespace GARSALIX.Components.PDF4NET
 			Dim scriptStream As New MemoryStream(Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & _script))
 			' doc must have been set through ParentDocument. PDFJavaScriptCollection sets it only
 			' around this call.
-			doc.pdf4net_symbol00001(scriptStream, stream, pdfObjCnt)
+			doc.SaveStream(scriptStream, stream, pdfObjCnt)
 			pdfObjCnt += 1
 		End Sub
 
@@ -160,7 +160,7 @@ Namespace GARSALIX.Components.PDF4NET
 		Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As Stream)
 			' Nothing is written if the block is already saved for this doc.pdf4net_symbol00001()
 			' value, so a block reached twice is output once.
-			If Not IsSaved(doc.pdf4net_symbol00001()) Then
+			If Not IsSaved(doc.GetSaveSessionID()) Then
 				' These are the same BOM-prefixed UTF-16BE bytes as in write mode, taken from
 				' _script at save time.
 				objString.Content = Encoding.BigEndianUnicode.GetBytes(String.Concat(ChrW(&HFEFF), _script))
@@ -170,14 +170,14 @@ Namespace GARSALIX.Components.PDF4NET
 
 				Dim resultBuilder As New StringBuilder
 				resultBuilder.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf & "/S /JavaScript" & vbLf & _
-					"/JS {1} 0 R" & vbLf & ">>" & vbLf & "endobj" & vbLf, objectID, DirectCast(objString, PDFBaseObject).pdf4net_symbol00001())
+					"/JS {1} 0 R" & vbLf & ">>" & vbLf & "endobj" & vbLf, objectID, DirectCast(objString, PDFBaseObject).ObjectNumber)
 
 				Dim saveStartOffset As Long = pdfStream.Position
 				WriteObjectToStream(pdfStream, resultBuilder)
 				Dim saveEndOffset As Long = pdfStream.Position
 
 				' The byte length of the block dictionary is reported under its objectID.
-				doc.pdf4net_symbol00001(objectID, saveEndOffset - saveStartOffset)
+				doc.UpdateCrossRefList(objectID, saveEndOffset - saveStartOffset)
 			End If
 		End Sub
 
@@ -383,7 +383,7 @@ Namespace GARSALIX.Components.PDF4NET
 					' windows-1252 cannot be represented unchanged.
 					Dim pdfDocEncodedBytes() As Byte = encoder.GetBytes(javaScript.Name)
 					nonAsciiName = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwd(doc.SecurityManager, CInt(objectID), 0, pdfDocEncodedBytes)
-					resultBuilder.AppendFormat("{0} {1} 0 R " & vbLf, nonAsciiName, javaScript.pdf4net_symbol00001())
+					resultBuilder.AppendFormat("{0} {1} 0 R " & vbLf, nonAsciiName, javaScript.ObjectNumber)
 					' An extra line break follows the entries at indices 5, 10, 15 and so on.
 					' Every entry already ends with LF.
 					If j Mod 5 = 0 AndAlso j <> 0 Then resultBuilder.Append(vbLf)
@@ -429,7 +429,7 @@ Namespace GARSALIX.Components.PDF4NET
 		Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As Stream)
 			' Naming and sorting are the same as in WriteObject, so both paths produce the same
 			' key order.
-			If Not IsSaved(doc.pdf4net_symbol00001()) Then
+			If Not IsSaved(doc.GetSaveSessionID()) Then
 				' save all javascripts
 				Dim i As Integer
 				Dim script As PDFJavaScriptBlock
@@ -464,7 +464,7 @@ Namespace GARSALIX.Components.PDF4NET
 					Dim javaScript As PDFJavaScriptBlock = CType(javaScripts(j), PDFJavaScriptBlock)
 					Dim pdfDocEncodedBytes() As Byte = encoder.GetBytes(javaScript.Name)
 					nonAsciiName = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwd(doc.SecurityManager, CInt(objectID), 0, pdfDocEncodedBytes)
-					resultBuilder.AppendFormat("{0} {1} 0 R " & vbLf, nonAsciiName, javaScript.pdf4net_symbol00001())
+					resultBuilder.AppendFormat("{0} {1} 0 R " & vbLf, nonAsciiName, javaScript.ObjectNumber)
 					If j Mod 5 = 0 AndAlso j <> 0 Then resultBuilder.Append(vbLf)
 				Next j
 				resultBuilder.Append("]" & vbLf)
@@ -474,7 +474,7 @@ Namespace GARSALIX.Components.PDF4NET
 				WriteObjectToStream(pdfStream, resultBuilder)
 				Dim saveEndOffset As Long = pdfStream.Position
 
-				doc.pdf4net_symbol00001(objectID, saveEndOffset - saveStartOffset)
+				doc.UpdateCrossRefList(objectID, saveEndOffset - saveStartOffset)
 			End If
 		End Sub
 

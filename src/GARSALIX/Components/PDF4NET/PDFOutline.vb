@@ -260,7 +260,7 @@ Namespace GARSALIX.Components.PDF4NET
         Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As System.IO.Stream)
             ' A bookmark reached again in the same save session is skipped, so it never appears
             ' twice in the file.
-            If IsSaved(doc.SaveSessionID) Then
+            If IsSaved(doc.GetSaveSessionID()) Then
                 Return
             End If
             For i As Integer = 0 To m_Outlines.Count - 1
@@ -281,8 +281,8 @@ Namespace GARSALIX.Components.PDF4NET
             Dim sb As New System.Text.StringBuilder(128)
 
             If m_Outlines.Count > 0 Then
-                first = "/First " + CStr(m_Outlines.Item(0).ReferenceID) + " 0 R" + vbLf
-                last = "/Last " + CStr(m_Outlines.Item(m_Outlines.Count - 1).ReferenceID) + " 0 R" + vbLf
+                first = "/First " + CStr(m_Outlines.Item(0).ObjectNumber) + " 0 R" + vbLf
+                last = "/Last " + CStr(m_Outlines.Item(m_Outlines.Count - 1).ObjectNumber) + " 0 R" + vbLf
             Else
                 first = ""
                 last = ""
@@ -293,10 +293,10 @@ Namespace GARSALIX.Components.PDF4NET
             If m_Parent IsNot Nothing Then
                 Dim i As Integer = m_Parent.Outlines.IndexOf(Me)
                 If i > 0 Then
-                    prev = "/Prev " + CStr(m_Parent.Outlines.Item(i - 1).ReferenceID) + " 0 R" + vbLf
+                    prev = "/Prev " + CStr(m_Parent.Outlines.Item(i - 1).ObjectNumber) + " 0 R" + vbLf
                 End If
                 If i < m_Parent.Outlines.Count - 1 Then
-                    [next] = "/Next " + CStr(m_Parent.Outlines.Item(i + 1).ReferenceID) + " 0 R" + vbLf
+                    [next] = "/Next " + CStr(m_Parent.Outlines.Item(i + 1).ObjectNumber) + " 0 R" + vbLf
                 End If
             End If
 
@@ -328,19 +328,19 @@ Namespace GARSALIX.Components.PDF4NET
                 ' A TopDestination of zero or less fits the whole page instead of scrolling to a
                 ' position.
                 If m_TopDestination <= 0 Then
-                    sb1.AppendFormat("/Dest [{0} 0 R /Fit]", CStr(m_DestinationPage.ReferenceID), top_dest)
+                    sb1.AppendFormat("/Dest [{0} 0 R /Fit]", CStr(m_DestinationPage.ObjectNumber), top_dest)
                 Else
-                    sb1.AppendFormat("/Dest [{0} 0 R /XYZ 0 {1:0.000} 0]", CStr(m_DestinationPage.ReferenceID), top_dest)
+                    sb1.AppendFormat("/Dest [{0} 0 R /XYZ 0 {1:0.000} 0]", CStr(m_DestinationPage.ObjectNumber), top_dest)
                 End If
             ElseIf m_Action IsNot Nothing Then
-                sb1.AppendFormat("/A {0} 0 R", CStr(CType(m_Action, PDFBaseObject).ReferenceID))
+                sb1.AppendFormat("/A {0} 0 R", CStr(CType(m_Action, PDFBaseObject).ObjectNumber))
             ElseIf m_DestinationName <> "" Then
                 ' The named destination goes through the same encoder as the title, keyed by this
                 ' object's number.
                 Dim name As String = PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, PdfUtils.ToBytes(m_DestinationName))
                 sb1.AppendFormat("/Dest {0}", name)
             ElseIf m_JavaScriptAction IsNot Nothing Then
-                sb1.AppendFormat("/A {0} 0 R", CStr(CType(m_JavaScriptAction, PDFBaseObject).ReferenceID))
+                sb1.AppendFormat("/A {0} 0 R", CStr(CType(m_JavaScriptAction, PDFBaseObject).ObjectNumber))
             End If
 
             ' The title is stored as UTF-16BE with a leading FEFF byte-order mark, so PDF readers
@@ -361,7 +361,7 @@ Namespace GARSALIX.Components.PDF4NET
                             objectID, t, prev, [next], first, last, count, sb1.ToString, _
                             m_Color.R / 255.0F, m_Color.G / 255.0F, m_Color.B / 255.0F, m_Display.ToString("D"))
             If m_Parent IsNot Nothing Then
-                sb.AppendFormat("/Parent {0} 0 R" + vbLf, CStr(m_Parent.ReferenceID))
+                sb.AppendFormat("/Parent {0} 0 R" + vbLf, CStr(m_Parent.ObjectNumber))
             End If
 
             sb.Append(">>" + vbLf + _
@@ -372,7 +372,7 @@ Namespace GARSALIX.Components.PDF4NET
             Dim offset As Long = pdfStream.Position
             WriteObjectToStream(pdfStream, sb)
             Dim lastOffset As Long = pdfStream.Position
-            doc.AddOffset(objectID, lastOffset - offset)
+            doc.UpdateCrossRefList(objectID, lastOffset - offset)
         End Sub
     End Class
 
@@ -486,7 +486,7 @@ Namespace GARSALIX.Components.PDF4NET
 
         Friend Sub SaveOutlines(ByVal pdfStream As System.IO.Stream)
             For i As Integer = 0 To m_Items.Count - 1
-                CType(m_Items(i), PDFOutline).WriteObject(pdfStream)
+                CType(m_Items(i), PDFOutline)._SaveXReference(pdfStream)
             Next
         End Sub
 

@@ -1602,7 +1602,7 @@ Namespace GARSALIX.Components.PDF4NET
         ''' order AssignPageObjectIDs numbered them.
         ''' </summary>
         Friend Sub SavePage(ByVal doc As PDFDocument, ByVal pdfStream As Stream, ByVal saveMode As PDFSaveMode)
-            If IsSaved(doc.SaveSessionID) Then Exit Sub
+            If IsSaved(doc.GetSaveSessionID()) Then Exit Sub
             MyBase.SaveObject(doc, pdfStream)
 
             Me.SavePageObject(doc, pdfStream)
@@ -1736,7 +1736,7 @@ Namespace GARSALIX.Components.PDF4NET
             Dim fileStart As Long = pdfStream.Position
             MyBase.WriteObjectToStream(pdfStream, content)
             Dim fileEnd As Long = pdfStream.Position
-            doc.RegisterObjectLength(MyBase.objectID, fileEnd - fileStart)
+            doc.UpdateCrossRefList(MyBase.objectID, fileEnd - fileStart)
         End Sub
 
         Protected Friend Overridable Sub SaveResourceDictionaryObject(ByVal doc As PDFDocument, ByVal pdfStream As System.IO.Stream)
@@ -1766,7 +1766,7 @@ Namespace GARSALIX.Components.PDF4NET
             MyBase.WriteObjectToStream(pdfStream, content)
             Dim fileEnd As Long = pdfStream.Position
             ' Registered under the number the page dictionary referenced as /Resources.
-            doc.RegisterObjectLength(Me.resourceDictionaryID, fileEnd - fileStart)
+            doc.UpdateCrossRefList(Me.resourceDictionaryID, fileEnd - fileStart)
         End Sub
 
         ''' <summary>

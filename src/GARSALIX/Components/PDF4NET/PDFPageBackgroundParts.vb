@@ -119,7 +119,7 @@ Namespace GARSALIX.Components.PDF4NET
         End Property
 
         Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As Stream)
-            If IsSaved(doc.SaveSessionID) Then Return
+            If IsSaved(doc.GetSaveSessionID()) Then Return
             MyBase.SaveObject(doc, pdfStream)
             Dim sb As New StringBuilder
             sb.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /OCG" & vbLf & "/Name {1}" & vbLf, objectID, _
@@ -129,7 +129,7 @@ Namespace GARSALIX.Components.PDF4NET
             sb.Append(">>" & vbLf & "endobj" & vbLf)
             Dim start As Long = pdfStream.Position
             WriteObjectToStream(pdfStream, sb)
-            doc.RegisterObjectLength(objectID, pdfStream.Position - start)
+            doc.UpdateCrossRefList(objectID, pdfStream.Position - start)
         End Sub
 
         Private Shared Function OnOff(ByVal state As Boolean) As String

@@ -238,7 +238,7 @@ Namespace GARSALIX.Components.PDF4NET
             Do While clouserCount < Count
                 ' Each page gets pdf4net_symbol00005() and its slot is set to Nothing before the
                 ' list itself is cleared.
-                Me(clouserCount).pdf4net_symbol00005()
+                Me(clouserCount).Clear()
                 m_pagesArray(clouserCount) = Nothing
 
                 clouserCount = clouserCount + 1
@@ -280,7 +280,7 @@ Namespace GARSALIX.Components.PDF4NET
             Dim i As Integer = 0
             Do While i < m_pagesArray.Count
                 Dim page As PDFPage = CType(m_pagesArray(i), PDFPage)
-                page.pdf4net_symbol00003(outputStream, objectId)
+                page.SavePageAndResources(outputStream, objectId)
                 m_document.pdf4net_symbol00001(progress)
 
                 i = i + 1
@@ -330,9 +330,9 @@ Namespace GARSALIX.Components.PDF4NET
 
                 ' Only pages with a non-empty SeparationID are visited here. pdf4net_symbol00007
                 ' visits every page whose object is set.
-                If ((page.pdf4net_symbol00001() IsNot Nothing) AndAlso (page.pdf4net_symbol00001().SeparationID.Length > 0)) Then
-                    page.pdf4net_symbol00001().pdf4net_symbol00006(m_document)
-                    page.pdf4net_symbol00001().pdf4net_symbol00003(outputStream, objectId)
+                If ((page.PageSeparationInfo IsNot Nothing) AndAlso (page.PageSeparationInfo.SeparationID.Length > 0)) Then
+                    page.PageSeparationInfo.pdf4net_symbol00006(m_document)
+                    page.PageSeparationInfo.pdf4net_symbol00003(outputStream, objectId)
                 End If
 
                 i = i + 1
@@ -344,8 +344,8 @@ Namespace GARSALIX.Components.PDF4NET
             Do While i < m_pagesArray.Count
                 Dim page As PDFPage = CType(m_pagesArray(i), PDFPage)
 
-                If ((page.pdf4net_symbol00001() IsNot Nothing) AndAlso (page.pdf4net_symbol00001().SeparationID.Length > 0)) Then
-                    page.pdf4net_symbol00001().pdf4net_symbol00004(outputStream)
+                If ((page.PageSeparationInfo IsNot Nothing) AndAlso (page.PageSeparationInfo.SeparationID.Length > 0)) Then
+                    page.PageSeparationInfo.pdf4net_symbol00004(outputStream)
                 End If
 
                 i = i + 1
@@ -573,10 +573,10 @@ Namespace GARSALIX.Components.PDF4NET
         Friend Sub pdf4net_symbol00007(ByVal outputStream As Stream, ByRef objectId As Integer)
             For co As Integer = 0 To (m_pagesArray.Count - 1)
                 Dim clouserObject2 As PDFPage = CType(m_pagesArray(co), PDFPage)
-                If (clouserObject2.pdf4net_symbol00001() IsNot Nothing) Then
-                    clouserObject2.pdf4net_symbol00001().pdf4net_symbol00006(m_document)
-                    clouserObject2.pdf4net_symbol00001().pdf4net_symbol00003(outputStream, objectId)
-                    CType(clouserObject2.pdf4net_symbol00001(), PDFImportedObject).pdf4net_symbol00006(CType(Nothing, PDFDocument))
+                If (clouserObject2.PageSeparationInfo IsNot Nothing) Then
+                    clouserObject2.PageSeparationInfo.pdf4net_symbol00006(m_document)
+                    clouserObject2.PageSeparationInfo.pdf4net_symbol00003(outputStream, objectId)
+                    CType(clouserObject2.PageSeparationInfo, PDFImportedObject).pdf4net_symbol00006(CType(Nothing, PDFDocument))
                 End If
             Next
         End Sub
@@ -585,8 +585,8 @@ Namespace GARSALIX.Components.PDF4NET
             Dim i As Integer = 0
             Do While i < m_pagesArray.Count
                 Dim page As PDFPage = CType(m_pagesArray(i), PDFPage)
-                If (page.pdf4net_symbol00001() IsNot Nothing) Then
-                    page.pdf4net_symbol00001().pdf4net_symbol00004(outputStream)
+                If (page.PageSeparationInfo IsNot Nothing) Then
+                    page.PageSeparationInfo.pdf4net_symbol00004(outputStream)
                 End If
                 i = i + 1
             Loop
@@ -678,21 +678,21 @@ Namespace GARSALIX.Components.PDF4NET
                 If TypeOf page Is PDFImportedPage Then
                     Dim underPage As PDFImportedPage = CType(page, PDFImportedPage)
 
-                    If underPage.pdf4net_symbol00001() IsNot Nothing Then
-                        underPage.pdf4net_symbol00001().pdf4net_symbol00006(m_document)
-                        underPage.pdf4net_symbol00001().pdf4net_symbol00003(outputStream, objectId)
-                        CType(underPage.pdf4net_symbol00001(), PDFImportedObject).pdf4net_symbol00006(CType(Nothing, PDFDocument))
+                    If underPage.PageSeparationInfo IsNot Nothing Then
+                        underPage.PageSeparationInfo.pdf4net_symbol00006(m_document)
+                        underPage.PageSeparationInfo.pdf4net_symbol00003(outputStream, objectId)
+                        CType(underPage.PageSeparationInfo, PDFImportedObject).pdf4net_symbol00006(CType(Nothing, PDFDocument))
                     End If
                 End If
 
                 ' Unlike the annotation passes, this sorts the page's own list in place.
                 ' pdf4net_symbol000031 walks the same list without sorting it.
-                If page.pdf4net_symbol000011() IsNot Nothing Then
+                If page.RawAnnotationsList IsNot Nothing Then
                     Dim sorter2 As New pdf4net_symbol00001.ParentFirstComparer()
-                    page.pdf4net_symbol000011().Sort(sorter2)
+                    page.RawAnnotationsList.Sort(sorter2)
                     Dim co As Integer = 0
-                    Do While co < page.pdf4net_symbol000011().Count
-                        Dim page3 As PDFImportedObject = CType(page.pdf4net_symbol000011().Item(co), PDFImportedObject)
+                    Do While co < page.RawAnnotationsList.Count
+                        Dim page3 As PDFImportedObject = CType(page.RawAnnotationsList.Item(co), PDFImportedObject)
                         page3.pdf4net_symbol00006(m_document)
                         page3.pdf4net_symbol00003(outputStream, objectId)
                         page3.pdf4net_symbol00006(CType(Nothing, PDFDocument))
@@ -735,7 +735,7 @@ Namespace GARSALIX.Components.PDF4NET
                                 Dim color As PDFColor = If(annot.TextColor IsNot Nothing, annot.TextColor, annot.BorderColor)
                                 Dim brush As Brush = New Brush(color)
                                 annot.pdf4net_symbol00001(New PDFFormXObject())
-                                annot.pdf4net_symbol00001().pdf4net_symbol00001(False)
+                                annot.pdf4net_symbol00001().IsSharedObject = False
                                 annot.pdf4net_symbol00001().Width = annot.Width
                                 annot.pdf4net_symbol00001().Height = annot.Height
                                 ' The inner margin is 30% of the font size plus the border width.
@@ -816,18 +816,18 @@ Namespace GARSALIX.Components.PDF4NET
             Do While i < m_pagesArray.Count
                 Dim page As PDFPage = CType(m_pagesArray(i), PDFPage)
 
-                If page.pdf4net_symbol000011() IsNot Nothing Then
-                    For j As Integer = 0 To page.pdf4net_symbol000011().Count - 1
-                        If TypeOf page.pdf4net_symbol000011()(j) Is PDFImportedAnnotation Then
-                            Dim better As PDFImportedAnnotation = CType(page.pdf4net_symbol000011().Item(j), PDFImportedAnnotation)
+                If page.RawAnnotationsList IsNot Nothing Then
+                    For j As Integer = 0 To page.RawAnnotationsList.Count - 1
+                        If TypeOf page.RawAnnotationsList(j) Is PDFImportedAnnotation Then
+                            Dim better As PDFImportedAnnotation = CType(page.RawAnnotationsList.Item(j), PDFImportedAnnotation)
                             If better.pdf4net_symbol00001() IsNot Nothing Then
-                                Dim clouserObject3 As Long = CType(better, PDFBaseObject).pdf4net_symbol00001()
+                                Dim clouserObject3 As Long = CType(better, PDFBaseObject).ObjectNumber
                                 ' The offset is the digit count of this object's own number plus
                                 ' 26. Object 1234 lands 30 bytes past the position recorded by
                                 ' pdf4net_symbol00006().
                                 Dim offset As Integer = clouserObject3.ToString(System.Globalization.CultureInfo.InvariantCulture).Length + 26
                                 outputStream.Position = CLng((CType(better, PDFImportedObject).pdf4net_symbol00006() + offset))
-                                Dim ns As String = String.Format("{0} 0 R", CType(better.pdf4net_symbol00001(), PDFBaseObject).pdf4net_symbol00001())
+                                Dim ns As String = String.Format("{0} 0 R", CType(better.pdf4net_symbol00001(), PDFBaseObject).ObjectNumber)
                                 ' The reference is padded to at least 12 characters. "57 0 R" gets
                                 ' six trailing spaces. A reference longer than 12 characters is
                                 ' written in full.
@@ -839,12 +839,12 @@ Namespace GARSALIX.Components.PDF4NET
                                 If better.f Is Nothing Then
                                     baseOffset -= 16
                                 End If
-                                Dim clouserObject6 As Long = CType(better, PDFBaseObject).pdf4net_symbol00001()
+                                Dim clouserObject6 As Long = CType(better, PDFBaseObject).ObjectNumber
                                 ' Same scheme with a base of 47. Object 1234 lands 51 bytes past
                                 ' the recorded position.
                                 Dim offset As Integer = clouserObject6.ToString(System.Globalization.CultureInfo.InvariantCulture).Length + baseOffset
                                 outputStream.Position = CLng((CType(better, PDFImportedObject).pdf4net_symbol00006() + offset))
-                                Dim ns As String = String.Format("{0} 0 R", CType(better.f, PDFBaseObject).pdf4net_symbol00001())
+                                Dim ns As String = String.Format("{0} 0 R", CType(better.f, PDFBaseObject).ObjectNumber)
                                 ns = ns.PadRight(12, " "c)
                                 writeStringToStream(outputStream, ns)
                             End If
@@ -872,13 +872,13 @@ Namespace GARSALIX.Components.PDF4NET
                 Dim clouserObject2 As PDFPage = CType(m_pagesArray(index), PDFPage)
                 ' SeparationID is read with .Length, so it must not be Nothing. Pages with an
                 ' empty SeparationID are skipped here and in the other separation passes.
-                If ((clouserObject2.pdf4net_symbol00001() IsNot Nothing) AndAlso (clouserObject2.pdf4net_symbol00001().SeparationID.Length > 0)) Then
+                If ((clouserObject2.PageSeparationInfo IsNot Nothing) AndAlso (clouserObject2.PageSeparationInfo.SeparationID.Length > 0)) Then
                     ' Hashtable keys compare as strings, so pages share a group only when their
                     ' SeparationID strings are equal.
-                    Dim list As ArrayList = CType(separations.Item(clouserObject2.pdf4net_symbol00001().SeparationID), ArrayList)
+                    Dim list As ArrayList = CType(separations.Item(clouserObject2.PageSeparationInfo.SeparationID), ArrayList)
                     If (list Is Nothing) Then
                         list = New ArrayList
-                        separations.Item(clouserObject2.pdf4net_symbol00001().SeparationID) = list
+                        separations.Item(clouserObject2.PageSeparationInfo.SeparationID) = list
                     End If
                     list.Add(clouserObject2)
                 End If
@@ -888,8 +888,8 @@ Namespace GARSALIX.Components.PDF4NET
             Dim i As Integer = 0
             Do While i < m_pagesArray.Count
                 Dim clouserObject3 As PDFPage = CType(m_pagesArray(i), PDFPage)
-                If ((clouserObject3.pdf4net_symbol00001() IsNot Nothing) AndAlso (clouserObject3.pdf4net_symbol00001().SeparationID.Length > 0)) Then
-                    Dim clouserObject4 As Object = separations.Item(clouserObject3.pdf4net_symbol00001().SeparationID)
+                If ((clouserObject3.PageSeparationInfo IsNot Nothing) AndAlso (clouserObject3.PageSeparationInfo.SeparationID.Length > 0)) Then
+                    Dim clouserObject4 As Object = separations.Item(clouserObject3.PageSeparationInfo.SeparationID)
                     Dim arr As String
                     Dim pages As ArrayList = TryCast(clouserObject4, ArrayList)
 
@@ -904,7 +904,7 @@ Namespace GARSALIX.Components.PDF4NET
                         Dim h As Integer = 0
                         Do While (h < pages.Count)
                             Dim page2 As PDFPage = CType(pages.Item(h), PDFPage)
-                            clouserObject6.AppendFormat("{0} 0 R ", CType(page2, PDFBaseObject).pdf4net_symbol00001())
+                            clouserObject6.AppendFormat("{0} 0 R ", CType(page2, PDFBaseObject).ObjectNumber)
 
                             h = (h + 1)
                         Loop
@@ -913,17 +913,17 @@ Namespace GARSALIX.Components.PDF4NET
                         ' reads "[12 0 R 15 0 R ]" followed by spaces up to 130. An array longer
                         ' than 130 characters is written in full.
                         arr = clouserObject6.ToString.PadRight(130, " "c)
-                        separations.Item(clouserObject3.pdf4net_symbol00001().SeparationID) = arr
+                        separations.Item(clouserObject3.PageSeparationInfo.SeparationID) = arr
                     Else
                         arr = CStr(clouserObject4)
                     End If
 
-                    Dim clouserObject5 As Long = CType(clouserObject3.pdf4net_symbol00001(), PDFBaseObject).pdf4net_symbol00001()
+                    Dim clouserObject5 As Long = CType(clouserObject3.PageSeparationInfo, PDFBaseObject).ObjectNumber
                     ' The write position is the recorded position plus the object number's digit
                     ' count plus 17. Object 845 gives 3 + 17 = 20 bytes past it.
                     Dim offset As Integer = clouserObject5.ToString(System.Globalization.CultureInfo.InvariantCulture).Length + 17
 
-                    outputStream.Position = CLng((CType(clouserObject3.pdf4net_symbol00001(), PDFImportedObject).pdf4net_symbol00006() + offset))
+                    outputStream.Position = CLng((CType(clouserObject3.PageSeparationInfo, PDFImportedObject).pdf4net_symbol00006() + offset))
                     writeStringToStream(outputStream, arr)
                 End If
 
@@ -939,8 +939,8 @@ Namespace GARSALIX.Components.PDF4NET
         Friend Sub pdf4net_symbol00002()
             For z As Integer = 0 To m_pagesArray.Count - 1
                 Dim page As PDFPage = CType(m_pagesArray(z), PDFPage)
-                page.pdf4net_symbol00002(z)
-                page.efq()
+                page.PageIndex = z
+                page.DrawPageNumber()
             Next
         End Sub
 
@@ -955,7 +955,7 @@ Namespace GARSALIX.Components.PDF4NET
             Dim previous As String = ""
             For i As Integer = 0 To m_pagesArray.Count - 1
                 If Me.Item(i).Background IsNot Nothing Then
-                    Dim n As Long = CType(Me.Item(i).Background.FormXObject.ContentProperties.PropertyResources.Items(0), PDFBaseObject).pdf4net_symbol00001()
+                    Dim n As Long = CType(Me.Item(i).Background.FormXObject.ContentProperties.PropertyResources.Items(0), PDFBaseObject).ObjectNumber
                     Dim sn As String = n.ToString(System.Globalization.CultureInfo.InvariantCulture)
                     ' previous holds only the last number seen. So a background is skipped only
                     ' when the page before used the same one: backgrounds 40, 40, 41, 40 give "40
@@ -973,7 +973,7 @@ Namespace GARSALIX.Components.PDF4NET
         Friend Sub pdf4net_symbol00010(ByVal outputStream As Stream)
             For z As Integer = 0 To m_pagesArray.Count - 1
                 Dim page As PDFPage = CType(m_pagesArray(z), PDFPage)
-                page.pdf4net_symbol00004(outputStream)
+                page.SaveXRef(outputStream)
             Next
         End Sub
 
@@ -1031,14 +1031,14 @@ Namespace GARSALIX.Components.PDF4NET
                 If (TypeOf page Is PDFImportedPage) Then
                     Dim underpage As PDFImportedPage = CType(page, PDFImportedPage)
 
-                    If underpage.pdf4net_symbol00001() IsNot Nothing Then
-                        underpage.pdf4net_symbol00001().pdf4net_symbol00004(outputStream)
+                    If underpage.PageSeparationInfo IsNot Nothing Then
+                        underpage.PageSeparationInfo.pdf4net_symbol00004(outputStream)
                     End If
                 End If
 
-                If page.pdf4net_symbol000011() IsNot Nothing Then
-                    For j As Integer = 0 To page.pdf4net_symbol000011().Count - 1
-                        Dim obj As PDFImportedObject = CType(page.pdf4net_symbol000011().Item(j), PDFImportedObject)
+                If page.RawAnnotationsList IsNot Nothing Then
+                    For j As Integer = 0 To page.RawAnnotationsList.Count - 1
+                        Dim obj As PDFImportedObject = CType(page.RawAnnotationsList.Item(j), PDFImportedObject)
                         obj.pdf4net_symbol00004(outputStream)
                     Next
                 End If

@@ -198,7 +198,7 @@ Namespace GARSALIX.Components.PDF4NET.IO
         End Sub
 
         Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As System.IO.Stream)
-            If IsSaved(doc.CurrentSaveSessionID) Then
+            If IsSaved(doc.GetSaveSessionID()) Then
                 Return
             End If
 
@@ -246,7 +246,7 @@ Namespace GARSALIX.Components.PDF4NET.IO
             pdfStream.Write(streamData, 0, streamData.Length)
             WriteObjectToStream(pdfStream, endString)
             Dim newPos As Long = pdfStream.Position
-            doc.SaveItemRecord(ObjectID, newPos - pos)
+            doc.UpdateCrossRefList(ObjectID, newPos - pos)
         End Sub
 
 #End Region

@@ -49,7 +49,7 @@ Namespace GARSALIX.Components.PDF4NET.Resources
 
 			For i = 0 To m_separationColorSpaceCollection.Count - 1
 				' Colorant names are escaped before being used as name keys.
-				sb.AppendFormat("/{0} {1} 0 R" & ControlChars.Lf, PdfUtils.PdfStringUtil.ConvertName(m_separationColorSpaceCollection(i).Colorant), DirectCast(m_separationColorSpaceCollection(i), PDFBaseObject).GetObjectID())
+				sb.AppendFormat("/{0} {1} 0 R" & ControlChars.Lf, PdfUtils.PdfStringUtil.ConvertName(m_separationColorSpaceCollection(i).Colorant), DirectCast(m_separationColorSpaceCollection(i), PDFBaseObject).ObjectNumber)
 			Next
 
 			sb.Append(">>" & ControlChars.Lf & "endobj" & ControlChars.Lf)
@@ -94,7 +94,7 @@ Namespace GARSALIX.Components.PDF4NET.Resources
 
 		Protected Friend Overrides Sub SaveObject(doc As PDFDocument, pdfStream As System.IO.Stream)
 			' The container writes at most once per document ID.
-			If IsSaved(doc.SaveSessionID) Then
+			If IsSaved(doc.GetSaveSessionID()) Then
 				Return
 			End If
 
@@ -111,7 +111,7 @@ Namespace GARSALIX.Components.PDF4NET.Resources
 			sb.AppendFormat("{0} 0 obj" & ControlChars.Lf & "<<", objectID)
 
 			For i = 0 To m_separationColorSpaceCollection.Count - 1
-				sb.AppendFormat("/{0} {1} 0 R" & ControlChars.Lf, PdfUtils.PdfStringUtil.ConvertName(m_separationColorSpaceCollection(i).Colorant), DirectCast(m_separationColorSpaceCollection(i), PDFBaseObject).GetObjectID())
+				sb.AppendFormat("/{0} {1} 0 R" & ControlChars.Lf, PdfUtils.PdfStringUtil.ConvertName(m_separationColorSpaceCollection(i).Colorant), DirectCast(m_separationColorSpaceCollection(i), PDFBaseObject).ObjectNumber)
 			Next
 
 			sb.Append(">>" & ControlChars.Lf & "endobj" & ControlChars.Lf)
@@ -122,7 +122,7 @@ Namespace GARSALIX.Components.PDF4NET.Resources
 
 			' The byte count of the dictionary object is what gets passed to RecordObjectOffset.
 			Dim length = pdfStream.Position - offset
-			doc.RecordObjectOffset(objectID, length)
+			doc.UpdateCrossRefList(objectID, length)
 
 		End Sub
 

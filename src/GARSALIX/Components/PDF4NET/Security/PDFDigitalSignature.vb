@@ -205,7 +205,7 @@ Namespace GARSALIX.Components.PDF4NET.Security
         Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As Stream)
             If cert Is Nothing Then Throw New PDFException("The digital signature's Certificate property can not be null.")
             If cert.PrivateKey Is Nothing Then Throw New PDFException("The certificate used for signing the PDF document does not include a private key.")
-            If IsSaved(doc.pdf4net_symbol00001()) Then Exit Sub
+            If IsSaved(doc.GetSaveSessionID()) Then Exit Sub
 
             MyBase.SaveObject(doc, pdfStream)
 
@@ -263,7 +263,7 @@ Namespace GARSALIX.Components.PDF4NET.Security
             WriteObjectToStream(pdfStream, BuilderObject)
 
             Dim len As Long = pdfStream.Position
-            doc.pdf4net_symbol00001(objectID, len - pos)
+            doc.UpdateCrossRefList(objectID, len - pos)
             doc.Signatures(objectID) = Me
         End Sub
     End Class

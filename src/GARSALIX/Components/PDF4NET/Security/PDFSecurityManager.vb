@@ -625,7 +625,7 @@ Namespace GARSALIX.Components.PDF4NET.Security
             ' /P is written as a signed 32-bit value
             Dim perms As Long = Me.P
             Dim contentBuffer As New System.Text.StringBuilder()
-            contentBuffer.AppendFormat(ObjToFormattedString, DirectCast(Me, PDFBaseObject).pdf4net_symbol00001(), length,
+            contentBuffer.AppendFormat(ObjToFormattedString, DirectCast(Me, PDFBaseObject).ObjectNumber, length,
                                        encodeByteArrayAsHex(Me.RTO),
                                        encodeByteArrayAsHex(Me.RTU),
                                        CInt((perms And &H7FFFFFFFL) - (perms And &H80000000L)), v, cfm)
@@ -650,7 +650,7 @@ Namespace GARSALIX.Components.PDF4NET.Security
         Private Const EncryptMetadataFalse As String = "/EncryptMetadata false" & vbLf
 
         Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As Stream)
-            If IsSaved(doc.pdf4net_symbol00001()) Then Return
+            If IsSaved(doc.GetSaveSessionID()) Then Return
             MyBase.SaveObject(doc, pdfStream)
             Dim length As Integer
             Dim cfm As Integer
@@ -684,7 +684,7 @@ Namespace GARSALIX.Components.PDF4NET.Security
             ' /P is written as a signed 32-bit value
             Dim perms As Long = Me.P
             Dim contentBuffer As New System.Text.StringBuilder()
-            contentBuffer.AppendFormat(ObjToFormattedString, DirectCast(Me, PDFBaseObject).pdf4net_symbol00001(), length,
+            contentBuffer.AppendFormat(ObjToFormattedString, DirectCast(Me, PDFBaseObject).ObjectNumber, length,
                                        encodeByteArrayAsHex(Me.RTO),
                                        encodeByteArrayAsHex(Me.RTU),
                                        CInt((perms And &H7FFFFFFFL) - (perms And &H80000000L)), v, cfm)
@@ -701,7 +701,7 @@ Namespace GARSALIX.Components.PDF4NET.Security
             WriteObjectToStream(pdfStream, contentBuffer)
             Dim [end] As Long = pdfStream.Position
 
-            doc.pdf4net_symbol00001(objectID, [end] - start)
+            doc.UpdateCrossRefList(objectID, [end] - start)
         End Sub
 
 #End Region

@@ -34,7 +34,7 @@ Friend Class PDFTransparencyGroup
 
     Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As System.IO.Stream)
         ' When IsSaved reports true, nothing is written and no cross-reference entry is added.
-        If IsSaved(doc.SaveSessionID) Then Exit Sub
+        If IsSaved(doc.GetSaveSessionID()) Then Exit Sub
 
         MyBase.SaveObject(doc, pdfStream)
 
@@ -46,7 +46,7 @@ Friend Class PDFTransparencyGroup
         Dim length1 As Long = pdfStream.Position
         WriteObjectToStream(pdfStream, builder)
         Dim length2 As Long = pdfStream.Position
-        doc.AddCrossReferenceEntry(objectID, length2 - length1)
+        doc.UpdateCrossRefList(objectID, length2 - length1)
     End Sub
 
 End Class
