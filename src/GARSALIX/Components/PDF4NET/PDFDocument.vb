@@ -661,10 +661,6 @@ Namespace GARSALIX.Components.PDF4NET
             SaveStream(data, outputStream, objectID)
         End Sub
 
-        Friend Sub pdf4net_symbol00001(ByVal data As System.IO.Stream, ByVal outputStream As System.IO.Stream, ByVal objectID As Integer)
-            SaveStream(data, outputStream, objectID)
-        End Sub
-
         ''' <summary>
         ''' Flate (zlib) compression: a two-byte header, the deflated data, and the Adler-32
         ''' checksum of the input.
@@ -975,12 +971,6 @@ Namespace GARSALIX.Components.PDF4NET
             End Get
         End Property
 
-        Friend ReadOnly Property CurrentSaveSession() As Integer
-            Get
-                Return m_SaveSessionID
-            End Get
-        End Property
-
         Friend ReadOnly Property NextSaveSessionID() As Integer
             Get
                 Return m_SaveSessionID
@@ -993,31 +983,7 @@ Namespace GARSALIX.Components.PDF4NET
             End Get
         End Property
 
-        Friend ReadOnly Property MasterPDFSaver() As Integer
-            Get
-                Return m_SaveSessionID
-            End Get
-        End Property
-
-        Friend ReadOnly Property UniqueID() As Integer
-            Get
-                Return m_SaveSessionID
-            End Get
-        End Property
-
-        Friend ReadOnly Property PDFDocSessionID() As Integer
-            Get
-                Return m_SaveSessionID
-            End Get
-        End Property
-
         Friend ReadOnly Property RenumberedDocumentValue() As Integer
-            Get
-                Return m_SaveSessionID
-            End Get
-        End Property
-
-        Friend ReadOnly Property SaveSessionGUID() As Integer
             Get
                 Return m_SaveSessionID
             End Get
@@ -1029,19 +995,7 @@ Namespace GARSALIX.Components.PDF4NET
             End Get
         End Property
 
-        Friend ReadOnly Property ObjectCounter() As Integer
-            Get
-                Return m_SaveSessionID
-            End Get
-        End Property
-
         Friend ReadOnly Property ObjectNumber() As Integer
-            Get
-                Return m_SaveSessionID
-            End Get
-        End Property
-
-        Friend ReadOnly Property OutputStream() As Integer
             Get
                 Return m_SaveSessionID
             End Get
@@ -1102,10 +1056,6 @@ Namespace GARSALIX.Components.PDF4NET
             UpdateCrossRefList(objectID, length)
         End Sub
 
-        Friend Sub AddCrossRef(ByVal objectID As Long, ByVal length As Long)
-            UpdateCrossRefList(objectID, length)
-        End Sub
-
         Friend Sub SetXrefEntry(ByVal objectID As Long, ByVal length As Long)
             UpdateCrossRefList(objectID, length)
         End Sub
@@ -1114,15 +1064,7 @@ Namespace GARSALIX.Components.PDF4NET
             UpdateCrossRefList(objectID, length)
         End Sub
 
-        Friend Sub SetObjectLength(ByVal objectID As Long, ByVal length As Long)
-            UpdateCrossRefList(objectID, length)
-        End Sub
-
         Friend Sub SetObjectOffset(ByVal objectID As Long, ByVal length As Long)
-            UpdateCrossRefList(objectID, length)
-        End Sub
-
-        Friend Sub AddCrossReferenceEntry(ByVal objectID As Long, ByVal length As Long)
             UpdateCrossRefList(objectID, length)
         End Sub
 
@@ -1162,19 +1104,7 @@ Namespace GARSALIX.Components.PDF4NET
             UpdateCrossRefList(objectID, length)
         End Sub
 
-        Friend Sub AddToSaveSession(ByVal objectID As Long, ByVal length As Long)
-            UpdateCrossRefList(objectID, length)
-        End Sub
-
-        Friend Sub AddToPDFObjectsLength(ByVal objectID As Long, ByVal length As Long)
-            UpdateCrossRefList(objectID, length)
-        End Sub
-
         Friend Sub SetObjectPosition(ByVal objectID As Long, ByVal length As Long)
-            UpdateCrossRefList(objectID, length)
-        End Sub
-
-        Friend Sub UpdateXrefEntryLength(ByVal objectID As Long, ByVal length As Long)
             UpdateCrossRefList(objectID, length)
         End Sub
 
@@ -1194,15 +1124,7 @@ Namespace GARSALIX.Components.PDF4NET
             UpdateCrossRefList(objectID, length)
         End Sub
 
-        Friend Sub AddOffset(ByVal objectID As Long, ByVal length As Long)
-            UpdateCrossRefList(objectID, length)
-        End Sub
-
         Friend Sub SetXRefItem(ByVal objectID As Long, ByVal length As Long)
-            UpdateCrossRefList(objectID, length)
-        End Sub
-
-        Friend Sub UpdateCrossReferenceTableEntry(ByVal objectID As Long, ByVal length As Long)
             UpdateCrossRefList(objectID, length)
         End Sub
 

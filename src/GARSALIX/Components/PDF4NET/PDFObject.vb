@@ -141,13 +141,6 @@ Namespace GARSALIX.Components.PDF4NET
 			Return objectID
 		End Function
 
-		''' <summary>
-		''' The object number that keys the encryption of this object's strings and streams.
-		''' </summary>
-		Protected Function GetBaseObjectSecObjID() As Integer
-			Return CInt(objectID)
-		End Function
-
 		Protected Sub WriteObjectToStream(pdfStream As Stream, objectData As StringBuilder)
 			WriteObjectToStream(pdfStream, objectData.ToString())
 		End Sub
@@ -276,33 +269,10 @@ Namespace GARSALIX.Components.PDF4NET
 			Return _NewCodeID()
 		End Function
 
-		Friend Shared Function GetUniqueString() As String
-			Return _NewCodeID()
-		End Function
-
 		Friend Shared Function NewObjectName() As String
 			Return _NewCodeID()
 		End Function
 
-		Friend Shared Function NextObjectNameIndex() As String
-			Return _NewCodeID()
-		End Function
-
-		Friend Property StreamPosition() As Long
-			Get
-				Return inStreamOffset
-			End Get
-			Set(value As Long)
-				inStreamOffset = value
-			End Set
-		End Property
-
-		''' <summary>
-		''' The members of the writer that numbers objects as it writes them, under the names the
-		''' classes built on PDFObject override: each saves in stream (_SaveObjectInStream), writes
-		''' the cross-reference entry (_SaveXReference), numbers (_AssignObjectCodes) or counts
-		''' (_CountRefs).
-		''' </summary>
 		''' <summary>
 		''' The document an object is written for, bound by the stream-order writer for the time of
 		''' the write (Nothing afterwards).
@@ -320,6 +290,12 @@ Namespace GARSALIX.Components.PDF4NET
 			Return _IsCounted(countingSessionID)
 		End Function
 
+		''' <summary>
+		''' The members of the writer that numbers objects as it writes them, under the names the
+		''' classes built on PDFObject override: each saves in stream (_SaveObjectInStream), writes
+		''' the cross-reference entry (_SaveXReference), numbers (_AssignObjectCodes) or counts
+		''' (_CountRefs).
+		''' </summary>
 		Friend Overridable Overloads Function pdf4net_symbol00001(countingSessionID As Guid) As Integer
 			Return _CountRefs(countingSessionID)
 		End Function
@@ -329,10 +305,6 @@ Namespace GARSALIX.Components.PDF4NET
 		End Sub
 
 		Friend Overridable Sub ReadFormatedContent(ByRef objectNumber As Integer)
-			_AssignObjectCodes(objectNumber)
-		End Sub
-
-		Friend Overridable Sub CollectReferencedFonts(ByRef objectNumber As Integer)
 			_AssignObjectCodes(objectNumber)
 		End Sub
 
@@ -348,10 +320,6 @@ Namespace GARSALIX.Components.PDF4NET
 			_SaveObjectInStream(outStream, objectNumber)
 		End Sub
 
-		Friend Overridable Sub SaveGraphic(outStream As Stream, ByRef objectNumber As Integer)
-			_SaveObjectInStream(outStream, objectNumber)
-		End Sub
-
 		Friend Overridable Sub SaveDependentObjects(outStream As Stream, ByRef objectNumber As Integer)
 			_SaveObjectInStream(outStream, objectNumber)
 		End Sub
@@ -360,19 +328,11 @@ Namespace GARSALIX.Components.PDF4NET
 			_SaveObjectInStream(outStream, objectNumber)
 		End Sub
 
-		Friend Overridable Sub SavePDFObject(outStream As Stream, ByRef objectNumber As Integer)
-			_SaveObjectInStream(outStream, objectNumber)
-		End Sub
-
 		Friend Overridable Sub SaveXRefEntries(outStream As Stream, ByRef objectNumber As Integer)
 			_SaveObjectInStream(outStream, objectNumber)
 		End Sub
 
 		Friend Overridable Sub WriteFormatedContent(outStream As Stream, ByRef objectNumber As Integer)
-			_SaveObjectInStream(outStream, objectNumber)
-		End Sub
-
-		Friend Overridable Sub WriteObjectBody(outStream As Stream, ByRef objectNumber As Integer)
 			_SaveObjectInStream(outStream, objectNumber)
 		End Sub
 
@@ -400,19 +360,11 @@ Namespace GARSALIX.Components.PDF4NET
 			_SaveXReference(outStream)
 		End Sub
 
-		Friend Overridable Sub SaveXRefEntry(outStream As Stream)
-			_SaveXReference(outStream)
-		End Sub
-
 		Friend Overridable Sub WriteToStream(outStream As Stream)
 			_SaveXReference(outStream)
 		End Sub
 
 		Friend Overridable Sub WriteTrailer(outStream As Stream)
-			_SaveXReference(outStream)
-		End Sub
-
-		Friend Overridable Sub WriteXRefEntry(outStream As Stream)
 			_SaveXReference(outStream)
 		End Sub
 
@@ -432,15 +384,7 @@ Namespace GARSALIX.Components.PDF4NET
 			_SaveXReference(outStream)
 		End Sub
 
-		Friend Overridable Sub SaveReferencedResources(outStream As Stream)
-			_SaveXReference(outStream)
-		End Sub
-
 		Friend Overridable Sub WriteObjectOffset(outStream As Stream)
-			_SaveXReference(outStream)
-		End Sub
-
-		Friend Overridable Sub WriteObject(outStream As Stream)
 			_SaveXReference(outStream)
 		End Sub
 

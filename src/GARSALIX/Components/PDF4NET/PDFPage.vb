@@ -2068,43 +2068,6 @@ Namespace GARSALIX.Components.PDF4NET
             SavePDFObject(ownerDocument, outputStream, objID)
         End Sub
 
-        Friend Overrides Sub pdf4net_symbol00003(ByVal outStream As Stream, ByRef objectNumber As Integer)
-            SavePageAndResources(outStream, objectNumber)
-        End Sub
-
-        Friend Overrides Sub pdf4net_symbol00004(ByVal outStream As Stream)
-            SaveXRef(outStream)
-        End Sub
-
-        ''' <summary>
-        ''' The page's separation info (obfuscated name of PageSeparationInfo).
-        ''' </summary>
-        Friend Shadows Function pdf4net_symbol00001() As PDFFile.PDFSeparationInfo
-            Return separationInfo
-        End Function
-
-        ''' <summary>
-        ''' The page's imported annotations that are written as imported.
-        ''' </summary>
-        Friend Function pdf4net_symbol000011() As ArrayList
-            Return rawAnnotations
-        End Function
-
-        Friend Sub pdf4net_symbol00002(ByVal index As Integer)
-            m_PageIndex = index
-        End Sub
-
-        ''' <summary>
-        ''' Draws the page number, once the page knows its index.
-        ''' </summary>
-        Friend Sub efq()
-            DrawPageNumber()
-        End Sub
-
-        Friend Sub pdf4net_symbol00005()
-            Clear()
-        End Sub
-
 #End Region
 
     End Class
