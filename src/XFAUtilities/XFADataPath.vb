@@ -29,32 +29,5 @@ Namespace XFAUtilities
         ''' </summary>
         Friend Property IsLeaf() As Boolean
         Friend Property Value() As String
-
-        ''' <summary>
-        ''' The name the template element is matched against (Name).
-        ''' </summary>
-        Friend ReadOnly Property StaticName() As String
-            Get
-                Return Name
-            End Get
-        End Property
-
-        ''' <summary>
-        ''' True when the item is matched to a field by its index: the value node.
-        ''' </summary>
-        Friend ReadOnly Property ContainsIndex() As Boolean
-            Get
-                Return IsLeaf
-            End Get
-        End Property
-
-        ''' <summary>
-        ''' The value in its canonical form (Value).
-        ''' </summary>
-        Friend ReadOnly Property CanonicalValue() As String
-            Get
-                Return Value
-            End Get
-        End Property
     End Class
 End Namespace

@@ -338,6 +338,21 @@ Namespace XFAUtilities
             Return index
         End Function
 
+        ''' <summary>
+        ''' The accessibility note of a field: the text of its assist/toolTip element, "" when it
+        ''' has none.
+        ''' </summary>
+        Friend Shared Function GetAccessNote(ByVal node As XmlNode) As String
+            For i As Integer = 0 To node.ChildNodes.Count - 1
+                If node.ChildNodes(i).Name = "assist" Then
+                    For j As Integer = 0 To node.ChildNodes(i).ChildNodes.Count - 1
+                        If node.ChildNodes(i).ChildNodes(j).Name = "toolTip" Then Return node.ChildNodes(i).ChildNodes(j).InnerText
+                    Next
+                End If
+            Next
+            Return ""
+        End Function
+
         Public Sub New()
         End Sub
     End Class

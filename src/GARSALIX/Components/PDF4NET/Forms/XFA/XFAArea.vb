@@ -44,32 +44,21 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
             For j As Integer = 0 To areaNode.ChildNodes.Count - 1
                 Dim current As XmlNode = areaNode.ChildNodes(j)
                 If current.Name = "subform" Then
-                    XFASubform.CreateSubform(current, myForm, myArea)
+                    XFASubform.FromXmlNode(current, myForm, myArea)
                 End If
                 If current.Name = "area" Then
                     'create area - parent is an area
                     CreateArea(current, myForm, myArea)
                 End If
                 If current.Name = "field" Then
-                    Dim myField As XFAField = XFAField.CreateField(current, myForm, myArea)
+                    Dim myField As XFAField = XFAField.Read(current, myForm, myArea)
                 End If
                 If current.Name = "exclGroup" Then
                     'create fields in exclusion group
-                    XFAField.CreateExclusionGroupFields(current, myForm, myArea)
+                    XFAField.Read(current, myForm, myArea)
                 End If
             Next
             Return myArea
-        End Function
-
-        ''' <summary>
-        ''' Reads an area of the template, as CreateArea.
-        ''' </summary>
-        Friend Shared Function CreateFromXmlNode(ByVal areaNode As XmlNode, ByVal myForm As XFAForm, ByVal parent As XFAElement) As XFAArea
-            Return CreateArea(areaNode, myForm, parent)
-        End Function
-
-        Friend Shared Function FromXmlNode(ByVal areaNode As XmlNode, ByVal myForm As XFAForm, ByVal parent As XFAElement) As XFAArea
-            Return CreateArea(areaNode, myForm, parent)
         End Function
 
 #End Region

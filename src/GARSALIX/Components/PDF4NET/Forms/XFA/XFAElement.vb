@@ -212,65 +212,6 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
         End Function
 #End Region
 
-#Region "Members under the names their callers use"
-
-        ''' <summary>
-        ''' The element this one belongs to (ParentElement).
-        ''' </summary>
-        Friend Property Container() As XFAElement
-            Get
-                Return parent
-            End Get
-            Set(ByVal Value As XFAElement)
-                parent = Value
-            End Set
-        End Property
-
-        ''' <summary>
-        ''' The index of the element among the same-named elements of its container (the n of
-        ''' "name[n]" in a full path); IndexInParent.
-        ''' </summary>
-        Friend ReadOnly Property OccurrenceIndex() As Integer
-            Get
-                Return relativeIndex
-            End Get
-        End Property
-
-        Friend ReadOnly Property OccurenceIndex() As Integer
-            Get
-                Return relativeIndex
-            End Get
-        End Property
-
-        Friend Sub SetOccurenceIndex(ByVal index As Integer)
-            relativeIndex = index
-        End Sub
-
-        Friend Sub SetOwnerForm(ByVal ownerForm As XFAForm)
-            form = ownerForm
-        End Sub
-
-        Friend Sub SetForm(ByVal ownerForm As XFAForm)
-            form = ownerForm
-        End Sub
-
-        Friend Sub SetParentElement(ByVal parentElement As XFAElement)
-            parent = parentElement
-        End Sub
-
-        Friend Sub SetContainer(ByVal containerElement As XFAElement)
-            parent = containerElement
-        End Sub
-
-        Friend Sub SetXmlNode(ByVal node As XmlNode)
-            xmlNode = node
-        End Sub
-
-        Friend Function GetOwnerForm() As XFAForm
-            Return form
-        End Function
-#End Region
-
     End Class
 
 End Namespace

@@ -5,7 +5,7 @@ Imports GARSALIX.Components.PDF4NET.Forms
 Imports System.Drawing
 Imports System.ComponentModel
 Imports System.Runtime.InteropServices
-Imports XFAXmlHelpers
+Imports XFAUtilities
 
 Namespace GARSALIX.Components.PDF4NET.Forms.XFA
 
@@ -133,13 +133,13 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
         Protected Friend Overrides Sub SetCanonicalValue(ByVal canonicalValue As String)
             Try
                 If Me.valueType = XFAContentType.Date Then
-                    Me.Value = XFAXmlHelper.ParseDate(canonicalValue)
+                    Me.Value = XFADomUtils.ParseCanonicalDate(canonicalValue)
                 End If
                 If Me.valueType = XFAContentType.Time Then
-                    Me.Value = XFAXmlHelper.ParseTime(canonicalValue)
+                    Me.Value = XFADomUtils.ParseCanonicalTime(canonicalValue)
                 End If
                 If Me.valueType = XFAContentType.DateTime Then
-                    Me.Value = XFAXmlHelper.ParseDateTime(canonicalValue)
+                    Me.Value = XFADomUtils.ParseCanonicalDateTime(canonicalValue)
                 End If
             Catch
                 Me.Value = Nothing

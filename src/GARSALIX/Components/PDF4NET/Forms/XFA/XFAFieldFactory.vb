@@ -2,7 +2,7 @@ Imports GARSALIX.Components.PDF4NET
 Imports GARSALIX.Components.PDF4NET.Forms
 
 Imports System.Xml
-Imports XFAXmlHelpers
+Imports XFAUtilities
 
 Namespace GARSALIX.Components.PDF4NET.Forms.XFA
 #If Not REMOVE_XFA_CODE Then
@@ -22,7 +22,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
         Public Shared Function CreateField(ByVal fieldDefinition As XmlNode) As XFAField
             Dim [field] As XFAField = Nothing
             If fieldDefinition.Name = "field" Then
-                Dim uiType As String = XFAXmlHelper.GetUITypeName(fieldDefinition)
+                Dim uiType As String = XFADomUtils.GetUIType(fieldDefinition)
                 If (uiType = "textEdit") Then
                     [field] = CreateTextEditField(fieldDefinition)
                 End If
@@ -53,25 +53,25 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                 ' Access, layout and margins are read only for "field" elements. Radio groups
                 ' receive just id and name.
                 If [field] IsNot Nothing Then
-                    [field].Access = XFAXmlHelper.GetAccess(fieldDefinition)
-                    [field].AccessNote = XFAXmlHelper.GetAccessNote(fieldDefinition)
-                    [field].X = XFAXmlHelper.GetAttributeValueAsUnit(fieldDefinition, "x")
-                    [field].Y = XFAXmlHelper.GetAttributeValueAsUnit(fieldDefinition, "y")
-                    [field].Width = XFAXmlHelper.GetAttributeValueAsUnit(fieldDefinition, "w")
-                    [field].Height = XFAXmlHelper.GetAttributeValueAsUnit(fieldDefinition, "h")
-                    [field].MinimumWidth = XFAXmlHelper.GetAttributeValueAsUnit(fieldDefinition, "minW")
-                    [field].MaximumWidth = XFAXmlHelper.GetAttributeValueAsUnit(fieldDefinition, "maxW")
-                    [field].MinimumHeight = XFAXmlHelper.GetAttributeValueAsUnit(fieldDefinition, "minH")
-                    [field].MaximumHeight = XFAXmlHelper.GetAttributeValueAsUnit(fieldDefinition, "maxH")
-                    [field].Presence = XFAXmlHelper.GetPresence(fieldDefinition)
+                    [field].Access = XFADomUtils.GetNodeAccess(fieldDefinition)
+                    [field].AccessNote = XFADomUtils.GetAccessNote(fieldDefinition)
+                    [field].X = XFADomUtils.GetSizeAttributeValue(fieldDefinition, "x")
+                    [field].Y = XFADomUtils.GetSizeAttributeValue(fieldDefinition, "y")
+                    [field].Width = XFADomUtils.GetSizeAttributeValue(fieldDefinition, "w")
+                    [field].Height = XFADomUtils.GetSizeAttributeValue(fieldDefinition, "h")
+                    [field].MinimumWidth = XFADomUtils.GetSizeAttributeValue(fieldDefinition, "minW")
+                    [field].MaximumWidth = XFADomUtils.GetSizeAttributeValue(fieldDefinition, "maxW")
+                    [field].MinimumHeight = XFADomUtils.GetSizeAttributeValue(fieldDefinition, "minH")
+                    [field].MaximumHeight = XFADomUtils.GetSizeAttributeValue(fieldDefinition, "maxH")
+                    [field].SetVisibility(XFADomUtils.GetNodeVisibility(fieldDefinition))
                     ' When several margin children exist, the last one wins.
                     For i As Integer = 0 To fieldDefinition.ChildNodes.Count - 1
                         If fieldDefinition.ChildNodes(i).Name = "margin" Then
                             Dim marginDefinition As XmlNode = fieldDefinition.ChildNodes(i)
-                            [field].MarginLeft = XFAXmlHelper.GetAttributeValueAsUnit(marginDefinition, "leftInset")
-                            [field].MarginTop = XFAXmlHelper.GetAttributeValueAsUnit(marginDefinition, "topInset")
-                            [field].MarginRight = XFAXmlHelper.GetAttributeValueAsUnit(marginDefinition, "rightInset")
-                            [field].MarginBottom = XFAXmlHelper.GetAttributeValueAsUnit(marginDefinition, "bottomInset")
+                            [field].MarginLeft = XFADomUtils.GetSizeAttributeValue(marginDefinition, "leftInset")
+                            [field].MarginTop = XFADomUtils.GetSizeAttributeValue(marginDefinition, "topInset")
+                            [field].MarginRight = XFADomUtils.GetSizeAttributeValue(marginDefinition, "rightInset")
+                            [field].MarginBottom = XFADomUtils.GetSizeAttributeValue(marginDefinition, "bottomInset")
                         End If
                     Next i
                 End If
@@ -86,15 +86,15 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
         Private Shared Function CreateTextEditField(ByVal fieldDefinition As XmlNode) As XFATextEditField
             Dim textEdit As New XFATextEditField()
 
-            CType(textEdit, XFABasicContainer).Id = XFAXmlHelper.GetAttributeValue(fieldDefinition, "id")
-            CType(textEdit, XFABasicContainer).Name = XFAXmlHelper.GetAttributeValue(fieldDefinition, "name")
+            CType(textEdit, XFABasicContainer).Id = XFADomUtils.GetNodeAttributeValue(fieldDefinition, "id")
+            CType(textEdit, XFABasicContainer).Name = XFADomUtils.GetNodeAttributeValue(fieldDefinition, "name")
             For i As Integer = 0 To fieldDefinition.ChildNodes.Count - 1
                 Dim baseNode As XmlNode = fieldDefinition.ChildNodes(i)
                 If (baseNode.Name = "value") Then
-                    textEdit.Value = XFAXmlHelper.GetValueNodeValue(baseNode)
+                    textEdit.Value = XFADomUtils.GetNodeValue(baseNode)
                 End If
                 If baseNode.Name = "para" Then
-                    Dim vAlign As String = XFAXmlHelper.GetAttributeValue(baseNode, "vAlign")
+                    Dim vAlign As String = XFADomUtils.GetNodeAttributeValue(baseNode, "vAlign")
                     ' The first = assigns, and the following = and OrElse compare. An empty vAlign
                     ' counts as top.
                     textEdit.VerticalAlignTop = vAlign = "top" OrElse vAlign.Length = 0
@@ -104,7 +104,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                         If baseNode.ChildNodes(j).Name = "textEdit" Then
                             ' Only the exact text "1" turns on multi-line. Any other value,
                             ' including "true", leaves it off.
-                            textEdit.MultiLine = (XFAXmlHelper.GetAttributeValue(baseNode.ChildNodes(j), "multiLine") = "1")
+                            textEdit.MultiLine = (XFADomUtils.GetNodeAttributeValue(baseNode.ChildNodes(j), "multiLine") = "1")
                         End If
                     Next
                 End If
@@ -123,12 +123,12 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
 
         Private Shared Function CreatePasswordEditField(ByVal fieldDefinition As XmlNode) As XFAPasswordEditField
             Dim passwordEdit As New XFAPasswordEditField()
-            CType(passwordEdit, XFABasicContainer).Id = XFAXmlHelper.GetAttributeValue(fieldDefinition, "id")
-            CType(passwordEdit, XFABasicContainer).Name = XFAXmlHelper.GetAttributeValue(fieldDefinition, "name")
+            CType(passwordEdit, XFABasicContainer).Id = XFADomUtils.GetNodeAttributeValue(fieldDefinition, "id")
+            CType(passwordEdit, XFABasicContainer).Name = XFADomUtils.GetNodeAttributeValue(fieldDefinition, "name")
             For i As Integer = 0 To fieldDefinition.ChildNodes.Count - 1
                 Dim baseNode As XmlNode = fieldDefinition.ChildNodes(i)
                 If (baseNode.Name = "value") Then
-                    passwordEdit.Value = XFAXmlHelper.GetValueNodeValue(baseNode)
+                    passwordEdit.Value = XFADomUtils.GetNodeValue(baseNode)
                 End If
             Next
             Return passwordEdit
@@ -136,20 +136,20 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
 
         Private Shared Function CreateNumericEditField(ByVal fieldDefinition As XmlNode) As XFANumericEditField
             Dim numericEdit As New XFANumericEditField()
-            CType(numericEdit, XFABasicContainer).Id = XFAXmlHelper.GetAttributeValue(fieldDefinition, "id")
-            CType(numericEdit, XFABasicContainer).Name = XFAXmlHelper.GetAttributeValue(fieldDefinition, "name")
+            CType(numericEdit, XFABasicContainer).Id = XFADomUtils.GetNodeAttributeValue(fieldDefinition, "id")
+            CType(numericEdit, XFABasicContainer).Name = XFADomUtils.GetNodeAttributeValue(fieldDefinition, "name")
             For i As Integer = 0 To fieldDefinition.ChildNodes.Count - 1
                 Dim baseNode As XmlNode = fieldDefinition.ChildNodes(i)
                 If baseNode.Name = "value" Then
                     ' DataType is set before SetCanonicalValue so the text is parsed as the
                     ' declared type. A Null type keeps the field's default.
-                    Dim contentType As XFAContentType = XFAXmlHelper.GetTypeFromValueNode(baseNode)
+                    Dim contentType As XFAContentType = XFADomUtils.GetNodeContentType(baseNode)
 
                     If contentType <> XFAContentType.Null Then
                         numericEdit.SetValueType(contentType)
                     End If
 
-                    Dim canonicalValue As String = XFAXmlHelper.GetValueNodeValue(baseNode)
+                    Dim canonicalValue As String = XFADomUtils.GetNodeValue(baseNode)
                     numericEdit.SetCanonicalValue(canonicalValue)
                 ElseIf baseNode.Name = "format" Then
                     Dim formatList As XmlNodeList = baseNode.ChildNodes
@@ -165,15 +165,15 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
 
         Private Shared Function CreateImageEditField(ByVal fieldDefinition As XmlNode) As XFAImageEditField
             Dim imageEdit As New XFAImageEditField()
-            CType(imageEdit, XFABasicContainer).Id = XFAXmlHelper.GetAttributeValue(fieldDefinition, "id")
-            CType(imageEdit, XFABasicContainer).Name = XFAXmlHelper.GetAttributeValue(fieldDefinition, "name")
+            CType(imageEdit, XFABasicContainer).Id = XFADomUtils.GetNodeAttributeValue(fieldDefinition, "id")
+            CType(imageEdit, XFABasicContainer).Name = XFADomUtils.GetNodeAttributeValue(fieldDefinition, "name")
             For i As Integer = 0 To fieldDefinition.ChildNodes.Count - 1
                 Dim value As XmlNode = fieldDefinition.ChildNodes(i)
                 If value.Name = "value" Then
                     ' Unlike the numeric and date fields, the type is assigned here even when it
                     ' is Null.
-                    imageEdit.SetValueType(XFAXmlHelper.GetTypeFromValueNode(value))
-                    Dim uriValue As String = XFAXmlHelper.GetValueNodeValue(value)
+                    imageEdit.SetValueType(XFADomUtils.GetNodeContentType(value))
+                    Dim uriValue As String = XFADomUtils.GetNodeValue(value)
                     If uriValue <> "" Then
                         ' Convert.FromBase64String throws FormatException on text that is not
                         ' Base64, and that exception leaves CreateField.
@@ -182,8 +182,8 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                     ' The first child of the value element is read as the image element.
                     Dim e_image As XmlNode = value.FirstChild
                     If e_image IsNot Nothing Then
-                        imageEdit.ContentType = XFAXmlHelper.GetAttributeValue(e_image, "contentType")
-                        Dim imageAspect As String = XFAXmlHelper.GetAttributeValue(e_image, "aspect")
+                        imageEdit.ContentType = XFADomUtils.GetNodeAttributeValue(e_image, "contentType")
+                        Dim imageAspect As String = XFADomUtils.GetNodeAttributeValue(e_image, "aspect")
                         Try
                             ' Parsing ignores case. An empty or unknown aspect throws, the
                             ' exception is swallowed, and the field keeps its default.
@@ -194,7 +194,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                 End If
                 If value.Name = "ui" Then
                     Dim e_image As XmlNode = value.FirstChild
-                    Dim dataAttributeValue As String = XFAXmlHelper.GetAttributeValue(e_image, "data")
+                    Dim dataAttributeValue As String = XFADomUtils.GetNodeAttributeValue(e_image, "data")
                     ' Any data value other than "embed", including none, selects Export.
                     imageEdit.ImageStorageMode = If(dataAttributeValue = "embed", XFAImageStorageMode.Embed, XFAImageStorageMode.Export)
                 End If
@@ -204,19 +204,19 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
 
         Private Shared Function CreateDateTimeEditField(ByVal fieldDefinition As XmlNode) As XFADateTimeEditField
             Dim dateTimeField As New XFADateTimeEditField()
-            CType(dateTimeField, XFABasicContainer).Id = XFAXmlHelper.GetAttributeValue(fieldDefinition, "id")
-            CType(dateTimeField, XFABasicContainer).Name = XFAXmlHelper.GetAttributeValue(fieldDefinition, "name")
+            CType(dateTimeField, XFABasicContainer).Id = XFADomUtils.GetNodeAttributeValue(fieldDefinition, "id")
+            CType(dateTimeField, XFABasicContainer).Name = XFADomUtils.GetNodeAttributeValue(fieldDefinition, "name")
             For i As Integer = 0 To fieldDefinition.ChildNodes.Count - 1
                 Dim value As XmlNode = fieldDefinition.ChildNodes(i)
                 If value.Name = "value" Then
                     ' Same order as the numeric field: the type must be known before the text is
                     ' parsed.
-                    Dim contentType As XFAContentType = XFAXmlHelper.GetTypeFromValueNode(value)
+                    Dim contentType As XFAContentType = XFADomUtils.GetNodeContentType(value)
                     If contentType <> XFAContentType.Null Then
                         dateTimeField.SetValueType(contentType)
                     End If
                     ' Trimmed so whitespace around the XML text does not reach the date parsers.
-                    Dim canonicalValue As String = XFAXmlHelper.GetValueNodeValue(value).Trim()
+                    Dim canonicalValue As String = XFADomUtils.GetNodeValue(value).Trim()
                     dateTimeField.SetCanonicalValue(canonicalValue)
                 End If
             Next
@@ -226,8 +226,8 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
         Private Shared Function CreateChoiceListField(ByVal fieldDefinition As XmlNode) As XFAChoiceListField
 
             Dim choiceList As New XFAChoiceListField()
-            CType(choiceList, XFABasicContainer).Id = XFAXmlHelper.GetAttributeValue(fieldDefinition, "id")
-            CType(choiceList, XFABasicContainer).Name = XFAXmlHelper.GetAttributeValue(fieldDefinition, "name")
+            CType(choiceList, XFABasicContainer).Id = XFADomUtils.GetNodeAttributeValue(fieldDefinition, "id")
+            CType(choiceList, XFABasicContainer).Name = XFADomUtils.GetNodeAttributeValue(fieldDefinition, "name")
             ' The first items element gives each entry the same name and value. A later items
             ' element replaces values when save is "1" and names otherwise, matched by position.
             ' Entries beyond the first list's length are ignored.
@@ -238,18 +238,18 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
 
                 If value.Name = "ui" Then
                     Dim e_image As XmlNode = value.FirstChild
-                    Dim openAttrValue As String = XFAXmlHelper.GetAttributeValue(e_image, "open")
+                    Dim openAttrValue As String = XFADomUtils.GetNodeAttributeValue(e_image, "open")
                     If openAttrValue.Length > 0 Then
                         ' This parse has no guard, so an unknown open value throws out of
                         ' CreateField. An empty value keeps the default mode.
                         choiceList.SetDisplayMode(CType([Enum].Parse(GetType(XFAChoiceListDisplayMode), openAttrValue, True), XFAChoiceListDisplayMode))
                     End If
                     ' Only "1" allows text entry.
-                    choiceList.AllowUnlistedValue = XFAXmlHelper.GetAttributeValue(e_image, "textEntry") = "1"
+                    choiceList.AllowUnlistedValue = XFADomUtils.GetNodeAttributeValue(e_image, "textEntry") = "1"
                 End If
 
                 If value.Name = "value" Then
-                    canonicalValue = XFAXmlHelper.GetValueNodeValue(value)
+                    canonicalValue = XFADomUtils.GetNodeValue(value)
                 End If
 
 
@@ -262,7 +262,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                         Next
                         usedefault = False
                     Else
-                        Dim save As Boolean = XFAXmlHelper.GetAttributeValue(value, "save") = "1"
+                        Dim save As Boolean = XFADomUtils.GetNodeAttributeValue(value, "save") = "1"
                         For j As Integer = 0 To value.ChildNodes.Count - 1
                             Dim v As String = value.ChildNodes(j).InnerText
                             If j < choiceList.Items.Count Then
@@ -288,8 +288,8 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
         ''' </summary>
         Private Shared Function CreateCheckButtonField(ByVal fieldDefinition As XmlNode, ByVal defaultName As String) As XFACheckButtonField
             Dim checkButton As New XFACheckButtonField()
-            CType(checkButton, XFABasicContainer).Id = XFAXmlHelper.GetAttributeValue(fieldDefinition, "id")
-            CType(checkButton, XFABasicContainer).Name = XFAXmlHelper.GetAttributeValue(fieldDefinition, "name")
+            CType(checkButton, XFABasicContainer).Id = XFADomUtils.GetNodeAttributeValue(fieldDefinition, "id")
+            CType(checkButton, XFABasicContainer).Name = XFADomUtils.GetNodeAttributeValue(fieldDefinition, "name")
             If checkButton.Name.Length = 0 Then
                 CType(checkButton, XFABasicContainer).Name = defaultName
             End If
@@ -298,11 +298,11 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                 Dim value As XmlNode = fieldDefinition.ChildNodes(i)
                 If value.Name = "ui" Then
                     Dim e_image As XmlNode = value.FirstChild
-                    Dim allowNeutralVal As String = XFAXmlHelper.GetAttributeValue(e_image, "allowNeutral")
+                    Dim allowNeutralVal As String = XFADomUtils.GetNodeAttributeValue(e_image, "allowNeutral")
                     checkButton.SetAllowNeutral(allowNeutralVal = "1")
                 End If
                 If value.Name = "value" Then
-                    canonicalValue = XFAXmlHelper.GetValueNodeValue(value, Nothing)
+                    canonicalValue = XFADomUtils.GetNodeValue(value, Nothing)
                 End If
                 If value.Name = "items" Then
                     For j As Integer = 0 To value.ChildNodes.Count - 1
@@ -335,7 +335,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
             For i As Integer = 0 To fieldDefinition.ChildNodes.Count - 1
                 Dim eventDef As XmlNode = fieldDefinition.ChildNodes(i)
                 If eventDef.Name = "event" Then
-                    Dim activityValue As String = XFAXmlHelper.GetAttributeValue(eventDef, "activity")
+                    Dim activityValue As String = XFADomUtils.GetNodeAttributeValue(eventDef, "activity")
                     ' Compared in lower case, so "Click" also matches.
                     If activityValue.ToLower() = "click" Then
                         Dim j As Integer = 0
@@ -356,11 +356,11 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
             Dim button As XFAButtonField = Nothing
             If submit Is Nothing Then
                 button = New XFAButtonField()
-                CType(button, XFABasicContainer).Id = XFAXmlHelper.GetAttributeValue(fieldDefinition, "id")
-                CType(button, XFABasicContainer).Name = XFAXmlHelper.GetAttributeValue(fieldDefinition, "name")
+                CType(button, XFABasicContainer).Id = XFADomUtils.GetNodeAttributeValue(fieldDefinition, "id")
+                CType(button, XFABasicContainer).Name = XFADomUtils.GetNodeAttributeValue(fieldDefinition, "name")
             Else
                 Dim httpSubmitButton As New XFAHttpSubmitButtonField()
-                httpSubmitButton.Url = XFAXmlHelper.GetAttributeValue(submit, "target")
+                httpSubmitButton.Url = XFADomUtils.GetNodeAttributeValue(submit, "target")
                 button = httpSubmitButton
             End If
             Return button
@@ -368,13 +368,13 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
 
         Private Shared Function CreateBarcodeField(ByVal fieldDefinition As XmlNode) As XFABarcodeField
             Dim barcode As New XFABarcodeField()
-            CType(barcode, XFABasicContainer).Id = XFAXmlHelper.GetAttributeValue(fieldDefinition, "id")
-            CType(barcode, XFABasicContainer).Name = XFAXmlHelper.GetAttributeValue(fieldDefinition, "name")
+            CType(barcode, XFABasicContainer).Id = XFADomUtils.GetNodeAttributeValue(fieldDefinition, "id")
+            CType(barcode, XFABasicContainer).Name = XFADomUtils.GetNodeAttributeValue(fieldDefinition, "name")
             For i As Integer = 0 To fieldDefinition.ChildNodes.Count - 1
                 Dim value As XmlNode = fieldDefinition.ChildNodes(i)
                 If value.Name = "ui" Then
                     Dim e_image As XmlNode = value.FirstChild
-                    Dim typeString As String = XFAXmlHelper.GetAttributeValue(e_image, "type")
+                    Dim typeString As String = XFADomUtils.GetNodeAttributeValue(e_image, "type")
                     Try
                         ' Parsing ignores case. An empty or unknown type becomes Unknown.
                         barcode.SetBarcodeType(CType([Enum].Parse(GetType(XFABarcodeType), typeString, True), XFABarcodeType))
@@ -383,7 +383,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                     End Try
                 End If
                 If value.Name = "value" Then
-                    barcode.Data = XFAXmlHelper.GetValueNodeValue(value)
+                    barcode.Data = XFADomUtils.GetNodeValue(value)
                 End If
             Next
             Return barcode
@@ -395,8 +395,8 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
         ''' </summary>
         Private Shared Function CreateRadioButtonListField(ByVal fieldDefinition As XmlNode) As XFARadioButtonListField
             Dim radioButtonGroup As New XFARadioButtonListField()
-            CType(radioButtonGroup, XFABasicContainer).Id = XFAXmlHelper.GetAttributeValue(fieldDefinition, "id")
-            CType(radioButtonGroup, XFABasicContainer).Name = XFAXmlHelper.GetAttributeValue(fieldDefinition, "name")
+            CType(radioButtonGroup, XFABasicContainer).Id = XFADomUtils.GetNodeAttributeValue(fieldDefinition, "id")
+            CType(radioButtonGroup, XFABasicContainer).Name = XFADomUtils.GetNodeAttributeValue(fieldDefinition, "name")
             For i As Integer = 0 To fieldDefinition.ChildNodes.Count - 1
                 Dim value As XmlNode = fieldDefinition.ChildNodes(i)
                 If value.Name = "field" Then

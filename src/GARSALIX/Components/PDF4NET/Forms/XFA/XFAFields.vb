@@ -1,3 +1,5 @@
+Imports XFAUtilities
+
 Namespace GARSALIX.Components.PDF4NET.Forms.XFA
     ''' <summary>
     ''' Base class for all XFA field classes. It provides the basic behavior of a 
@@ -315,24 +317,24 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
             If retVal IsNot Nothing Then
                 ' Form, container, name and XML node must all be set before GetFieldFullPath runs.
                 ' It walks Container, reads Name and counts over the XML node's parent.
-                retVal.SetForm(xfaForm)
-                retVal.SetContainer(container)
+                retVal.OwnerForm = xfaForm
+                retVal.ParentElement = container
 
                 ' The container must be an XFAExtendedContainer. The field joins its Fields before
                 ' the path is built, because an unnamed field's path segment uses its index in
                 ' this collection.
                 TryCast(container, XFAExtendedContainer).Fields.Add(retVal)
 
-                retVal.SetId(Global.XFAXmlHelpers.XFAXmlHelper.GetNodeAttribute(node, "id"))
-                retVal.SetName(Global.XFAXmlHelpers.XFAXmlHelper.GetNodeAttribute(node, "name"))
-                retVal.SetXmlNode(node)
-                retVal.SetLocale(Global.XFAXmlHelpers.XFAXmlHelper.GetNodeAttribute(node, "locale"))
+                retVal.ID = XFADomUtils.GetNodeAttributeValue(node, "id")
+                retVal.Name = XFADomUtils.GetNodeAttributeValue(node, "name")
+                retVal.Node = node
+                retVal.ElementLocale = XFADomUtils.GetNodeAttributeValue(node, "locale")
                 ' Replace _ with - in the locale name to fit .NET locale naming pattern
-                retVal.SetLocale(retVal.Locale.Replace("_", "-"))
-                retVal.X = Global.XFAXmlHelpers.XFAXmlHelper.ParseDimension(node, "x")
-                retVal.Y = Global.XFAXmlHelpers.XFAXmlHelper.ParseDimension(node, "y")
-                retVal.Width = Global.XFAXmlHelpers.XFAXmlHelper.ParseDimension(node, "w")
-                retVal.Height = Global.XFAXmlHelpers.XFAXmlHelper.ParseDimension(node, "h")
+                retVal.ElementLocale = retVal.Locale.Replace("_", "-")
+                retVal.X = XFADomUtils.GetSizeAttributeValue(node, "x")
+                retVal.Y = XFADomUtils.GetSizeAttributeValue(node, "y")
+                retVal.Width = XFADomUtils.GetSizeAttributeValue(node, "w")
+                retVal.Height = XFADomUtils.GetSizeAttributeValue(node, "h")
 
                 'set the full path of the field.
                 Dim fieldPath As String = retVal.GetFieldFullPath()
@@ -384,14 +386,14 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                 If TypeOf element Is XFAArea Then
                     Dim area As XFAArea = CType(element, XFAArea)
                     Dim areas As XFAAreaCollection = Nothing
-                    If TypeOf area.Container Is XFAExtendedContainer Then
-                        Dim extendedContainer As XFAExtendedContainer = CType(area.Container, XFAExtendedContainer)
+                    If TypeOf area.ParentElement Is XFAExtendedContainer Then
+                        Dim extendedContainer As XFAExtendedContainer = CType(area.ParentElement, XFAExtendedContainer)
                         areas = extendedContainer.Areas
                     End If
                     Dim segment As String = ""
                     If area.Name.Length > 0 Then
-                        area.SetOccurenceIndex(GetOccurenceIndex(CType(areas, IEnumerator), area))
-                        segment = String.Format("{0}[{1}]", area.Name.Replace(".", "\."), area.OccurrenceIndex)
+                        area.IndexInParent = GetOccurenceIndex(CType(areas, IEnumerator), area)
+                        segment = String.Format("{0}[{1}]", area.Name.Replace(".", "\."), area.IndexInParent)
                     Else
                         segment = String.Format("#area[{0}]", areas.IndexOf(area))
                     End If
@@ -400,18 +402,18 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                 If TypeOf element Is XFASubform Then
                     Dim subform As XFASubform = CType(element, XFASubform)
                     Dim subforms As XFASubformCollection = Nothing
-                    If TypeOf subform.Container Is XFAExtendedContainer Then
-                        Dim extendedContainer As XFAExtendedContainer = CType(subform.Container, XFAExtendedContainer)
+                    If TypeOf subform.ParentElement Is XFAExtendedContainer Then
+                        Dim extendedContainer As XFAExtendedContainer = CType(subform.ParentElement, XFAExtendedContainer)
                         subforms = extendedContainer.Subforms
                     End If
                     'the field belongs to the root subform.
-                    If subform.Container Is Me.form Then
+                    If subform.ParentElement Is Me.form Then
                         subforms = Me.form.Subforms
                     End If
                     Dim segment As String = ""
                     If subform.Name.Length > 0 Then
-                        subform.SetOccurenceIndex(GetOccurenceIndex(CType(subforms, IEnumerator), subform))
-                        segment = String.Format("{0}[{1}]", subform.Name.Replace(".", "\."), subform.OccurrenceIndex)
+                        subform.IndexInParent = GetOccurenceIndex(CType(subforms, IEnumerator), subform)
+                        segment = String.Format("{0}[{1}]", subform.Name.Replace(".", "\."), subform.IndexInParent)
                     Else
                         segment = String.Format("#subform[{0}]", subforms.IndexOf(subform))
                     End If
@@ -420,18 +422,18 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                 If TypeOf element Is XFAPageSet Then
                     Dim pageSet As XFAPageSet = CType(element, XFAPageSet)
                     Dim pageSets As XFAPageSetCollection = Nothing
-                    If TypeOf pageSet.Container Is XFAPageSet Then
-                        Dim ps As XFAPageSet = CType(pageSet.Container, XFAPageSet)
+                    If TypeOf pageSet.ParentElement Is XFAPageSet Then
+                        Dim ps As XFAPageSet = CType(pageSet.ParentElement, XFAPageSet)
                         pageSets = ps.PageSets
                     End If
-                    If TypeOf pageSet.Container Is XFASubform Then
-                        Dim sf As XFASubform = CType(pageSet.Container, XFASubform)
+                    If TypeOf pageSet.ParentElement Is XFASubform Then
+                        Dim sf As XFASubform = CType(pageSet.ParentElement, XFASubform)
                         pageSets = sf.PageSets
                     End If
                     Dim segment As String = ""
                     If pageSet.Name.Length > 0 Then
-                        pageSet.SetOccurenceIndex(GetOccurenceIndex(CType(pageSets, IEnumerator), pageSet))
-                        segment = String.Format("{0}[{1}]", pageSet.Name.Replace(".", "\."), pageSet.OccurrenceIndex)
+                        pageSet.IndexInParent = GetOccurenceIndex(CType(pageSets, IEnumerator), pageSet)
+                        segment = String.Format("{0}[{1}]", pageSet.Name.Replace(".", "\."), pageSet.IndexInParent)
                     Else
                         segment = String.Format("#pageSet[{0}]", pageSets.IndexOf(pageSet))
                     End If
@@ -439,11 +441,11 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                 End If
                 If TypeOf element Is XFAPageArea Then
                     Dim pageArea As XFAPageArea = CType(element, XFAPageArea)
-                    Dim pageSet As XFAPageSet = CType(pageArea.Container, XFAPageSet)
+                    Dim pageSet As XFAPageSet = CType(pageArea.ParentElement, XFAPageSet)
                     Dim segment As String = ""
                     If pageArea.Name.Length > 0 Then
-                        pageArea.SetOccurenceIndex(GetOccurenceIndex(CType(pageSet.PageAreas, IEnumerator), pageArea))
-                        segment = String.Format("{0}[{1}]", pageArea.Name.Replace(".", "\."), pageArea.OccurrenceIndex)
+                        pageArea.IndexInParent = GetOccurenceIndex(CType(pageSet.PageAreas, IEnumerator), pageArea)
+                        segment = String.Format("{0}[{1}]", pageArea.Name.Replace(".", "\."), pageArea.IndexInParent)
                     Else
                         segment = String.Format("#pageArea[{0}]", pageSet.PageAreas.IndexOf(pageArea))
                     End If
@@ -451,15 +453,15 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                 End If
                 If TypeOf element Is XFAField Then
                     Dim field As XFAField = CType(element, XFAField)
-                    Dim extendedContainer As XFAExtendedContainer = CType(field.Container, XFAExtendedContainer)
+                    Dim extendedContainer As XFAExtendedContainer = CType(field.ParentElement, XFAExtendedContainer)
                     If field.Name.Length > 0 Then
-                        field.SetOccurenceIndex(GetOccurenceIndex(CType(extendedContainer.Fields, IEnumerator), field))
-                        Me.fieldFullPath = String.Format("{0}[{1}]", field.Name.Replace(".", "\."), field.OccurrenceIndex)
+                        field.IndexInParent = GetOccurenceIndex(CType(extendedContainer.Fields, IEnumerator), field)
+                        Me.fieldFullPath = String.Format("{0}[{1}]", field.Name.Replace(".", "\."), field.IndexInParent)
                     Else
                         Me.fieldFullPath = String.Format("#field[{0}]", extendedContainer.Fields.IndexOf(field))
                     End If
                 End If
-                element = element.Container
+                element = element.ParentElement
             Loop
             Return Me.fieldFullPath
         End Function
@@ -473,13 +475,13 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
             ' attribute, starting at the parent. If no ancestor has a name, the direct parent is
             ' used.
             Dim p As System.Xml.XmlNode = item.XmlNode.ParentNode
-            Dim itemName As String = Global.XFAXmlHelpers.XFAXmlHelper.GetNodeAttribute(p, "name")
+            Dim itemName As String = XFADomUtils.GetNodeAttributeValue(p, "name")
             While itemName.Length = 0
                 p = p.ParentNode
                 If p Is Nothing Then
                     Exit While
                 End If
-                itemName = Global.XFAXmlHelpers.XFAXmlHelper.GetNodeAttribute(p, "name")
+                itemName = XFADomUtils.GetNodeAttributeValue(p, "name")
             End While
             If p Is Nothing Then
                 p = item.XmlNode.ParentNode
@@ -510,7 +512,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
             ' the target Row, give the target index 2.
             For index As Integer = 0 To _
              nodes.Count - 1
-                Dim nodeName As String = Global.XFAXmlHelpers.XFAXmlHelper.GetNodeAttribute(nodes(index), "name")
+                Dim nodeName As String = XFADomUtils.GetNodeAttributeValue(nodes(index), "name")
                 If nodeName = itemName Then
                     occurenceIndex += 1
                 End If
@@ -624,73 +626,8 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
             valueTypeElement.InnerText = Me.GetCanonicalValue()
         End Sub
 
-#Region "Members under the names their callers use"
-
         ''' <summary>The accessibility note of the field (the text of assist/toolTip).</summary>
-        Private accessNoteText As String = ""
-
-        Friend Property AccessNote() As String
-            Get
-                Return accessNoteText
-            End Get
-            Set(ByVal value As String)
-                accessNoteText = If(value Is Nothing, "", value)
-            End Set
-        End Property
-
-        ''' <summary>Sets the visibility, as the presence attribute of the template gives it.</summary>
-        Friend WriteOnly Property Presence() As XFAContentVisibility
-            Set(ByVal value As XFAContentVisibility)
-                SetVisibility(value)
-            End Set
-        End Property
-
-        Friend Sub SetId(ByVal id As String)
-            Me.ID = id
-        End Sub
-
-        Friend Sub SetName(ByVal name As String)
-            Me.Name = name
-        End Sub
-
-        Friend Sub SetLocale(ByVal localeName As String)
-            Me.locale = localeName
-        End Sub
-
-        ''' <summary>The full path of the field ("form1[0].Page1[0].Total[0]"), which is also the
-        ''' name of the AcroForm field it matches.</summary>
-        Friend Function GetFieldFullName() As String
-            Return Me.fieldFullPath
-        End Function
-
-        ''' <summary>The place of the field on its page.</summary>
-        Friend Function GetFormPosition() As RectangleF
-            Return GetAbsoluteEffectiveRectangle()
-        End Function
-
-        ''' <summary>False while the data of the template itself is loaded, so that the values
-        ''' set then are not passed to the AcroForm fields; True for data set afterwards.</summary>
-        Friend Sub SetIsDynamicData(ByVal isDynamicData As Boolean)
-            canSynchronize = isDynamicData
-        End Sub
-
-        ''' <summary>Reads a field or an exclusion group (radio buttons) of the template, as Read.</summary>
-        Friend Shared Function FromXmlNode(ByVal node As System.Xml.XmlNode, ByVal xfaForm As XFAForm, ByVal container As XFAElement) As XFAField
-            Return Read(node, xfaForm, container)
-        End Function
-
-        Friend Shared Function CreateFromXmlNode(ByVal node As System.Xml.XmlNode, ByVal xfaForm As XFAForm, ByVal container As XFAElement) As XFAField
-            Return Read(node, xfaForm, container)
-        End Function
-
-        Friend Shared Function CreateField(ByVal node As System.Xml.XmlNode, ByVal xfaForm As XFAForm, ByVal container As XFAElement) As XFAField
-            Return Read(node, xfaForm, container)
-        End Function
-
-        Friend Shared Function CreateExclusionGroupFields(ByVal node As System.Xml.XmlNode, ByVal xfaForm As XFAForm, ByVal container As XFAElement) As XFAField
-            Return Read(node, xfaForm, container)
-        End Function
-#End Region
+        Friend Property AccessNote() As String = ""
     End Class
 
     ''' <summary>This class represents field capable of entering and displaying
@@ -1207,7 +1144,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
              XmlNode.ChildNodes.Count - 1
                 Dim node As System.Xml.XmlNode = XmlNode.ChildNodes(index)
                 If node.LocalName = "items" Then
-                    Dim saveStr As String = Global.XFAXmlHelpers.XFAXmlHelper.GetNodeAttribute(node, "save")
+                    Dim saveStr As String = XFADomUtils.GetNodeAttributeValue(node, "save")
                     If saveStr = "1" Then
                         saveItems = node
                     Else
@@ -1263,24 +1200,6 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                 Next
             End If
         End Sub
-
-        ''' <summary>The element whose form holds the AcroForm field of the list: the list itself once
-        ''' it belongs to a form, else Nothing.</summary>
-        Friend Function GetOwnerElement() As XFAElement
-            If form Is Nothing Then Return Nothing
-            Return Me
-        End Function
-
-        ''' <summary>True while the list's value is being updated from its AcroForm field, so that
-        ''' the change is not passed back.</summary>
-        Friend Function IsQualified() As Boolean
-            Return Me.IsUpdateInProgress
-        End Function
-
-        ''' <summary>The full name of the AcroForm field that matches the list.</summary>
-        Friend Function GetQualifiedName() As String
-            Return GetFieldFullName()
-        End Function
     End Class
 
 

@@ -43,13 +43,6 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
             End Get
         End Property
 
-        'Gets the parent AcroForm container (AcroForm)
-        Friend ReadOnly Property AssociatedPDF() As PDFForm
-            Get
-                Return fAcroForm
-            End Get
-        End Property
-
 #End Region
 
 #Region "Public"
@@ -135,7 +128,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                     For j = 0 To node.ChildNodes.Count - 1
                         Dim child As Xml.XmlNode = node.ChildNodes.Item(j)
                         If child.Name = "subform" Then
-                            XFASubform.Import(child, Me, CType(Me, XFAElement))
+                            XFASubform.FromXmlNode(child, Me, CType(Me, XFAElement))
                         End If
                     Next j
                 End If
@@ -143,7 +136,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                 If node.LocalName = "datasets" Then
                     firstDataset = node.FirstChild
                     If firstDataset IsNot Nothing Then
-                        dataList = XFAReader.ImportDataTransferProperties(firstDataset.ChildNodes)
+                        dataList = XFAUtilities.XFADomUtils.GetDataPaths(firstDataset.ChildNodes)
                     End If
                 End If
             Next i
@@ -273,7 +266,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
         Private Sub UpdateXFAField(ByVal xfaFld As XFAField)
             If TypeOf (xfaFld) Is XFATextEditField OrElse TypeOf (xfaFld) Is XFAPasswordEditField OrElse _
                 TypeOf (xfaFld) Is XFANumericEditField OrElse TypeOf (xfaFld) Is XFADateTimeEditField Then
-                Dim pdfFld As PDFField = fAcroForm.Fields(xfaFld.GetFieldFullName())
+                Dim pdfFld As PDFField = fAcroForm.Fields(xfaFld.FullPath)
                 If Not pdfFld Is Nothing Then
                     Dim pdfTbxFld As PDFTextBoxField = TryCast(pdfFld, PDFTextBoxField)
                     pdfFld.UpdateInProgress = True
@@ -298,7 +291,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
 
             'barcode
             If TypeOf (xfaFld) Is XFABarcodeField Then
-                Dim pdfFld As PDFField = fAcroForm.Fields(xfaFld.GetFieldFullName())
+                Dim pdfFld As PDFField = fAcroForm.Fields(xfaFld.FullPath)
                 If Not pdfFld Is Nothing Then
                     pdfFld.UpdateInProgress = True
                     pdfFld.Value = Nothing
@@ -312,7 +305,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
             'update list field
             If TypeOf (xfaFld) Is XFAChoiceListField Then
                 Dim xfaLst As XFAChoiceListField = CType(xfaFld, XFAChoiceListField)
-                Dim pdfFld As PDFField = fAcroForm.Fields(xfaLst.GetFieldFullName())
+                Dim pdfFld As PDFField = fAcroForm.Fields(xfaLst.FullPath)
                 If Not pdfFld Is Nothing Then
                     pdfFld.UpdateInProgress = True
                     If TypeOf (pdfFld) Is PDFListField Then
@@ -325,7 +318,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
             'update checkbutton state field
             If TypeOf (xfaFld) Is XFACheckButtonField Then
                 Dim xfaChkFld As XFACheckButtonField = CType(xfaFld, XFACheckButtonField)
-                Dim pdfFld As PDFField = fAcroForm.Fields(xfaChkFld.GetFieldFullName())
+                Dim pdfFld As PDFField = fAcroForm.Fields(xfaChkFld.FullPath)
                 If Not pdfFld Is Nothing Then
                     pdfFld.UpdateInProgress = True
                     If TypeOf (pdfFld) Is PDFCheckBoxField Then
@@ -338,7 +331,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
             'update radio button fields
             If TypeOf (xfaFld) Is XFARadioButtonListField Then
                 Dim rbLst As XFARadioButtonListField = CType(xfaFld, XFARadioButtonListField)
-                Dim pdfFld As PDFField = fAcroForm.Fields(rbLst.GetFieldFullName())
+                Dim pdfFld As PDFField = fAcroForm.Fields(rbLst.FullPath)
                 If Not pdfFld Is Nothing Then
                     pdfFld.UpdateInProgress = True
                     If TypeOf (pdfFld) Is PDFRadioButtonListField Then
@@ -351,7 +344,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
             'update image edit field
             If TypeOf xfaFld Is XFAImageEditField Then
                 Dim ice As XFAImageEditField = CType(xfaFld, XFAImageEditField)
-                Dim field As PDFField = fAcroForm.Fields(ice.GetFieldFullName())
+                Dim field As PDFField = fAcroForm.Fields(ice.FullPath)
                 If Not field Is Nothing AndAlso TypeOf field Is PDFPushbuttonField Then
                     CType(field, PDFPushbuttonField).NormalAppearance.Border = Nothing
                 End If
@@ -390,13 +383,13 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                     If TypeOf (xfaFld) Is XFADateTimeEditField Then
                         Try
                             If xfaFld.ValueType = XFAContentType.Date Then
-                                xfaFld.Value = XFAReader.ConvertToDate(pdfTextFld.Value)
+                                xfaFld.Value = XFAUtilities.XFADomUtils.ParseCanonicalDate(pdfTextFld.Value)
                             End If
                             If xfaFld.ValueType = XFAContentType.Time Then
-                                xfaFld.Value = XFAReader.ConvertToTime(pdfTextFld.Value)
+                                xfaFld.Value = XFAUtilities.XFADomUtils.ParseCanonicalTime(pdfTextFld.Value)
                             End If
                             If xfaFld.ValueType = XFAContentType.DateTime Then
-                                xfaFld.Value = XFAReader.ConvertToDateTime(pdfTextFld.Value)
+                                xfaFld.Value = XFAUtilities.XFADomUtils.ParseCanonicalDateTime(pdfTextFld.Value)
                             End If
                         Catch
                             xfaFld.Value = Nothing
@@ -509,10 +502,10 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                 'find field to update
                 Dim fld As XFAField = TryCast(Parent, XFAField)
                 If Not fld Is Nothing Then
-                    Dim val As String = dt(dt.Count - 1).CanonicalValue
-                    fld.SetIsDynamicData(isDynamicData)
+                    Dim val As String = dt(dt.Count - 1).Value
+                    fld.AllowSynchronization = isDynamicData
                     fld.SetCanonicalValue(val)
-                    fld.SetIsDynamicData(True)
+                    fld.AllowSynchronization = True
                     index = 0
                 End If
             Next
@@ -527,14 +520,14 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
             While xfaObjs.MoveNext()
                 Dim node As XFABasicContainer = CType(xfaObjs.Current, XFABasicContainer)
                 'attempt to find specified occurence whithin the current layout
-                If node.Name = dynamicTp.StaticName AndAlso Not TypeOf (node) Is XFAArea Then
-                    If dynamicTp.ContainsIndex Then
-                        If TypeOf (node) Is XFAField AndAlso dynamicTp.Index + elemIndex = CType(node, XFAElement).OccurenceIndex Then
+                If node.Name = dynamicTp.Name AndAlso Not TypeOf (node) Is XFAArea Then
+                    If dynamicTp.IsLeaf Then
+                        If TypeOf (node) Is XFAField AndAlso dynamicTp.Index + elemIndex = CType(node, XFAElement).IndexInParent Then
                             containsField = True
                             Return node
                         End If
                     Else
-                        If dynamicTp.Index + elemIndex = CType(node, XFAElement).OccurenceIndex Then
+                        If dynamicTp.Index + elemIndex = CType(node, XFAElement).IndexInParent Then
                             containsField = True
                             Return node
                         End If
@@ -617,9 +610,9 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
             xPath = xPath.Replace(".", "/")
             Dim datRoot As Xml.XmlNode = xmlData.SelectSingleNode(xPath)
             If Not datRoot Is Nothing AndAlso datRoot.InnerText.Trim().Length > 0 Then
-                fld.SetIsDynamicData(isDynamicData)
+                fld.AllowSynchronization = isDynamicData
                 fld.SetCanonicalValue(datRoot.InnerText.Trim())
-                fld.SetIsDynamicData(True)
+                fld.AllowSynchronization = True
 
             End If
         End Sub
@@ -648,7 +641,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
 
         'Updates a field bind-reference path
         Private Sub UpdateFieldBindRefPath(ByVal fld As XFAField)
-            Dim pdfFld As PDFField = fAcroForm.Fields(fld.GetFieldFullName())
+            Dim pdfFld As PDFField = fAcroForm.Fields(fld.FullPath)
             If pdfFld Is Nothing Then
                 Dim xE As XFAElement = CType(fld, XFAElement).Parent
 
@@ -666,7 +659,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                 Next
                 idx = If(pgIdx < 0, 0, pgIdx)
                 If idx < fAcroForm.Document.Pages.Count Then
-                    Dim fldPos As RectangleF = fld.GetFormPosition()
+                    Dim fldPos As RectangleF = fld.GetAbsoluteEffectiveRectangle()
                     pdfFld = fAcroForm.Document.Pages(idx).GetFieldAtLocation(fldPos)
                     If Not pdfFld Is Nothing Then
                         fld.SetBindRef(pdfFld.Name)
@@ -716,7 +709,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
             'reorganize data nodes
             Dim ds As Xml.XmlElement = tempDoc.CreateElement("xfa:data")
             ds.AppendChild(firstDataset)
-            Dim xmlDataset As ArrayList = XFAReader.ImportDataTransferProperties(ds.ChildNodes)
+            Dim xmlDataset As ArrayList = XFAUtilities.XFADomUtils.GetDataPaths(ds.ChildNodes)
             ImportTransferProperty(xmlDataset, True)
             ImportDynamicData(CType(fSubforms(0), XFAExtendedContainer), ds, True)
             tempDoc = Nothing
@@ -834,7 +827,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
             For i = 0 To xmlNode.ChildNodes.Count - 1
                 Dim child As Xml.XmlNode = xmlNode.ChildNodes(i)
                 If child.Name = "event" Then
-                    Dim evt As String = XFAReader.GetElementValue(child, "activity")
+                    Dim evt As String = XFAUtilities.XFADomUtils.GetNodeAttributeValue(child, "activity")
                     If evt.ToLower() = "click" Then
                         Dim j As Integer
                         For j = 0 To child.ChildNodes.Count - 1

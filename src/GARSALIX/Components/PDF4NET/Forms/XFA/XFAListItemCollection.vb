@@ -108,12 +108,12 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
 			Me.items.Insert(index, item)
 
             'insert item into acroform field items
-            If Me.owner.GetOwnerElement() IsNot Nothing AndAlso Not Me.owner.IsQualified() Then
+            If Me.owner.OwnerForm IsNot Nothing AndAlso Not Me.owner.IsUpdateInProgress Then
                 ' The AcroForm list is changed only when the owner has an owner element and is not
                 ' qualified. The AcroForm field is found by qualified name, and a missing or
                 ' non-list field leaves only this collection changed. An out-of-range index has
                 ' already thrown in the ArrayList above, so neither list is touched then.
-                Dim acroField As PDFField = Me.owner.GetOwnerElement().GetOwnerForm().AssociatedPDF.Fields(Me.owner.GetQualifiedName())
+                Dim acroField As PDFField = Me.owner.OwnerForm.AcroForm.Fields(Me.owner.FullPath)
                 If acroField IsNot Nothing AndAlso TypeOf acroField Is PDFListField Then
                     Dim acroListField As PDFListField = CType(acroField, PDFListField)
                     Dim pdfItem As New PDFListItem(item.Name, item.Value)
@@ -154,10 +154,10 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
 			Me.items.RemoveAt(index)
 
 			'remove item from acroform field items
-			If Me.owner.GetOwnerElement() IsNot Nothing Then
+			If Me.owner.OwnerForm IsNot Nothing Then
 				' The AcroForm item is removed at the same index as here, which relies on both
 				' lists still lining up item for item.
-				Dim acroField As PDFField = Me.owner.GetOwnerElement().GetOwnerForm().AssociatedPDF.Fields(Me.owner.GetQualifiedName())
+				Dim acroField As PDFField = Me.owner.OwnerForm.AcroForm.Fields(Me.owner.FullPath)
 				If acroField IsNot Nothing AndAlso TypeOf acroField Is PDFListField Then
 					Dim acroListField As PDFListField = CType(acroField, PDFListField)
 

@@ -26,9 +26,9 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
 
             ' The owner form, parent and node are set before the child elements are read, and each
             ' child receives this page area as its parent.
-            pageArea.SetOwnerForm(xfaForm)
-            pageArea.SetParentElement(parentElement)
-            pageArea.SetXmlNode(pageAreaNode)
+            pageArea.OwnerForm = xfaForm
+            pageArea.ParentElement = parentElement
+            pageArea.Node = pageAreaNode
 
             TryCast(parentElement, XFAPageSet).PageAreas.AddInternal(pageArea)
 
@@ -49,28 +49,28 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                 Dim childNode As XmlNode = pageAreaNode.ChildNodes(i)
 
                 If childNode.Name = "subform" Then
-                    XFASubform.CreateFromXmlNode(childNode, xfaForm, pageArea)
+                    XFASubform.FromXmlNode(childNode, xfaForm, pageArea)
                 End If
 
                 If childNode.Name = "area" Then
-                    XFAArea.CreateFromXmlNode(childNode, xfaForm, pageArea)
+                    XFAArea.CreateArea(childNode, xfaForm, pageArea)
                 End If
 
                 If childNode.Name = "field" Then
-                    Dim newField As XFAField = XFAField.CreateFromXmlNode(childNode, xfaForm, pageArea)
+                    Dim newField As XFAField = XFAField.Read(childNode, xfaForm, pageArea)
                 End If
 
                 If childNode.Name = "exclGroup" Then
-                    XFAField.CreateFromXmlNode(childNode, xfaForm, pageArea)
+                    XFAField.Read(childNode, xfaForm, pageArea)
                 End If
 
                 ' When there are several contentArea children, the last one sets the position and
                 ' size.
                 If childNode.Name = "contentArea" Then
-                    pageArea.x = PDFUtility.ParseMeasure(childNode, "x")
-                    pageArea.y = PDFUtility.ParseMeasure(childNode, "y")
-                    pageArea.width = PDFUtility.ParseMeasure(childNode, "width")
-                    pageArea.height = PDFUtility.ParseMeasure(childNode, "height")
+                    pageArea.x = XFAUtilities.XFADomUtils.GetSizeAttributeValue(childNode, "x")
+                    pageArea.y = XFAUtilities.XFADomUtils.GetSizeAttributeValue(childNode, "y")
+                    pageArea.width = XFAUtilities.XFADomUtils.GetSizeAttributeValue(childNode, "width")
+                    pageArea.height = XFAUtilities.XFADomUtils.GetSizeAttributeValue(childNode, "height")
                 End If
             Next
 
@@ -295,9 +295,9 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
 
             Dim pageSet As New XFAPageSet()
 
-            pageSet.SetOwnerForm(xfaForm)
-            pageSet.SetParentElement(parentElement)
-            pageSet.SetXmlNode(pageSetNode)
+            pageSet.OwnerForm = xfaForm
+            pageSet.ParentElement = parentElement
+            pageSet.Node = pageSetNode
             ' The new page set joins its parent's list only when the parent is a page set or a
             ' subform; for any other parent only the returned object holds it.
             If TypeOf parentElement Is XFAPageSet Then
@@ -334,13 +334,6 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
             Next
 
             Return pageSet
-        End Function
-
-        ''' <summary>
-        ''' Reads a page set of the template, as CreateFromXmlNode.
-        ''' </summary>
-        Friend Shared Function FromXmlNode(ByVal pageSetNode As XmlNode, ByVal xfaForm As XFAForm, ByVal parentElement As XFAElement) As XFAPageSet
-            Return CreateFromXmlNode(pageSetNode, xfaForm, parentElement)
         End Function
 
         Protected Friend Overrides Sub UpdateTemplateDefinition()

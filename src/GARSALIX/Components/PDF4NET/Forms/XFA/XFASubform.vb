@@ -120,7 +120,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                     subform.BindMatchAttribute = XFADomUtils.GetNodeAttributeValue(childNode, "match")
                 End If
                 If childNode.Name = "pageSet" Then
-                    Dim pageSet As XFAPageSet = XFAPageSet.FromXmlNode(childNode, form, subform)
+                    Dim pageSet As XFAPageSet = XFAPageSet.CreateFromXmlNode(childNode, form, subform)
                     If pageSet.PageAreas.Count > 0 Then
                         ' Assume that the subform object has its dimension
                         ' attributes equal to the first PageArea dimension attributes.
@@ -146,14 +146,14 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                     FromXmlNode(childNode, form, subform)
                 End If
                 If childNode.Name = "area" Then
-                    XFAArea.FromXmlNode(childNode, form, subform)
+                    XFAArea.CreateArea(childNode, form, subform)
                 End If
                 If childNode.Name = "field" Then
-                    Dim field As XFAField = XFAField.FromXmlNode(childNode, form, subform)
+                    Dim field As XFAField = XFAField.Read(childNode, form, subform)
                 End If
                 If childNode.Name = "exclGroup" Then
                     ' Exclusion groups are built by the field factory, like ordinary fields.
-                    XFAField.FromXmlNode(childNode, form, subform)
+                    XFAField.Read(childNode, form, subform)
                 End If
             Next
             Return subform
@@ -197,21 +197,6 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                 xtw.WriteEndElement()
             End If
         End Sub
-
-        ''' <summary>
-        ''' Reads a subform of the template, as FromXmlNode.
-        ''' </summary>
-        Friend Shared Function CreateSubform(ByVal subformNode As XmlNode, ByVal form As XFAForm, ByVal parent As XFAElement) As XFASubform
-            Return FromXmlNode(subformNode, form, parent)
-        End Function
-
-        Friend Shared Function CreateFromXmlNode(ByVal subformNode As XmlNode, ByVal form As XFAForm, ByVal parent As XFAElement) As XFASubform
-            Return FromXmlNode(subformNode, form, parent)
-        End Function
-
-        Friend Shared Function Import(ByVal subformNode As XmlNode, ByVal form As XFAForm, ByVal parent As XFAElement) As XFASubform
-            Return FromXmlNode(subformNode, form, parent)
-        End Function
 
         ''' <summary>
         ''' The layout attribute of the subform ("position", "tb", "lr-tb", ...), "position" when
