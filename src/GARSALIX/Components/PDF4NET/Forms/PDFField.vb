@@ -1252,11 +1252,11 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                 Dim j As Integer = 0
                 While j < Me._kids.Count
                     If TypeOf Me._kids(j) Is PDFField Then
-                        oid = DirectCast(Me._kids(j), PDFField).GetObjectID()
+                        oid = DirectCast(Me._kids(j), PDFField).ObjectNumber
                     End If
 
                     If TypeOf Me._kids(j) Is PDFWidgetAnnotation Then
-                        oid = DirectCast(Me._kids(j), PDFWidgetAnnotation).GetObjectID()
+                        oid = DirectCast(Me._kids(j), PDFWidgetAnnotation).ObjectNumber
 
                         ' look for first widget for appearance string
                         If firstWidget Is Nothing Then
@@ -1290,13 +1290,13 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                     Dim appFont As AppearanceFont = TryCast(Me._document.AppearanceFonts(font.FontObject.Name), AppearanceFont)
 
                     If Not appFont Is Nothing Then
-                        objBuilder.AppendFormat("/DR <</Font <</{0} {1} 0 R>> >>" & vbLf, appFont.FontReference, appFont.GetObjectID())
+                        objBuilder.AppendFormat("/DR <</Font <</{0} {1} 0 R>> >>" & vbLf, appFont.FontReference, appFont.ObjectNumber)
                     End If
                 End If
 
                 ' /AA actions (only if there is at least one action)
                 If Not Me._actions.IsEmpty() Then
-                    objBuilder.AppendFormat("/AA {0} 0 R" & vbLf, Me._actions.GetObjectID())
+                    objBuilder.AppendFormat("/AA {0} 0 R" & vbLf, Me._actions.ObjectNumber)
                 End If
             End If
 
@@ -1380,7 +1380,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 
         Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As System.IO.Stream)
             ' A field reached more than once in one save session is written only once.
-            If IsSaved(doc.SaveSessionID) Then Return
+            If IsSaved(doc.GetSaveSessionID()) Then Return
 
             ' kids
             For i = 0 To Me._kids.Count - 1
@@ -1425,7 +1425,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             ' /Parent reference
             ' -------------------------------------
             If Not Me._parent Is Nothing Then
-                objBuilder.AppendFormat("/Parent {0} 0 R" & vbLf, Me._parent.GetObjectID())
+                objBuilder.AppendFormat("/Parent {0} 0 R" & vbLf, Me._parent.ObjectNumber)
             End If
 
             If fieldType <> "" Then
@@ -1459,11 +1459,11 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                 Dim j As Integer = 0
                 While j < Me._kids.Count
                     If TypeOf Me._kids(j) Is PDFField Then
-                        oid = DirectCast(Me._kids(j), PDFField).GetObjectID()
+                        oid = DirectCast(Me._kids(j), PDFField).ObjectNumber
                     End If
 
                     If TypeOf Me._kids(j) Is PDFWidgetAnnotation Then
-                        oid = DirectCast(Me._kids(j), PDFWidgetAnnotation).GetObjectID()
+                        oid = DirectCast(Me._kids(j), PDFWidgetAnnotation).ObjectNumber
 
                         ' look for first widget for appearance string
                         If firstWidget Is Nothing Then
@@ -1490,13 +1490,13 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                     objBuilder.AppendFormat("/DA {0}" & vbLf, PdfUtils.EncryptString(doc.SecurityManager, CInt(Me.objectID), 0, fieldNameBuff))
 
                     ' /DR
-                    Dim fontObjectID As Long = If(font.GetType() Is GetType(PDFFont), font.GetObjectID(), font.FontObject.GetObjectID())
+                    Dim fontObjectID As Long = If(font.GetType() Is GetType(PDFFont), font.ObjectNumber, font.FontObject.ObjectNumber)
                     objBuilder.AppendFormat("/DR <</Font <</{0} {1} 0 R>> >>" & vbLf, font.FontObject.Name, fontObjectID)
                 End If
 
                 ' /AA actions (only if there is at least one action)
                 If Not Me._actions.IsEmpty() Then
-                    objBuilder.AppendFormat("/AA {0} 0 R" & vbLf, Me._actions.GetObjectID())
+                    objBuilder.AppendFormat("/AA {0} 0 R" & vbLf, Me._actions.ObjectNumber)
                 End If
             End If
 
@@ -1514,7 +1514,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             Dim pos1 As Long = pdfStream.Position
             WriteObjectToStream(pdfStream, objBuilder)
             Dim pos2 As Long = pdfStream.Position
-            doc.SetXRefItem(Me.objectID, pos2 - pos1)
+            doc.UpdateCrossRefList(Me.objectID, pos2 - pos1)
         End Sub
 
         ''' <summary>

@@ -1114,7 +1114,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As System.IO.Stream)
             ' Keeps this dictionary from being written twice in one save session when it is
             ' reached more than once.
-            If IsSaved(doc.SaveSessionID) Then Return
+            If IsSaved(doc.GetSaveSessionID()) Then Return
             If Not (keyPressed Is Nothing) Then keyPressed.SaveObject(doc, pdfStream)
             If Not (formatAction Is Nothing) Then formatAction.SaveObject(doc, pdfStream)
             If Not (validateAction Is Nothing) Then validateAction.SaveObject(doc, pdfStream)
@@ -1134,7 +1134,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             Dim startOffset As Long = pdfStream.Position
             WriteObjectToStream(pdfStream, builder)
             Dim endOffset As Long = pdfStream.Position
-            doc.SetPDFObjectLength(Me.objectID, endOffset - startOffset)
+            doc.UpdateCrossRefList(Me.objectID, endOffset - startOffset)
         End Sub
 
     End Class

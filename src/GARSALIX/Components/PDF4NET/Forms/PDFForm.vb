@@ -246,7 +246,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 
 				' Refresh the pages so that the imported annotations are redrawn
 				For i As Integer = 0 To m_document.Pages.Count - 1
-					m_document.Pages(i).ForceUpdateVersion()
+					m_document.Pages(i).ImportAnnotations()
 				Next
 			End If
 
@@ -601,7 +601,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 		''' <param name = "pdfStream">Stream to write</param>
 		Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As Stream)
 			' Nothing is written when IsSaved reports this object as already saved for this file.
-			If (Not IsSaved(doc.PDFFile)) Then
+			If (Not IsSaved(doc.GetSaveSessionID())) Then
 				Dim objectBuilder As StringBuilder = New StringBuilder
 				objectBuilder.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf, objectID)
 				objectBuilder.Append("/Fields [")
@@ -668,7 +668,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 				WriteObjectToStream(pdfStream, objectBuilder)
 				Dim nextPos As Long = pdfStream.Position
 
-				doc.UpdateSizeCount(objectID, nextPos - curPos)
+				doc.UpdateCrossRefList(objectID, nextPos - curPos)
 			End If
 		End Sub
 

@@ -345,7 +345,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As Stream)
             ' Stops a second write of this object, and of its actions, within the same save
             ' session.
-            If IsSaved(doc.SaveSessionID) Then
+            If IsSaved(doc.GetSaveSessionID()) Then
                 Return
             End If
 
@@ -404,7 +404,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 
             Dim endPos As Long = pdfStream.Position
 
-            doc.SetObjectSizeFromSavingSession(objectID, endPos - startPos)
+            doc.UpdateCrossRefList(objectID, endPos - startPos)
         End Sub
 
 #End Region

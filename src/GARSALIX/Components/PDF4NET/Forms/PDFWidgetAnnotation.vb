@@ -485,7 +485,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 
         Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As Stream)
             ' Each object is written at most once per save session.
-            If IsSaved(doc.SessionID) Then Return
+            If IsSaved(doc.GetSaveSessionID()) Then Return
 
             Dim rect As PDFRect = Util.PDFUtil.MapRectangle(Me.Rectangle, page, Me.rotation)
 
@@ -707,7 +707,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             Dim startOffset As Long = pdfStream.Position
             WriteObjectToStream(pdfStream, sb)
             Dim endOffset As Long = pdfStream.Position
-            doc.SetObjectOffset(objectID, endOffset - startOffset)
+            doc.UpdateCrossRefList(objectID, endOffset - startOffset)
         End Sub
 
 

@@ -54,7 +54,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
         ''' Encodes the data with the filter set, then writes the stream once per save.
         ''' </summary>
         Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As Stream)
-            If IsSaved(doc.SaveSessionID) Then Return
+            If IsSaved(doc.GetSaveSessionID()) Then Return
             If m_encodeFilter = "/FlateDecode" Then
                 Me.contents = PDFDocument.Compress(m_data)
             Else

@@ -660,7 +660,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                 idx = If(pgIdx < 0, 0, pgIdx)
                 If idx < fAcroForm.Document.Pages.Count Then
                     Dim fldPos As RectangleF = fld.GetAbsoluteEffectiveRectangle()
-                    pdfFld = fAcroForm.Document.Pages(idx).GetFieldAtLocation(fldPos)
+                    pdfFld = fAcroForm.Document.Pages(idx).GetFieldAt(fldPos)
                     If Not pdfFld Is Nothing Then
                         fld.SetBindRef(pdfFld.Name)
                     End If
