@@ -127,7 +127,7 @@ Namespace pdf4net_symbol00002
 		' </summary>
 		' <param name="doc">pdf document</param>
 		Protected Friend Overrides Sub SaveObject(ByVal doc As GARSALIX.Components.PDF4NET.PDFDocument, ByVal pdfStream As Stream)
-			If Me.IsSaved(doc.pdf4net_symbol00001()) Then
+			If Me.IsSaved(doc.GetSaveSessionID()) Then
 				Return
 			End If
 			MyBase.SaveObject(doc, pdfStream)
@@ -158,7 +158,7 @@ Namespace pdf4net_symbol00002
 			Me.WriteObjectToStream(pdfStream, pdfContent)
 			Dim p2 As Long = pdfStream.Position
 
-			doc.pdf4net_symbol00001(Me.objectID, p2 - p)
+			doc.UpdateCrossRefList(Me.objectID, p2 - p)
 		End Sub
 #End Region
 	End Class

@@ -214,7 +214,7 @@ Namespace pdf4net_symbol00002
             WriteObjectToStream(ms, vbLf & "endstream" + vbLf & "endobj" + vbLf)
             Dim endStreamOffset As Long = ms.Position
             'register this object for cross-reference and trailer
-            doc.ConfirmObjectStreamInformation(pdfObjectNumber, endStreamOffset - startStreamOffset)
+            doc.UpdateCrossRefList(pdfObjectNumber, endStreamOffset - startStreamOffset)
         End Sub
 
         ''' <summary>

@@ -130,7 +130,7 @@ Friend Class pdf4net_symbol00004
          ByVal pdfStream As System.IO.Stream)
         ' Skips the object when IsSaved reports it already saved for the value
         ' doc.pdf4net_symbol00001() returns.
-        If IsSaved(doc.pdf4net_symbol00001()) Then Exit Sub
+        If IsSaved(doc.GetSaveSessionID()) Then Exit Sub
 
         MyBase.SaveObject(doc, pdfStream)
 
@@ -176,7 +176,7 @@ Friend Class pdf4net_symbol00004
 
         ' Records the written size for this object ID. For example, start 1000 and end 1085 record
         ' 85 bytes.
-        doc.pdf4net_symbol00001(Me.objectID, endPos - startPos)
+        doc.UpdateCrossRefList(Me.objectID, endPos - startPos)
     End Sub
 End Class
 End Namespace

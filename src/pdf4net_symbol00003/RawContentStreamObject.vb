@@ -63,7 +63,7 @@ Namespace pdf4net_symbol00003
 
 		Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As System.IO.Stream)
 			' Each object is written once per save; later calls return without output.
-			If IsSaved(doc.pdf4net_symbol00001()) Then
+			If IsSaved(doc.GetSaveSessionID()) Then
 				Return
 			End If
 			MyBase.SaveObject(doc, pdfStream)
@@ -91,7 +91,7 @@ Namespace pdf4net_symbol00003
 			WriteObjectToStream(pdfStream, endObjectString)
 
 			Dim [end] As Long = pdfStream.Position
-			doc.pdf4net_symbol00001(objectID, [end] - start)
+			doc.UpdateCrossRefList(objectID, [end] - start)
 		End Sub
 	End Class
 End Namespace

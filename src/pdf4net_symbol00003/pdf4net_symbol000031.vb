@@ -77,7 +77,7 @@ Friend Class pdf4net_symbol000031
       For i As Int32 = 0 To Me.groupList.Count - 1
         Dim group As Global.pdf4net_symbol000041.z = TryCast(Me.groupList.Item(i), Global.pdf4net_symbol000041.z)
 
-        sb.AppendFormat("{0} 0 R ", DirectCast(group, PDFBaseObject).pdf4net_symbol00001())
+        sb.AppendFormat("{0} 0 R ", DirectCast(group, PDFBaseObject).ObjectNumber)
       Next
       sb.Append("]" & ControlChars.Lf)
     End If
@@ -131,7 +131,7 @@ Friend Class pdf4net_symbol000031
 
 
   Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As Stream)
-    If MyBase.IsSaved(doc.pdf4net_symbol00001()) Then Return
+    If MyBase.IsSaved(doc.GetSaveSessionID()) Then Return
     ' Groups are saved before this dictionary that refers to them.
     If Not (Me.groupList Is Nothing) Then
       Dim i As Integer = 0
@@ -160,7 +160,7 @@ Friend Class pdf4net_symbol000031
       For i As Int32 = 0 To Me.groupList.Count - 1
         Dim group As Global.pdf4net_symbol000041.z = TryCast(Me.groupList.Item(i), Global.pdf4net_symbol000041.z)
 
-        sb.AppendFormat("{0} 0 R ", DirectCast(group, PDFBaseObject).pdf4net_symbol00001())
+        sb.AppendFormat("{0} 0 R ", DirectCast(group, PDFBaseObject).ObjectNumber)
       Next
       sb.Append("]" & ControlChars.Lf)
     End If
@@ -172,7 +172,7 @@ Friend Class pdf4net_symbol000031
     WriteObjectToStream(pdfStream, sb)
     Dim endPosition As Int64 = pdfStream.Position
 
-    doc.pdf4net_symbol00001(Me.objectID, (endPosition - startPosition))
+    doc.UpdateCrossRefList(Me.objectID, (endPosition - startPosition))
   End Sub
 
 

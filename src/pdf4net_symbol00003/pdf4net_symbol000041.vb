@@ -113,7 +113,7 @@ Friend Class pdf4net_symbol000041
     If IsNothing(mainObject) = False Then
       ' The reference uses the colour space's object number, so that number must already be
       ' assigned.
-      sb.AppendFormat("/CS {0} 0 R{1}", DirectCast(mainObject, GARSALIX.Components.PDF4NET.PDFBaseObject).pdf4net_symbol00001(), ControlChars.Lf)
+      sb.AppendFormat("/CS {0} 0 R{1}", DirectCast(mainObject, GARSALIX.Components.PDF4NET.PDFBaseObject).ObjectNumber, ControlChars.Lf)
     End If
 
     If intent <> "" Then
@@ -176,7 +176,7 @@ Friend Class pdf4net_symbol000041
   ''' <remarks></remarks>
   Protected Friend Overrides Sub SaveObject(ByVal doc As GARSALIX.Components.PDF4NET.PDFDocument, ByVal pdfStream As IO.Stream)
     ' Once IsSaved reports true for the value doc provides, nothing is written again.
-    If Me.IsSaved(doc.pdf4net_symbol00001()) Then Return
+    If Me.IsSaved(doc.GetSaveSessionID()) Then Return
 
     If IsNothing(mainObject) = False Then
       ' The linked colour space is written before the group that refers to it.
@@ -199,7 +199,7 @@ Friend Class pdf4net_symbol000041
     End If
 
     If IsNothing(mainObject) = False Then
-      sb.AppendFormat("/CS {0} 0 R{1}", DirectCast(mainObject, GARSALIX.Components.PDF4NET.PDFBaseObject).pdf4net_symbol00001(), ControlChars.Lf)
+      sb.AppendFormat("/CS {0} 0 R{1}", DirectCast(mainObject, GARSALIX.Components.PDF4NET.PDFBaseObject).ObjectNumber, ControlChars.Lf)
     End If
 
     If intent <> "" Then
@@ -218,7 +218,7 @@ Friend Class pdf4net_symbol000041
 
     ' Records the written byte count under this object's number. A start of 1000 and an end of
     ' 1180 give 180.
-    doc.pdf4net_symbol00001(Me.objectID, endPos - startPos)
+    doc.UpdateCrossRefList(Me.objectID, endPos - startPos)
 
   End Sub
 

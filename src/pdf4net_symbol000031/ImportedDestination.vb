@@ -119,7 +119,7 @@ Friend Class ImportedDestination
 		' A page object reference is used only when both PageReference and Page are set; otherwise
 		' PageIndex unless it is -1, else null.
 		If m_pageReference <> "" AndAlso m_page IsNot Nothing Then
-			sb.AppendFormat("{0} 0 R ", DirectCast(m_page, PDFBaseObject).pdf4net_symbol00001())
+			sb.AppendFormat("{0} 0 R ", DirectCast(m_page, PDFBaseObject).ObjectNumber)
 		ElseIf m_pageIndex <> -1 Then
 			sb.AppendFormat("{0} ", m_pageIndex)
 		Else
@@ -159,7 +159,7 @@ Friend Class ImportedDestination
 	End Sub
 
     Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As Stream)
-        If Me.IsSaved(doc.pdf4net_symbol00001()) Then Return
+        If Me.IsSaved(doc.GetSaveSessionID()) Then Return
         MyBase.SaveObject(doc, pdfStream)
         Dim sb As New System.Text.StringBuilder()
         sb.AppendFormat("{0} 0 obj" & ChrW(10) & "<</D {1}>>" & ChrW(10) & "endobj" & ChrW(10) _
@@ -169,7 +169,7 @@ Friend Class ImportedDestination
 		Dim startPos As Long = pdfStream.Position
 		Me.WriteObjectToStream(pdfStream, sb)
 		Dim endPos As Long = pdfStream.Position
-		doc.pdf4net_symbol00001(Me.objectID, endPos - startPos)
+		doc.UpdateCrossRefList(Me.objectID, endPos - startPos)
 	End Sub
 
 End Class

@@ -62,7 +62,7 @@ Friend Class z
     End If
 
     'usage
-    If Not (Me.usageObject Is Nothing) Then sb.AppendFormat("/Usage {0} 0 R" & ControlChars.Lf, DirectCast(Me.usageObject, PDFBaseObject).pdf4net_symbol00001())
+    If Not (Me.usageObject Is Nothing) Then sb.AppendFormat("/Usage {0} 0 R" & ControlChars.Lf, DirectCast(Me.usageObject, PDFBaseObject).ObjectNumber)
 
 
     sb.Append(">>" & ControlChars.Lf & "endobj" & ControlChars.Lf)
@@ -97,7 +97,7 @@ Friend Class z
 
 
   Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As Stream)
-    If MyBase.IsSaved(doc.pdf4net_symbol00001()) Then Return
+    If MyBase.IsSaved(doc.GetSaveSessionID()) Then Return
 
     ' The usage object is saved before this group's dictionary that refers to it.
     If Not (Me.usageObject Is Nothing) Then Me.usageObject.SaveObject(doc, pdfStream)
@@ -117,7 +117,7 @@ Friend Class z
     End If
 
     'usage
-    If Not (Me.usageObject Is Nothing) Then sb.AppendFormat("/Usage {0} 0 R" & ControlChars.Lf, DirectCast(Me.usageObject, PDFBaseObject).pdf4net_symbol00001())
+    If Not (Me.usageObject Is Nothing) Then sb.AppendFormat("/Usage {0} 0 R" & ControlChars.Lf, DirectCast(Me.usageObject, PDFBaseObject).ObjectNumber)
 
 
     sb.Append(">>" & ControlChars.Lf & "endobj" & ControlChars.Lf)
@@ -127,7 +127,7 @@ Friend Class z
     WriteObjectToStream(pdfStream, sb)
     Dim endPosition As Int64 = pdfStream.Position
 
-    doc.pdf4net_symbol00001(Me.objectID, (endPosition - startPosition))
+    doc.UpdateCrossRefList(Me.objectID, (endPosition - startPosition))
   End Sub
 
 End Class

@@ -159,7 +159,7 @@ Namespace pdf4net_symbol00005
         ''' </summary>
         Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As System.IO.Stream)
 
-            If IsSaved(doc.pdf4net_symbol00001) Then
+            If IsSaved(doc.GetSaveSessionID()) Then
                 Return
             End If
 
@@ -211,7 +211,7 @@ Namespace pdf4net_symbol00005
 
             Dim objLen As Long = pdfStream.Position
             ' Records this object's ID with its total written size in bytes.
-            doc.pdf4net_symbol00001(Me.objectID, objLen - position)
+            doc.UpdateCrossRefList(Me.objectID, objLen - position)
         End Sub
 
 

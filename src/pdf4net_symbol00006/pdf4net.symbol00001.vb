@@ -76,7 +76,7 @@ Class pdf4net_symbol000011
     Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As System.IO.Stream)
         
         ' Writes at most once per save session.
-        If (IsSaved(doc.SaveSessionID)) Then
+        If (IsSaved(doc.GetSaveSessionID())) Then
             Return
         End If
 		
@@ -99,7 +99,7 @@ Class pdf4net_symbol000011
 		Dim offset As Long = pdfStream.Position
 		Me.WriteObjectToStream(pdfStream, builder)
 		dim last As long = pdfStream.position
-        doc.UpdateObjectLength(objectID, last - offset)
+        doc.UpdateCrossRefList(objectID, last - offset)
 		
     End Sub
 	

@@ -116,12 +116,12 @@ Friend Class pdf4net_symbol000011
 
     If IsNothing(maskObject) = False Then
       ' Uses the function's object number, so the function must be numbered before this runs.
-      sb.AppendFormat("/TR {0} 0 R{1}", DirectCast(maskObject, GARSALIX.Components.PDF4NET.PDFBaseObject).pdf4net_symbol00001(), ControlChars.Lf)
+      sb.AppendFormat("/TR {0} 0 R{1}", DirectCast(maskObject, GARSALIX.Components.PDF4NET.PDFBaseObject).ObjectNumber, ControlChars.Lf)
     End If
 
     If IsNothing(form) = False Then
       ' Uses the form's object number, so the form must be numbered before this runs.
-      sb.AppendFormat("/G {0} 0 R{1}", DirectCast(form, GARSALIX.Components.PDF4NET.PDFBaseObject).pdf4net_symbol00001(), ControlChars.Lf)
+      sb.AppendFormat("/G {0} 0 R{1}", DirectCast(form, GARSALIX.Components.PDF4NET.PDFBaseObject).ObjectNumber, ControlChars.Lf)
     End If
 
     sb.AppendFormat(">>{0}endobj{0}", ControlChars.Lf)
@@ -158,7 +158,7 @@ Friend Class pdf4net_symbol000011
   Friend Overrides Function pdf4net_symbol00005(ByVal rSource As System.Guid) As Integer
     Dim objNo As Integer = 0
 
-    If IsNothing(maskObject) = False AndAlso maskObject.dsc(rSource) = False Then
+    If IsNothing(maskObject) = False AndAlso maskObject._IsCounted(rSource) = False Then
       objNo += 1
       objNo += maskObject.pdf4net_symbol00001(rSource)
     End If
@@ -209,7 +209,7 @@ Friend Class pdf4net_symbol000011
   Protected Friend Overrides Sub SaveObject(ByVal doc As GARSALIX.Components.PDF4NET.PDFDocument, ByVal pdfStream As IO.Stream)
 
     ' Once IsSaved reports true for the value doc provides, nothing is written again.
-    If Me.IsSaved(doc.pdf4net_symbol00001()) Then Return
+    If Me.IsSaved(doc.GetSaveSessionID()) Then Return
 
     If IsNothing(maskObject) = False Then
       ' The children are written before the mask that points at them.
@@ -240,11 +240,11 @@ Friend Class pdf4net_symbol000011
     End If
 
     If IsNothing(maskObject) = False Then
-      sb.AppendFormat("/TR {0} 0 R{1}", DirectCast(maskObject, GARSALIX.Components.PDF4NET.PDFBaseObject).pdf4net_symbol00001(), ControlChars.Lf)
+      sb.AppendFormat("/TR {0} 0 R{1}", DirectCast(maskObject, GARSALIX.Components.PDF4NET.PDFBaseObject).ObjectNumber, ControlChars.Lf)
     End If
 
     If IsNothing(form) = False Then
-      sb.AppendFormat("/G {0} 0 R{1}", DirectCast(form, GARSALIX.Components.PDF4NET.PDFBaseObject).pdf4net_symbol00001(), ControlChars.Lf)
+      sb.AppendFormat("/G {0} 0 R{1}", DirectCast(form, GARSALIX.Components.PDF4NET.PDFBaseObject).ObjectNumber, ControlChars.Lf)
     End If
 
     sb.AppendFormat(">>{0}endobj{0}", ControlChars.Lf)
@@ -255,7 +255,7 @@ Friend Class pdf4net_symbol000011
 
     ' Records the written byte count under this object's number. A start of 1000 and an end of
     ' 1180 give 180.
-    doc.pdf4net_symbol00001(Me.objectID, endPos - startPos)
+    doc.UpdateCrossRefList(Me.objectID, endPos - startPos)
 
   End Sub
 #End Region

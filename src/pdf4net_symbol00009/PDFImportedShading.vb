@@ -390,7 +390,7 @@ Friend Class PDFImportedShading
         ' This device-name test must match the one in AssignObjectID, SaveObject and the counting
         ' method. Otherwise a color space could be referenced by ID at the /ColorSpace key without
         ' having been numbered or written.
-        If Not Me.ColorSpace Is Nothing AndAlso Me.ColorSpace.pdf4net_symbol00001() <> "/DeviceGray" AndAlso Me.ColorSpace.pdf4net_symbol00001() <> "/DeviceRGB" AndAlso Me.ColorSpace.pdf4net_symbol00001() <> "/DeviceCMYK" Then
+        If Not Me.ColorSpace Is Nothing AndAlso Me.ColorSpace.Family <> "/DeviceGray" AndAlso Me.ColorSpace.Family <> "/DeviceRGB" AndAlso Me.ColorSpace.Family <> "/DeviceCMYK" Then
             ' The child receives this object's document for the write and Nothing afterwards.
             Me.ColorSpace.pdf4net_symbol00006(document)
             Me.ColorSpace.pdf4net_symbol00003(stream, cur)
@@ -434,10 +434,10 @@ Friend Class PDFImportedShading
         If Not Me.ColorSpace Is Nothing Then
             ' Device spaces are plain names and have no object of their own, so they are written
             ' inline instead of as "n 0 R".
-            If Me.ColorSpace.pdf4net_symbol00001() = "/DeviceGray" OrElse Me.ColorSpace.pdf4net_symbol00001() = "/DeviceRGB" OrElse Me.ColorSpace.pdf4net_symbol00001() = "/DeviceCMYK" Then
-                sb.AppendFormat("/ColorSpace {0}" + ControlChars.Lf, Me.ColorSpace.pdf4net_symbol00001())
+            If Me.ColorSpace.Family = "/DeviceGray" OrElse Me.ColorSpace.Family = "/DeviceRGB" OrElse Me.ColorSpace.Family = "/DeviceCMYK" Then
+                sb.AppendFormat("/ColorSpace {0}" + ControlChars.Lf, Me.ColorSpace.Family)
             Else
-                sb.AppendFormat("/ColorSpace {0} 0 R" + ControlChars.Lf, CType(Me.ColorSpace, GARSALIX.Components.PDF4NET.PDFBaseObject).pdf4net_symbol00001())
+                sb.AppendFormat("/ColorSpace {0} 0 R" + ControlChars.Lf, CType(Me.ColorSpace, GARSALIX.Components.PDF4NET.PDFBaseObject).ObjectNumber)
             End If
         End If
         If Not String.Equals(Me.Filter, "") Then
@@ -462,7 +462,7 @@ Friend Class PDFImportedShading
 
             Dim i As Integer = 0
             Do While i < Me.Functions.Count
-                sb.AppendFormat("{0} 0 R ", CType(Me.Functions(i), GARSALIX.Components.PDF4NET.PDFBaseObject).pdf4net_symbol00001())
+                sb.AppendFormat("{0} 0 R ", CType(Me.Functions(i), GARSALIX.Components.PDF4NET.PDFBaseObject).ObjectNumber)
                 i += 1
             Loop
             sb.Append("]" + ControlChars.Lf)
@@ -477,7 +477,7 @@ Friend Class PDFImportedShading
                 sb.AppendFormat("/Matrix {0}" + ControlChars.Lf, Me.Matrix)
             End If
             If Not Me.[Function] Is Nothing Then
-                sb.AppendFormat("/Function {0} 0 R" + ControlChars.Lf, CType(Me.[Function], GARSALIX.Components.PDF4NET.PDFBaseObject).pdf4net_symbol00001())
+                sb.AppendFormat("/Function {0} 0 R" + ControlChars.Lf, CType(Me.[Function], GARSALIX.Components.PDF4NET.PDFBaseObject).ObjectNumber)
             End If
         End If
         If Me.ShadingType = 2 Then
@@ -491,7 +491,7 @@ Friend Class PDFImportedShading
                 sb.AppendFormat("/Extend {0}" + ControlChars.Lf, Me.ExtendT2)
             End If
             If Not Me.[Function] Is Nothing Then
-                sb.AppendFormat("/Function {0} 0 R" + ControlChars.Lf, CType(Me.[Function], GARSALIX.Components.PDF4NET.PDFBaseObject).pdf4net_symbol00001())
+                sb.AppendFormat("/Function {0} 0 R" + ControlChars.Lf, CType(Me.[Function], GARSALIX.Components.PDF4NET.PDFBaseObject).ObjectNumber)
             End If
         End If
         If Me.ShadingType = 3 Then
@@ -505,7 +505,7 @@ Friend Class PDFImportedShading
                 sb.AppendFormat("/Extend {0}" + ControlChars.Lf, Me.ExtendT3)
             End If
             If Not Me.[Function] Is Nothing Then
-                sb.AppendFormat("/Function {0} 0 R" + ControlChars.Lf, CType(Me.[Function], GARSALIX.Components.PDF4NET.PDFBaseObject).pdf4net_symbol00001())
+                sb.AppendFormat("/Function {0} 0 R" + ControlChars.Lf, CType(Me.[Function], GARSALIX.Components.PDF4NET.PDFBaseObject).ObjectNumber)
             End If
         End If
         ' Type 4 reads BitsPerFlag, not a T4-suffixed field.
@@ -523,7 +523,7 @@ Friend Class PDFImportedShading
                 sb.AppendFormat("/Decode {0}" + ControlChars.Lf, Me.DecodeT4)
             End If
             If Not Me.[Function] Is Nothing Then
-                sb.AppendFormat("/Function {0} 0 R" + ControlChars.Lf, CType(Me.[Function], GARSALIX.Components.PDF4NET.PDFBaseObject).pdf4net_symbol00001())
+                sb.AppendFormat("/Function {0} 0 R" + ControlChars.Lf, CType(Me.[Function], GARSALIX.Components.PDF4NET.PDFBaseObject).ObjectNumber)
             End If
         End If
         If Me.ShadingType = 5 Then
@@ -541,7 +541,7 @@ Friend Class PDFImportedShading
                 sb.AppendFormat("/Decode {0}" + ControlChars.Lf, Me.DecodeT5)
             End If
             If Not Me.[Function] Is Nothing Then
-                sb.AppendFormat("/Function {0} 0 R" + ControlChars.Lf, CType(Me.[Function], GARSALIX.Components.PDF4NET.PDFBaseObject).pdf4net_symbol00001())
+                sb.AppendFormat("/Function {0} 0 R" + ControlChars.Lf, CType(Me.[Function], GARSALIX.Components.PDF4NET.PDFBaseObject).ObjectNumber)
             End If
         End If
 
@@ -559,7 +559,7 @@ Friend Class PDFImportedShading
                 sb.AppendFormat("/Decode {0}" + ControlChars.Lf, Me.DecodeT6)
             End If
             If Not Me.[Function] Is Nothing Then
-                sb.AppendFormat("/Function {0} 0 R" + ControlChars.Lf, CType(Me.[Function], GARSALIX.Components.PDF4NET.PDFBaseObject).pdf4net_symbol00001())
+                sb.AppendFormat("/Function {0} 0 R" + ControlChars.Lf, CType(Me.[Function], GARSALIX.Components.PDF4NET.PDFBaseObject).ObjectNumber)
             End If
         End If
 
@@ -577,7 +577,7 @@ Friend Class PDFImportedShading
                 sb.AppendFormat("/Decode {0}" + ControlChars.Lf, Me.DecodeT7)
             End If
             If Not Me.[Function] Is Nothing Then
-                sb.AppendFormat("/Function {0} 0 R" + ControlChars.Lf, CType(Me.[Function], GARSALIX.Components.PDF4NET.PDFBaseObject).pdf4net_symbol00001())
+                sb.AppendFormat("/Function {0} 0 R" + ControlChars.Lf, CType(Me.[Function], GARSALIX.Components.PDF4NET.PDFBaseObject).ObjectNumber)
             End If
         End If
         ' The dictionary closes before the stream keyword. endobj follows the stream when there is
@@ -601,7 +601,7 @@ Friend Class PDFImportedShading
     ''' class last.
     ''' </summary>
     Friend Overrides Sub pdf4net_symbol00004(ByVal stream As System.IO.Stream)
-        If Not Me.ColorSpace Is Nothing AndAlso Me.ColorSpace.pdf4net_symbol00001() <> "/DeviceGray" AndAlso Me.ColorSpace.pdf4net_symbol00001() <> "/DeviceRGB" AndAlso Me.ColorSpace.pdf4net_symbol00001() <> "/DeviceCMYK" Then
+        If Not Me.ColorSpace Is Nothing AndAlso Me.ColorSpace.Family <> "/DeviceGray" AndAlso Me.ColorSpace.Family <> "/DeviceRGB" AndAlso Me.ColorSpace.Family <> "/DeviceCMYK" Then
             Me.ColorSpace.pdf4net_symbol00004(stream)
         End If
         If Not Me.[Function] Is Nothing Then
@@ -627,20 +627,20 @@ Friend Class PDFImportedShading
     Friend Overrides Function pdf4net_symbol00005(ByVal numberingID As Guid) As Integer
         Dim count As Integer = 0
         ' Device color spaces are inline names and add nothing to the count.
-        If Not Me.ColorSpace Is Nothing AndAlso Me.ColorSpace.pdf4net_symbol00001() <> "/DeviceGray" AndAlso Me.ColorSpace.pdf4net_symbol00001() <> "/DeviceRGB" AndAlso Me.ColorSpace.pdf4net_symbol00001() <> "/DeviceCMYK" AndAlso Not Me.ColorSpace.dua(numberingID) Then
+        If Not Me.ColorSpace Is Nothing AndAlso Me.ColorSpace.Family <> "/DeviceGray" AndAlso Me.ColorSpace.Family <> "/DeviceRGB" AndAlso Me.ColorSpace.Family <> "/DeviceCMYK" AndAlso Not Me.ColorSpace.dua(numberingID) Then
             count += 1
             count += Me.ColorSpace.pdf4net_symbol00005(numberingID)
         End If
         ' A child already marked under this numberingID adds nothing, so a function reached twice
         ' under one numbering is counted once.
-        If Not Me.[Function] Is Nothing AndAlso Not Me.[Function].dsc(numberingID) Then
+        If Not Me.[Function] Is Nothing AndAlso Not Me.[Function]._IsCounted(numberingID) Then
             count += 1
             count += Me.[Function].pdf4net_symbol00001(numberingID)
         End If
         If Not Me.Functions Is Nothing Then
             Dim i As Integer = 0
             Do While i < Me.Functions.Count
-                If Not Me.Functions(i).dsc(numberingID) Then
+                If Not Me.Functions(i)._IsCounted(numberingID) Then
                     count += 1
                     count += Me.Functions(i).pdf4net_symbol00001(numberingID)
                 End If
@@ -684,7 +684,7 @@ Friend Class PDFImportedShading
 
         ' Device color spaces are skipped here, as in the write methods, so no ID is spent on an
         ' object that is never written.
-        If Not Me.ColorSpace Is Nothing AndAlso Me.ColorSpace.pdf4net_symbol00001() <> "/DeviceGray" AndAlso Me.ColorSpace.pdf4net_symbol00001() <> "/DeviceRGB" AndAlso Me.ColorSpace.pdf4net_symbol00001() <> "/DeviceCMYK" Then
+        If Not Me.ColorSpace Is Nothing AndAlso Me.ColorSpace.Family <> "/DeviceGray" AndAlso Me.ColorSpace.Family <> "/DeviceRGB" AndAlso Me.ColorSpace.Family <> "/DeviceCMYK" Then
             Me.ColorSpace.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
         End If
 
@@ -710,8 +710,8 @@ Friend Class PDFImportedShading
     Protected Friend Overrides Sub SaveObject(ByVal doc As GARSALIX.Components.PDF4NET.PDFDocument, ByVal pdfStream As System.IO.Stream)
         ' Returns early when IsSaved reports this object done for the value taken from doc, so
         ' shared shadings are written once per save.
-        If Me.IsSaved(doc.pdf4net_symbol00001()) Then Return
-        If Not Me.ColorSpace Is Nothing AndAlso Me.ColorSpace.pdf4net_symbol00001() <> "/DeviceGray" AndAlso Me.ColorSpace.pdf4net_symbol00001() <> "/DeviceRGB" AndAlso Me.ColorSpace.pdf4net_symbol00001() <> "/DeviceCMYK" Then
+        If Me.IsSaved(doc.GetSaveSessionID()) Then Return
+        If Not Me.ColorSpace Is Nothing AndAlso Me.ColorSpace.Family <> "/DeviceGray" AndAlso Me.ColorSpace.Family <> "/DeviceRGB" AndAlso Me.ColorSpace.Family <> "/DeviceCMYK" Then
             Me.ColorSpace.SaveObject(doc, pdfStream)
         End If
 
@@ -744,10 +744,10 @@ Friend Class PDFImportedShading
         End If
 
         If Not Me.ColorSpace Is Nothing Then
-            If Me.ColorSpace.pdf4net_symbol00001() = "/DeviceGray" OrElse Me.ColorSpace.pdf4net_symbol00001() = "/DeviceRGB" OrElse Me.ColorSpace.pdf4net_symbol00001() = "/DeviceCMYK" Then
-                sb.AppendFormat("/ColorSpace {0}" + ControlChars.Lf, Me.ColorSpace.pdf4net_symbol00001())
+            If Me.ColorSpace.Family = "/DeviceGray" OrElse Me.ColorSpace.Family = "/DeviceRGB" OrElse Me.ColorSpace.Family = "/DeviceCMYK" Then
+                sb.AppendFormat("/ColorSpace {0}" + ControlChars.Lf, Me.ColorSpace.Family)
             Else
-                sb.AppendFormat("/ColorSpace {0} 0 R" + ControlChars.Lf, CType(Me.ColorSpace, GARSALIX.Components.PDF4NET.PDFBaseObject).pdf4net_symbol00001())
+                sb.AppendFormat("/ColorSpace {0} 0 R" + ControlChars.Lf, CType(Me.ColorSpace, GARSALIX.Components.PDF4NET.PDFBaseObject).ObjectNumber)
             End If
         End If
         If Not String.Equals(Me.Filter, "") Then
@@ -771,7 +771,7 @@ Friend Class PDFImportedShading
             sb.Append("/Function [")
             Dim i As Integer = 0
             Do While i < Me.Functions.Count
-                sb.AppendFormat("{0} 0 R ", CType(Me.Functions(i), GARSALIX.Components.PDF4NET.PDFBaseObject).pdf4net_symbol00001())
+                sb.AppendFormat("{0} 0 R ", CType(Me.Functions(i), GARSALIX.Components.PDF4NET.PDFBaseObject).ObjectNumber)
                 i += 1
             Loop
             sb.Append("]" + ControlChars.Lf)
@@ -786,7 +786,7 @@ Friend Class PDFImportedShading
                 sb.AppendFormat("/Matrix {0}" + ControlChars.Lf, Me.Matrix)
             End If
             If Not Me.[Function] Is Nothing Then
-                sb.AppendFormat("/Function {0} 0 R" + ControlChars.Lf, CType(Me.[Function], GARSALIX.Components.PDF4NET.PDFBaseObject).pdf4net_symbol00001())
+                sb.AppendFormat("/Function {0} 0 R" + ControlChars.Lf, CType(Me.[Function], GARSALIX.Components.PDF4NET.PDFBaseObject).ObjectNumber)
             End If
         End If
         If Me.ShadingType = 2 Then
@@ -800,7 +800,7 @@ Friend Class PDFImportedShading
                 sb.AppendFormat("/Extend {0}" + ControlChars.Lf, Me.ExtendT2)
             End If
             If Not Me.[Function] Is Nothing Then
-                sb.AppendFormat("/Function {0} 0 R" + ControlChars.Lf, CType(Me.[Function], GARSALIX.Components.PDF4NET.PDFBaseObject).pdf4net_symbol00001())
+                sb.AppendFormat("/Function {0} 0 R" + ControlChars.Lf, CType(Me.[Function], GARSALIX.Components.PDF4NET.PDFBaseObject).ObjectNumber)
             End If
         End If
         If Me.ShadingType = 3 Then
@@ -814,7 +814,7 @@ Friend Class PDFImportedShading
                 sb.AppendFormat("/Extend {0}" + ControlChars.Lf, Me.ExtendT3)
             End If
             If Not Me.[Function] Is Nothing Then
-                sb.AppendFormat("/Function {0} 0 R" + ControlChars.Lf, CType(Me.[Function], GARSALIX.Components.PDF4NET.PDFBaseObject).pdf4net_symbol00001())
+                sb.AppendFormat("/Function {0} 0 R" + ControlChars.Lf, CType(Me.[Function], GARSALIX.Components.PDF4NET.PDFBaseObject).ObjectNumber)
             End If
         End If
         If Me.ShadingType = 4 Then
@@ -831,7 +831,7 @@ Friend Class PDFImportedShading
                 sb.AppendFormat("/Decode {0}" + ControlChars.Lf, Me.DecodeT4)
             End If
             If Not Me.[Function] Is Nothing Then
-                sb.AppendFormat("/Function {0} 0 R" + ControlChars.Lf, CType(Me.[Function], GARSALIX.Components.PDF4NET.PDFBaseObject).pdf4net_symbol00001())
+                sb.AppendFormat("/Function {0} 0 R" + ControlChars.Lf, CType(Me.[Function], GARSALIX.Components.PDF4NET.PDFBaseObject).ObjectNumber)
             End If
         End If
         If Me.ShadingType = 5 Then
@@ -849,7 +849,7 @@ Friend Class PDFImportedShading
                 sb.AppendFormat("/Decode {0}" + ControlChars.Lf, Me.DecodeT5)
             End If
             If Not Me.[Function] Is Nothing Then
-                sb.AppendFormat("/Function {0} 0 R" + ControlChars.Lf, CType(Me.[Function], GARSALIX.Components.PDF4NET.PDFBaseObject).pdf4net_symbol00001())
+                sb.AppendFormat("/Function {0} 0 R" + ControlChars.Lf, CType(Me.[Function], GARSALIX.Components.PDF4NET.PDFBaseObject).ObjectNumber)
             End If
         End If
 
@@ -867,7 +867,7 @@ Friend Class PDFImportedShading
                 sb.AppendFormat("/Decode {0}" + ControlChars.Lf, Me.DecodeT6)
             End If
             If Not Me.[Function] Is Nothing Then
-                sb.AppendFormat("/Function {0} 0 R" + ControlChars.Lf, CType(Me.[Function], GARSALIX.Components.PDF4NET.PDFBaseObject).pdf4net_symbol00001())
+                sb.AppendFormat("/Function {0} 0 R" + ControlChars.Lf, CType(Me.[Function], GARSALIX.Components.PDF4NET.PDFBaseObject).ObjectNumber)
             End If
         End If
 
@@ -885,7 +885,7 @@ Friend Class PDFImportedShading
                 sb.AppendFormat("/Decode {0}" + ControlChars.Lf, Me.DecodeT7)
             End If
             If Not Me.[Function] Is Nothing Then
-                sb.AppendFormat("/Function {0} 0 R" + ControlChars.Lf, CType(Me.[Function], GARSALIX.Components.PDF4NET.PDFBaseObject).pdf4net_symbol00001())
+                sb.AppendFormat("/Function {0} 0 R" + ControlChars.Lf, CType(Me.[Function], GARSALIX.Components.PDF4NET.PDFBaseObject).ObjectNumber)
             End If
         End If
         sb.Append(">>" + ControlChars.Lf)
@@ -906,7 +906,7 @@ Friend Class PDFImportedShading
         ' End minus start is passed with objectID. For example, start 5000 and end 6225 report
         ' 1225.
         Dim endPos As Long = pdfStream.Position
-        doc.pdf4net_symbol00001(Me.objectID, endPos - startPos)
+        doc.UpdateCrossRefList(Me.objectID, endPos - startPos)
     End Sub
 End Class
 End Namespace

@@ -78,7 +78,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 
 
         Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As Stream)
-            If IsSaved(doc.RenumberedDocumentValue) Then Exit Sub
+            If IsSaved(doc.GetSaveSessionID()) Then Exit Sub
             MyBase.SaveObject(doc, pdfStream)
 
             Dim sb As New StringBuilder()
@@ -98,7 +98,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
             Dim start As Long = pdfStream.Position
             Me.WriteObjectToStream(pdfStream, sb)
             Dim [end] As Long = pdfStream.Position
-            doc.AddObjectToObjectOffsetList(Me.ObjectID, ([end] - start))
+            doc.UpdateCrossRefList(Me.ObjectID, ([end] - start))
         End Sub
     End Class
 

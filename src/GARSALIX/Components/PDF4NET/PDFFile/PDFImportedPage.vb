@@ -820,7 +820,7 @@ Public Class PDFImportedPage
 
     Dim streamLen As Long = pdfStream.Position
 
-    doc.AddObjectToXrefTable(objectID, streamLen - objOffset)
+    doc.UpdateCrossRefList(objectID, streamLen - objOffset)
 
   End Sub
 
@@ -892,7 +892,7 @@ Public Class PDFImportedPage
     Dim resourcesDictLen As Long = pdfStream.Position
 
     ' As with the page object, the xref entry gets the object's byte length, not its offset.
-    doc.AddObjectToXrefTable(Me.resourceDictionaryID, resourcesDictLen - resourcesDictOffset)
+    doc.UpdateCrossRefList(Me.resourceDictionaryID, resourcesDictLen - resourcesDictOffset)
 
   End Sub
 

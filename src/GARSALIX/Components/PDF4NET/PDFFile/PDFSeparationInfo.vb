@@ -79,7 +79,7 @@ Public Class PDFSeparationInfo
             sb.AppendFormat("/DeviceColorant {0}" + ControlChars.Lf, Me.m_deviceColorant)
         End If
         If Not Me.ColorantsFunctionsArray Is Nothing Then
-            sb.AppendFormat("/ColorSpace {0} 0 R" + ControlChars.Lf, CType(Me.ColorantsFunctionsArray, PDFBaseObject).pdf4net_symbol00001())
+            sb.AppendFormat("/ColorSpace {0} 0 R" + ControlChars.Lf, CType(Me.ColorantsFunctionsArray, PDFBaseObject).ObjectNumber)
         End If
         sb.Append(">>" + ControlChars.Lf + "endobj" + ControlChars.Lf)
         writeStringToStream(stream, sb.ToString())
@@ -111,7 +111,7 @@ Public Class PDFSeparationInfo
     Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As System.IO.Stream)
         ' Returns early when IsSaved reports this object done for the value taken from doc, so the
         ' object is never written twice in one save.
-        If Me.IsSaved(doc.pdf4net_symbol00001()) Then Return
+        If Me.IsSaved(doc.GetSaveSessionID()) Then Return
         If Not Me.ColorantsFunctionsArray Is Nothing Then
             Me.ColorantsFunctionsArray.SaveObject(doc, pdfStream)
         End If
@@ -126,7 +126,7 @@ Public Class PDFSeparationInfo
                 ' Page indices at or past doc.Pages.Count are dropped, so "[ ]" is written when
                 ' none fit. For example, pages {0, 5} in a 3-page document give one reference.
                 If Me.m_pages(i) < doc.Pages.Count Then
-                    sb.AppendFormat("{0} 0 R ", CType(doc.Pages(Me.m_pages(i)), PDFBaseObject).pdf4net_symbol00001())
+                    sb.AppendFormat("{0} 0 R ", CType(doc.Pages(Me.m_pages(i)), PDFBaseObject).ObjectNumber)
                 End If
             Next i
             sb.Append("]" + ControlChars.Lf)
@@ -138,7 +138,7 @@ Public Class PDFSeparationInfo
             sb.AppendFormat("/DeviceColorant {0}" + ControlChars.Lf, Me.m_deviceColorant)
         End If
         If Not Me.ColorantsFunctionsArray Is Nothing Then
-            sb.AppendFormat("/ColorSpace {0} 0 R" + ControlChars.Lf, CType(Me.ColorantsFunctionsArray, PDFBaseObject).pdf4net_symbol00001())
+            sb.AppendFormat("/ColorSpace {0} 0 R" + ControlChars.Lf, CType(Me.ColorantsFunctionsArray, PDFBaseObject).ObjectNumber)
         End If
         sb.Append(">>" + ControlChars.Lf + "endobj" + ControlChars.Lf)
 
@@ -147,7 +147,7 @@ Public Class PDFSeparationInfo
         Dim startPos As Long = pdfStream.Position
         WriteObjectToStream(pdfStream, sb)
         Dim endPos As Long = pdfStream.Position
-        doc.pdf4net_symbol00001(Me.objectID, endPos - startPos)
+        doc.UpdateCrossRefList(Me.objectID, endPos - startPos)
     End Sub
 End Class
 End Namespace
