@@ -36,7 +36,7 @@ Namespace PdfPopups
             MyBase.savePDFObjectToStream(objectStream, xrefOffset)
 
             Dim sb As New Text.StringBuilder
-            Dim r As PDFRect = Global.pdf4net.Helpers.TranslateRectangle(Me.Rectangle, Me.page, Me.rotate)
+            Dim r As PDFRect = GARSALIX.Components.PDF4NET.Util.PDFUtil.MapRectangle(Me.Rectangle, Me.page, Me.rotate)
 
             ' /F is 8 Or 16 = 24, the NoZoom and NoRotate flags. On this path /Parent is this
             ' object's number plus one, so the parent must hold the next object number.
@@ -54,12 +54,12 @@ Namespace PdfPopups
             Dim bytes1() As Byte
             If Me.id <> "" AndAlso Not Me.id Is Nothing Then
                 bytes1 = System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & Me.id)
-                sb.AppendFormat("/NM {0}" & vbLf, Global.pdf4net.Helpers.ConvertStringToString(Me.page.Document.SecurityManager, CInt(Me.objectID), 0, bytes1))
+                sb.AppendFormat("/NM {0}" & vbLf, PdfUtils.EncryptString(Me.page.Document.SecurityManager, CInt(Me.objectID), 0, bytes1))
             End If
-            Dim dateBytes() As Byte = System.Text.Encoding.ASCII.GetBytes(PdfStreams.PDFDateHelper.PDFDateStringFromDate(Me.lastModified))
-            sb.AppendFormat("/M {0}" & vbLf, Global.pdf4net.Helpers.ConvertStringToString(Me.page.Document.SecurityManager, CInt(Me.objectID), 0, dateBytes))
+            Dim dateBytes() As Byte = System.Text.Encoding.ASCII.GetBytes(PdfCore.PdfUtils.FormatPdfDate(Me.lastModified))
+            sb.AppendFormat("/M {0}" & vbLf, PdfUtils.EncryptString(Me.page.Document.SecurityManager, CInt(Me.objectID), 0, dateBytes))
             If Not (Me.page Is Nothing) Then
-                sb.AppendFormat("/P {0} 0 R" & vbLf, Me.page.PDFObjectID)
+                sb.AppendFormat("/P {0} 0 R" & vbLf, Me.page.ObjectNumber)
             End If
             ' The popup colour comes from the parent's border colour, with each channel divided by
             ' 255; a channel of 255 becomes 1.000.
@@ -71,15 +71,15 @@ Namespace PdfPopups
         End Sub
 
         Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As Stream)
-            If IsSaved(doc.NextSaveSessionID) Then Exit Sub
+            If IsSaved(doc.GetSaveSessionID()) Then Exit Sub
 
             MyBase.SaveObject(doc, pdfStream)
 
             Dim sb As New Text.StringBuilder()
-            Dim r As PDFRect = Global.pdf4net.Helpers.TranslateRectangle(Me.Rectangle, Me.page, Me.rotate)
+            Dim r As PDFRect = GARSALIX.Components.PDF4NET.Util.PDFUtil.MapRectangle(Me.Rectangle, Me.page, Me.rotate)
 
             ' Unlike WriteToStream, this path takes /Parent from the parent's own object ID.
-            sb.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /Annot" & vbLf & "/Subtype /Popup" & vbLf & "/Rect [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" & vbLf & "/F {5}" & vbLf & "/Parent {6} 0 R" & vbLf, Me.objectID, r.LLX, r.LLY, r.URX, r.URY, 8 Or 16, _parentAnnotation.PDFObjectID)
+            sb.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /Annot" & vbLf & "/Subtype /Popup" & vbLf & "/Rect [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" & vbLf & "/F {5}" & vbLf & "/Parent {6} 0 R" & vbLf, Me.objectID, r.LLX, r.LLY, r.URX, r.URY, 8 Or 16, _parentAnnotation.ObjectNumber)
             If Not Me.annotationBorder Is Nothing Then
                 sb.AppendFormat("/BS <</Type /Border /S /{0} /D [{1:0.###} {1:0.###}]", annotationBorder.BorderStyle.ToString("g").Substring(0, 1), 3 * annotationBorder.Width)
                 If Me.annotationBorder.Width > 0 Then
@@ -90,12 +90,12 @@ Namespace PdfPopups
             Dim bytes1() As Byte
             If Me.id <> "" AndAlso Not Me.id Is Nothing Then
                 bytes1 = System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & Me.id)
-                sb.AppendFormat("/NM {0}" & vbLf, Global.pdf4net.Helpers.ConvertStringToString(doc.SecurityManager, CInt(Me.objectID), 0, bytes1))
+                sb.AppendFormat("/NM {0}" & vbLf, PdfUtils.EncryptString(doc.SecurityManager, CInt(Me.objectID), 0, bytes1))
             End If
-            Dim dateBytes() As Byte = System.Text.Encoding.ASCII.GetBytes(PdfStreams.PDFDateHelper.PDFDateStringFromDate(Me.lastModified))
-            sb.AppendFormat("/M {0}" & vbLf, Global.pdf4net.Helpers.ConvertStringToString(doc.SecurityManager, CInt(Me.objectID), 0, dateBytes))
+            Dim dateBytes() As Byte = System.Text.Encoding.ASCII.GetBytes(PdfCore.PdfUtils.FormatPdfDate(Me.lastModified))
+            sb.AppendFormat("/M {0}" & vbLf, PdfUtils.EncryptString(doc.SecurityManager, CInt(Me.objectID), 0, dateBytes))
             If Not (Me.page Is Nothing) Then
-                sb.AppendFormat("/P {0} 0 R" & vbLf, Me.page.PDFObjectID)
+                sb.AppendFormat("/P {0} 0 R" & vbLf, Me.page.ObjectNumber)
             End If
             If (Me._parentAnnotation.BorderColor IsNot Nothing) Then
                 sb.AppendFormat("/C [{0:0.####} {1:0.####} {2:0.####}]" & vbLf, Me._parentAnnotation.BorderColor.R / 255, Me._parentAnnotation.BorderColor.G / 255, Me._parentAnnotation.BorderColor.B / 255)
@@ -107,7 +107,7 @@ Namespace PdfPopups
             WriteObjectToStream(pdfStream, sb)
             Dim objEnd As Long = pdfStream.Position
 
-            doc.SetObjectOffset(Me.objectID, objEnd - objStart)
+            doc.UpdateCrossRefList(Me.objectID, objEnd - objStart)
         End Sub
     End Class
 End Namespace

@@ -81,7 +81,7 @@ Namespace pdf4net_symbol000021
         End Sub
 
         Protected Friend Overrides Sub SaveObject(ByVal doc As GARSALIX.Components.PDF4NET.PDFDocument, ByVal pdfStream As Stream)
-            If IsSaved(doc.pdf4net_symbol00001()) Then
+            If IsSaved(doc.GetSaveSessionID()) Then
                 Return
             End If
 
@@ -107,7 +107,7 @@ Namespace pdf4net_symbol000021
             Dim startOffset As Int64 = pdfStream.Position
             WriteObjectToStream(pdfStream, sb)
             Dim endOffset As Int64 = pdfStream.Position
-            doc.pdf4net_symbol00001(objectID, endOffset - startOffset)
+            doc.UpdateCrossRefList(objectID, endOffset - startOffset)
         End Sub
     End Class
 

@@ -158,7 +158,7 @@ Namespace pdf4net_symbol00004
         Protected Friend Overrides Sub SaveObject(ByVal doc As GARSALIX.Components.PDF4NET.PDFDocument, ByVal pdfStream As Stream)
             ' Returns without writing when IsSaved reports this object as saved for the document's
             ' pdf4net_symbol00001 value.
-            If IsSaved(doc.pdf4net_symbol00001()) Then
+            If IsSaved(doc.GetSaveSessionID()) Then
                 Return
             End If
 
@@ -199,7 +199,7 @@ Namespace pdf4net_symbol00004
             Dim startOffset As Int64 = pdfStream.Position
             WriteObjectToStream(pdfStream, sb)
             Dim endOffset As Int64 = pdfStream.Position
-            doc.pdf4net_symbol00001(objectID, endOffset - startOffset)
+            doc.UpdateCrossRefList(objectID, endOffset - startOffset)
         End Sub
     End Class
 

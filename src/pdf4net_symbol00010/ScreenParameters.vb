@@ -105,7 +105,7 @@ Namespace pdf4net_symbol00010
             If floatingWindowValue IsNot Nothing Then
                 ' An indirect reference to the floating window's object number; for example, 12
                 ' gives "/F 12 0 R".
-                sb.AppendFormat("/F {0} 0 R" & vbLf, DirectCast(floatingWindowValue, GARSALIX.Components.PDF4NET.PDFBaseObject).pdf4net_symbol00001())
+                sb.AppendFormat("/F {0} 0 R" & vbLf, DirectCast(floatingWindowValue, GARSALIX.Components.PDF4NET.PDFBaseObject).ObjectNumber)
             End If
             sb.Append(">>" & vbLf & "endobj" & vbLf)
             writeStringToStream(stream, sb.ToString())
@@ -157,7 +157,7 @@ Namespace pdf4net_symbol00010
         Protected Friend Overrides Sub SaveObject(ByVal doc As GARSALIX.Components.PDF4NET.PDFDocument, ByVal pdfStream As Stream)
             ' Returns without writing when IsSaved reports this object as saved for the document's
             ' pdf4net_symbol00001 value.
-            If IsSaved(doc.pdf4net_symbol00001()) Then
+            If IsSaved(doc.GetSaveSessionID()) Then
                 Return
             End If
 
@@ -181,7 +181,7 @@ Namespace pdf4net_symbol00010
                 sb.AppendFormat("/M {0}" & vbLf, monitorValue)
             End If
             If floatingWindowValue IsNot Nothing Then
-                sb.AppendFormat("/F {0} 0 R" & vbLf, DirectCast(floatingWindowValue, GARSALIX.Components.PDF4NET.PDFBaseObject).pdf4net_symbol00001())
+                sb.AppendFormat("/F {0} 0 R" & vbLf, DirectCast(floatingWindowValue, GARSALIX.Components.PDF4NET.PDFBaseObject).ObjectNumber)
             End If
             sb.Append(">>" & vbLf & "endobj" & vbLf)
 
@@ -190,7 +190,7 @@ Namespace pdf4net_symbol00010
             Dim startOffset As Int64 = pdfStream.Position
             WriteObjectToStream(pdfStream, sb)
             Dim endOffset As Int64 = pdfStream.Position
-            doc.pdf4net_symbol00001(objectID, endOffset - startOffset)
+            doc.UpdateCrossRefList(objectID, endOffset - startOffset)
         End Sub
     End Class
 

@@ -93,15 +93,15 @@ Namespace PDF4NET.Annotations
 			Dim sb As New StringBuilder()
 			sb.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /Rendition" & vbLf & "/S /MR" & vbLf, objectID)
 			If m_title <> "" Then
-				sb.AppendFormat("/N {0}" & vbLf, PDFCommon.EncryptStringIfNeeded(securityManager, number, 0, PDFCommon.EncodeText(m_title)))
+				sb.AppendFormat("/N {0}" & vbLf, PdfUtils.EncryptString(securityManager, number, 0, PdfCore.PdfUtils.EncodeText(m_title)))
 			End If
 			sb.Append("/C <</Type /MediaClip /S /MCD")
 			If m_movie.ContentType <> "" Then
-				sb.AppendFormat(" /CT {0}", PDFCommon.EncryptStringIfNeeded(securityManager, number, 0, PDFCommon.AnsiBytes(m_movie.ContentType)))
+				sb.AppendFormat(" /CT {0}", PdfUtils.EncryptString(securityManager, number, 0, GARSALIX.Components.PDF4NET.Util.PDFUtil.StringToAsciiBytes(m_movie.ContentType)))
 			End If
 			' A viewer may copy the clip to a temporary file to play it.
-			sb.AppendFormat(" /P <</TF {0}>>", PDFCommon.EncryptStringIfNeeded(securityManager, number, 0, PDFCommon.AnsiBytes("TEMPACCESS")))
-			Dim name As String = PDFCommon.EncryptStringIfNeeded(securityManager, number, 0, PDFCommon.EncodeText(m_movie.FileSpecName))
+			sb.AppendFormat(" /P <</TF {0}>>", PdfUtils.EncryptString(securityManager, number, 0, GARSALIX.Components.PDF4NET.Util.PDFUtil.StringToAsciiBytes("TEMPACCESS")))
+			Dim name As String = PdfUtils.EncryptString(securityManager, number, 0, PdfCore.PdfUtils.EncodeText(m_movie.FileSpecName))
 			sb.AppendFormat(" /D <</Type /Filespec /F {0} /UF {0}", name)
 			If HasFile Then
 				sb.AppendFormat(" /EF <</F {0} 0 R>>", m_embeddedFile.ObjectNumber)
@@ -157,7 +157,7 @@ Namespace PDF4NET.Annotations
 		End Sub
 
 		Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As Stream)
-			If IsSaved(doc.SaveSessionID) Then Return
+			If IsSaved(doc.GetSaveSessionID()) Then Return
 			If HasFile Then
 				PrepareEmbeddedFile()
 				m_embeddedFile.SaveObject(doc, pdfStream)
@@ -166,7 +166,7 @@ Namespace PDF4NET.Annotations
 
 			Dim start As Long = pdfStream.Position
 			WriteObjectToStream(pdfStream, GetDictionary(doc.SecurityManager))
-			doc.RegisterObjectLength(objectID, pdfStream.Position - start)
+			doc.UpdateCrossRefList(objectID, pdfStream.Position - start)
 		End Sub
 	End Class
 
@@ -245,16 +245,6 @@ Namespace pdf4net
 	''' </summary>
 	Friend Class MovieAction
 		Inherits PDF4NET.Security.PDFRenditionAction
-
-		Friend Sub New()
-			MyBase.New()
-		End Sub
-
-		Friend ReadOnly Property Movie() As PDF4NET.Annotations.PDFRendition
-			Get
-				Return Rendition
-			End Get
-		End Property
 	End Class
 
 End Namespace

@@ -16,24 +16,6 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 		End Sub
 
 		''' <summary>
-		''' The number of the object in the source file; -1 for a dictionary held in another.
-		''' </summary>
-		Friend Property SrcObjectID() As Integer
-			Get
-				Return SourceObjectNumber
-			End Get
-			Set(ByVal value As Integer)
-				SourceObjectNumber = value
-			End Set
-		End Property
-
-		Friend Shadows ReadOnly Property ObjectID() As Integer
-			Get
-				Return SourceObjectNumber
-			End Get
-		End Property
-
-		''' <summary>
 		''' The text of a string entry, "" when the key is absent or holds no string.
 		''' </summary>
 		Friend Function GetText(ByVal key As String) As String
@@ -113,7 +95,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 			Dim number As Integer = GetReference(key)
 			If number = -1 Then Return Nothing
 			Dim view As New PDFImportedDictionaryType()
-			view.SrcObjectID = number
+			view.SourceObjectNumber = number
 			Return view
 		End Function
 	End Class
@@ -449,12 +431,6 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 			Get
 				If m_subtype IsNot Nothing Then Return m_subtype
 				Return GetName("/S")
-			End Get
-		End Property
-
-		Friend Shadows ReadOnly Property ID() As Integer
-			Get
-				Return SourceObjectNumber
 			End Get
 		End Property
 

@@ -73,7 +73,7 @@ Namespace PDF4NET.Security
                     "/AN {2} 0 R" & ControlChars.Lf, _
                     Me.objectID, m_operation, lastID)
             If Not (Me.m_rendition Is Nothing) Then
-                mySB.AppendFormat("/R {0} 0 R" & ControlChars.Lf, CType(m_rendition, PDFBaseObject).ID)
+                mySB.AppendFormat("/R {0} 0 R" & ControlChars.Lf, CType(m_rendition, PDFBaseObject).ObjectNumber)
             End If
 
             mySB.Append(">>" & ControlChars.Lf & "endobj" & ControlChars.Lf)
@@ -102,7 +102,7 @@ Namespace PDF4NET.Security
 
         Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As System.IO.Stream)
 
-            If IsSaved(doc.CurrentSaveSessionID) Then
+            If IsSaved(doc.GetSaveSessionID()) Then
                 Exit Sub
             End If
 
@@ -119,11 +119,11 @@ Namespace PDF4NET.Security
                 ControlChars.Lf & "/Type /Action" & ControlChars.Lf & "/S /Rendition" & _
                 ControlChars.Lf & "/OP {1}" & ControlChars.Lf & _
                 "/AN {2} 0 R" & ControlChars.Lf, _
-                Me.objectID, m_operation, CType(annotation, PDFBaseObject).ID)
+                Me.objectID, m_operation, CType(annotation, PDFBaseObject).ObjectNumber)
 
 
             If Not (Me.m_rendition Is Nothing) Then
-                sb.AppendFormat("/R {0} 0 R" & ControlChars.Lf, CType(m_rendition, PDFBaseObject).ID)
+                sb.AppendFormat("/R {0} 0 R" & ControlChars.Lf, CType(m_rendition, PDFBaseObject).ObjectNumber)
             End If
 
             sb.Append(GetNextKey())
@@ -135,7 +135,7 @@ Namespace PDF4NET.Security
             WriteObjectToStream(pdfStream, sb)
 
             Dim newPos As Long = pdfStream.Position
-            doc.AddObjPos(objectID, newPos - objPos)
+            doc.UpdateCrossRefList(objectID, newPos - objPos)
 
         End Sub
 

@@ -99,13 +99,6 @@ Namespace GARSALIX.Components.PDF4NET.Actions
 			Return action
 		End Function
 
-		''' <summary>
-		''' The action an imported annotation starts, made from its action dictionary.
-		''' </summary>
-		Friend Shared Function Import(actionDictionary As PDFDictionary) As PDFAction
-			Return wrapPDFActionFromDictionary(actionDictionary)
-		End Function
-
 		Friend Shared Function wrapGoToAction(actionDictionary As PDFDictionary) As PDFGoToAction
 			Dim res As New PDFGoToAction()
 			res.ActionDictionary = actionDictionary
@@ -228,7 +221,7 @@ Namespace GARSALIX.Components.PDF4NET.Actions
 				action.Script = actionDictionary.JS
 			ElseIf actionDictionary.Stream IsNot Nothing AndAlso actionDictionary.Stream.StreamData IsNot Nothing Then
 				Dim js As Byte() = PDFFile.DecodeData(actionDictionary.Stream.StreamData, actionDictionary.Stream.Filter)
-				action.Script = PDFEncoding.ConvertToString(js)
+				action.Script = PdfCore.PdfUtils.DecodeText(js)
 			End If
 			Return action
 		End Function
@@ -403,43 +396,8 @@ Namespace GARSALIX.Components.PDF4NET.Actions
 			count += 1
 		End Sub
 
-		Friend Sub writeActionToStream(ByVal fs As Stream, ByRef eofPos As Integer)
-			Save(fs, eofPos)
-		End Sub
-
-		Friend Overrides Sub Load(ByVal fs As Stream, ByRef eofPos As Integer)
-			Save(fs, eofPos)
-		End Sub
-
 		Friend Overrides Sub WriteToStream(ByVal fs As Stream, ByRef eofPos As Integer)
 			Save(fs, eofPos)
-		End Sub
-
-		Friend Overrides Sub ParseFilePosition(ByVal fs As Stream)
-			SetPositionInFile(fs)
-		End Sub
-
-		Friend Sub performCloseActions(ByVal fs As Stream)
-			SetPositionInFile(fs)
-		End Sub
-
-		Friend Sub UpdateStreamOffsets(ByVal fs As Stream)
-			SetPositionInFile(fs)
-		End Sub
-
-		Friend Sub ModifyObject(ByRef count As Integer)
-			AssignID(count)
-		End Sub
-
-		Friend Sub CalculateSize(ByRef count As Integer)
-			AssignID(count)
-		End Sub
-
-		''' <summary>
-		''' The annotation that the action belongs to, as a rendition action's /AN names it.
-		''' </summary>
-		Friend Sub SetAnnotation(ByVal annotation As Annotations.PDFAnnotation)
-			Me.annotation = annotation
 		End Sub
 
 #End Region

@@ -176,7 +176,7 @@ Namespace GARSALIX.Components.PDF4NET.Actions
             If Not m_page Is Nothing Then
                 ' -2 is the only way to make Save use the page's existing ID.
                 If NPageIndex = -2 Then
-                    NPageIndex = CInt(CType(m_page, PDFBaseObject).ID)
+                    NPageIndex = CInt(CType(m_page, PDFBaseObject).ObjectNumber)
                 Else
                     ' Predicted page number: lastID, plus the actions still queued after this one,
                     ' plus two per preceding page. Example: lastID 10, 5 queued with this at index
@@ -273,7 +273,7 @@ Namespace GARSALIX.Components.PDF4NET.Actions
                 Dim actionsIDs As New System.Text.StringBuilder
                 Dim i As Integer
                 For i = 0 To actions.Count - 1
-                    actionsIDs.AppendFormat("{0} 0 R ", CType(actions(i), PDFBaseObject).ID)
+                    actionsIDs.AppendFormat("{0} 0 R ", CType(actions(i), PDFBaseObject).ObjectNumber)
                 Next i
                 mySB.AppendFormat("/Next [{0}]" & ControlChars.Lf, actionsIDs.ToString)
             End If
@@ -288,7 +288,7 @@ Namespace GARSALIX.Components.PDF4NET.Actions
         ''' session.
         ''' </summary>
         Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As System.IO.Stream)
-            If IsSaved(doc.CurrentSaveSessionID) Then
+            If IsSaved(doc.GetSaveSessionID()) Then
                 Exit Sub
             End If
 
@@ -297,7 +297,7 @@ Namespace GARSALIX.Components.PDF4NET.Actions
             Dim sb As New System.Text.StringBuilder
             Dim destPageRef As String
             If Not m_page Is Nothing Then
-                destPageRef = CType(m_page, PDFBaseObject).ID.ToString() & " 0 R"
+                destPageRef = CType(m_page, PDFBaseObject).ObjectNumber.ToString() & " 0 R"
             Else
                 destPageRef = "null"
             End If
@@ -364,7 +364,7 @@ Namespace GARSALIX.Components.PDF4NET.Actions
             WriteObjectToStream(pdfStream, sb)
 
             Dim newPos As Long = pdfStream.Position
-            doc.AddObjPos(objectID, newPos - objPos)
+            doc.UpdateCrossRefList(objectID, newPos - objPos)
         End Sub
 
     End Class

@@ -67,7 +67,7 @@ Namespace GARSALIX.Components.PDF4NET.Actions
             If Not (Me.m_fieldName Is Nothing) Then
                 ' The name is trimmed before encryption, so surrounding spaces never reach the
                 ' file. It is keyed by object number and generation 0.
-                Dim strFieldName As String = RC4Encryptor.EncryptText(document.SecurityManager, Me.ID, 0, RC4Encryptor.ToAnsi(m_fieldName.Trim))
+                Dim strFieldName As String = PdfUtils.EncryptString(document.SecurityManager, Me.objectID, 0, Util.PDFUtil.StringToAsciiBytes(m_fieldName.Trim))
                 mySB.AppendFormat("/T {0}" & ControlChars.Lf, strFieldName)
 
             End If
@@ -77,7 +77,7 @@ Namespace GARSALIX.Components.PDF4NET.Actions
                 Dim actionsIDs As New System.Text.StringBuilder
                 Dim i As Integer
                 For i = 0 To actions.Count - 1
-                    actionsIDs.AppendFormat("{0} 0 R ", CType(actions(i), PDFBaseObject).ID)
+                    actionsIDs.AppendFormat("{0} 0 R ", CType(actions(i), PDFBaseObject).ObjectNumber)
                 Next i
                 mySB.AppendFormat("/Next [{0}]" & ControlChars.Lf, actionsIDs.ToString)
             End If
@@ -92,7 +92,7 @@ Namespace GARSALIX.Components.PDF4NET.Actions
         ''' Writes the action once per save session, keyed by the assigned object ID.
         ''' </summary>
         Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As System.IO.Stream)
-            If IsSaved(doc.CurrentSaveSessionID) Then
+            If IsSaved(doc.GetSaveSessionID()) Then
                 Exit Sub
             End If
 
@@ -106,7 +106,7 @@ Namespace GARSALIX.Components.PDF4NET.Actions
                     ControlChars.Lf & "/H {1}" & ControlChars.Lf, Me.objectID, IIf(m_hide, "true", "false"))
 
             If Not (Me.m_fieldName Is Nothing) Then
-                Dim strFieldName As String = RC4Encryptor.EncryptText(doc.SecurityManager, CInt(Me.objectID), 0, RC4Encryptor.ToAnsi(m_fieldName.Trim))
+                Dim strFieldName As String = PdfUtils.EncryptString(doc.SecurityManager, CInt(Me.objectID), 0, Util.PDFUtil.StringToAsciiBytes(m_fieldName.Trim))
                 sb.AppendFormat("/T {0}" & ControlChars.Lf, strFieldName)
             End If
 
@@ -118,7 +118,7 @@ Namespace GARSALIX.Components.PDF4NET.Actions
 
             Dim newPos As Long = pdfStream.Position
 
-            doc.AddObjPos(objectID, newPos - objPos)
+            doc.UpdateCrossRefList(objectID, newPos - objPos)
 
         End Sub
 

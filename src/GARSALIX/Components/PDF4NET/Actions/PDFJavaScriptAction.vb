@@ -60,7 +60,7 @@ Namespace GARSALIX.Components.PDF4NET.Actions
                 Dim actionsIDs As New System.Text.StringBuilder
                 Dim i As Integer
                 For i = 0 To actions.Count - 1
-                    actionsIDs.AppendFormat("{0} 0 R ", CType(actions(i), PDFBaseObject).ID)
+                    actionsIDs.AppendFormat("{0} 0 R ", CType(actions(i), PDFBaseObject).ObjectNumber)
                 Next i
                 mySB.AppendFormat("/Next [{0}]" & ControlChars.Lf, actionsIDs.ToString)
             End If
@@ -90,7 +90,7 @@ Namespace GARSALIX.Components.PDF4NET.Actions
             ' UTF-16BE with a leading FEFF marks a Unicode text string, so "a" becomes FE FF 00
             ' 61.
             Dim textStream As New MemoryStream(System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & m_script))
-            document.SaveSecuredStream(textStream, pdfStream, lastID)
+            document.SaveStream(textStream, pdfStream, lastID)
 
             ' This reserves the number that JSObjIndex took for the script stream.
             lastID += 1
@@ -110,7 +110,7 @@ Namespace GARSALIX.Components.PDF4NET.Actions
         End Sub
 
         Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As System.IO.Stream)
-            If IsSaved(doc.CurrentSaveSessionID) Then
+            If IsSaved(doc.GetSaveSessionID()) Then
                 Exit Sub
             End If
 
@@ -125,7 +125,7 @@ Namespace GARSALIX.Components.PDF4NET.Actions
             sb.AppendFormat( _
                     "{0} 0 obj" & ControlChars.Lf & "<<" & _
                     ControlChars.Lf & "/Type /Action" & ControlChars.Lf & "/S /JavaScript" & _
-                    ControlChars.Lf & "/JS {1} 0 R" & ControlChars.Lf, Me.objectID, CType(JSObj, PDFBaseObject).ID)
+                    ControlChars.Lf & "/JS {1} 0 R" & ControlChars.Lf, Me.objectID, CType(JSObj, PDFBaseObject).ObjectNumber)
 
             sb.Append(GetNextKey())
 
@@ -135,7 +135,7 @@ Namespace GARSALIX.Components.PDF4NET.Actions
             WriteObjectToStream(pdfStream, sb)
 
             Dim newPos As Long = pdfStream.Position
-            doc.AddObjPos(objectID, newPos - objPos)
+            doc.UpdateCrossRefList(objectID, newPos - objPos)
         End Sub
     End Class
 End Namespace

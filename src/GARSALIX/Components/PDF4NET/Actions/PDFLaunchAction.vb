@@ -76,19 +76,19 @@ Namespace GARSALIX.Components.PDF4NET.Actions
                 Dim actionsIDs As New System.Text.StringBuilder
                 Dim i As Integer
                 For i = 0 To actions.Count - 1
-                    actionsIDs.AppendFormat("{0} 0 R ", CType(actions(i), PDFBaseObject).ID)
+                    actionsIDs.AppendFormat("{0} 0 R ", CType(actions(i), PDFBaseObject).ObjectNumber)
                 Next i
                 mySB.AppendFormat("/Next [{0}]" & ControlChars.Lf, actionsIDs.ToString)
             End If
 
             ' File and parameters are both encrypted with this object's number and generation 0.
-            Dim strFile As String = RC4Encryptor.EncryptText(document.SecurityManager, Me.ID, 0, RC4Encryptor.ToAnsi(m_file))
+            Dim strFile As String = PdfUtils.EncryptString(document.SecurityManager, Me.objectID, 0, Util.PDFUtil.StringToAsciiBytes(m_file))
             ' Parameters must not be Nothing, because .Length is read directly.
             If m_parameters.Length = 0 Then
                 mySB.AppendFormat("/F <</Type /FileSpec" & ControlChars.Lf & "/F {0}" & ControlChars.Lf & ">>" & ControlChars.Lf, strFile)
 
             Else
-                Dim strParam As String = RC4Encryptor.EncryptText(document.SecurityManager, Me.ID, 0, RC4Encryptor.ToAnsi(m_parameters))
+                Dim strParam As String = PdfUtils.EncryptString(document.SecurityManager, Me.objectID, 0, Util.PDFUtil.StringToAsciiBytes(m_parameters))
 
                 mySB.AppendFormat("/Win <</F {0}" & ControlChars.Lf & "/P {1}>>" & ControlChars.Lf, strFile, strParam)
 
@@ -108,7 +108,7 @@ Namespace GARSALIX.Components.PDF4NET.Actions
         ''' Writes the action once per save session, using the assigned object ID for encryption.
         ''' </summary>
         Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As System.IO.Stream)
-            If IsSaved(doc.CurrentSaveSessionID) Then
+            If IsSaved(doc.GetSaveSessionID()) Then
                 Exit Sub
             End If
 
@@ -122,12 +122,12 @@ Namespace GARSALIX.Components.PDF4NET.Actions
 
             sb.Append(GetNextKey())
 
-            Dim strFile As String = RC4Encryptor.EncryptText(doc.SecurityManager, CInt(Me.objectID), 0, RC4Encryptor.ToAnsi(m_file))
+            Dim strFile As String = PdfUtils.EncryptString(doc.SecurityManager, CInt(Me.objectID), 0, Util.PDFUtil.StringToAsciiBytes(m_file))
             ' The same empty-parameters rule as Save decides between /F and /Win.
             If m_parameters.Length = 0 Then
                 sb.AppendFormat("/F <</Type /FileSpec" & ControlChars.Lf & "/F {0}" & ControlChars.Lf & ">>" & ControlChars.Lf, strFile)
             Else
-                Dim strParam As String = RC4Encryptor.EncryptText(doc.SecurityManager, CInt(Me.objectID), 0, RC4Encryptor.ToAnsi(m_parameters))
+                Dim strParam As String = PdfUtils.EncryptString(doc.SecurityManager, CInt(Me.objectID), 0, Util.PDFUtil.StringToAsciiBytes(m_parameters))
                 sb.AppendFormat("/Win <</F {0}" & ControlChars.Lf & "/P {1}>>" & ControlChars.Lf, strFile, strParam)
             End If
 
@@ -139,7 +139,7 @@ Namespace GARSALIX.Components.PDF4NET.Actions
             WriteObjectToStream(pdfStream, sb)
 
             Dim newPos As Long = pdfStream.Position
-            doc.AddObjPos(objectID, newPos - objPos)
+            doc.UpdateCrossRefList(objectID, newPos - objPos)
         End Sub
 
 

@@ -50,7 +50,7 @@ Namespace GARSALIX.Components.PDF4NET.Actions
                 Dim actionsIDs As New StringBuilder
                 Dim i As Integer
                 For i = 0 To actions.Count - 1
-                    actionsIDs.AppendFormat("{0} 0 R ", CType(actions(i), PDFBaseObject).ID)
+                    actionsIDs.AppendFormat("{0} 0 R ", CType(actions(i), PDFBaseObject).ObjectNumber)
                 Next i
                 mySB.AppendFormat("/Next [{0}]" & ControlChars.Lf, actionsIDs.ToString)
             End If
@@ -64,7 +64,7 @@ Namespace GARSALIX.Components.PDF4NET.Actions
         ''' Writes the action once per save session. Chained actions come from GetNextKey.
         ''' </summary>
         Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As System.IO.Stream)
-            If IsSaved(doc.CurrentSaveSessionID) Then
+            If IsSaved(doc.GetSaveSessionID()) Then
                 Exit Sub
             End If
 
@@ -84,7 +84,7 @@ Namespace GARSALIX.Components.PDF4NET.Actions
             WriteObjectToStream(pdfStream, sb)
 
             Dim newPos As Long = pdfStream.Position
-            doc.AddObjPos(objectID, newPos - objPos)
+            doc.UpdateCrossRefList(objectID, newPos - objPos)
         End Sub
 
     End Class

@@ -182,14 +182,14 @@ Namespace GARSALIX.Components.PDF4NET.Actions
                 Dim actionsIDs As New System.Text.StringBuilder
                 Dim i As Integer
                 For i = 0 To actions.Count - 1
-                    actionsIDs.AppendFormat("{0} 0 R ", CType(actions(i), PDFBaseObject).ID)
+                    actionsIDs.AppendFormat("{0} 0 R ", CType(actions(i), PDFBaseObject).ObjectNumber)
                 Next i
                 mySB.AppendFormat("/Next [{0}]" & ControlChars.Lf, actionsIDs.ToString)
             End If
 
             ' The file name is encrypted with this object's number and generation 0, so the key
             ' depends on the ID assigned before this point.
-            Dim strFile As String = RC4Encryptor.EncryptText(document.SecurityManager, Me.ID, 0, RC4Encryptor.ToAnsi(m_remoteFile))
+            Dim strFile As String = PdfUtils.EncryptString(document.SecurityManager, Me.objectID, 0, Util.PDFUtil.StringToAsciiBytes(m_remoteFile))
             mySB.AppendFormat("/F <</Type /FileSpec /F {0}" & ControlChars.Lf & ">>" & ControlChars.Lf & _
                               "/NewWindow {1}" & ControlChars.Lf, strFile, IIf(m_newWindow, "true", "false"))
 
@@ -204,7 +204,7 @@ Namespace GARSALIX.Components.PDF4NET.Actions
         ''' here.
         ''' </summary>
         Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As System.IO.Stream)
-            If IsSaved(doc.CurrentSaveSessionID) Then
+            If IsSaved(doc.GetSaveSessionID()) Then
                 Exit Sub
             End If
 
@@ -246,7 +246,7 @@ Namespace GARSALIX.Components.PDF4NET.Actions
             sb.Append(GetNextKey())
 
             ' Encoding.ASCII turns every non-ASCII character in the path into '?'.
-            Dim strFile As String = RC4Encryptor.EncryptText(doc.SecurityManager, CInt(Me.objectID), 0, Encoding.ASCII.GetBytes(m_remoteFile))
+            Dim strFile As String = PdfUtils.EncryptString(doc.SecurityManager, CInt(Me.objectID), 0, Encoding.ASCII.GetBytes(m_remoteFile))
             sb.AppendFormat("/F <</Type /FileSpec /F {0}" & ControlChars.Lf & ">>" & ControlChars.Lf & _
                               "/NewWindow {1}" & ControlChars.Lf, strFile, IIf(m_newWindow, "true", "false"))
 
@@ -256,7 +256,7 @@ Namespace GARSALIX.Components.PDF4NET.Actions
             WriteObjectToStream(pdfStream, sb)
 
             Dim newPos As Long = pdfStream.Position
-            doc.AddObjPos(objectID, newPos - objPos)
+            doc.UpdateCrossRefList(objectID, newPos - objPos)
         End Sub
 
 

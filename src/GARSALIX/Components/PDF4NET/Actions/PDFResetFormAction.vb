@@ -99,7 +99,7 @@ Public Class PDFResetFormAction
 			For i = 0 To Me._fields.Count - 1
 				' Each name is converted to a PDF string before encryption. It uses this object's
 				' number and generation 0, which matches the "0 obj" header.
-				Dim fieldName As String = Annotations.PDFCommon.EncryptStringIfNeeded(Me.Document.SecurityManager, CInt(Me.ObjectID), 0, PDFEncodingManager.StringToPDF(Me._fields(i)))
+				Dim fieldName As String = PdfUtils.EncryptString(Me.Document.SecurityManager, CInt(Me.ObjectID), 0, Util.PDFUtil.StringToAsciiBytes(Me._fields(i)))
 				sb.AppendFormat("{0}", fieldName)
 
 				' A break follows indices 5, 10, 15 and so on, so the first line holds six names
@@ -117,7 +117,7 @@ Public Class PDFResetFormAction
 
 	Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As System.IO.Stream)
 		' Nothing is written when the object is already saved for this document's object number.
-		If Me.IsSaved(doc.ObjectNumber) Then Return
+		If Me.IsSaved(doc.GetSaveSessionID()) Then Return
 		MyBase.SaveObject(doc, pdfStream)
 
 		Dim sb As New StringBuilder
@@ -134,7 +134,7 @@ Public Class PDFResetFormAction
 
 			Dim i As Integer
 			For i = 0 To Me._fields.Count - 1
-				Dim fieldName As String = Annotations.PDFCommon.EncryptStringIfNeeded(doc.SecurityManager, CInt(Me.ObjectID), 0, PDFEncodingManager.StringToPDF(Me._fields(i)))
+				Dim fieldName As String = PdfUtils.EncryptString(doc.SecurityManager, CInt(Me.ObjectID), 0, Util.PDFUtil.StringToAsciiBytes(Me._fields(i)))
 				sb.AppendFormat("{0}", fieldName)
 
 				If i Mod 5 = 0 AndAlso i <> 0 Then

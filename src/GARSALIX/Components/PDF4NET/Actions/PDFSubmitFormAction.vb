@@ -281,7 +281,7 @@ Public Class PDFSubmitFormAction
 
 		' The URL goes through UnicodeToPDF, while field names use StringToPDF. /F is written on
 		' every save and is empty by default.
-		Dim f As String = Annotations.PDFCommon.EncryptStringIfNeeded(Me.Document.SecurityManager, CInt(Me.ObjectID), 0, PDFEncodingManager.UnicodeToPDF(Me._url))
+		Dim f As String = PdfUtils.EncryptString(Me.Document.SecurityManager, CInt(Me.ObjectID), 0, PdfCore.PdfUtils.EncodeText(Me._url))
 		sb.AppendFormat("/F {0}" & vbLf & "/Flags {1}" & vbLf, f, Me.Flags)
 
 		If (Not (Me._fields) Is Nothing) AndAlso (Me._fields.Count > 0) Then
@@ -289,7 +289,7 @@ Public Class PDFSubmitFormAction
 
 			Dim i As Integer
 			For i = 0 To Me._fields.Count - 1
-				Dim fieldName As String = Annotations.PDFCommon.EncryptStringIfNeeded(Me.Document.SecurityManager, CInt(Me.ObjectID), 0, PDFEncodingManager.StringToPDF(Me._fields(i)))
+				Dim fieldName As String = PdfUtils.EncryptString(Me.Document.SecurityManager, CInt(Me.ObjectID), 0, Util.PDFUtil.StringToAsciiBytes(Me._fields(i)))
 				sb.AppendFormat("{0}", fieldName)
 
 				' A break follows indices 5, 10 and so on, so six names come before the first
@@ -307,7 +307,7 @@ Public Class PDFSubmitFormAction
 
 	Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As System.IO.Stream)
 		' Nothing is written when the object is already saved for this document's object number.
-		If Me.IsSaved(doc.ObjectNumber) Then Return
+		If Me.IsSaved(doc.GetSaveSessionID()) Then Return
 		MyBase.SaveObject(doc, pdfStream)
 
 		Dim sb As New StringBuilder
@@ -318,7 +318,7 @@ Public Class PDFSubmitFormAction
 		sb.Append(Me.GetNextKey())
 
 		' Encrypts with the doc parameter's SecurityManager, where Save uses Me.Document.
-		Dim f As String = Annotations.PDFCommon.EncryptStringIfNeeded(doc.SecurityManager, CInt(Me.ObjectID), 0, PDFEncodingManager.UnicodeToPDF(Me._url))
+		Dim f As String = PdfUtils.EncryptString(doc.SecurityManager, CInt(Me.ObjectID), 0, PdfCore.PdfUtils.EncodeText(Me._url))
 		sb.AppendFormat("/F {0}" & vbLf & "/Flags {1}" & vbLf, f, Me.Flags)
 
 		If (Not (Me._fields) Is Nothing) AndAlso (Me._fields.Count > 0) Then
@@ -326,7 +326,7 @@ Public Class PDFSubmitFormAction
 
 			Dim i As Integer
 			For i = 0 To Me._fields.Count - 1
-				Dim fieldName As String = Annotations.PDFCommon.EncryptStringIfNeeded(doc.SecurityManager, CInt(Me.ObjectID), 0, PDFEncodingManager.StringToPDF(Me._fields(i)))
+				Dim fieldName As String = PdfUtils.EncryptString(doc.SecurityManager, CInt(Me.ObjectID), 0, Util.PDFUtil.StringToAsciiBytes(Me._fields(i)))
 				sb.AppendFormat("{0}", fieldName)
 
 				If i Mod 5 = 0 AndAlso i <> 0 Then

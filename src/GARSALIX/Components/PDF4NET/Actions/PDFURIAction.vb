@@ -59,7 +59,7 @@ Public Class PDFURIAction
 
 		' Converted to a PDF string first, then encrypted with generation 0 to match the "0 obj"
 		' header.
-		Dim u As String = Annotations.PDFCommon.EncryptStringIfNeeded(Me.Document.SecurityManager, CInt(Me.ObjectID), 0, PDFEncodingManager.StringToPDF(Me._uri))
+		Dim u As String = PdfUtils.EncryptString(Me.Document.SecurityManager, CInt(Me.ObjectID), 0, Util.PDFUtil.StringToAsciiBytes(Me._uri))
 		sb.AppendFormat("/URI {0}" & vbLf, u)
 
 		sb.Append(">>" & vbLf & "endobj" & vbLf)
@@ -67,7 +67,7 @@ Public Class PDFURIAction
 	End Sub
 
 	Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As System.IO.Stream)
-		If Me.IsSaved(doc.ObjectNumber) Then Return
+		If Me.IsSaved(doc.GetSaveSessionID()) Then Return
 		MyBase.SaveObject(doc, pdfStream)
 
 		Dim sb As New StringBuilder
@@ -77,7 +77,7 @@ Public Class PDFURIAction
 
 		sb.Append(Me.GetNextKey())
 
-		Dim encodedUri As String = Annotations.PDFCommon.EncryptStringIfNeeded(doc.SecurityManager, CInt(Me.ObjectID), 0, PDFEncodingManager.StringToPDF(Me._uri))
+		Dim encodedUri As String = PdfUtils.EncryptString(doc.SecurityManager, CInt(Me.ObjectID), 0, Util.PDFUtil.StringToAsciiBytes(Me._uri))
 		sb.AppendFormat("/URI {0}" & vbLf, encodedUri)
 
 		sb.Append(">>" & vbLf & "endobj" & vbLf)

@@ -178,7 +178,7 @@ Public Class PDF3DActivation
 
 	Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As System.IO.Stream)
 		' Nothing is written when the object is already saved for this document's object number.
-		If (IsSaved(doc.ObjectNumber)) Then Return
+		If (IsSaved(doc.GetSaveSessionID())) Then Return
 
 		MyBase.SaveObject(doc, pdfStream)
 

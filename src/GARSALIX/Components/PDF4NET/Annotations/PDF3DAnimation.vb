@@ -105,7 +105,7 @@ Public Class PDF3DAnimation
 	End Sub
 
 	Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As Stream)
-		If (IsSaved(doc.ObjectNumber)) Then Return
+		If (IsSaved(doc.GetSaveSessionID())) Then Return
 
 		MyBase.SaveObject(doc, pdfStream)
 

@@ -88,7 +88,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 			End If
 			MyBase.savePDFObjectToStream(outputStream, objID)
 			Dim aOut As New System.Text.StringBuilder()
-			Dim r As PDFRect = PdfObjectsTool.GetRectangleValue(MyBase.Rectangle, MyBase.page, MyBase.rotate)
+			Dim r As PDFRect = Util.PDFUtil.MapRectangle(MyBase.Rectangle, MyBase.page, MyBase.rotate)
 			' /CA holds the opacity percent as a fraction, e.g. 75 becomes 0.75. /Rect comes from
 			' the rectangle adjusted for the page and its rotation. /F is the flags value as an
 			' integer.
@@ -117,29 +117,29 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 				' CRs. This way every line break reaches the PDF string as a single CR.
 				Dim sText As String = caption.Replace(ControlChars.CrLf, Chr(13))
 				sText = sText.Replace(ControlChars.Lf, Chr(13))
-				Dim tmpBytes As Byte() = PdfObjectsTool.StringToByteArray(sText)
+				Dim tmpBytes As Byte() = PdfCore.PdfUtils.EncodeText(sText)
 				' The string is passed to the document's security manager with this object ID and
 				' generation 0, matching the "0 obj" header written above.
-				aOut.AppendFormat("/T {0}" & ControlChars.Lf, PdfObjectsTool.GetEncryptedString(page.Document.SecurityManager, CInt(objectID), 0, tmpBytes))
+				aOut.AppendFormat("/T {0}" & ControlChars.Lf, PdfUtils.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, tmpBytes))
 			End If
 
 
 			If Not contents = "" Then
 				Dim sText As String = contents.Replace(ControlChars.CrLf, Chr(13))
 				sText = sText.Replace(ControlChars.Lf, Chr(13))
-				Dim tmpBytes As Byte() = PdfObjectsTool.StringToByteArray(sText)
-				aOut.AppendFormat("/Contents {0}" & ControlChars.Lf, PdfObjectsTool.GetEncryptedString(page.Document.SecurityManager, CInt(objectID), 0, tmpBytes))
+				Dim tmpBytes As Byte() = PdfCore.PdfUtils.EncodeText(sText)
+				aOut.AppendFormat("/Contents {0}" & ControlChars.Lf, PdfUtils.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, tmpBytes))
 			End If
 
 			If Not id = "" AndAlso Not id Is Nothing Then
 				' The FEFF byte order mark followed by UTF-16BE bytes marks /NM as a Unicode text
 				' string.
 				Dim tmpBytes As Byte() = System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & id)
-				aOut.AppendFormat("/NM {0}" & ControlChars.Lf, PdfObjectsTool.GetEncryptedString(page.Document.SecurityManager, CInt(objectID), 0, tmpBytes))
+				aOut.AppendFormat("/NM {0}" & ControlChars.Lf, PdfUtils.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, tmpBytes))
 			End If
 			' /M is always written, from lastModified formatted as a PDF date.
-			Dim tmpBytes2 As Byte() = System.Text.Encoding.ASCII.GetBytes(PdfTextTool.FormatDate(lastModified))
-			aOut.AppendFormat("/M {0}" & ControlChars.Lf, PdfObjectsTool.GetEncryptedString(page.Document.SecurityManager, CInt(objectID), 0, tmpBytes2))
+			Dim tmpBytes2 As Byte() = System.Text.Encoding.ASCII.GetBytes(PdfCore.PdfUtils.FormatPdfDate(lastModified))
+			aOut.AppendFormat("/M {0}" & ControlChars.Lf, PdfUtils.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, tmpBytes2))
 
 			If Not borderColor Is Nothing Then
 				' Channels from 0 to 255 are scaled to 0 to 1 with four decimals, e.g. 128 becomes
@@ -236,7 +236,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 
 			' An object reachable from more than one parent is written only once per save session.
 			' Later calls in the same session return here.
-			If Me.IsSaved(doc.SaveSessionID) Then
+			If Me.IsSaved(doc.GetSaveSessionID()) Then
 				Return
 			End If
 
@@ -263,7 +263,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 			'Output object data
 			Dim aOut As New System.Text.StringBuilder()
 
-			Dim rect As PDFRect = PdfObjectsTool.GetRectangleValue(MyBase.Rectangle, MyBase.page, MyBase.rotate)
+			Dim rect As PDFRect = Util.PDFUtil.MapRectangle(MyBase.Rectangle, MyBase.page, MyBase.rotate)
 			aOut.AppendFormat("{0} 0 obj" & ControlChars.Lf & "<<" & ControlChars.Lf & "/Type /Annot" & ControlChars.Lf & "/Subtype /3D" & ControlChars.Lf & "/F {5}" & ControlChars.Lf & "/Rect [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" & ControlChars.Lf & "/CA {6:0.###}" & ControlChars.Lf, objectID, rect.LLX, rect.LLY, rect.URX, rect.URY, CType(flags, Integer), opacity / 100.0F)
 
 			If Not annotationBorder Is Nothing Then
@@ -282,23 +282,23 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 			If Not caption = "" Then
 				Dim tmp As String = caption.Replace(ControlChars.CrLf, Chr(13))
 				tmp = tmp.Replace(ControlChars.Lf, Chr(13))
-				Dim tmpBytes As Byte() = PdfObjectsTool.StringToByteArray(tmp)
-				aOut.AppendFormat("/T {0}" & ControlChars.Lf, PdfObjectsTool.GetEncryptedString(doc.SecurityManager, CInt(objectID), 0, tmpBytes))
+				Dim tmpBytes As Byte() = PdfCore.PdfUtils.EncodeText(tmp)
+				aOut.AppendFormat("/T {0}" & ControlChars.Lf, PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, tmpBytes))
 			End If
 
 			If Not contents = "" Then
 				Dim tmp As String = contents.Replace(ControlChars.CrLf, Chr(13))
 				tmp = tmp.Replace(ControlChars.Lf, Chr(13))
-				Dim tmpBytes As Byte() = PdfObjectsTool.StringToByteArray(tmp)
-				aOut.AppendFormat("/Contents {0}" & ControlChars.Lf, PdfObjectsTool.GetEncryptedString(doc.SecurityManager, CInt(objectID), 0, tmpBytes))
+				Dim tmpBytes As Byte() = PdfCore.PdfUtils.EncodeText(tmp)
+				aOut.AppendFormat("/Contents {0}" & ControlChars.Lf, PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, tmpBytes))
 			End If
 
 			If Not id = "" AndAlso Not id Is Nothing Then
 				Dim tmpBytes As Byte() = System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & id)
-				aOut.AppendFormat("/NM {0}" & ControlChars.Lf, PdfObjectsTool.GetEncryptedString(doc.SecurityManager, CInt(objectID), 0, tmpBytes))
+				aOut.AppendFormat("/NM {0}" & ControlChars.Lf, PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, tmpBytes))
 			End If
-			Dim tmpBytes2 As Byte() = System.Text.Encoding.ASCII.GetBytes(PdfTextTool.FormatDate(lastModified))
-			aOut.AppendFormat("/M {0}" & ControlChars.Lf, PdfObjectsTool.GetEncryptedString(doc.SecurityManager, CInt(objectID), 0, tmpBytes2))
+			Dim tmpBytes2 As Byte() = System.Text.Encoding.ASCII.GetBytes(PdfCore.PdfUtils.FormatPdfDate(lastModified))
+			aOut.AppendFormat("/M {0}" & ControlChars.Lf, PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, tmpBytes2))
 
 			If Not borderColor Is Nothing Then
 				aOut.AppendFormat("/C [{0:0.####} {1:0.####} {2:0.####}]" & ControlChars.Lf, borderColor.R / 255.0F, borderColor.G / 255.0F, borderColor.B / 255.0F)
@@ -324,7 +324,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 			Dim newPos As Long = pdfStream.Position
 
 			'Update lenght of current object
-			doc.UpdateObjectLength(objectID, newPos - currPos)
+			doc.UpdateCrossRefList(objectID, newPos - currPos)
 
 		End Sub
 
@@ -398,7 +398,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 
 		Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As Stream)
 
-			If Me.IsSaved(doc.SaveSessionID) Then
+			If Me.IsSaved(doc.GetSaveSessionID()) Then
 				Return
 			End If
 
@@ -421,7 +421,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 			Dim newPos As Long = pdfStream.Position
 
 			'Update lenght of current object
-			doc.UpdateObjectLength(Me.objectID, newPos - currPos)
+			doc.UpdateCrossRefList(Me.objectID, newPos - currPos)
 		End Sub
 
 		#End Region
@@ -588,7 +588,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 
 		Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As Stream)
 
-			If Me.IsSaved(doc.SaveSessionID) Then
+			If Me.IsSaved(doc.GetSaveSessionID()) Then
 				Return
 			End If
 
@@ -644,7 +644,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 			Dim newPos As Long = pdfStream.Position
 
 			'Update lenght of current object
-			doc.UpdateObjectLength(Me.objectID, newPos - currPos)
+			doc.UpdateCrossRefList(Me.objectID, newPos - currPos)
 		End Sub
 
 		#End Region
@@ -756,7 +756,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 
 		Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As Stream)
 
-			If Me.IsSaved(doc.SaveSessionID) Then
+			If Me.IsSaved(doc.GetSaveSessionID()) Then
 				Return
 			End If
 
@@ -773,7 +773,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 			Dim newPos As Long = pdfStream.Position
 
 			'Update lenght of current object
-			doc.UpdateObjectLength(Me.objectID, newPos - currPos)
+			doc.UpdateCrossRefList(Me.objectID, newPos - currPos)
 
 		End Sub
 
@@ -876,8 +876,8 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 			' /N is omitted when the name is Nothing or empty. Otherwise it is written as a text
 			' string passed to the security manager with this object ID and generation 0.
 			If Not nName Is Nothing AndAlso nName.Length > 0 Then
-				Dim tmpBytes As Byte() = PdfTextTool.TextToByteArray(nName)
-				aOut.AppendFormat("/N {0}" & ControlChars.Lf, PdfObjectsTool.GetEncryptedTextString(Me.document.SecurityManager, CInt(Me.objectID), 0, tmpBytes))
+				Dim tmpBytes As Byte() = PdfCore.PdfUtils.EncodeText(nName)
+				aOut.AppendFormat("/N {0}" & ControlChars.Lf, PdfUtils.EncryptString(Me.document.SecurityManager, CInt(Me.objectID), 0, tmpBytes))
 			End If
 
 			aOut.Append(">>" & ControlChars.Lf & "endobj" & ControlChars.Lf)
@@ -889,7 +889,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 
 		Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As Stream)
 
-			If Me.IsSaved(doc.SaveSessionID) Then
+			If Me.IsSaved(doc.GetSaveSessionID()) Then
 				Return
 			End If
 
@@ -908,8 +908,8 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 			End If
 
 			If Not nName Is Nothing AndAlso nName.Length > 0 Then
-				Dim tmpBytes As Byte() = PdfTextTool.TextToByteArray(nName)
-				aOut.AppendFormat("/N {0}" & ControlChars.Lf, PdfObjectsTool.GetEncryptedTextString(doc.SecurityManager, CInt(Me.objectID), 0, tmpBytes))
+				Dim tmpBytes As Byte() = PdfCore.PdfUtils.EncodeText(nName)
+				aOut.AppendFormat("/N {0}" & ControlChars.Lf, PdfUtils.EncryptString(doc.SecurityManager, CInt(Me.objectID), 0, tmpBytes))
 			End If
 
 			aOut.Append(">>" & ControlChars.Lf & "endobj" & ControlChars.Lf)
@@ -919,7 +919,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 			Dim newPos As Long = pdfStream.Position
 
 			'Update lenght of current object
-			doc.UpdateObjectLength(Me.objectID, newPos - currPos)
+			doc.UpdateCrossRefList(Me.objectID, newPos - currPos)
 		End Sub
 
 		#End Region

@@ -193,7 +193,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 
             ' Returns early when this object was already written in the current save session, so
             ' an object reached from several parents is written only once.
-            If (IsSaved(doc.SaveSessionID)) Then Return
+            If (IsSaved(doc.GetSaveSessionID())) Then Return
             MyBase.SaveObject(doc, pdfStream)
 
             Dim sb As New StringBuilder()
@@ -241,7 +241,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             Me.WriteObjectToStream(pdfStream, sb)
             Dim newPos As Long = pdfStream.Position
 
-            doc.SaveNewObjectPositionAndLength(objectID, newPos - pos)
+            doc.UpdateCrossRefList(objectID, newPos - pos)
         End Sub
     End Class
 End Namespace

@@ -140,7 +140,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
         Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As Stream)
 
             ' Skips writing when this object was already saved in the current save session.
-            If (IsSaved(doc.SaveSessionID)) Then Return
+            If (IsSaved(doc.GetSaveSessionID())) Then Return
             MyBase.SaveObject(doc, pdfStream)
 
             Dim sb As New StringBuilder()
@@ -162,7 +162,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             Me.WriteObjectToStream(pdfStream, sb)
             Dim newPos As Long = pdfStream.Position
 
-            doc.SaveNewObjectPositionAndLength(objectID, newPos - pos)
+            doc.UpdateCrossRefList(objectID, newPos - pos)
         End Sub
     End Class
 End Namespace

@@ -120,10 +120,10 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             sb.AppendFormat("{0} 0 obj<<" & vbLf & "/Type /3D" & vbLf & "/Subtype /U3D" & vbLf, objectID)
 
             If (Not String.IsNullOrEmpty(_onInstantiate)) Then
-                sb.AppendFormat("/OnInstantiate {0} 0 R" & vbLf, _onInstantiateReference.ID)
+                sb.AppendFormat("/OnInstantiate {0} 0 R" & vbLf, _onInstantiateReference.ObjectNumber)
             End If
             If Not _animation Is Nothing Then
-                sb.AppendFormat("/AN {0} 0 R" & vbLf, _animation.ID)
+                sb.AppendFormat("/AN {0} 0 R" & vbLf, _animation.ObjectNumber)
             End If
 
             ' /DV and /VA are written only when there is at least one view.
@@ -138,7 +138,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
                 sb.Append("/VA [")
 
                 For i = 0 To _viewCollection.Count - 1
-                    sb.AppendFormat("{0} 0 R ", _viewCollection(i).ID)
+                    sb.AppendFormat("{0} 0 R ", _viewCollection(i).ObjectNumber)
                 Next
 
                 sb.Append("]" & vbLf)
@@ -245,7 +245,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 
             ' Returns early when already saved in this session. In that case the children are not
             ' revisited either.
-            If (IsSaved(doc.SaveSessionID)) Then Return
+            If (IsSaved(doc.GetSaveSessionID())) Then Return
 
             If Not String.IsNullOrEmpty(_onInstantiate) Then
                 _onInstantiateReference.SetData(System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & _onInstantiate))
@@ -268,11 +268,11 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             sb.AppendFormat("{0} 0 obj<<" & vbLf & "/Type /3D" & vbLf & "/Subtype /U3D" & vbLf, objectID)
 
             If Not String.IsNullOrEmpty(_onInstantiate) Then
-                sb.AppendFormat("/OnInstantiate {0} 0 R" & vbLf, _onInstantiateReference.ID)
+                sb.AppendFormat("/OnInstantiate {0} 0 R" & vbLf, _onInstantiateReference.ObjectNumber)
             End If
 
             If Not _animation Is Nothing Then
-                sb.AppendFormat("/AN {0} 0 R" & vbLf, _animation.ID)
+                sb.AppendFormat("/AN {0} 0 R" & vbLf, _animation.ObjectNumber)
             End If
 
             If _viewCollection.Count > 0 Then
@@ -285,7 +285,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
                 sb.Append("/VA [")
 
                 For i = 0 To _viewCollection.Count - 1
-                    sb.AppendFormat("{0} 0 R ", _viewCollection(i).ID)
+                    sb.AppendFormat("{0} 0 R ", _viewCollection(i).ObjectNumber)
                 Next
 
                 sb.Append("]" & vbLf)
@@ -305,7 +305,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             Me.WriteObjectToStream(pdfStream, vbLf & "endstream" & vbLf & "endobj" & vbLf)
             Dim newPos As Long = pdfStream.Position
 
-            doc.SaveNewObjectPositionAndLength(objectID, newPos - pos)
+            doc.UpdateCrossRefList(objectID, newPos - pos)
         End Sub
     End Class
 End Namespace

@@ -163,9 +163,9 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 		Private Function GetDictionary(ByVal doc As PDFDocument) As String
 			Dim sb As New StringBuilder()
 			sb.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /3DView" & vbLf, objectID)
-			sb.AppendFormat("/XN {0}" & vbLf, PDFCommon.EncryptStringIfNeeded(doc.SecurityManager, CInt(objectID), 0, PDFCommon.EncodeText(_externalName)))
+			sb.AppendFormat("/XN {0}" & vbLf, PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, PdfCore.PdfUtils.EncodeText(_externalName)))
 			If Not String.IsNullOrEmpty(_internalName) Then
-				sb.AppendFormat("/IN {0}" & vbLf, PDFCommon.EncryptStringIfNeeded(doc.SecurityManager, CInt(objectID), 0, PDFCommon.EncodeText(_internalName)))
+				sb.AppendFormat("/IN {0}" & vbLf, PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, PdfCore.PdfUtils.EncodeText(_internalName)))
 			End If
 			If _cameraToWorldMatrix IsNot Nothing Then
 				sb.Append("/MS /M" & vbLf & "/C2W [")
@@ -235,7 +235,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 		End Sub
 
 		Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As Stream)
-			If IsSaved(doc.SaveSessionID) Then Return
+			If IsSaved(doc.GetSaveSessionID()) Then Return
 			For Each part As PDF3DEntity In GetParts()
 				part.SaveObject(doc, pdfStream)
 			Next
@@ -243,7 +243,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 
 			Dim start As Long = pdfStream.Position
 			WriteObjectToStream(pdfStream, GetDictionary(doc))
-			doc.RegisterObjectLength(objectID, pdfStream.Position - start)
+			doc.UpdateCrossRefList(objectID, pdfStream.Position - start)
 		End Sub
 
 #End Region

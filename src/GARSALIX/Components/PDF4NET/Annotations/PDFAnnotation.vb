@@ -380,7 +380,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 
 			If importedAnnotation.A IsNot Nothing Then
 				Dim importedDictionary As PDFImportedDictionaryType = TryCast(movieAnnotation.Dictionary, PDFImportedDictionaryType)
-				importedDictionary.SrcObjectID = importedAnnotation.A.ID
+				importedDictionary.SourceObjectNumber = importedAnnotation.A.SourceObjectNumber
 
 				If importedAnnotation.A.S IsNot Nothing Then
 					Dim movieActionDict As PDFImportedMovieAction = importedAnnotation.A.S
@@ -459,7 +459,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 			textAnnotation.ID = importedAnnotation.NM
 			' This must run after Contents is set, because the Contents setter stamps
 			' DateTime.Now. Setting the date afterwards lets the source date win.
-			textAnnotation.LastModified = DateUtils.ParseDate(importedAnnotation.M)
+			textAnnotation.LastModified = PdfCore.PdfUtils.ParsePdfDate(importedAnnotation.M)
 
 			If importedAnnotation.Popup IsNot Nothing Then
 				Dim x As Single = 0
@@ -482,9 +482,9 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 
 			' Keeping the source object and page IDs lets the annotation be tied back to its
 			' original page during import.
-			textAnnotation.SourceObjectID = importedAnnotation.ObjectID
+			textAnnotation.SourceObjectID = importedAnnotation.SourceObjectNumber
 			If importedAnnotation.P IsNot Nothing Then
-				textAnnotation.SrcPageObjectID = importedAnnotation.P.ObjectID
+				textAnnotation.SrcPageObjectID = importedAnnotation.P.SourceObjectNumber
 				textAnnotation.SourcePageReference = importedAnnotation.PageReference
 			End If
 
@@ -538,7 +538,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 			' Unlike the other importers, free text keeps the default LastModified when M is
 			' empty.
 			If importedAnnotation.M.Length > 0 Then
-				freeTextAnnotation.LastModified = DateUtils.ParseDate(importedAnnotation.M)
+				freeTextAnnotation.LastModified = PdfCore.PdfUtils.ParsePdfDate(importedAnnotation.M)
 			End If
 
 			Return freeTextAnnotation
@@ -568,19 +568,19 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 			End If
 
 			fileAttachmentAnnotation.ID = importedAnnotation.NM
-			fileAttachmentAnnotation.LastModified = DateUtils.ParseDate(importedAnnotation.M)
+			fileAttachmentAnnotation.LastModified = PdfCore.PdfUtils.ParsePdfDate(importedAnnotation.M)
 
 			Dim importedFile As PDFImportedFileSpec = importedAnnotation.FS
 			If importedFile IsNot Nothing Then
 				fileAttachmentAnnotation.File = importedFile.F
 				fileAttachmentAnnotation.FileData = ImportUtils.ExtractBytes(importedFile.EF.F.DecodeBytes(), importedFile.EF.F.DecodedStreamStart)
-				Dim createdDate As DateTime = DateUtils.ParseDate(importedFile.EF.F.CreationDate)
+				Dim createdDate As DateTime = PdfCore.PdfUtils.ParsePdfDate(importedFile.EF.F.CreationDate)
 				If createdDate <> DateTime.MinValue Then
 					fileAttachmentAnnotation.CreationDate = createdDate
 				End If
 				' The embedded file's modification date replaces the date read from M above, but
 				' only when it parses to something other than MinValue.
-				createdDate = DateUtils.ParseDate(importedFile.EF.F.ModificationDate)
+				createdDate = PdfCore.PdfUtils.ParsePdfDate(importedFile.EF.F.ModificationDate)
 				If createdDate <> DateTime.MinValue Then
 					fileAttachmentAnnotation.LastModified = createdDate
 				End If
@@ -639,12 +639,12 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 				End If
 			End If
 			linkAnnotation.ID = importedAnnotation.NM
-			linkAnnotation.LastModified = DateUtils.ParseDate(importedAnnotation.M)
+			linkAnnotation.LastModified = PdfCore.PdfUtils.ParsePdfDate(importedAnnotation.M)
 
 			' The sources are tried in priority order: the action first, then Dest wrapped as a
 			' /GoTo action, then a bare URI. Only one of them applies.
 			If importedAnnotation.A IsNot Nothing Then
-				linkAnnotation.Action = PDFAction.Import(importedAnnotation.A)
+				linkAnnotation.Action = PDFAction.wrapPDFActionFromDictionary(importedAnnotation.A)
 				If importedAnnotation.A.URI <> "" Then
 					linkAnnotation.URI = importedAnnotation.A.URI
 				End If
@@ -653,7 +653,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 				gotoActionDict.D = importedAnnotation.Dest
 				gotoActionDict.S = "/GoTo"
 
-				linkAnnotation.Action = PDFAction.Import(gotoActionDict)
+				linkAnnotation.Action = PDFAction.wrapPDFActionFromDictionary(gotoActionDict)
 			ElseIf importedAnnotation.URI <> "" Then
 				linkAnnotation.URI = importedAnnotation.URI
 			End If
@@ -693,7 +693,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 			markupAnnotation.MarkupStyle = CType([Enum].Parse(GetType(MarkupStyle), importedAnnotation.Subtype.Substring(1)), MarkupStyle)
 			markupAnnotation.ID = importedAnnotation.NM
 
-			markupAnnotation.LastModified = DateUtils.ParseDate(importedAnnotation.M)
+			markupAnnotation.LastModified = PdfCore.PdfUtils.ParsePdfDate(importedAnnotation.M)
 
 			If importedAnnotation.Popup IsNot Nothing Then
 				Dim popupX As Single = 0
@@ -706,9 +706,9 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 				markupAnnotation.PopupRectangle = New RectangleF(popupX, importedAnnotation.Bounds.Height - popupY1, popupX1 - popupX, popupY1 - popupY)
 			End If
 
-			markupAnnotation.SourceObjectID = importedAnnotation.ObjectID
+			markupAnnotation.SourceObjectID = importedAnnotation.SourceObjectNumber
 			If importedAnnotation.P IsNot Nothing Then
-				markupAnnotation.SrcPageObjectID = importedAnnotation.P.ObjectID
+				markupAnnotation.SrcPageObjectID = importedAnnotation.P.SourceObjectNumber
 				markupAnnotation.SourcePageReference = importedAnnotation.PageReference
 			End If
 

@@ -69,7 +69,7 @@ Public Class PDFCircleAnnotation
 		Dim objectData As New System.Text.StringBuilder()
 
 
-		Dim rectangle As PDFRect = UtilMethods.ConvertRectangle(Me.Rectangle, page, rotate)
+		Dim rectangle As PDFRect = Util.PDFUtil.MapRectangle(Me.Rectangle, page, rotate)
 
 
 		' /CA maps the 0 to 100 opacity to 0 to 1 with at most three decimals: opacity 75 writes
@@ -95,11 +95,11 @@ Public Class PDFCircleAnnotation
 
 		' This annotation is associated to a page
 		If page IsNot Nothing Then
-			objectData.AppendFormat("/P {0} 0 R" & vbLf, page.PDFObjectID)
+			objectData.AppendFormat("/P {0} 0 R" & vbLf, page.ObjectNumber)
 		End If
 
 		If popupAnnotation IsNot Nothing Then
-			objectData.AppendFormat("/Popup {0} 0 R" & vbLf, popupAnnotation.PDFObjectID)
+			objectData.AppendFormat("/Popup {0} 0 R" & vbLf, popupAnnotation.ObjectNumber)
 		End If
 
 		' /NM is always UTF-16BE with a byte order mark, unlike /T and /Contents, which go through
@@ -108,34 +108,34 @@ Public Class PDFCircleAnnotation
 			Dim tempUnicode As Byte() = System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & id)
 			' Strings are encrypted with this object's number and generation 0, matching the "N 0
 			' obj" header. PDF string encryption keys depend on both.
-			objectData.AppendFormat("/NM {0}" & vbLf, UtilMethods.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, tempUnicode))
+			objectData.AppendFormat("/NM {0}" & vbLf, PdfUtils.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, tempUnicode))
 		End If
 
-		Dim buf As Byte() = System.Text.Encoding.ASCII.GetBytes(PDFDateConverter.ConvertDateTime(lastModified))
-		objectData.AppendFormat("/M {0}" & vbLf, UtilMethods.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, buf))
+		Dim buf As Byte() = System.Text.Encoding.ASCII.GetBytes(PdfCore.PdfUtils.FormatPdfDate(lastModified))
+		objectData.AppendFormat("/M {0}" & vbLf, PdfUtils.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, buf))
 
 		If caption <> "" Then
 			' CRLF is replaced before LF so that a CRLF pair becomes one CR rather than two.
 			Dim tempStr As String = caption.Replace(vbCrLf, vbCr)
 			tempStr = tempStr.Replace(vbLf, vbCr)
-			Dim unicodeTitleData As Byte() = UtilMethods.EncodeTextData(tempStr)
-			objectData.AppendFormat("/T {0}" & vbLf, UtilMethods.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, unicodeTitleData))
+			Dim unicodeTitleData As Byte() = PdfCore.PdfUtils.EncodeText(tempStr)
+			objectData.AppendFormat("/T {0}" & vbLf, PdfUtils.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, unicodeTitleData))
 		End If
 
 		If contents <> "" Then
 			Dim tempStr As String = contents.Replace(vbCrLf, vbCr)
 			tempStr = tempStr.Replace(vbLf, vbCr)
-			Dim unicodeTitleData As Byte() = UtilMethods.EncodeTextData(tempStr)
-			objectData.AppendFormat("/Contents {0}" & vbLf, UtilMethods.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, unicodeTitleData))
+			Dim unicodeTitleData As Byte() = PdfCore.PdfUtils.EncodeText(tempStr)
+			objectData.AppendFormat("/Contents {0}" & vbLf, PdfUtils.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, unicodeTitleData))
 
 		End If
 
 		' The subject is written without the line-break normalisation applied to caption and
 		' contents.
 		If pSubject <> "" Then
-			Dim subjectData As Byte() = UtilMethods.EncodeTextData(pSubject)
+			Dim subjectData As Byte() = PdfCore.PdfUtils.EncodeText(pSubject)
 
-			objectData.AppendFormat("/Subj {0}" & vbLf, UtilMethods.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, subjectData))
+			objectData.AppendFormat("/Subj {0}" & vbLf, PdfUtils.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, subjectData))
 		End If
 
 		If InteriorColor IsNot Nothing Then
@@ -157,7 +157,7 @@ Public Class PDFCircleAnnotation
 	''' <exclude/>
 	Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As Stream)
 		' An object already recorded in the offsets table is not written a second time.
-		If IsSaved(doc.PDFObjectsOffsets) Then
+		If IsSaved(doc.GetSaveSessionID()) Then
 			Exit Sub
 		End If
 
@@ -166,7 +166,7 @@ Public Class PDFCircleAnnotation
 		Dim objectData As New System.Text.StringBuilder()
 
 
-		Dim rectangle As PDFRect = UtilMethods.ConvertRectangle(Me.Rectangle, page, rotate)
+		Dim rectangle As PDFRect = Util.PDFUtil.MapRectangle(Me.Rectangle, page, rotate)
 
 		objectData.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /Annot" & vbLf & "/Subtype /Circle" & vbLf & _
 				"/Rect [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" & vbLf & "/F {5}" & vbLf & _
@@ -183,40 +183,40 @@ Public Class PDFCircleAnnotation
 
 		' This annotation is associated to a page
 		If page IsNot Nothing Then
-			objectData.AppendFormat("/P {0} 0 R" & vbLf, page.PDFObjectID)
+			objectData.AppendFormat("/P {0} 0 R" & vbLf, page.ObjectNumber)
 		End If
 
 		If popupAnnotation IsNot Nothing Then
-			objectData.AppendFormat("/Popup {0} 0 R" & vbLf, popupAnnotation.PDFObjectID)
+			objectData.AppendFormat("/Popup {0} 0 R" & vbLf, popupAnnotation.ObjectNumber)
 		End If
 
 		If id <> "" AndAlso id IsNot Nothing Then
 			Dim tempUnicode As Byte() = System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & id)
-			objectData.AppendFormat("/NM {0}" & vbLf, UtilMethods.EncryptString(doc.SecurityManager, CInt(objectID), 0, tempUnicode))
+			objectData.AppendFormat("/NM {0}" & vbLf, PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, tempUnicode))
 		End If
 
-		Dim buf As Byte() = System.Text.Encoding.ASCII.GetBytes(PDFDateConverter.ConvertDateTime(lastModified))
-		objectData.AppendFormat("/M {0}" & vbLf, UtilMethods.EncryptString(doc.SecurityManager, CInt(objectID), 0, buf))
+		Dim buf As Byte() = System.Text.Encoding.ASCII.GetBytes(PdfCore.PdfUtils.FormatPdfDate(lastModified))
+		objectData.AppendFormat("/M {0}" & vbLf, PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, buf))
 
 		If caption <> "" Then
 			Dim tempStr As String = caption.Replace(vbCrLf, vbCr)
 			tempStr = tempStr.Replace(vbLf, vbCr)
-			Dim unicodeTitleData As Byte() = UtilMethods.EncodeTextData(tempStr)
-			objectData.AppendFormat("/T {0}" & vbLf, UtilMethods.EncryptString(doc.SecurityManager, CInt(objectID), 0, unicodeTitleData))
+			Dim unicodeTitleData As Byte() = PdfCore.PdfUtils.EncodeText(tempStr)
+			objectData.AppendFormat("/T {0}" & vbLf, PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, unicodeTitleData))
 		End If
 
 		If contents <> "" Then
 			Dim tempStr As String = contents.Replace(vbCrLf, vbCr)
 			tempStr = tempStr.Replace(vbLf, vbCr)
-			Dim unicodeTitleData As Byte() = UtilMethods.EncodeTextData(tempStr)
-			objectData.AppendFormat("/Contents {0}" & vbLf, UtilMethods.EncryptString(doc.SecurityManager, CInt(objectID), 0, unicodeTitleData))
+			Dim unicodeTitleData As Byte() = PdfCore.PdfUtils.EncodeText(tempStr)
+			objectData.AppendFormat("/Contents {0}" & vbLf, PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, unicodeTitleData))
 
 		End If
 
 		If pSubject <> "" Then
-			Dim subjectData As Byte() = UtilMethods.EncodeTextData(pSubject)
+			Dim subjectData As Byte() = PdfCore.PdfUtils.EncodeText(pSubject)
 
-			objectData.AppendFormat("/Subj {0}" & vbLf, UtilMethods.EncryptString(doc.SecurityManager, CInt(objectID), 0, subjectData))
+			objectData.AppendFormat("/Subj {0}" & vbLf, PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, subjectData))
 		End If
 
 		If InteriorColor IsNot Nothing Then
@@ -236,7 +236,7 @@ Public Class PDFCircleAnnotation
 		Dim newPosition As Long = pdfStream.Position
 		' The table entry receives the number of bytes written for this object, indexed by its
 		' object number.
-		doc.PDFObjectsOffsets(CInt(Fix(objectID))) = newPosition - position
+		doc.UpdateCrossRefList(CInt(Fix(objectID)), newPosition - position)
 
 	End Sub
 

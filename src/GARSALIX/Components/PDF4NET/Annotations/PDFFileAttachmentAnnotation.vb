@@ -210,7 +210,7 @@ Public Class PDFFileAttachmentAnnotation
 		pdfFileStream.FileData = GetFileData()
 		pdfFileStream.DataIsEncrypted = pCompress
 		' The MIME type is written as a PDF name, hence the name encoding.
-		pdfFileStream.Subtype = UtilMethods.EncodeName(pMimeType)
+		pdfFileStream.Subtype = Util.PDFUtil.ToPDFString(pMimeType)
 		pdfFileStream.CreationDate = pCreationDate
 		pdfFileStream.ModifyDate = lastModified
 		pdfFileStream.Document = page.Document
@@ -220,12 +220,12 @@ Public Class PDFFileAttachmentAnnotation
 
 		Dim objectData As New System.Text.StringBuilder()
 
-		Dim rect As PDFRect = UtilMethods.ConvertRectangle(Me.Rectangle, page, rotate)
+		Dim rect As PDFRect = Util.PDFUtil.MapRectangle(Me.Rectangle, page, rotate)
 
 		' The name is UTF-16BE with a byte order mark only when NeedUnicode reports it; otherwise
 		' EncodeData is used. With only FileData set, File may be empty, and then so is the name.
-		Dim tempUnicueName As Byte() = If(UtilMethods.NeedUnicode(System.IO.Path.GetFileName(pFile)), System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & System.IO.Path.GetFileName(pFile)), UtilMethods.EncodeData(System.IO.Path.GetFileName(pFile)))
-		Dim nameString As String = UtilMethods.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, tempUnicueName)
+		Dim tempUnicueName As Byte() = If(PdfCore.PdfUtils.IsUnicode(System.IO.Path.GetFileName(pFile)), System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & System.IO.Path.GetFileName(pFile)), Util.PDFUtil.StringToAsciiBytes(System.IO.Path.GetFileName(pFile)))
+		Dim nameString As String = PdfUtils.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, tempUnicueName)
 
 		' The arguments are not in text order: {5}, the flags, is written before the rectangle {1}
 		' to {4}. /Name uses the icon's enum member name as the PDF name, so renaming a member
@@ -237,7 +237,7 @@ Public Class PDFFileAttachmentAnnotation
 
 		' This annotation is associated to a page
 		If page IsNot Nothing Then
-			objectData.AppendFormat("/P {0} 0 R" & vbLf, page.PDFObjectID)
+			objectData.AppendFormat("/P {0} 0 R" & vbLf, page.ObjectNumber)
 		End If
 
 		If caption <> "" Then
@@ -245,28 +245,28 @@ Public Class PDFFileAttachmentAnnotation
 			' CRLF is replaced before LF so that a CRLF pair becomes one CR, not two.
 			title = title.Replace(vbLf, vbCr)
 
-			Dim unicodeTitleData As Byte() = If(UtilMethods.NeedUnicode(title), System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & title), UtilMethods.EncodeData(title))
-			objectData.AppendFormat("/T {0}" & vbLf, UtilMethods.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, unicodeTitleData))
+			Dim unicodeTitleData As Byte() = If(PdfCore.PdfUtils.IsUnicode(title), System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & title), Util.PDFUtil.StringToAsciiBytes(title))
+			objectData.AppendFormat("/T {0}" & vbLf, PdfUtils.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, unicodeTitleData))
 		End If
 
 		If contents <> "" Then
 			Dim contentsValue As String = contents.Replace(vbCrLf, vbCr)
 			contentsValue = contentsValue.Replace(vbLf, vbCr)
 
-			Dim contentsData As Byte() = If(UtilMethods.NeedUnicode(contentsValue), System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & contentsValue), UtilMethods.EncodeData(contentsValue))
+			Dim contentsData As Byte() = If(PdfCore.PdfUtils.IsUnicode(contentsValue), System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & contentsValue), Util.PDFUtil.StringToAsciiBytes(contentsValue))
 
-			objectData.AppendFormat("/Contents {0}" & vbLf, UtilMethods.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, contentsData))
+			objectData.AppendFormat("/Contents {0}" & vbLf, PdfUtils.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, contentsData))
 		End If
 
 		If id <> "" AndAlso id IsNot Nothing Then
 			Dim tempUnicode As Byte() = System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & id)
-			objectData.AppendFormat("/NM {0}" & vbLf, UtilMethods.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, tempUnicode))
+			objectData.AppendFormat("/NM {0}" & vbLf, PdfUtils.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, tempUnicode))
 		End If
 
-		Dim modDateArray As Byte() = System.Text.Encoding.ASCII.GetBytes(PDFDateConverter.ConvertDateTime(lastModified))
+		Dim modDateArray As Byte() = System.Text.Encoding.ASCII.GetBytes(PdfCore.PdfUtils.FormatPdfDate(lastModified))
 		' /M is written even when no date was set explicitly, because the constructors set
 		' lastModified.
-		objectData.AppendFormat("/M {0}" & vbLf, UtilMethods.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, modDateArray))
+		objectData.AppendFormat("/M {0}" & vbLf, PdfUtils.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, modDateArray))
 
 		If borderColor IsNot Nothing Then
 			objectData.AppendFormat("/C [{0:0.000} {1:0.000} {2:0.000}]" & vbLf, borderColor.R / 255, borderColor.G / 255, borderColor.B / 255)
@@ -302,13 +302,13 @@ Public Class PDFFileAttachmentAnnotation
 	''' <exclude/>
 	Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As Stream)
 		' Already-written objects are skipped, and so is their file stream.
-		If IsSaved(doc.PDFObjectsOffsets) Then
+		If IsSaved(doc.GetSaveSessionID()) Then
 			Exit Sub
 		End If
 
 		pdfFileStream.FileData = GetFileData()
 		pdfFileStream.DataIsEncrypted = pCompress
-		pdfFileStream.Subtype = UtilMethods.EncodeName(pMimeType)
+		pdfFileStream.Subtype = Util.PDFUtil.ToPDFString(pMimeType)
 		pdfFileStream.CreationDate = pCreationDate
 		pdfFileStream.ModifyDate = lastModified
 
@@ -320,11 +320,11 @@ Public Class PDFFileAttachmentAnnotation
 
 		Dim objectData As New System.Text.StringBuilder()
 
-		Dim rect As PDFRect = UtilMethods.ConvertRectangle(Me.Rectangle, page, rotate)
+		Dim rect As PDFRect = Util.PDFUtil.MapRectangle(Me.Rectangle, page, rotate)
 
 		Dim fileTitle As String = System.IO.Path.GetFileName(pFile)
-		Dim fileName As Byte() = If(UtilMethods.NeedUnicode(fileTitle), System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & fileTitle), UtilMethods.EncodeData(fileTitle))
-		Dim fileNameString As String = UtilMethods.EncryptString(doc.SecurityManager, CInt(objectID), 0, fileName)
+		Dim fileName As Byte() = If(PdfCore.PdfUtils.IsUnicode(fileTitle), System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & fileTitle), Util.PDFUtil.StringToAsciiBytes(fileTitle))
+		Dim fileNameString As String = PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, fileName)
 
 		objectData.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /Annot" & vbLf & "/Subtype /FileAttachment" & vbLf & _
 			"/F {5}" & vbLf & "/Rect [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" & vbLf & _
@@ -333,33 +333,33 @@ Public Class PDFFileAttachmentAnnotation
 
 		' This annotation is associated to a page
 		If page IsNot Nothing Then
-			objectData.AppendFormat("/P {0} 0 R" & vbLf, page.PDFObjectID)
+			objectData.AppendFormat("/P {0} 0 R" & vbLf, page.ObjectNumber)
 		End If
 
 		If caption <> "" Then
 			Dim title As String = caption.Replace(vbCrLf, vbCr)
 			title = title.Replace(vbLf, vbCr)
 
-			Dim unicodeTitleData As Byte() = If(UtilMethods.NeedUnicode(title), System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & title), UtilMethods.EncodeData(title))
-			objectData.AppendFormat("/T {0}" & vbLf, UtilMethods.EncryptString(doc.SecurityManager, CInt(objectID), 0, unicodeTitleData))
+			Dim unicodeTitleData As Byte() = If(PdfCore.PdfUtils.IsUnicode(title), System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & title), Util.PDFUtil.StringToAsciiBytes(title))
+			objectData.AppendFormat("/T {0}" & vbLf, PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, unicodeTitleData))
 		End If
 
 		If contents <> "" Then
 			Dim contentsValue As String = contents.Replace(vbCrLf, vbCr)
 			contentsValue = contentsValue.Replace(vbLf, vbCr)
 
-			Dim contentsData As Byte() = If(UtilMethods.NeedUnicode(contentsValue), System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & contentsValue), UtilMethods.EncodeData(contentsValue))
+			Dim contentsData As Byte() = If(PdfCore.PdfUtils.IsUnicode(contentsValue), System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & contentsValue), Util.PDFUtil.StringToAsciiBytes(contentsValue))
 
-			objectData.AppendFormat("/Contents {0}" & vbLf, UtilMethods.EncryptString(doc.SecurityManager, CInt(objectID), 0, contentsData))
+			objectData.AppendFormat("/Contents {0}" & vbLf, PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, contentsData))
 		End If
 
 		If id <> "" AndAlso id IsNot Nothing Then
 			Dim tempUnicode As Byte() = System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & id)
-			objectData.AppendFormat("/NM {0}" & vbLf, UtilMethods.EncryptString(doc.SecurityManager, CInt(objectID), 0, tempUnicode))
+			objectData.AppendFormat("/NM {0}" & vbLf, PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, tempUnicode))
 		End If
 
-		Dim modDateArray As Byte() = System.Text.Encoding.ASCII.GetBytes(PDFDateConverter.ConvertDateTime(lastModified))
-		objectData.AppendFormat("/M {0}" & vbLf, UtilMethods.EncryptString(doc.SecurityManager, CInt(objectID), 0, modDateArray))
+		Dim modDateArray As Byte() = System.Text.Encoding.ASCII.GetBytes(PdfCore.PdfUtils.FormatPdfDate(lastModified))
+		objectData.AppendFormat("/M {0}" & vbLf, PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, modDateArray))
 
 		If borderColor IsNot Nothing Then
 			objectData.AppendFormat("/C [{0:0.000} {1:0.000} {2:0.000}]" & vbLf, borderColor.R / 255, borderColor.G / 255, borderColor.B / 255)
@@ -373,7 +373,7 @@ Public Class PDFFileAttachmentAnnotation
 
 		Dim newPosition As Long = pdfStream.Position
 		' This stores the byte length of the annotation object, indexed by its object number.
-		doc.PDFObjectsOffsets(CInt(Fix(objectID))) = newPosition - position
+		doc.UpdateCrossRefList(CInt(Fix(objectID)), newPosition - position)
 	End Sub
 
 #End Region

@@ -256,7 +256,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 
             Dim sb As New StringBuilder()
 
-            Dim rc As PDFRect = PDFUtil.GetRect(Me.Rectangle, Me.Page, Me.rotate)
+            Dim rc As PDFRect = PDFUtil.MapRectangle(Me.Rectangle, Me.Page, Me.rotate)
 
             ' The placeholders follow key order, not argument order: /F takes argument 5 and /CA
             ' takes argument 6, while /Rect takes 1–4. Opacity is a percent, so 75 gives /CA 0.75.
@@ -311,33 +311,33 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
                 tempstr = tempstr.Replace(vbLf, vbCr)
                 ' Text that IsUnicode accepts goes out as UTF-16BE after the FE FF marker. Any
                 ' other text goes through EscapeString.
-                If PDFUtil.IsUnicode(tempstr) = True Then
+                If PdfCore.PdfUtils.IsUnicode(tempstr) = True Then
                     byteContents = System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & tempstr)
                 Else
-                    byteContents = PDFUtil.EscapeString(tempstr)
+                    byteContents = PDFUtil.StringToAsciiBytes(tempstr)
                 End If
 
-                sb.AppendFormat("/T {0}" & vbLf, PDFUtil.EscapedStringToPDFString(Me.page.Document.SecurityManager, objectID, 0, byteContents))
+                sb.AppendFormat("/T {0}" & vbLf, PdfUtils.EncryptString(Me.page.Document.SecurityManager, objectID, 0, byteContents))
             End If
 
             'annotation contents
             If Not Me.contents = "" Then
                 tempstr = Me.contents.Replace(vbCrLf, vbCr)
                 tempstr = tempstr.Replace(vbLf, vbCr)
-                If PDFUtil.IsUnicode(tempstr) = True Then
+                If PdfCore.PdfUtils.IsUnicode(tempstr) = True Then
                     byteContents = System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & tempstr)
                 Else
-                    byteContents = PDFUtil.EscapeString(tempstr)
+                    byteContents = PDFUtil.StringToAsciiBytes(tempstr)
                 End If
 
-                sb.AppendFormat("/Contents {0}" & vbLf, PDFUtil.EscapedStringToPDFString(Me.page.Document.SecurityManager, objectID, 0, byteContents))
+                sb.AppendFormat("/Contents {0}" & vbLf, PdfUtils.EncryptString(Me.page.Document.SecurityManager, objectID, 0, byteContents))
             End If
 
             'annotation subject
-            If Not PDFUtil.IsNothing(Me.m_subject) Then
-                Dim byteNM As Byte() = PDFTextUtil.EscapeText(Me.m_subject)
+            If Not String.IsNullOrEmpty(Me.m_subject) Then
+                Dim byteNM As Byte() = PdfCore.PdfUtils.EncodeText(Me.m_subject)
 
-                sb.AppendFormat("/Subj {0}" & vbLf, PDFUtil.EscapedStringToPDFString(Me.page.Document.SecurityManager, objectID, 0, byteNM))
+                sb.AppendFormat("/Subj {0}" & vbLf, PdfUtils.EncryptString(Me.page.Document.SecurityManager, objectID, 0, byteNM))
             End If
 
             Dim enumerator As IDictionaryEnumerator
@@ -367,9 +367,9 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             End If
 
             If Not Me.m_defaultAppearance = "" Then
-                Dim byteDA As Byte() = PDFUtil.EscapeString(Me.m_defaultAppearance)
+                Dim byteDA As Byte() = PDFUtil.StringToAsciiBytes(Me.m_defaultAppearance)
 
-                sb.AppendFormat("/DA {0}" & vbLf, PDFUtil.EscapedStringToPDFString(Me.page.Document.SecurityManager, objectID, 0, byteDA))
+                sb.AppendFormat("/DA {0}" & vbLf, PdfUtils.EncryptString(Me.page.Document.SecurityManager, objectID, 0, byteDA))
             End If
 
             ' VB treats Nothing as "", so both a missing id and an empty one skip /NM. The FE FF
@@ -377,13 +377,13 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             If Not Me.id = "" AndAlso Not (Me.id Is Nothing) Then
                 Dim byteID As Byte() = System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & Me.id)
 
-                sb.AppendFormat("/NM {0}" & vbLf, PDFUtil.EscapedStringToPDFString(Me.page.Document.SecurityManager, objectID, 0, byteID))
+                sb.AppendFormat("/NM {0}" & vbLf, PdfUtils.EncryptString(Me.page.Document.SecurityManager, objectID, 0, byteID))
             End If
 
             Dim byteM As Byte()
-            byteM = System.Text.Encoding.ASCII.GetBytes(PDFTextUtil.FormatDate(Me.lastModified))
+            byteM = System.Text.Encoding.ASCII.GetBytes(PdfCore.PdfUtils.FormatPdfDate(Me.lastModified))
             ' /M is always written from lastModified, which the setters refresh on change.
-            sb.AppendFormat("/M {0}" & vbLf, PDFUtil.EscapedStringToPDFString(Me.page.Document.SecurityManager, objectID, 0, byteM))
+            sb.AppendFormat("/M {0}" & vbLf, PdfUtils.EncryptString(Me.page.Document.SecurityManager, objectID, 0, byteM))
 
             If Not Me.m_fillColor Is Nothing Then
                 ' The fill colour goes from 0–255 to 0–1 with three decimals, so 128 gives 0.502.
@@ -391,15 +391,15 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             End If
 
             If Not m_richContent = "" Then
-                Dim bytesRC As Byte() = PDFTextUtil.EscapeText(m_richContent)
+                Dim bytesRC As Byte() = PdfCore.PdfUtils.EncodeText(m_richContent)
                 ' Rich content and default style go through EscapedTextToPDFString, not the string
                 ' variant used for the other entries.
-                sb.AppendFormat("/RC {0}" & vbLf, PDFUtil.EscapedTextToPDFString(Me.page.Document.SecurityManager, objectID, 0, bytesRC))
+                sb.AppendFormat("/RC {0}" & vbLf, PdfUtils.EncryptString(Me.page.Document.SecurityManager, objectID, 0, bytesRC))
             End If
 
             If Not m_defaultStyle = "" Then
-                Dim bytesDS As Byte() = PDFTextUtil.EscapeText(m_defaultStyle)
-                sb.AppendFormat("/DS {0}" & vbLf, PDFUtil.EscapedTextToPDFString(Me.page.Document.SecurityManager, objectID, 0, bytesDS))
+                Dim bytesDS As Byte() = PdfCore.PdfUtils.EncodeText(m_defaultStyle)
+                sb.AppendFormat("/DS {0}" & vbLf, PdfUtils.EncryptString(Me.page.Document.SecurityManager, objectID, 0, bytesDS))
             End If
 
             If Not intent = "" Then
@@ -424,7 +424,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
         '''-----------------------------------------------------------------------------
         Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As Stream)
             ' To prevent "double save" bug
-            If Me.IsSaved(doc.CanvasIDGenerator) Then Return
+            If Me.IsSaved(doc.GetSaveSessionID()) Then Return
 
             ' The guard above returns early once this object is written for the document's ID
             ' generator, so repeated saves emit it only once.
@@ -433,7 +433,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 
             Dim sb As New StringBuilder()
 
-            Dim rc As PDFRect = PDFUtil.GetRect(Me.Rectangle, Me.Page, Me.rotate)
+            Dim rc As PDFRect = PDFUtil.MapRectangle(Me.Rectangle, Me.Page, Me.rotate)
 
             sb.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /Annot" & vbLf & "/Subtype /FreeText" & vbLf & "/F {5}" & vbLf & "/Rect [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" & vbLf & "/CA {6:0.###}" & vbLf, Me.objectID, rc.LLX, rc.LLY, rc.URX, rc.URY, CType(Me.flags, Integer), Me.Opacity / 100)
 
@@ -476,33 +476,33 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             If Not Me.caption = "" Then
                 tempstr = Me.caption.Replace(vbCrLf, vbCr)
                 tempstr = tempstr.Replace(vbLf, vbCr)
-                If PDFUtil.IsUnicode(tempstr) = True Then
+                If PdfCore.PdfUtils.IsUnicode(tempstr) = True Then
                     byteContents = System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & tempstr)
                 Else
-                    byteContents = PDFUtil.EscapeString(tempstr)
+                    byteContents = PDFUtil.StringToAsciiBytes(tempstr)
                 End If
 
-                sb.AppendFormat("/T {0}" & vbLf, PDFUtil.EscapedStringToPDFString(doc.SecurityManager, objectID, 0, byteContents))
+                sb.AppendFormat("/T {0}" & vbLf, PdfUtils.EncryptString(doc.SecurityManager, objectID, 0, byteContents))
             End If
 
             'annotation contents
             If Not Me.contents = "" Then
                 tempstr = Me.contents.Replace(vbCrLf, vbCr)
                 tempstr = tempstr.Replace(vbLf, vbCr)
-                If PDFUtil.IsUnicode(tempstr) = True Then
+                If PdfCore.PdfUtils.IsUnicode(tempstr) = True Then
                     byteContents = System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & tempstr)
                 Else
-                    byteContents = PDFUtil.EscapeString(tempstr)
+                    byteContents = PDFUtil.StringToAsciiBytes(tempstr)
                 End If
 
-                sb.AppendFormat("/Contents {0}" & vbLf, PDFUtil.EscapedStringToPDFString(doc.SecurityManager, objectID, 0, byteContents))
+                sb.AppendFormat("/Contents {0}" & vbLf, PdfUtils.EncryptString(doc.SecurityManager, objectID, 0, byteContents))
             End If
 
             'annotation subject
-            If Not PDFUtil.IsNothing(Me.m_subject) Then
-                Dim byteNM As Byte() = PDFTextUtil.EscapeText(Me.m_subject)
+            If Not String.IsNullOrEmpty(Me.m_subject) Then
+                Dim byteNM As Byte() = PdfCore.PdfUtils.EncodeText(Me.m_subject)
 
-                sb.AppendFormat("/Subj {0}" & vbLf, PDFUtil.EscapedStringToPDFString(Me.page.Document.SecurityManager, objectID, 0, byteNM))
+                sb.AppendFormat("/Subj {0}" & vbLf, PdfUtils.EncryptString(Me.page.Document.SecurityManager, objectID, 0, byteNM))
             End If
 
             Dim enumerator As IDictionaryEnumerator
@@ -522,22 +522,22 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             End If
 
             If Not Me.m_defaultAppearance = "" Then
-                Dim byteDA As Byte() = PDFUtil.EscapeString(Me.m_defaultAppearance)
+                Dim byteDA As Byte() = PDFUtil.StringToAsciiBytes(Me.m_defaultAppearance)
 
                 ' Here strings are encrypted through doc's security manager, with this object's
                 ' number and generation 0.
-                sb.AppendFormat("/DA {0}" & vbLf, PDFUtil.EscapedStringToPDFString(doc.SecurityManager, objectID, 0, byteDA))
+                sb.AppendFormat("/DA {0}" & vbLf, PdfUtils.EncryptString(doc.SecurityManager, objectID, 0, byteDA))
             End If
 
             If Not Me.id = "" AndAlso Not (Me.id Is Nothing) Then
                 Dim byteID As Byte() = System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & Me.id)
 
-                sb.AppendFormat("/NM {0}" & vbLf, PDFUtil.EscapedStringToPDFString(doc.SecurityManager, objectID, 0, byteID))
+                sb.AppendFormat("/NM {0}" & vbLf, PdfUtils.EncryptString(doc.SecurityManager, objectID, 0, byteID))
             End If
 
             Dim byteM As Byte()
-            byteM = System.Text.Encoding.ASCII.GetBytes(PDFTextUtil.FormatDate(Me.lastModified))
-            sb.AppendFormat("/M {0}" & vbLf, PDFUtil.EscapedStringToPDFString(doc.SecurityManager, objectID, 0, byteM))
+            byteM = System.Text.Encoding.ASCII.GetBytes(PdfCore.PdfUtils.FormatPdfDate(Me.lastModified))
+            sb.AppendFormat("/M {0}" & vbLf, PdfUtils.EncryptString(doc.SecurityManager, objectID, 0, byteM))
 
             If Not Me.m_fillColor Is Nothing Then
                 sb.AppendFormat("/C [{0:0.000} {1:0.000} {2:0.000}]" & vbLf, Me.m_fillColor.R / 255, Me.m_fillColor.G / 255, Me.m_fillColor.B / 255)
@@ -546,15 +546,15 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             ' m_richContent, m_defaultStyle and intent must not be Nothing here, since their
             ' Length is read.
             If (m_richContent.Length > 0) Then
-                Dim bytes As Byte() = PDFTextUtil.EscapeText(m_richContent)
+                Dim bytes As Byte() = PdfCore.PdfUtils.EncodeText(m_richContent)
 
-                sb.AppendFormat("/RC {0}" & vbLf, PDFUtil.EscapedTextToPDFString(doc.SecurityManager, objectID, 0, bytes))
+                sb.AppendFormat("/RC {0}" & vbLf, PdfUtils.EncryptString(doc.SecurityManager, objectID, 0, bytes))
             End If
 
             If (m_defaultStyle.Length > 0) Then
-                Dim bytes As Byte() = PDFTextUtil.EscapeText(m_defaultStyle)
+                Dim bytes As Byte() = PdfCore.PdfUtils.EncodeText(m_defaultStyle)
 
-                sb.AppendFormat("/DS {0}" & vbLf, PDFUtil.EscapedTextToPDFString(doc.SecurityManager, objectID, 0, bytes))
+                sb.AppendFormat("/DS {0}" & vbLf, PdfUtils.EncryptString(doc.SecurityManager, objectID, 0, bytes))
             End If
 
             If (intent.Length > 0) Then
@@ -570,7 +570,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             Dim ePos As Long = pdfStream.Position
             ' ePos - sPos is the number of bytes this object took in the stream. A write from 1000
             ' to 1250 reports 250 for objectID.
-            doc.OnPdfObjectGenerated(objectID, ePos - sPos)
+            doc.UpdateCrossRefList(objectID, ePos - sPos)
         End Sub
 
 #End Region

@@ -133,7 +133,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 
             ' rc is the rectangle mapped for the page and its rotation. Both /Rect and /L are
             ' taken from it.
-            Dim rc As PDFRect = PDFUtil.GetRect(Me.Rectangle, Me.Page, Me.rotate)
+            Dim rc As PDFRect = PDFUtil.MapRectangle(Me.Rectangle, Me.Page, Me.rotate)
 
             ' /L joins the upper-left corner to the lower-right one, so the line always runs along
             ' that diagonal of the rectangle: [10 20 110 70] gives /L [10 70 110 20]. Opacity is a
@@ -172,29 +172,29 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
                 ' two CRs and double the line breaks.
                 tempstr = Me.caption.Replace(vbCrLf, vbCr)
                 tempstr = tempstr.Replace(vbLf, vbCr)
-                byteContents = PDFUtil.EncodeTextString(tempstr)
+                byteContents = PdfCore.PdfUtils.EncodeText(tempstr)
 
                 ' The object number and generation 0 are passed so the string can be encrypted
                 ' with this object's key when the document is secured.
-                sb.AppendFormat("/T {0}" & vbLf, PDFUtil.EscapedStringToPDFString(Me.page.Document.SecurityManager, objectID, 0, byteContents))
+                sb.AppendFormat("/T {0}" & vbLf, PdfUtils.EncryptString(Me.page.Document.SecurityManager, objectID, 0, byteContents))
             End If
 
             'annotation contents
             If Not Me.contents = "" Then
                 tempstr = Me.contents.Replace(vbCrLf, vbCr)
                 tempstr = tempstr.Replace(vbLf, vbCr)
-                byteContents = PDFUtil.EncodeTextString(tempstr)
+                byteContents = PdfCore.PdfUtils.EncodeText(tempstr)
 
-                sb.AppendFormat("/Contents {0}" & vbLf, PDFUtil.EscapedStringToPDFString(Me.page.Document.SecurityManager, objectID, 0, byteContents))
+                sb.AppendFormat("/Contents {0}" & vbLf, PdfUtils.EncryptString(Me.page.Document.SecurityManager, objectID, 0, byteContents))
             End If
 
             'annotation subject
             Dim byteNM As Byte()
             ' Unlike caption and contents, the subject is written without line-break folding.
             If Not Me.subject = "" Then
-                byteNM = PDFUtil.EncodeTextString(Me.subject)
+                byteNM = PdfCore.PdfUtils.EncodeText(Me.subject)
 
-                sb.AppendFormat("/Subj {0}" & vbLf, PDFUtil.EscapedStringToPDFString(Me.page.Document.SecurityManager, objectID, 0, byteNM))
+                sb.AppendFormat("/Subj {0}" & vbLf, PdfUtils.EncryptString(Me.page.Document.SecurityManager, objectID, 0, byteNM))
             End If
 
             ' VB compares Nothing equal to "", so a missing id and an empty one are both skipped.
@@ -203,13 +203,13 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
                 ' "A1" becomes FE FF 00 41 00 31.
                 byteNM = System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & Me.id)
 
-                sb.AppendFormat("/NM {0}" & vbLf, PDFUtil.EscapedStringToPDFString(Me.page.Document.SecurityManager, objectID, 0, byteNM))
+                sb.AppendFormat("/NM {0}" & vbLf, PdfUtils.EncryptString(Me.page.Document.SecurityManager, objectID, 0, byteNM))
             End If
 
             Dim byteM As Byte()
             ' /M is always written, taken from lastModified.
-            byteM = System.Text.Encoding.ASCII.GetBytes(PDFTextUtil.FormatDate(Me.lastModified))
-            sb.AppendFormat("/M {0}" & vbLf, PDFUtil.EscapedStringToPDFString(Me.page.Document.SecurityManager, objectID, 0, byteM))
+            byteM = System.Text.Encoding.ASCII.GetBytes(PdfCore.PdfUtils.FormatPdfDate(Me.lastModified))
+            sb.AppendFormat("/M {0}" & vbLf, PdfUtils.EncryptString(Me.page.Document.SecurityManager, objectID, 0, byteM))
 
             'PDF-927
             If Not Me.m_interiorColor Is Nothing Then
@@ -238,7 +238,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
         '''-----------------------------------------------------------------------------
         Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As Stream)
             ' To prevent "double save" bug
-            If Me.IsSaved(doc.CanvasIDGenerator) Then Return
+            If Me.IsSaved(doc.GetSaveSessionID()) Then Return
 
             ' This writes the same entries as ConstructObject, but it encrypts through doc's
             ' security manager and reports the object's byte length to doc. The guard above
@@ -249,7 +249,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 
             Dim sb As New StringBuilder()
 
-            Dim rc As PDFRect = PDFUtil.GetRect(Me.Rectangle, Me.Page, Me.rotate)
+            Dim rc As PDFRect = PDFUtil.MapRectangle(Me.Rectangle, Me.Page, Me.rotate)
 
             sb.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /Annot" & vbLf & "/Subtype /Line" & vbLf & "/Rect [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" & vbLf & "/F {5}" & vbLf & "/L [{6:0.###} {7:0.###} {8:0.###} {9:0.###}]" & vbLf & "/LE [/{10} /{11}]" & vbLf & "/CA {12:0.###}" & vbLf, Me.objectID, rc.LLX, rc.LLY, rc.URX, rc.URY, CType(Me.flags, Integer), rc.LLX, rc.URY, rc.URX, rc.LLY, Me.m_beginLineStyle, Me.m_endLineStyle, Me.Opacity / 100)
 
@@ -277,37 +277,37 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             If Not Me.caption = "" Then
                 tempstr = Me.caption.Replace(vbCrLf, vbCr)
                 tempstr = tempstr.Replace(vbLf, vbCr)
-                byteContents = PDFUtil.EncodeTextString(tempstr)
+                byteContents = PdfCore.PdfUtils.EncodeText(tempstr)
 
-                sb.AppendFormat("/T {0}" & vbLf, PDFUtil.EscapedStringToPDFString(doc.SecurityManager, objectID, 0, byteContents))
+                sb.AppendFormat("/T {0}" & vbLf, PdfUtils.EncryptString(doc.SecurityManager, objectID, 0, byteContents))
             End If
 
             'annotation contents
             If Not Me.contents = "" Then
                 tempstr = Me.contents.Replace(vbCrLf, vbCr)
                 tempstr = tempstr.Replace(vbLf, vbCr)
-                byteContents = PDFUtil.EncodeTextString(tempstr)
+                byteContents = PdfCore.PdfUtils.EncodeText(tempstr)
 
-                sb.AppendFormat("/Contents {0}" & vbLf, PDFUtil.EscapedStringToPDFString(doc.SecurityManager, objectID, 0, byteContents))
+                sb.AppendFormat("/Contents {0}" & vbLf, PdfUtils.EncryptString(doc.SecurityManager, objectID, 0, byteContents))
             End If
 
             'annotation subject
             Dim byteNM As Byte()
             If Not Me.subject = "" Then
-                byteNM = PDFUtil.EncodeTextString(Me.subject)
+                byteNM = PdfCore.PdfUtils.EncodeText(Me.subject)
 
-                sb.AppendFormat("/Subj {0}" & vbLf, PDFUtil.EscapedStringToPDFString(doc.SecurityManager, objectID, 0, byteNM))
+                sb.AppendFormat("/Subj {0}" & vbLf, PdfUtils.EncryptString(doc.SecurityManager, objectID, 0, byteNM))
             End If
 
             If Not Me.id = "" AndAlso Not (Me.id Is Nothing) Then
                 byteNM = System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & Me.id)
 
-                sb.AppendFormat("/NM {0}" & vbLf, PDFUtil.EscapedStringToPDFString(doc.SecurityManager, objectID, 0, byteNM))
+                sb.AppendFormat("/NM {0}" & vbLf, PdfUtils.EncryptString(doc.SecurityManager, objectID, 0, byteNM))
             End If
 
             Dim byteM As Byte()
-            byteM = System.Text.Encoding.ASCII.GetBytes(PDFTextUtil.FormatDate(Me.lastModified))
-            sb.AppendFormat("/M {0}" & vbLf, PDFUtil.EscapedStringToPDFString(doc.SecurityManager, objectID, 0, byteM))
+            byteM = System.Text.Encoding.ASCII.GetBytes(PdfCore.PdfUtils.FormatPdfDate(Me.lastModified))
+            sb.AppendFormat("/M {0}" & vbLf, PdfUtils.EncryptString(doc.SecurityManager, objectID, 0, byteM))
 
             'PDF-927
             If Not Me.m_interiorColor Is Nothing Then
@@ -326,7 +326,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             Dim ePos As Long = pdfStream.Position
             ' ePos - sPos is the number of bytes this object took in the stream. A write from 1000
             ' to 1250 reports 250 for objectID.
-            doc.OnPdfObjectGenerated(objectID, ePos - sPos)
+            doc.UpdateCrossRefList(objectID, ePos - sPos)
         End Sub
 
 #End Region

@@ -80,7 +80,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
         ''' </summary>
         Friend Overrides Sub IncrementObjectCount(ByRef objCount As Integer)
             If action IsNot Nothing Then
-                action.ModifyObject(objCount)
+                action.AssignID(objCount)
             End If
             MyBase.IncrementObjectCount(objCount)
         End Sub
@@ -97,13 +97,13 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
                 If TypeOf Me.action Is PDFGoToAction Then
                     CType(action, PDFGoToAction).NPageIndex = -2
                 End If
-                action.writeActionToStream(pdfStream, objCount)
+                action.Save(pdfStream, objCount)
                 action.ActionDocument = Nothing
             End If
             MyBase.savePDFObjectToStream(pdfStream, objCount)
 
             Dim content As New StringBuilder
-            Dim annotRect As PDFRect = PDFUtils.MapRectToAnnotation(Rectangle, page, rotate)
+            Dim annotRect As PDFRect = PDFUtil.MapRectangle(Rectangle, page, rotate)
 
             ' /CA is opacity divided by 100 using VB floating-point division, so an opacity of 50
             ' writes "/CA 0.5". Rect values are rounded to at most three decimals.
@@ -154,16 +154,16 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 
                 ' Text that needs Unicode is written as UTF-16BE with a leading FEFF byte order
                 ' mark. Other text goes through toByteAddedFE.
-                If PDFUtils.checkStringUnicode(strCaption) Then
+                If PdfCore.PdfUtils.IsUnicode(strCaption) Then
                     byteCaption = Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) + strCaption)
                 Else
-                    byteCaption = PDFUtils.toByteAddedFE(strCaption)
+                    byteCaption = PDFUtil.StringToAsciiBytes(strCaption)
                 End If
 
                 ' The object number passed here must be the same one written in the "{0} 0 obj"
                 ' header, with generation 0. The string is handled per object for the document's
                 ' SecurityManager.
-                content.AppendFormat("/T {0}" + constNewLine, PDFUtils.checkPDFStringSpecialChar(Me.page.document.SecurityManager, objectID, 0, byteCaption))
+                content.AppendFormat("/T {0}" + constNewLine, PdfUtils.EncryptString(Me.page.document.SecurityManager, objectID, 0, byteCaption))
             End If
 
             If Not Me.contents = "" Then
@@ -171,27 +171,27 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
                 strCaption = strCaption.Replace(ChrW(10), ChrW(13))
                 Dim byteCaption() As Byte
 
-                If PDFUtils.checkStringUnicode(strCaption) Then
+                If PdfCore.PdfUtils.IsUnicode(strCaption) Then
                     byteCaption = Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) + strCaption)
                 Else
-                    byteCaption = PDFUtils.toByteAddedFE(strCaption)
+                    byteCaption = PDFUtil.StringToAsciiBytes(strCaption)
                 End If
 
 
-                content.AppendFormat("/Contents {0}" + constNewLine, PDFUtils.checkPDFStringSpecialChar(Me.page.document.SecurityManager, objectID, 0, byteCaption))
+                content.AppendFormat("/Contents {0}" + constNewLine, PdfUtils.EncryptString(Me.page.document.SecurityManager, objectID, 0, byteCaption))
             End If
 
             If Not Me.id = "" AndAlso Not Me.id Is Nothing Then
                 ' /NM is always written as UTF-16BE with a byte order mark, whatever its
                 ' characters are.
                 Dim byteId() As Byte = Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) + id)
-                content.AppendFormat("/NM {0}" + constNewLine, PDFUtils.checkPDFStringSpecialChar(Me.page.document.SecurityManager, objectID, 0, byteId))
+                content.AppendFormat("/NM {0}" + constNewLine, PdfUtils.EncryptString(Me.page.document.SecurityManager, objectID, 0, byteId))
             End If
 
             'byteM lo ponemos así (de momento), porque el String Date siempre estará en formato ASCII.
             'Así, el método para encriptar no se va a molestar mucho, ya que no va a tener por qué desciframrar "cadenas" con formato extraño.
-            Dim byteM() As Byte = Encoding.ASCII.GetBytes(PDFUtils.getDatePDFFormat(Me.lastModified))
-            content.AppendFormat("/M {0}" + constNewLine, PDFUtils.checkPDFStringSpecialChar(Me.page.document.SecurityManager, objectID, 0, byteM))
+            Dim byteM() As Byte = Encoding.ASCII.GetBytes(PdfCore.PdfUtils.FormatPdfDate(Me.lastModified))
+            content.AppendFormat("/M {0}" + constNewLine, PdfUtils.EncryptString(Me.page.document.SecurityManager, objectID, 0, byteM))
 
             If Me.borderColor IsNot Nothing Then
                 ' Colour channels are scaled to the 0 to 1 range, e.g. R=255, G=128, B=0 gives "/C
@@ -208,7 +208,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
         ''' </summary>
         Friend Overrides Sub saveOffsetsToFile(ByVal pdfStream As Stream)
             If Not Me.action Is Nothing Then
-                action.performCloseActions(pdfStream)
+                action.SetPositionInFile(pdfStream)
             End If
             MyBase.saveOffsetsToFile(pdfStream)
         End Sub
@@ -227,7 +227,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             ' This builds the same dictionary as writeAnnotationToStream. Any entry added or
             ' changed in one must be matched in the other.
             Dim content As New StringBuilder
-            Dim annotRect As PDFRect = PDFUtils.MapRectToAnnotation(Rectangle, page, rotate)
+            Dim annotRect As PDFRect = PDFUtil.MapRectangle(Rectangle, page, rotate)
 
             content.AppendFormat("{0} 0 obj" + constNewLine + "<<" + constNewLine + "/Type /Annot" + constNewLine + "/Subtype /Link" _
             + constNewLine + "/F {5}" + constNewLine + "/Rect [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" + constNewLine + "/CA {6:0.###}" + constNewLine, objectID, annotRect.LLX, annotRect.LLY, annotRect.URX, annotRect.URY, CInt(Me.flags), Me.opacity / 100)
@@ -267,13 +267,13 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
                 strCaption = strCaption.Replace(ChrW(10), ChrW(13))
                 Dim byteCaption() As Byte
 
-                If PDFUtils.checkStringUnicode(strCaption) Then
+                If PdfCore.PdfUtils.IsUnicode(strCaption) Then
                     byteCaption = Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) + strCaption)
                 Else
-                    byteCaption = PDFUtils.toByteAddedFE(strCaption)
+                    byteCaption = PDFUtil.StringToAsciiBytes(strCaption)
                 End If
 
-                content.AppendFormat("/T {0}" + constNewLine, PDFUtils.checkPDFStringSpecialChar(Me.page.Document.SecurityManager, Me.objectID, 0, _
+                content.AppendFormat("/T {0}" + constNewLine, PdfUtils.EncryptString(Me.page.Document.SecurityManager, Me.objectID, 0, _
                 byteCaption))
             End If
 
@@ -282,25 +282,25 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
                 strCaption = strCaption.Replace(ChrW(10), ChrW(13))
                 Dim byteCaption() As Byte
 
-                If PDFUtils.checkStringUnicode(strCaption) Then
+                If PdfCore.PdfUtils.IsUnicode(strCaption) Then
                     byteCaption = Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) + strCaption)
                 Else
-                    byteCaption = PDFUtils.toByteAddedFE(strCaption)
+                    byteCaption = PDFUtil.StringToAsciiBytes(strCaption)
                 End If
 
-                content.AppendFormat("/Contents {0}" + constNewLine, PDFUtils.checkPDFStringSpecialChar(Me.page.Document.SecurityManager, Me.objectID, 0, _
+                content.AppendFormat("/Contents {0}" + constNewLine, PdfUtils.EncryptString(Me.page.Document.SecurityManager, Me.objectID, 0, _
                 byteCaption))
             End If
 
             If Not Me.id = "" AndAlso Not Me.id Is Nothing Then
                 Dim byteId() As Byte = Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) + id)
-                content.AppendFormat("/NM {0}" + constNewLine, PDFUtils.checkPDFStringSpecialChar(Me.page.Document.SecurityManager, Me.objectID, 0, byteId))
+                content.AppendFormat("/NM {0}" + constNewLine, PdfUtils.EncryptString(Me.page.Document.SecurityManager, Me.objectID, 0, byteId))
             End If
 
             'byteM lo ponemos así (de momento), porque el String Date siempre estará en formato ASCII.
             'Así, el método para encriptar no se va a molestar mucho, ya que no va a tener por qué desciframrar "cadenas" con formato extraño.
-            Dim byteM() As Byte = Encoding.ASCII.GetBytes(PDFUtils.getDatePDFFormat(Me.lastModified))
-            content.AppendFormat("/M {0}" + constNewLine, PDFUtils.checkPDFStringSpecialChar(Me.page.Document.SecurityManager, Me.objectID, 0, byteM))
+            Dim byteM() As Byte = Encoding.ASCII.GetBytes(PdfCore.PdfUtils.FormatPdfDate(Me.lastModified))
+            content.AppendFormat("/M {0}" + constNewLine, PdfUtils.EncryptString(Me.page.Document.SecurityManager, Me.objectID, 0, byteM))
 
             If Me.borderColor IsNot Nothing Then
                 content.AppendFormat("/C [{0:0.####} {1:0.####} {2:0.####}]" + constNewLine, Me.borderColor.R / 255, Me.borderColor.G / 255, Me.borderColor.B / 255)

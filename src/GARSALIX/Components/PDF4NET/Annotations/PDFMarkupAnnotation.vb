@@ -89,7 +89,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             End If
 
             Dim content As New StringBuilder
-            Dim annotRect As PDFRect = PDFUtils.MapRectToAnnotation(Rectangle, page, rotate)
+            Dim annotRect As PDFRect = PDFUtil.MapRectangle(Rectangle, page, rotate)
 
             content.AppendFormat("{0} 0 obj" + constNewLine + "<<" + constNewLine + "/Type /Annot" + constNewLine + "/Subtype /{6}" + constNewLine + _
             "/Rect [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" + constNewLine + "/F {5}" + constNewLine + _
@@ -102,10 +102,10 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
                 ' used for /Rect, so both stay in one coordinate space.
                 For k As Integer = 0 To Me.aQuadPoints.Length - 1 Step 8
                     'Normalmente vienen deI izquierda-abajo, derecha-abajo, izquierda-arriba, derecha-arriba
-                    Dim point1 As System.Drawing.PointF = PDFUtils.MapPointToAnnotation(New System.Drawing.PointF(aQuadPoints(k), aQuadPoints(k + 1)), page)
-                    Dim point2 As System.Drawing.PointF = PDFUtils.MapPointToAnnotation(New System.Drawing.PointF(aQuadPoints(k + 2), aQuadPoints(k + 3)), page)
-                    Dim point3 As System.Drawing.PointF = PDFUtils.MapPointToAnnotation(New System.Drawing.PointF(aQuadPoints(k + 4), aQuadPoints(k + 5)), page)
-                    Dim point4 As System.Drawing.PointF = PDFUtils.MapPointToAnnotation(New System.Drawing.PointF(aQuadPoints(k + 6), aQuadPoints(k + 7)), page)
+                    Dim point1 As System.Drawing.PointF = PDFUtil.MapPoint(New System.Drawing.PointF(aQuadPoints(k), aQuadPoints(k + 1)), page)
+                    Dim point2 As System.Drawing.PointF = PDFUtil.MapPoint(New System.Drawing.PointF(aQuadPoints(k + 2), aQuadPoints(k + 3)), page)
+                    Dim point3 As System.Drawing.PointF = PDFUtil.MapPoint(New System.Drawing.PointF(aQuadPoints(k + 4), aQuadPoints(k + 5)), page)
+                    Dim point4 As System.Drawing.PointF = PDFUtil.MapPoint(New System.Drawing.PointF(aQuadPoints(k + 6), aQuadPoints(k + 7)), page)
                     content.AppendFormat("{0:0.###} {1:0.###} {2:0.###} {3:0.###} {4:0.###} {5:0.###} {6:0.###} {7:0.###}", point1.X, point1.Y, _
                     point2.X, point2.Y, point3.X, point3.Y, point4.X, point4.Y)
                     ' Groups are separated by LF with none after the last, so 16 values produce
@@ -145,39 +145,39 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
                 strCaption = strCaption.Replace(ChrW(10), ChrW(13))
                 ' Caption, contents and subject are encoded through getPDFTextBytes here, unlike
                 ' the link annotation's explicit Unicode check.
-                Dim byteCaption() As Byte = PDFUtils.getPDFTextBytes(strCaption)
+                Dim byteCaption() As Byte = PdfCore.PdfUtils.EncodeText(strCaption)
 
-                content.AppendFormat("/T {0}" + constNewLine, PDFUtils.checkPDFStringSpecialChar(Me.page.document.SecurityManager, Me.objectID, 0, _
+                content.AppendFormat("/T {0}" + constNewLine, PdfUtils.EncryptString(Me.page.document.SecurityManager, Me.objectID, 0, _
                 byteCaption))
             End If
 
             If Not Me.contents = "" Then
                 Dim content1 As String = Me.contents.Replace(ChrW(13) & ChrW(10), ChrW(13))
                 content1 = content1.Replace(ChrW(10), ChrW(13))
-                Dim byteContents() As Byte = PDFUtils.getPDFTextBytes(content1)
+                Dim byteContents() As Byte = PdfCore.PdfUtils.EncodeText(content1)
 
-                content.AppendFormat("/Contents {0}" + constNewLine, PDFUtils.checkPDFStringSpecialChar(Me.page.document.SecurityManager, Me.objectID, 0, _
+                content.AppendFormat("/Contents {0}" + constNewLine, PdfUtils.EncryptString(Me.page.document.SecurityManager, Me.objectID, 0, _
                 byteContents))
             End If
 
             ' The subject is written without the CR/LF normalisation applied to the caption and
             ' contents.
             If Not Me.subject = "" Then
-                Dim byteSubj() As Byte = PDFUtils.getPDFTextBytes(subject)
+                Dim byteSubj() As Byte = PdfCore.PdfUtils.EncodeText(subject)
 
-                content.AppendFormat("/Subj {0}" + constNewLine, PDFUtils.checkPDFStringSpecialChar(Me.page.document.SecurityManager, Me.objectID, 0, _
+                content.AppendFormat("/Subj {0}" + constNewLine, PdfUtils.EncryptString(Me.page.document.SecurityManager, Me.objectID, 0, _
                 byteSubj))
             End If
 
             If Not Me.id = "" AndAlso Not Me.id Is Nothing Then
                 Dim byteId() As Byte = Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) + id)
-                content.AppendFormat("/NM {0}" + constNewLine, PDFUtils.checkPDFStringSpecialChar(Me.page.document.SecurityManager, Me.objectID, 0, byteId))
+                content.AppendFormat("/NM {0}" + constNewLine, PdfUtils.EncryptString(Me.page.document.SecurityManager, Me.objectID, 0, byteId))
             End If
 
             'byteM lo ponemos así (de momento), porque el String Date siempre estará en formato ASCII.
             'Así, el método para encriptar no se va a molestar mucho, ya que no va a tener por qué desciframrar "cadenas" con formato extraño.
-            Dim byteM() As Byte = Encoding.ASCII.GetBytes(PDFUtils.getDatePDFFormat(Me.lastModified))
-            content.AppendFormat("/M {0}" + constNewLine, PDFUtils.checkPDFStringSpecialChar(Me.page.document.SecurityManager, Me.objectID, 0, byteM))
+            Dim byteM() As Byte = Encoding.ASCII.GetBytes(PdfCore.PdfUtils.FormatPdfDate(Me.lastModified))
+            content.AppendFormat("/M {0}" + constNewLine, PdfUtils.EncryptString(Me.page.document.SecurityManager, Me.objectID, 0, byteM))
 
             If Me.borderColor IsNot Nothing Then
                 ' Colours here always carry three decimals, so 255 writes 1.000 and 128 writes
@@ -194,7 +194,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
         Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As Stream)
             ' The object is written once per save session. Skipping repeats keeps the stream and
             ' the xref table from getting a second copy of this object.
-            If IsSaved(doc.SaveSessionID) Then
+            If IsSaved(doc.GetSaveSessionID()) Then
                 Exit Sub
             End If
             MyBase.SaveObject(doc, pdfStream)
@@ -209,7 +209,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 
             Dim content As New StringBuilder
 
-            Dim annotRect As PDFRect = PDFUtils.MapRectToAnnotation(Rectangle, page, rotate)
+            Dim annotRect As PDFRect = PDFUtil.MapRectangle(Rectangle, page, rotate)
 
             ' This must build the same dictionary as writeAnnotationToStream. Keep the two in
             ' step.
@@ -221,10 +221,10 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
                 content.Append("/QuadPoints [")
                 For k As Integer = 0 To Me.aQuadPoints.Length - 1 Step 8
                     'Normalmente vienen deI izquierda-abajo, derecha-abajo, izquierda-arriba, derecha-arriba
-                    Dim point1 As System.Drawing.PointF = PDFUtils.MapPointToAnnotation(New System.Drawing.PointF(aQuadPoints(k), aQuadPoints(k + 1)), page)
-                    Dim point2 As System.Drawing.PointF = PDFUtils.MapPointToAnnotation(New System.Drawing.PointF(aQuadPoints(k + 2), aQuadPoints(k + 3)), page)
-                    Dim point3 As System.Drawing.PointF = PDFUtils.MapPointToAnnotation(New System.Drawing.PointF(aQuadPoints(k + 4), aQuadPoints(k + 5)), page)
-                    Dim point4 As System.Drawing.PointF = PDFUtils.MapPointToAnnotation(New System.Drawing.PointF(aQuadPoints(k + 6), aQuadPoints(k + 7)), page)
+                    Dim point1 As System.Drawing.PointF = PDFUtil.MapPoint(New System.Drawing.PointF(aQuadPoints(k), aQuadPoints(k + 1)), page)
+                    Dim point2 As System.Drawing.PointF = PDFUtil.MapPoint(New System.Drawing.PointF(aQuadPoints(k + 2), aQuadPoints(k + 3)), page)
+                    Dim point3 As System.Drawing.PointF = PDFUtil.MapPoint(New System.Drawing.PointF(aQuadPoints(k + 4), aQuadPoints(k + 5)), page)
+                    Dim point4 As System.Drawing.PointF = PDFUtil.MapPoint(New System.Drawing.PointF(aQuadPoints(k + 6), aQuadPoints(k + 7)), page)
                     content.AppendFormat("{0:0.###} {1:0.###} {2:0.###} {3:0.###} {4:0.###} {5:0.###} {6:0.###} {7:0.###}", point1.X, point1.Y, _
                     point2.X, point2.Y, point3.X, point3.Y, point4.X, point4.Y)
                     If k + 8 < Me.aQuadPoints.Length Then
@@ -254,36 +254,36 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             If Me.caption <> "" Then
                 Dim strCaption As String = Me.caption.Replace(ChrW(13) & ChrW(10), ChrW(13))
                 strCaption = strCaption.Replace(ChrW(10), ChrW(13))
-                Dim byteCaption() As Byte = PDFUtils.getPDFTextBytes(strCaption)
+                Dim byteCaption() As Byte = PdfCore.PdfUtils.EncodeText(strCaption)
 
                 ' In SaveObject, strings use the SecurityManager of the document being saved
                 ' rather than the page's document.
-                content.AppendFormat("/T {0}" + constNewLine, PDFUtils.checkPDFStringSpecialChar(doc.SecurityManager, Me.objectID, 0, byteCaption))
+                content.AppendFormat("/T {0}" + constNewLine, PdfUtils.EncryptString(doc.SecurityManager, Me.objectID, 0, byteCaption))
             End If
 
             If Not Me.contents = "" Then
                 Dim content1 As String = Me.contents.Replace(ChrW(13) & ChrW(10), ChrW(13))
                 content1 = content1.Replace(ChrW(10), ChrW(13))
-                Dim byteContents() As Byte = PDFUtils.getPDFTextBytes(content1)
+                Dim byteContents() As Byte = PdfCore.PdfUtils.EncodeText(content1)
 
-                content.AppendFormat("/Contents {0}" + constNewLine, PDFUtils.checkPDFStringSpecialChar(doc.SecurityManager, Me.objectID, 0, byteContents))
+                content.AppendFormat("/Contents {0}" + constNewLine, PdfUtils.EncryptString(doc.SecurityManager, Me.objectID, 0, byteContents))
             End If
 
             If Not Me.subject = "" Then
-                Dim byteSubj() As Byte = PDFUtils.getPDFTextBytes(subject)
+                Dim byteSubj() As Byte = PdfCore.PdfUtils.EncodeText(subject)
 
-                content.AppendFormat("/Subj {0}" + constNewLine, PDFUtils.checkPDFStringSpecialChar(doc.SecurityManager, Me.objectID, 0, byteSubj))
+                content.AppendFormat("/Subj {0}" + constNewLine, PdfUtils.EncryptString(doc.SecurityManager, Me.objectID, 0, byteSubj))
             End If
 
             If Not Me.id = "" AndAlso Not Me.id Is Nothing Then
                 Dim byteId() As Byte = Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) + id)
-                content.AppendFormat("/NM {0}" + constNewLine, PDFUtils.checkPDFStringSpecialChar(doc.SecurityManager, Me.objectID, 0, byteId))
+                content.AppendFormat("/NM {0}" + constNewLine, PdfUtils.EncryptString(doc.SecurityManager, Me.objectID, 0, byteId))
             End If
 
             'byteM lo ponemos así (de momento), porque el String Date siempre estará en formato ASCII.
             'Así, el método para encriptar no se va a molestar mucho, ya que no va a tener por qué desciframrar "cadenas" con formato extraño.
-            Dim byteM() As Byte = Encoding.ASCII.GetBytes(PDFUtils.getDatePDFFormat(Me.lastModified))
-            content.AppendFormat("/M {0}" + constNewLine, PDFUtils.checkPDFStringSpecialChar(doc.SecurityManager, Me.objectID, 0, byteM))
+            Dim byteM() As Byte = Encoding.ASCII.GetBytes(PdfCore.PdfUtils.FormatPdfDate(Me.lastModified))
+            content.AppendFormat("/M {0}" + constNewLine, PdfUtils.EncryptString(doc.SecurityManager, Me.objectID, 0, byteM))
 
             If Me.borderColor IsNot Nothing Then
                 content.AppendFormat("/C [{0:0.000} {1:0.000} {2:0.000}]" + constNewLine, Me.borderColor.R / 255, Me.borderColor.G / 255, Me.borderColor.B / 255)

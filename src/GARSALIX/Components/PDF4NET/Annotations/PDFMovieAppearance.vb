@@ -68,18 +68,6 @@ Namespace PdfStreams
 			End Set
 		End Property
 
-		''' <summary>
-		''' The save session the stand-in's object is written in.
-		''' </summary>
-		Friend Shadows Property SaveSessionID() As Integer
-			Get
-				Return MyBase.saveSessionID
-			End Get
-			Set(ByVal value As Integer)
-				MyBase.saveSessionID = value
-			End Set
-		End Property
-
 		Private Function GetReferences() As ArrayList
 			Dim result As New ArrayList()
 			If Resources IsNot Nothing AndAlso Resources.StreamList IsNot Nothing Then
@@ -164,14 +152,14 @@ Namespace PdfStreams
 		End Sub
 
 		Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As Stream)
-			If m_external OrElse IsSaved(doc.SaveSessionID) Then Return
+			If m_external OrElse IsSaved(doc.GetSaveSessionID()) Then Return
 			For Each reference As PDFStream In GetReferences()
 				reference.SaveObject(doc, pdfStream)
 			Next
 			MyBase.SaveObject(doc, pdfStream)
 			Dim bytes As Byte() = GetObjectBytes(doc)
 			pdfStream.Write(bytes, 0, bytes.Length)
-			doc.RegisterObjectLength(objectID, bytes.Length)
+			doc.UpdateCrossRefList(objectID, bytes.Length)
 		End Sub
 	End Class
 
@@ -296,12 +284,12 @@ Namespace PdfAppearances
 		End Sub
 
 		Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As Stream)
-			If IsSaved(doc.SaveSessionID) Then Return
+			If IsSaved(doc.GetSaveSessionID()) Then Return
 			If Form IsNot Nothing Then Form.SaveObject(doc, pdfStream)
 			MyBase.SaveObject(doc, pdfStream)
 			Dim start As Long = pdfStream.Position
 			WriteObjectToStream(pdfStream, GetDictionary())
-			doc.RegisterObjectLength(objectID, pdfStream.Position - start)
+			doc.UpdateCrossRefList(objectID, pdfStream.Position - start)
 		End Sub
 	End Class
 

@@ -71,7 +71,7 @@ Public Class PDFRubberStampAnnotation
         MyBase.savePDFObjectToStream(outputStream, objID)
 
         Dim sb As New StringBuilder
-        Dim adjustedRect As PDFRect = PDFCommon.AdjustRotation(Rectangle, Page, rotate)
+        Dim adjustedRect As PDFRect = Util.PDFUtil.MapRectangle(Rectangle, Page, rotate)
 
         ' Coordinates get at most three decimals with trailing zeros dropped, so 100.12345 becomes
         ' 100.123 and 12.0 becomes 12. VB's / is floating division, so an opacity of 75 gives /CA
@@ -105,12 +105,12 @@ Public Class PDFRubberStampAnnotation
         End If
 
         If page IsNot Nothing Then
-            sb.AppendFormat("/P {0} 0 R" & (ChrW(10)), page.GetObjID())
+            sb.AppendFormat("/P {0} 0 R" & (ChrW(10)), page.ObjectNumber)
         End If
 
         'popup annotation reference
         If Popup IsNot Nothing Then
-            sb.AppendFormat("/Popup {0} 0 R" & (ChrW(10)), Popup.GetObjID())
+            sb.AppendFormat("/Popup {0} 0 R" & (ChrW(10)), Popup.ObjectNumber)
         End If
 
         'annotation caption
@@ -120,11 +120,11 @@ Public Class PDFRubberStampAnnotation
             ' become two CRs, a double line break. "a CR LF b LF c" becomes "a CR b CR c".
             captionWithEol = caption.Replace((ChrW(13)) & (ChrW(10)), (ChrW(13)))
             captionWithEol = captionWithEol.Replace((ChrW(10)), (ChrW(13)))
-            Dim b_caption() As Byte = PDFCommon.EncodeText(captionWithEol)
+            Dim b_caption() As Byte = PdfCore.PdfUtils.EncodeText(captionWithEol)
             ' The object number and generation 0 must match the header above, because PDF string
             ' encryption derives its key per object. page is dereferenced here, so it must be set
             ' whenever a caption exists.
-            sb.AppendFormat("/T {0}" & (ChrW(10)), PDFCommon.EncryptStringIfNeeded(page.Document.SecurityManager, CInt(objectID), 0, b_caption))
+            sb.AppendFormat("/T {0}" & (ChrW(10)), PdfUtils.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, b_caption))
         End If
 
         'annotation contents
@@ -132,14 +132,14 @@ Public Class PDFRubberStampAnnotation
             Dim contentsWithEol As String
             contentsWithEol = contents.Replace((ChrW(13)) & (ChrW(10)), (ChrW(13)))
             contentsWithEol = contentsWithEol.Replace((ChrW(10)), (ChrW(13)))
-            Dim b_contentsWithEol() As Byte = PDFCommon.EncodeText(contentsWithEol)
-            sb.AppendFormat("/Contents {0}" & (ChrW(10)), PDFCommon.EncryptStringIfNeeded(page.Document.SecurityManager, CInt(objectID), 0, b_contentsWithEol))
+            Dim b_contentsWithEol() As Byte = PdfCore.PdfUtils.EncodeText(contentsWithEol)
+            sb.AppendFormat("/Contents {0}" & (ChrW(10)), PdfUtils.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, b_contentsWithEol))
         End If
 
         'annotation subject
         If subject <> "" Then
-            Dim b_subject() As Byte = PDFCommon.EncodeText(subject)
-            sb.AppendFormat("/Subj {0}" & (ChrW(10)), PDFCommon.EncryptStringIfNeeded(page.Document.SecurityManager, CInt(objectID), 0, b_subject))
+            Dim b_subject() As Byte = PdfCore.PdfUtils.EncodeText(subject)
+            sb.AppendFormat("/Subj {0}" & (ChrW(10)), PdfUtils.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, b_subject))
         End If
 
         'annotation ID
@@ -148,14 +148,14 @@ Public Class PDFRubberStampAnnotation
             ' text string as UTF-16BE. An id of "A" yields bytes FE FF 00 41.
             Dim idWithUnicodeMarker As String = ChrW(&HFEFF) & id
             Dim idData() As Byte = System.Text.Encoding.BigEndianUnicode.GetBytes(idWithUnicodeMarker)
-            sb.AppendFormat("/NM {0}" & (ChrW(10)), PDFCommon.EncryptStringIfNeeded(page.Document.SecurityManager, CInt(objectID), 0, idData))
+            sb.AppendFormat("/NM {0}" & (ChrW(10)), PdfUtils.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, idData))
         End If
 
         'last modification datetime
-        Dim lmData() As Byte = System.Text.Encoding.ASCII.GetBytes(PDFDateOperations.ToString(lastModified))
+        Dim lmData() As Byte = System.Text.Encoding.ASCII.GetBytes(PdfCore.PdfUtils.FormatPdfDate(lastModified))
         ' /M is always written, and page.Document is read without a check. page must therefore be
         ' set even when every optional text field is empty.
-        sb.AppendFormat("/M {0}" & (ChrW(10)), PDFCommon.EncryptStringIfNeeded(page.Document.SecurityManager, CInt(objectID), 0, lmData))
+        sb.AppendFormat("/M {0}" & (ChrW(10)), PdfUtils.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, lmData))
 
         'annotation border color
         If borderColor IsNot Nothing Then
@@ -174,12 +174,12 @@ Public Class PDFRubberStampAnnotation
     Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As System.IO.Stream)
         ' Stops a second write for the same document, which would give one object number two
         ' cross-reference entries.
-        If IsSaved(doc.GetObjID) = True Then Exit Sub
+        If IsSaved(doc.GetSaveSessionID()) = True Then Exit Sub
         MyBase.SaveObject(doc, pdfStream)
 
         'write annotation
         Dim sb As New StringBuilder
-        Dim adjustedRect As PDFRect = PDFCommon.AdjustRotation(Rectangle, Page, rotate)
+        Dim adjustedRect As PDFRect = Util.PDFUtil.MapRectangle(Rectangle, Page, rotate)
 
         sb.AppendFormat("{0} 0 obj" & (ChrW(10)) & "<<" & (ChrW(10)) & "/Type /Annot" & (ChrW(10)) & _
                         "/Subtype /Stamp" & (ChrW(10)) & _
@@ -205,12 +205,12 @@ Public Class PDFRubberStampAnnotation
 
         'annotations page reference
         If page IsNot Nothing Then
-            sb.AppendFormat("/P {0} 0 R" & (ChrW(10)), page.GetObjID())
+            sb.AppendFormat("/P {0} 0 R" & (ChrW(10)), page.ObjectNumber)
         End If
 
         'popup annotation reference
         If Popup IsNot Nothing Then
-            sb.AppendFormat("/Popup {0} 0 R" & (ChrW(10)), Popup.GetObjID())
+            sb.AppendFormat("/Popup {0} 0 R" & (ChrW(10)), Popup.ObjectNumber)
         End If
 
         'annotation caption
@@ -218,10 +218,10 @@ Public Class PDFRubberStampAnnotation
             Dim captionWithEol As String
             captionWithEol = caption.Replace((ChrW(13)) & (ChrW(10)), (ChrW(13)))
             captionWithEol = captionWithEol.Replace((ChrW(10)), (ChrW(13)))
-            Dim b_caption() As Byte = PDFCommon.EncodeText(captionWithEol)
+            Dim b_caption() As Byte = PdfCore.PdfUtils.EncodeText(captionWithEol)
             ' The security manager comes from doc here, so this block does not depend on page
             ' being set.
-            sb.AppendFormat("/T {0}" & (ChrW(10)), PDFCommon.EncryptStringIfNeeded(doc.SecurityManager, CInt(objectID), 0, b_caption))
+            sb.AppendFormat("/T {0}" & (ChrW(10)), PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, b_caption))
         End If
 
         'annotation contents
@@ -229,26 +229,26 @@ Public Class PDFRubberStampAnnotation
             Dim contentsWithEol As String
             contentsWithEol = contents.Replace((ChrW(13)) & (ChrW(10)), (ChrW(13)))
             contentsWithEol = contentsWithEol.Replace((ChrW(10)), (ChrW(13)))
-            Dim b_contentsWithEol() As Byte = PDFCommon.EncodeText(contentsWithEol)
-            sb.AppendFormat("/Contents {0}" & (ChrW(10)), PDFCommon.EncryptStringIfNeeded(doc.SecurityManager, CInt(objectID), 0, b_contentsWithEol))
+            Dim b_contentsWithEol() As Byte = PdfCore.PdfUtils.EncodeText(contentsWithEol)
+            sb.AppendFormat("/Contents {0}" & (ChrW(10)), PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, b_contentsWithEol))
         End If
 
         'annotation subject
         If subject <> "" Then
-            Dim b_subject() As Byte = PDFCommon.EncodeText(subject)
-            sb.AppendFormat("/Subj {0}" & (ChrW(10)), PDFCommon.EncryptStringIfNeeded(doc.SecurityManager, CInt(objectID), 0, b_subject))
+            Dim b_subject() As Byte = PdfCore.PdfUtils.EncodeText(subject)
+            sb.AppendFormat("/Subj {0}" & (ChrW(10)), PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, b_subject))
         End If
 
         'annotation ID
         If id IsNot Nothing AndAlso id <> "" Then
             Dim idWithUnicodeMarker As String = ChrW(&HFEFF) & id
             Dim idData() As Byte = System.Text.Encoding.BigEndianUnicode.GetBytes(idWithUnicodeMarker)
-            sb.AppendFormat("/NM {0}" & (ChrW(10)), PDFCommon.EncryptStringIfNeeded(doc.SecurityManager, CInt(objectID), 0, idData))
+            sb.AppendFormat("/NM {0}" & (ChrW(10)), PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, idData))
         End If
 
         'last modification datetime
-        Dim lmData() As Byte = System.Text.Encoding.ASCII.GetBytes(PDFDateOperations.ToString(lastModified))
-        sb.AppendFormat("/M {0}" & (ChrW(10)), PDFCommon.EncryptStringIfNeeded(doc.SecurityManager, CInt(objectID), 0, lmData))
+        Dim lmData() As Byte = System.Text.Encoding.ASCII.GetBytes(PdfCore.PdfUtils.FormatPdfDate(lastModified))
+        sb.AppendFormat("/M {0}" & (ChrW(10)), PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, lmData))
 
         'annotation border color
         If borderColor IsNot Nothing Then
@@ -262,7 +262,7 @@ Public Class PDFRubberStampAnnotation
         ' example, 1000 before and 1240 after passes 240.
         Dim offsetAfterNewObject As Long = pdfStream.Position
         'add this object to xref table
-        doc.UpdateXRefTable(objectID, offsetAfterNewObject - offset)
+        doc.UpdateCrossRefList(objectID, offsetAfterNewObject - offset)
     End Sub
 End Class
 End Namespace

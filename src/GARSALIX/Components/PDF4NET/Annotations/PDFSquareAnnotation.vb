@@ -65,7 +65,7 @@ Public Class PDFSquareAnnotation
 
 
         Dim sb As New StringBuilder
-        Dim adjustedRect As PDFRect = PDFCommon.AdjustRotation(Rectangle, Page, rotate)
+        Dim adjustedRect As PDFRect = Util.PDFUtil.MapRectangle(Rectangle, Page, rotate)
 
         ' Coordinates get up to three decimals with trailing zeros dropped. VB's / is floating
         ' division, so an opacity of 40 gives /CA 0.4. A square has no /Name entry.
@@ -90,12 +90,12 @@ Public Class PDFSquareAnnotation
 
         'annotations page reference
         If page IsNot Nothing Then
-            sb.AppendFormat("/P {0} 0 R" & (ChrW(10)), page.GetObjID())
+            sb.AppendFormat("/P {0} 0 R" & (ChrW(10)), page.ObjectNumber)
         End If
 
         'popup annotation reference
         If Popup IsNot Nothing Then
-            sb.AppendFormat("/Popup {0} 0 R" & (ChrW(10)), Popup.GetObjID())
+            sb.AppendFormat("/Popup {0} 0 R" & (ChrW(10)), Popup.ObjectNumber)
         End If
 
         'annotation caption
@@ -105,11 +105,11 @@ Public Class PDFSquareAnnotation
             ' two breaks.
             captionWithEol = caption.Replace((ChrW(13)) & (ChrW(10)), (ChrW(13)))
             captionWithEol = captionWithEol.Replace((ChrW(10)), (ChrW(13)))
-            Dim b_caption() As Byte = PDFCommon.EncodeText(captionWithEol)
+            Dim b_caption() As Byte = PdfCore.PdfUtils.EncodeText(captionWithEol)
             ' page.Document is dereferenced here, so page must be set whenever a caption exists.
             ' The object number and generation 0 must match the header, since PDF string
             ' encryption is keyed per object.
-            sb.AppendFormat("/T {0}" & (ChrW(10)), PDFCommon.EncryptStringIfNeeded(page.Document.SecurityManager, CInt(objectID), 0, b_caption))
+            sb.AppendFormat("/T {0}" & (ChrW(10)), PdfUtils.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, b_caption))
         End If
 
         'annotation contents
@@ -117,14 +117,14 @@ Public Class PDFSquareAnnotation
             Dim contentsWithEol As String
             contentsWithEol = contents.Replace((ChrW(13)) & (ChrW(10)), (ChrW(13)))
             contentsWithEol = contentsWithEol.Replace((ChrW(10)), (ChrW(13)))
-            Dim b_contentsWithEol() As Byte = PDFCommon.EncodeText(contentsWithEol)
-            sb.AppendFormat("/Contents {0}" & (ChrW(10)), PDFCommon.EncryptStringIfNeeded(page.Document.SecurityManager, CInt(objectID), 0, b_contentsWithEol))
+            Dim b_contentsWithEol() As Byte = PdfCore.PdfUtils.EncodeText(contentsWithEol)
+            sb.AppendFormat("/Contents {0}" & (ChrW(10)), PdfUtils.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, b_contentsWithEol))
         End If
 
         'annotation subject
         If subject <> "" Then
-            Dim b_subject() As Byte = PDFCommon.EncodeText(subject)
-            sb.AppendFormat("/Subj {0}" & (ChrW(10)), PDFCommon.EncryptStringIfNeeded(page.Document.SecurityManager, CInt(objectID), 0, b_subject))
+            Dim b_subject() As Byte = PdfCore.PdfUtils.EncodeText(subject)
+            sb.AppendFormat("/Subj {0}" & (ChrW(10)), PdfUtils.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, b_subject))
         End If
 
         'annotation ID
@@ -133,14 +133,14 @@ Public Class PDFSquareAnnotation
             ' string as UTF-16BE text.
             Dim idWithUnicodeMarker As String = ChrW(&HFEFF) & id
             Dim idData() As Byte = System.Text.Encoding.BigEndianUnicode.GetBytes(idWithUnicodeMarker)
-            sb.AppendFormat("/NM {0}" & (ChrW(10)), PDFCommon.EncryptStringIfNeeded(page.Document.SecurityManager, CInt(objectID), 0, idData))
+            sb.AppendFormat("/NM {0}" & (ChrW(10)), PdfUtils.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, idData))
         End If
 
         'last modification datetime
-        Dim lmData() As Byte = System.Text.Encoding.ASCII.GetBytes(PDFDateOperations.ToString(lastModified))
+        Dim lmData() As Byte = System.Text.Encoding.ASCII.GetBytes(PdfCore.PdfUtils.FormatPdfDate(lastModified))
         ' /M is always written and page.Document is read without a check, so this path needs page
         ' set in every case.
-        sb.AppendFormat("/M {0}" & (ChrW(10)), PDFCommon.EncryptStringIfNeeded(page.Document.SecurityManager, CInt(objectID), 0, lmData))
+        sb.AppendFormat("/M {0}" & (ChrW(10)), PdfUtils.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, lmData))
 
         'annotation inner/interior color
         If _interiorColor IsNot Nothing Then
@@ -166,12 +166,12 @@ Public Class PDFSquareAnnotation
     Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As System.IO.Stream)
         ' Stops a second write for the same document, which would register one object number twice
         ' in the cross-reference table.
-        If IsSaved(doc.GetObjID) = True Then Exit Sub
+        If IsSaved(doc.GetSaveSessionID()) = True Then Exit Sub
         MyBase.SaveObject(doc, pdfStream)
 
         'write annotation
         Dim sb As New StringBuilder
-        Dim adjustedRect As PDFRect = PDFCommon.AdjustRotation(Rectangle, Page, rotate)
+        Dim adjustedRect As PDFRect = Util.PDFUtil.MapRectangle(Rectangle, Page, rotate)
 
         sb.AppendFormat("{0} 0 obj" & (ChrW(10)) & "<<" & (ChrW(10)) & "/Type /Annot" & (ChrW(10)) & _
                         "/Subtype /Square" & (ChrW(10)) & _
@@ -190,12 +190,12 @@ Public Class PDFSquareAnnotation
 
         'annotations page reference
         If page IsNot Nothing Then
-            sb.AppendFormat("/P {0} 0 R" & (ChrW(10)), page.GetObjID())
+            sb.AppendFormat("/P {0} 0 R" & (ChrW(10)), page.ObjectNumber)
         End If
 
         'popup annotation reference
         If Popup IsNot Nothing Then
-            sb.AppendFormat("/Popup {0} 0 R" & (ChrW(10)), Popup.GetObjID())
+            sb.AppendFormat("/Popup {0} 0 R" & (ChrW(10)), Popup.ObjectNumber)
         End If
 
         'annotation caption
@@ -203,9 +203,9 @@ Public Class PDFSquareAnnotation
             Dim captionWithEol As String
             captionWithEol = caption.Replace((ChrW(13)) & (ChrW(10)), (ChrW(13)))
             captionWithEol = captionWithEol.Replace((ChrW(10)), (ChrW(13)))
-            Dim b_caption() As Byte = PDFCommon.EncodeText(captionWithEol)
+            Dim b_caption() As Byte = PdfCore.PdfUtils.EncodeText(captionWithEol)
             ' The security manager comes from doc here, so the text entries do not depend on page.
-            sb.AppendFormat("/T {0}" & (ChrW(10)), PDFCommon.EncryptStringIfNeeded(doc.SecurityManager, CInt(objectID), 0, b_caption))
+            sb.AppendFormat("/T {0}" & (ChrW(10)), PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, b_caption))
         End If
 
         'annotation contents
@@ -213,26 +213,26 @@ Public Class PDFSquareAnnotation
             Dim contentsWithEol As String
             contentsWithEol = contents.Replace((ChrW(13)) & (ChrW(10)), (ChrW(13)))
             contentsWithEol = contentsWithEol.Replace((ChrW(10)), (ChrW(13)))
-            Dim b_contentsWithEol() As Byte = PDFCommon.EncodeText(contentsWithEol)
-            sb.AppendFormat("/Contents {0}" & (ChrW(10)), PDFCommon.EncryptStringIfNeeded(doc.SecurityManager, CInt(objectID), 0, b_contentsWithEol))
+            Dim b_contentsWithEol() As Byte = PdfCore.PdfUtils.EncodeText(contentsWithEol)
+            sb.AppendFormat("/Contents {0}" & (ChrW(10)), PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, b_contentsWithEol))
         End If
 
         'annotation subject
         If subject <> "" Then
-            Dim b_subject() As Byte = PDFCommon.EncodeText(subject)
-            sb.AppendFormat("/Subj {0}" & (ChrW(10)), PDFCommon.EncryptStringIfNeeded(doc.SecurityManager, CInt(objectID), 0, b_subject))
+            Dim b_subject() As Byte = PdfCore.PdfUtils.EncodeText(subject)
+            sb.AppendFormat("/Subj {0}" & (ChrW(10)), PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, b_subject))
         End If
 
         'annotation ID
         If id IsNot Nothing AndAlso id <> "" Then
             Dim idWithUnicodeMarker As String = ChrW(&HFEFF) & id
             Dim idData() As Byte = System.Text.Encoding.BigEndianUnicode.GetBytes(idWithUnicodeMarker)
-            sb.AppendFormat("/NM {0}" & (ChrW(10)), PDFCommon.EncryptStringIfNeeded(doc.SecurityManager, CInt(objectID), 0, idData))
+            sb.AppendFormat("/NM {0}" & (ChrW(10)), PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, idData))
         End If
 
         'last modification datetime
-        Dim lmData() As Byte = System.Text.Encoding.ASCII.GetBytes(PDFDateOperations.ToString(lastModified))
-        sb.AppendFormat("/M {0}" & (ChrW(10)), PDFCommon.EncryptStringIfNeeded(doc.SecurityManager, CInt(objectID), 0, lmData))
+        Dim lmData() As Byte = System.Text.Encoding.ASCII.GetBytes(PdfCore.PdfUtils.FormatPdfDate(lastModified))
+        sb.AppendFormat("/M {0}" & (ChrW(10)), PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, lmData))
 
         'annotation inner/interior color
         If _interiorColor IsNot Nothing Then
@@ -255,7 +255,7 @@ Public Class PDFSquareAnnotation
         ' before and 812 after passes 312.
         Dim offsetAfterNewObject As Long = pdfStream.Position
         'add this object to xref table
-        doc.UpdateXRefTable(objectID, offsetAfterNewObject - offset)
+        doc.UpdateCrossRefList(objectID, offsetAfterNewObject - offset)
     End Sub
 End Class
 

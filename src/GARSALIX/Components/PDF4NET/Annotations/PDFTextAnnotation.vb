@@ -121,7 +121,7 @@ Public Class PDFTextAnnotation
 
         Dim sb As New StringBuilder
 
-        Dim adjustedRect As PDFRect = PDFCommon.AdjustRotation(Me.Rectangle, Page, rotate)
+        Dim adjustedRect As PDFRect = Util.PDFUtil.MapRectangle(Me.Rectangle, Page, rotate)
 
         ' Boolean.ToString gives True or False, which are lowercased to the PDF keywords true and
         ' false. /Name is left out of this header and written just below.
@@ -134,7 +134,7 @@ Public Class PDFTextAnnotation
 
         ' With no PDFName, Icon's enum name is written after a slash. Otherwise PDFName is written
         ' as given with no slash added, so it must carry its own, as in "/Comment".
-        If PDFCommon.IsNullOrEmpty(_pdfName) Then
+        If String.IsNullOrEmpty(_pdfName) Then
             sb.AppendFormat("/Name /{0}" & (ChrW(10)), Me._icon.ToString)
         Else
             sb.AppendFormat("/Name {0}" & (ChrW(10)), Me._pdfName)
@@ -151,11 +151,11 @@ Public Class PDFTextAnnotation
         End If
 
         If page IsNot Nothing Then
-            sb.AppendFormat("/P {0} 0 R" & (ChrW(10)), page.GetObjID())
+            sb.AppendFormat("/P {0} 0 R" & (ChrW(10)), page.ObjectNumber)
         End If
 
         If Popup IsNot Nothing Then
-            sb.AppendFormat("/Popup {0} 0 R" & (ChrW(10)), Popup.GetObjID())
+            sb.AppendFormat("/Popup {0} 0 R" & (ChrW(10)), Popup.ObjectNumber)
         End If
 
         If Me.caption <> "" Then
@@ -163,23 +163,23 @@ Public Class PDFTextAnnotation
             ' into two breaks.
             Dim captionWithEol As String = Me.caption.Replace((ChrW(13)) & (ChrW(10)), (ChrW(13)))
             captionWithEol = captionWithEol.Replace((ChrW(10)), (ChrW(13)))
-            Dim b_caption() As Byte = PDFCommon.EncodeText(captionWithEol)
+            Dim b_caption() As Byte = PdfCore.PdfUtils.EncodeText(captionWithEol)
             ' page.Document is dereferenced here, so page must be set whenever a caption exists.
             ' Generation 0 and objectID must match the header, since PDF string encryption is
             ' keyed per object.
-            sb.AppendFormat("/T {0}" & (ChrW(10)), PDFCommon.EncryptStringIfNeeded(page.Document.SecurityManager, CInt(objectID), 0, b_caption))
+            sb.AppendFormat("/T {0}" & (ChrW(10)), PdfUtils.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, b_caption))
         End If
 
         If Me.contents <> "" Then
             Dim contentsWithEol As String = Me.contents.Replace((ChrW(13)) & (ChrW(10)), (ChrW(13)))
             contentsWithEol = contentsWithEol.Replace((ChrW(10)), (ChrW(13)))
-            Dim b_contentsWithEol() As Byte = PDFCommon.EncodeText(contentsWithEol)
-            sb.AppendFormat("/Contents {0}" & (ChrW(10)), PDFCommon.EncryptStringIfNeeded(page.Document.SecurityManager, CInt(objectID), 0, b_contentsWithEol))
+            Dim b_contentsWithEol() As Byte = PdfCore.PdfUtils.EncodeText(contentsWithEol)
+            sb.AppendFormat("/Contents {0}" & (ChrW(10)), PdfUtils.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, b_contentsWithEol))
         End If
 
         If Me.subject <> "" Then
-            Dim b_subject() As Byte = PDFCommon.EncodeText(Me.subject)
-            sb.AppendFormat("/Subj {0}" & (ChrW(10)), PDFCommon.EncryptStringIfNeeded(page.Document.SecurityManager, CInt(objectID), 0, b_subject))
+            Dim b_subject() As Byte = PdfCore.PdfUtils.EncodeText(Me.subject)
+            sb.AppendFormat("/Subj {0}" & (ChrW(10)), PdfUtils.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, b_subject))
         End If
 
         If Me.id IsNot Nothing AndAlso Me.id <> "" Then
@@ -187,13 +187,13 @@ Public Class PDFTextAnnotation
             ' An id of "A" gives FE FF 00 41.
             Dim idWithUnicodeMarker As String = ChrW(&HFEFF) & Me.id
             Dim idData() As Byte = System.Text.Encoding.BigEndianUnicode.GetBytes(idWithUnicodeMarker)
-            sb.AppendFormat("/NM {0}" & (ChrW(10)), PDFCommon.EncryptStringIfNeeded(page.Document.SecurityManager, CInt(objectID), 0, idData))
+            sb.AppendFormat("/NM {0}" & (ChrW(10)), PdfUtils.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, idData))
         End If
 
-        Dim lmData() As Byte = System.Text.Encoding.ASCII.GetBytes(PDFDateOperations.ToString(lastModified))
+        Dim lmData() As Byte = System.Text.Encoding.ASCII.GetBytes(PdfCore.PdfUtils.FormatPdfDate(lastModified))
         ' /M is always written and page.Document is read without a check, so page must be set even
         ' with no optional text.
-        sb.AppendFormat("/M {0}" & (ChrW(10)), PDFCommon.EncryptStringIfNeeded(page.Document.SecurityManager, CInt(objectID), 0, lmData))
+        sb.AppendFormat("/M {0}" & (ChrW(10)), PdfUtils.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, lmData))
 
         If (Me.borderColor IsNot Nothing) Then
             sb.AppendFormat("/C [{0:0.000} {1:0.000} {2:0.000}]" & (ChrW(10)), Me.borderColor.R / 255, Me.borderColor.G / 255, Me.borderColor.B / 255)
@@ -203,7 +203,7 @@ Public Class PDFTextAnnotation
         ' alongside it. replyType is written with no slash added, so it must be a complete name.
         ' It must not be Nothing while inReplyTo is set, because its Length is read.
         If inReplyTo IsNot Nothing Then
-            sb.AppendFormat("/IRT {0} 0 R" & (ChrW(10)), inReplyTo.GetObjID)
+            sb.AppendFormat("/IRT {0} 0 R" & (ChrW(10)), inReplyTo.ObjectNumber)
             If Me.replyType.Length > 0 Then
                 sb.AppendFormat("/RT {0}" & (ChrW(10)), Me.replyType)
             End If
@@ -213,14 +213,14 @@ Public Class PDFTextAnnotation
         ' ASCII encoding turns every non-ASCII character into "?".
         If Me._pdfState.Length > 0 Then
             Dim stateData() As Byte = System.Text.Encoding.ASCII.GetBytes(Me._pdfState)
-            sb.AppendFormat("/State {0}" & (ChrW(10)), PDFCommon.EncryptStringIfNeeded(page.Document.SecurityManager, CInt(objectID), 0, stateData))
+            sb.AppendFormat("/State {0}" & (ChrW(10)), PdfUtils.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, stateData))
         End If
 
         ' /StateModel is written on its own whenever it is non-empty. Nothing here requires /State
         ' to be present with it.
         If Me._pdfStateModel.Length > 0 Then
             Dim stateModelData() As Byte = System.Text.Encoding.ASCII.GetBytes(Me._pdfStateModel)
-            sb.AppendFormat("/StateModel {0}" & (ChrW(10)), PDFCommon.EncryptStringIfNeeded(page.Document.SecurityManager, CInt(objectID), 0, stateModelData))
+            sb.AppendFormat("/StateModel {0}" & (ChrW(10)), PdfUtils.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, stateModelData))
         End If
 
         sb.Append(">>" & (ChrW(10)) & "endobj" & (ChrW(10)))
@@ -235,12 +235,12 @@ Public Class PDFTextAnnotation
     Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As System.IO.Stream)
         ' Stops a second write for the same document, which would give one object number two
         ' cross-reference entries.
-        If IsSaved(doc.GetObjID) = True Then Exit Sub
+        If IsSaved(doc.GetSaveSessionID()) = True Then Exit Sub
         MyBase.SaveObject(doc, pdfStream)
 
         Dim sb As New StringBuilder
 
-        Dim adjustedRect As PDFRect = PDFCommon.AdjustRotation(Me.Rectangle, Page, rotate)
+        Dim adjustedRect As PDFRect = Util.PDFUtil.MapRectangle(Me.Rectangle, Page, rotate)
 
         ' In this path /Name always comes from Icon and PDFName is not consulted. The security
         ' manager comes from doc, so the text entries below do not depend on page.
@@ -260,47 +260,47 @@ Public Class PDFTextAnnotation
         End If
 
         If page IsNot Nothing Then
-            sb.AppendFormat("/P {0} 0 R" & (ChrW(10)), page.GetObjID())
+            sb.AppendFormat("/P {0} 0 R" & (ChrW(10)), page.ObjectNumber)
         End If
 
         If Popup IsNot Nothing Then
-            sb.AppendFormat("/Popup {0} 0 R" & (ChrW(10)), Popup.GetObjID())
+            sb.AppendFormat("/Popup {0} 0 R" & (ChrW(10)), Popup.ObjectNumber)
         End If
 
         If Me.caption <> "" Then
             Dim captionWithEol As String = Me.caption.Replace((ChrW(13)) & (ChrW(10)), (ChrW(13)))
             captionWithEol = captionWithEol.Replace((ChrW(10)), (ChrW(13)))
-            Dim b_caption() As Byte = PDFCommon.EncodeText(captionWithEol)
-            sb.AppendFormat("/T {0}" & (ChrW(10)), PDFCommon.EncryptStringIfNeeded(doc.SecurityManager, CInt(objectID), 0, b_caption))
+            Dim b_caption() As Byte = PdfCore.PdfUtils.EncodeText(captionWithEol)
+            sb.AppendFormat("/T {0}" & (ChrW(10)), PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, b_caption))
         End If
 
         If Me.contents <> "" Then
             Dim contentsWithEol As String = Me.contents.Replace((ChrW(13)) & (ChrW(10)), (ChrW(13)))
             contentsWithEol = contentsWithEol.Replace((ChrW(10)), (ChrW(13)))
-            Dim b_contentsWithEol() As Byte = PDFCommon.EncodeText(contentsWithEol)
-            sb.AppendFormat("/Contents {0}" & (ChrW(10)), PDFCommon.EncryptStringIfNeeded(doc.SecurityManager, CInt(objectID), 0, b_contentsWithEol))
+            Dim b_contentsWithEol() As Byte = PdfCore.PdfUtils.EncodeText(contentsWithEol)
+            sb.AppendFormat("/Contents {0}" & (ChrW(10)), PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, b_contentsWithEol))
         End If
 
         If Me.subject <> "" Then
-            Dim b_subject() As Byte = PDFCommon.EncodeText(Me.subject)
-            sb.AppendFormat("/Subj {0}" & (ChrW(10)), PDFCommon.EncryptStringIfNeeded(doc.SecurityManager, CInt(objectID), 0, b_subject))
+            Dim b_subject() As Byte = PdfCore.PdfUtils.EncodeText(Me.subject)
+            sb.AppendFormat("/Subj {0}" & (ChrW(10)), PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, b_subject))
         End If
 
         If Me.id IsNot Nothing AndAlso Me.id <> "" Then
             Dim idWithUnicodeMarker As String = ChrW(&HFEFF) & Me.id
             Dim idData() As Byte = System.Text.Encoding.BigEndianUnicode.GetBytes(idWithUnicodeMarker)
-            sb.AppendFormat("/NM {0}" & (ChrW(10)), PDFCommon.EncryptStringIfNeeded(doc.SecurityManager, CInt(objectID), 0, idData))
+            sb.AppendFormat("/NM {0}" & (ChrW(10)), PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, idData))
         End If
 
-        Dim lmData() As Byte = System.Text.Encoding.ASCII.GetBytes(PDFDateOperations.ToString(lastModified))
-        sb.AppendFormat("/M {0}" & (ChrW(10)), PDFCommon.EncryptStringIfNeeded(doc.SecurityManager, CInt(objectID), 0, lmData))
+        Dim lmData() As Byte = System.Text.Encoding.ASCII.GetBytes(PdfCore.PdfUtils.FormatPdfDate(lastModified))
+        sb.AppendFormat("/M {0}" & (ChrW(10)), PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, lmData))
 
         If (borderColor IsNot Nothing) Then
             sb.AppendFormat("/C [{0:0.000} {1:0.000} {2:0.000}]" & (ChrW(10)), borderColor.R / 255, borderColor.G / 255, borderColor.B / 255)
         End If
 
         If inReplyTo IsNot Nothing Then
-            sb.AppendFormat("/IRT {0} 0 R" & (ChrW(10)), inReplyTo.GetObjID)
+            sb.AppendFormat("/IRT {0} 0 R" & (ChrW(10)), inReplyTo.ObjectNumber)
             If Me.replyType.Length > 0 Then
                 sb.AppendFormat("/RT {0}" & (ChrW(10)), replyType)
             End If
@@ -308,12 +308,12 @@ Public Class PDFTextAnnotation
 
         If Me._pdfState.Length > 0 Then
             Dim stateData() As Byte = System.Text.Encoding.ASCII.GetBytes(Me._pdfState)
-            sb.AppendFormat("/State {0}" & (ChrW(10)), PDFCommon.EncryptStringIfNeeded(doc.SecurityManager, CInt(objectID), 0, stateData))
+            sb.AppendFormat("/State {0}" & (ChrW(10)), PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, stateData))
         End If
 
         If Me._pdfStateModel.Length > 0 Then
             Dim stateModelData() As Byte = System.Text.Encoding.ASCII.GetBytes(Me._pdfStateModel)
-            sb.AppendFormat("/StateModel {0}" & (ChrW(10)), PDFCommon.EncryptStringIfNeeded(doc.SecurityManager, CInt(objectID), 0, stateModelData))
+            sb.AppendFormat("/StateModel {0}" & (ChrW(10)), PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, stateModelData))
         End If
 
         sb.Append(">>" & (ChrW(10)) & "endobj" & (ChrW(10)))
@@ -324,7 +324,7 @@ Public Class PDFTextAnnotation
         ' The xref update receives the byte length of the object, not its start. For example, 2000
         ' before and 2310 after passes 310.
         Dim offsetAfterNewObject As Long = pdfStream.Position
-        doc.UpdateXRefTable(objectID, offsetAfterNewObject - offset)
+        doc.UpdateCrossRefList(objectID, offsetAfterNewObject - offset)
     End Sub
 
 End Class

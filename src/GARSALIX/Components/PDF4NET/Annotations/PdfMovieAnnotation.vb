@@ -51,7 +51,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             ' movie dictionary through a cast to MovieAction, so an action of another type makes
             ' those assignments fail with a null reference.
             action = New Global.pdf4net.MovieAction
-            action.SetAnnotation(Me)
+            action.ActionAnnotation = Me
             _showPlayerControls = False
             ' The default duration of -1 is passed into the movie action when Duration is never
             ' set.
@@ -267,12 +267,12 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
                 End If
             End If
             Dim strm As New MemoryStream
-            Global.pdf4net.Helpers.WriteString(strm, "q" & vbLf, Encoding.ASCII)
+            Util.PDFUtil.WriteToStream(strm, "q" & vbLf, Encoding.ASCII)
             ' The MK form is centred on the origin by its /Matrix, so this step scales it to the
             ' annotation size and moves its centre to the middle. Example: a 200x100 poster in a
             ' 400x300 annotation gives "2.000 0 0 3.000 200.000 150.000 cm".
-            Global.pdf4net.Helpers.WriteString(strm, String.Format("{0:0.000} 0 0 {1:0.000} {2:0.000} {3:0.000} cm" & vbLf, w / rect.Width, h / rect.Height, w / 2, h / 2), Encoding.ASCII)
-            Global.pdf4net.Helpers.WriteString(strm, "/FormPoster Do" & vbLf & "Q", Encoding.ASCII)
+            Util.PDFUtil.WriteToStream(strm, String.Format("{0:0.000} 0 0 {1:0.000} {2:0.000} {3:0.000} cm" & vbLf, w / rect.Width, h / rect.Height, w / 2, h / 2), Encoding.ASCII)
+            Util.PDFUtil.WriteToStream(strm, "/FormPoster Do" & vbLf & "Q", Encoding.ASCII)
 
             Dim form As New PdfStreams.PDFStream
             form.BBox = String.Format("[0 0 {0:0.000} {1:0.000}]", w, h)
@@ -301,12 +301,12 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             End If
 
             Dim strm As New MemoryStream
-            Global.pdf4net.Helpers.WriteString(strm, "q" & vbLf, Encoding.ASCII)
+            Util.PDFUtil.WriteToStream(strm, "q" & vbLf, Encoding.ASCII)
             ' An image XObject fills the unit square, so scaling by the poster size draws it at
             ' its own size. The /Matrix below then shifts it by half that size; a 200x100 poster
             ' gives [1 0 0 1 -100.000 -50.000].
-            Global.pdf4net.Helpers.WriteString(strm, String.Format("{0:0.000} 0 0 {1:0.000} 0 0 cm" & vbLf, rect.Width, rect.Height), Encoding.ASCII)
-            Global.pdf4net.Helpers.WriteString(strm, "/Poster Do" & vbLf & "Q", Encoding.ASCII)
+            Util.PDFUtil.WriteToStream(strm, String.Format("{0:0.000} 0 0 {1:0.000} 0 0 cm" & vbLf, rect.Width, rect.Height), Encoding.ASCII)
+            Util.PDFUtil.WriteToStream(strm, "/Poster Do" & vbLf & "Q", Encoding.ASCII)
 
             Dim form As New PdfStreams.PDFStream
             form.BBox = String.Format("[0 0 {0:0.000} {1:0.000}]", rect.Width, rect.Height)
@@ -343,15 +343,15 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             End If
             ' Title and file spec name always come from MovieFile, even when MovieData supplies
             ' the bytes. An empty MovieFile gives empty names.
-            TryCast(action, Global.pdf4net.MovieAction).Movie.Title = System.IO.Path.GetFileName(_movieFile)
-            TryCast(action, Global.pdf4net.MovieAction).Movie.Show = _showPlayerControls
-            TryCast(action, Global.pdf4net.MovieAction).Movie.Duration = _duration
+            TryCast(action, Global.pdf4net.MovieAction).Rendition.Title = System.IO.Path.GetFileName(_movieFile)
+            TryCast(action, Global.pdf4net.MovieAction).Rendition.Show = _showPlayerControls
+            TryCast(action, Global.pdf4net.MovieAction).Rendition.Duration = _duration
             ' The content type uses the plain form, such as "video/mpeg", while the embedded file
             ' subtype uses the #2F-escaped form.
-            TryCast(action, Global.pdf4net.MovieAction).Movie.Movie.ContentType = PDFMovieAnnotation.GetMovieTypeString(_movieType, False)
-            TryCast(action, Global.pdf4net.MovieAction).Movie.Movie.FileSpecName = System.IO.Path.GetFileName(_movieFile)
-            TryCast(action, Global.pdf4net.MovieAction).Movie.Movie.FileSpec.EmbeddedFile = data
-            TryCast(action, Global.pdf4net.MovieAction).Movie.Movie.FileSpec.EmbeddedFileSubtype = PDFMovieAnnotation.GetMovieTypeString(_movieType, True)
+            TryCast(action, Global.pdf4net.MovieAction).Rendition.Movie.ContentType = PDFMovieAnnotation.GetMovieTypeString(_movieType, False)
+            TryCast(action, Global.pdf4net.MovieAction).Rendition.Movie.FileSpecName = System.IO.Path.GetFileName(_movieFile)
+            TryCast(action, Global.pdf4net.MovieAction).Rendition.Movie.FileSpec.EmbeddedFile = data
+            TryCast(action, Global.pdf4net.MovieAction).Rendition.Movie.FileSpec.EmbeddedFileSubtype = PDFMovieAnnotation.GetMovieTypeString(_movieType, True)
         End Sub
 
         Friend Overrides Sub IncrementObjectCount(ByRef length As Integer)
@@ -361,7 +361,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
                 length += 7
             End If
             If Not action Is Nothing Then
-                action.CalculateSize(length)
+                action.AssignID(length)
             End If
 
             MyBase.IncrementObjectCount(length)
@@ -378,7 +378,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
                     ' The /Poster resource is pointed at the poster image object, taking its
                     ' number, and is left uncompressed. This needs PosterImage to be set, which
                     ' the Poster setter does when a document is attached.
-                    CType(MK.FormStream.Resources.StreamList(0), PdfDictionaries.PDFDictionaryEntry).Value.ObjNum = CInt(Me._posterImage.PDFObjectID)
+                    CType(MK.FormStream.Resources.StreamList(0), PdfDictionaries.PDFDictionaryEntry).Value.ObjNum = CInt(Me._posterImage.ObjectNumber)
                     CType(MK.FormStream.Resources.StreamList(0), PdfDictionaries.PDFDictionaryEntry).Value.DoNotCompress = True
                 End If
                 ' Each child object holds the document only for its own write and has it cleared
@@ -397,7 +397,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             If Not action Is Nothing Then
 
                 action.Document = page.Document
-                action.WriteToStream(objectStream, xrefOffset)
+                action.Save(objectStream, xrefOffset)
                 action.Document = Nothing
             End If
             ' Child objects are written before the annotation dictionary, which refers to them by
@@ -405,7 +405,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             MyBase.savePDFObjectToStream(objectStream, xrefOffset)
 
             Dim sb As New Text.StringBuilder
-            Dim r As PDFRect = Global.pdf4net.Helpers.TranslateRectangle(Me.Rectangle, page, Me.rotate)
+            Dim r As PDFRect = Util.PDFUtil.MapRectangle(Me.Rectangle, page, Me.rotate)
 
             ' /F 4 is the Print flag. /CA takes the opacity as a percentage, so 50 becomes 0.5.
             sb.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /Annot" & vbLf & "/Subtype /Screen" & vbLf & "/F 4" & vbLf & "/Rect [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" & vbLf & "/CA {5:0.###}" & vbLf, Me.objectID, r.LLX, r.LLY, r.URX, r.URY, opacity / 100)
@@ -413,10 +413,10 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
                 sb.AppendFormat("/Border [{0:0.###} {1:0.###} {2:0.###}]" & vbLf, borderColor.R / 255, borderColor.G / 255, borderColor.B / 255)
             End If
             If Not (action Is Nothing) Then
-                sb.AppendFormat("/A {0} 0 R" & vbLf, action.PDFObjectID)
+                sb.AppendFormat("/A {0} 0 R" & vbLf, action.ObjectNumber)
             End If
             If Not (page Is Nothing) Then
-                sb.AppendFormat("/P {0} 0 R" & vbLf, page.PDFObjectID)
+                sb.AppendFormat("/P {0} 0 R" & vbLf, page.ObjectNumber)
             End If
             Dim txt As String
             ' Line breaks are normalised to CR. Text that IsUnicode flags is stored as UTF-16BE
@@ -427,40 +427,40 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
                 Dim bytes() As Byte
                 txt = Me.caption.Replace(vbCrLf, vbCr)
                 txt = txt.Replace(vbLf, vbCr)
-                If Global.pdf4net.Helpers.IsUnicode(txt) Then
+                If PdfCore.PdfUtils.IsUnicode(txt) Then
                     bytes = System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & txt)
                 Else
-                    bytes = Global.pdf4net.Helpers.GetBytesFromStringLiteral(txt)
+                    bytes = Util.PDFUtil.StringToAsciiBytes(txt)
                 End If
-                sb.AppendFormat("/T {0}" & vbLf, Global.pdf4net.Helpers.ConvertStringToString(page.Document.SecurityManager, CInt(Me.objectID), 0, bytes))
+                sb.AppendFormat("/T {0}" & vbLf, PdfUtils.EncryptString(page.Document.SecurityManager, CInt(Me.objectID), 0, bytes))
             End If
             If contents <> "" Then
                 Dim bytes() As Byte
                 txt = contents.Replace(vbCrLf, vbCr)
                 txt = txt.Replace(vbLf, vbCr)
-                If Global.pdf4net.Helpers.IsUnicode(txt) Then
+                If PdfCore.PdfUtils.IsUnicode(txt) Then
                     bytes = System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & txt)
                 Else
-                    bytes = Global.pdf4net.Helpers.GetBytesFromStringLiteral(txt)
+                    bytes = Util.PDFUtil.StringToAsciiBytes(txt)
                 End If
-                sb.AppendFormat("/Contents {0}" & vbLf, Global.pdf4net.Helpers.ConvertStringToString(page.Document.SecurityManager, CInt(Me.objectID), 0, bytes))
+                sb.AppendFormat("/Contents {0}" & vbLf, PdfUtils.EncryptString(page.Document.SecurityManager, CInt(Me.objectID), 0, bytes))
             End If
             If Not (Me.AP Is Nothing) Then
-                sb.AppendFormat("/AP {0} 0 R" & vbLf, Me.AP.PDFObjectID)
+                sb.AppendFormat("/AP {0} 0 R" & vbLf, Me.AP.ObjectNumber)
             End If
             If Not (Me.MK Is Nothing) Then
-                sb.AppendFormat("/MK {0} 0 R" & vbLf, Me.MK.PDFObjectID)
+                sb.AppendFormat("/MK {0} 0 R" & vbLf, Me.MK.ObjectNumber)
             End If
             Dim bytes1() As Byte
             ' The name is always written as UTF-16BE with a byte order mark, whatever characters
             ' it holds.
             If Me.id <> "" AndAlso Not Me.id Is Nothing Then
                 bytes1 = System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & Me.id)
-                sb.AppendFormat("/NM {0}" & vbLf, Global.pdf4net.Helpers.ConvertStringToString(page.Document.SecurityManager, CInt(Me.objectID), 0, bytes1))
+                sb.AppendFormat("/NM {0}" & vbLf, PdfUtils.EncryptString(page.Document.SecurityManager, CInt(Me.objectID), 0, bytes1))
             End If
             ' /M is always written, taken from lastModified.
-            Dim dateBytes() As Byte = System.Text.Encoding.ASCII.GetBytes(PdfStreams.PDFDateHelper.PDFDateStringFromDate(lastModified))
-            sb.AppendFormat("/M {0}" & vbLf, Global.pdf4net.Helpers.ConvertStringToString(page.Document.SecurityManager, CInt(Me.objectID), 0, dateBytes))
+            Dim dateBytes() As Byte = System.Text.Encoding.ASCII.GetBytes(PdfCore.PdfUtils.FormatPdfDate(lastModified))
+            sb.AppendFormat("/M {0}" & vbLf, PdfUtils.EncryptString(page.Document.SecurityManager, CInt(Me.objectID), 0, dateBytes))
             sb.Append(">>" & vbLf & "endobj" & vbLf)
             WriteStringToStream(objectStream, sb.ToString)
         End Sub
@@ -478,7 +478,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
                 AP.UpdateStreamOffsets(objectStream)
             End If
             If Not action Is Nothing Then
-                action.UpdateStreamOffsets(objectStream)
+                action.SetPositionInFile(objectStream)
             End If
             MyBase.saveOffsetsToFile(objectStream)
         End Sub
@@ -530,7 +530,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
         Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As Stream)
             ' An object already written in this save session is skipped, so shared objects are
             ' emitted only once.
-            If IsSaved(doc.NextSaveSessionID) Then Exit Sub
+            If IsSaved(doc.GetSaveSessionID()) Then Exit Sub
 
             If Not _poster Is Nothing Then
                 ' The poster image is saved before MK, whose /Poster resource takes the image's
@@ -539,8 +539,8 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             End If
             If Not Me.MK Is Nothing Then
                 If Not _poster Is Nothing Then
-                    CType(MK.FormStream.Resources.StreamList(0), PdfDictionaries.PDFDictionaryEntry).Value.ObjNum = CInt(_posterImage.PDFObjectID)
-                    CType(MK.FormStream.Resources.StreamList(0), PdfDictionaries.PDFDictionaryEntry).Value.SaveSessionID = doc.NextSaveSessionID
+                    CType(MK.FormStream.Resources.StreamList(0), PdfDictionaries.PDFDictionaryEntry).Value.ObjNum = CInt(_posterImage.ObjectNumber)
+                    CType(MK.FormStream.Resources.StreamList(0), PdfDictionaries.PDFDictionaryEntry).Value.SaveSession = doc.GetSaveSessionID()
                 End If
                 MK.SaveObject(doc, pdfStream)
             End If
@@ -553,54 +553,54 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             MyBase.SaveObject(doc, pdfStream)
 
             Dim sb As New Text.StringBuilder()
-            Dim r As PDFRect = Global.pdf4net.Helpers.TranslateRectangle(Me.Rectangle, Me.page, Me.rotate)
+            Dim r As PDFRect = Util.PDFUtil.MapRectangle(Me.Rectangle, Me.page, Me.rotate)
 
             sb.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /Annot" & vbLf & "/Subtype /Screen" & vbLf & "/F 4" & vbLf & "/Rect [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" & vbLf & "/CA {5:0.###}" & vbLf, Me.objectID, r.LLX, r.LLY, r.URX, r.URY, Me.opacity / 100)
             If Not Me.borderColor Is Nothing Then
                 sb.AppendFormat("/Border [{0:0.###} {1:0.###} {2:0.###}]" & vbLf, borderColor.R / 255, borderColor.G / 255, borderColor.B / 255)
             End If
             If Not Me.action Is Nothing Then
-                sb.AppendFormat("/A {0} 0 R" & vbLf, Me.action.PDFObjectID)
+                sb.AppendFormat("/A {0} 0 R" & vbLf, Me.action.ObjectNumber)
             End If
             If Not Me.page Is Nothing Then
-                sb.AppendFormat("/P {0} 0 R" & vbLf, page.PDFObjectID)
+                sb.AppendFormat("/P {0} 0 R" & vbLf, page.ObjectNumber)
             End If
             Dim txt As String
             If caption <> "" Then
                 Dim bytes() As Byte
                 txt = Me.caption.Replace(vbCrLf, vbCr)
                 txt = txt.Replace(vbLf, vbCr)
-                If Global.pdf4net.Helpers.IsUnicode(txt) Then
+                If PdfCore.PdfUtils.IsUnicode(txt) Then
                     bytes = System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & txt)
                 Else
-                    bytes = Global.pdf4net.Helpers.GetBytesFromStringLiteral(txt)
+                    bytes = Util.PDFUtil.StringToAsciiBytes(txt)
                 End If
-                sb.AppendFormat("/T {0}" & vbLf, Global.pdf4net.Helpers.ConvertStringToString(doc.SecurityManager, CInt(Me.objectID), 0, bytes))
+                sb.AppendFormat("/T {0}" & vbLf, PdfUtils.EncryptString(doc.SecurityManager, CInt(Me.objectID), 0, bytes))
             End If
             If contents <> "" Then
                 Dim bytes() As Byte
                 txt = contents.Replace(vbCrLf, vbCr)
                 txt = txt.Replace(vbLf, vbCr)
-                If Global.pdf4net.Helpers.IsUnicode(txt) Then
+                If PdfCore.PdfUtils.IsUnicode(txt) Then
                     bytes = System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & txt)
                 Else
-                    bytes = Global.pdf4net.Helpers.GetBytesFromStringLiteral(txt)
+                    bytes = Util.PDFUtil.StringToAsciiBytes(txt)
                 End If
-                sb.AppendFormat("/Contents {0}" & vbLf, Global.pdf4net.Helpers.ConvertStringToString(doc.SecurityManager, CInt(Me.objectID), 0, bytes))
+                sb.AppendFormat("/Contents {0}" & vbLf, PdfUtils.EncryptString(doc.SecurityManager, CInt(Me.objectID), 0, bytes))
             End If
             If Not Me.AP Is Nothing Then
-                sb.AppendFormat("/AP {0} 0 R" & vbLf, Me.AP.PDFObjectID)
+                sb.AppendFormat("/AP {0} 0 R" & vbLf, Me.AP.ObjectNumber)
             End If
             If Not Me.MK Is Nothing Then
-                sb.AppendFormat("/MK {0} 0 R" & vbLf, Me.MK.PDFObjectID)
+                sb.AppendFormat("/MK {0} 0 R" & vbLf, Me.MK.ObjectNumber)
             End If
             Dim bytes1() As Byte
             If Me.id <> "" AndAlso Not Me.id Is Nothing Then
                 bytes1 = System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & Me.id)
-                sb.AppendFormat("/NM {0}" & vbLf, Global.pdf4net.Helpers.ConvertStringToString(doc.SecurityManager, CInt(Me.objectID), 0, bytes1))
+                sb.AppendFormat("/NM {0}" & vbLf, PdfUtils.EncryptString(doc.SecurityManager, CInt(Me.objectID), 0, bytes1))
             End If
-            Dim dateBytes() As Byte = System.Text.Encoding.ASCII.GetBytes(PdfStreams.PDFDateHelper.PDFDateStringFromDate(Me.lastModified))
-            sb.AppendFormat("/M {0}" & vbLf, Global.pdf4net.Helpers.ConvertStringToString(doc.SecurityManager, CInt(Me.objectID), 0, dateBytes))
+            Dim dateBytes() As Byte = System.Text.Encoding.ASCII.GetBytes(PdfCore.PdfUtils.FormatPdfDate(Me.lastModified))
+            sb.AppendFormat("/M {0}" & vbLf, PdfUtils.EncryptString(doc.SecurityManager, CInt(Me.objectID), 0, dateBytes))
             sb.Append(">>" & vbLf & "endobj" & vbLf)
 
             ' The number of bytes written for this object is passed to SetObjectOffset.
@@ -608,7 +608,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             WriteObjectToStream(pdfStream, sb)
             Dim objEnd As Long = pdfStream.Position
 
-            doc.SetObjectOffset(Me.objectID, objEnd - objStart)
+            doc.UpdateCrossRefList(Me.objectID, objEnd - objStart)
         End Sub
     End Class
 
