@@ -53,9 +53,9 @@ Friend Class pdf4net_symbol000031
       Do While (i < Me.groupList.Count())
         group = TryCast(Me.groupList.Item(i), Global.pdf4net_symbol000041.z)
 
-        group.pdf4net_symbol00006(Me.document)
+        group.SourceDocument = Me.document
         group.pdf4net_symbol00003(pdfStream, objectCount)
-        group.pdf4net_symbol00006(Nothing)
+        group.SourceDocument = Nothing
         i = (i + 1)
       Loop
     End If

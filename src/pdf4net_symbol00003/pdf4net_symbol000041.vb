@@ -89,9 +89,9 @@ Friend Class pdf4net_symbol000041
     If IsNothing(mainObject) = False Then
       ' The colour space is given this object's document only while it writes, then detached
       ' again.
-      mainObject.pdf4net_symbol00006(Me.document)
+      mainObject.SourceDocument = Me.document
       mainObject.pdf4net_symbol00003(stream, b)
-      DirectCast(mainObject, GARSALIX.Components.PDF4NET.PDFFile.PDFImportedObject).pdf4net_symbol00006(Nothing)
+      DirectCast(mainObject, GARSALIX.Components.PDF4NET.PDFFile.PDFImportedObject).SourceDocument = Nothing
     End If
 
     MyBase.pdf4net_symbol00003(stream, b)

@@ -41,9 +41,9 @@ Friend Class z
     ' The usage object is written before the group and holds this group's document only for its
     ' own write.
     If Not (Me.usageObject Is Nothing) Then
-      Me.usageObject.pdf4net_symbol00006(Me.document)
+      Me.usageObject.SourceDocument = Me.document
       Me.usageObject.pdf4net_symbol00003(pdfStream, objectCount)
-      Me.usageObject.pdf4net_symbol00006(Nothing)
+      Me.usageObject.SourceDocument = Nothing
     End If
 
     MyBase.pdf4net_symbol00003(pdfStream, objectCount)

@@ -89,9 +89,9 @@ Friend Class pdf4net_symbol000011
     End If
 
     If IsNothing(form) = False Then
-      form.pdf4net_symbol00006(Me.document)
+      form.SourceDocument = Me.document
       form.pdf4net_symbol00003(stream, b)
-      DirectCast(form, GARSALIX.Components.PDF4NET.PDFFile.PDFImportedObject).pdf4net_symbol00006(Nothing)
+      DirectCast(form, GARSALIX.Components.PDF4NET.PDFFile.PDFImportedObject).SourceDocument = Nothing
     End If
 
     MyBase.pdf4net_symbol00003(stream, b)
@@ -163,7 +163,7 @@ Friend Class pdf4net_symbol000011
       objNo += maskObject.pdf4net_symbol00001(rSource)
     End If
 
-    If IsNothing(form) = False AndAlso form.dua(rSource) = False Then
+    If IsNothing(form) = False AndAlso form.isObjectSavedToStream(rSource) = False Then
       objNo += 1
       objNo += form.pdf4net_symbol00005(rSource)
     End If

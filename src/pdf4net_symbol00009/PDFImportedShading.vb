@@ -392,9 +392,9 @@ Friend Class PDFImportedShading
         ' having been numbered or written.
         If Not Me.ColorSpace Is Nothing AndAlso Me.ColorSpace.Family <> "/DeviceGray" AndAlso Me.ColorSpace.Family <> "/DeviceRGB" AndAlso Me.ColorSpace.Family <> "/DeviceCMYK" Then
             ' The child receives this object's document for the write and Nothing afterwards.
-            Me.ColorSpace.pdf4net_symbol00006(document)
+            Me.ColorSpace.SourceDocument = document
             Me.ColorSpace.pdf4net_symbol00003(stream, cur)
-            CType(Me.ColorSpace, GARSALIX.Components.PDF4NET.PDFFile.PDFImportedObject).pdf4net_symbol00006(CType(Nothing, GARSALIX.Components.PDF4NET.PDFDocument))
+            CType(Me.ColorSpace, GARSALIX.Components.PDF4NET.PDFFile.PDFImportedObject).SourceDocument = Nothing
         End If
 
         If Not Me.[Function] Is Nothing Then
@@ -627,7 +627,7 @@ Friend Class PDFImportedShading
     Friend Overrides Function pdf4net_symbol00005(ByVal numberingID As Guid) As Integer
         Dim count As Integer = 0
         ' Device color spaces are inline names and add nothing to the count.
-        If Not Me.ColorSpace Is Nothing AndAlso Me.ColorSpace.Family <> "/DeviceGray" AndAlso Me.ColorSpace.Family <> "/DeviceRGB" AndAlso Me.ColorSpace.Family <> "/DeviceCMYK" AndAlso Not Me.ColorSpace.dua(numberingID) Then
+        If Not Me.ColorSpace Is Nothing AndAlso Me.ColorSpace.Family <> "/DeviceGray" AndAlso Me.ColorSpace.Family <> "/DeviceRGB" AndAlso Me.ColorSpace.Family <> "/DeviceCMYK" AndAlso Not Me.ColorSpace.isObjectSavedToStream(numberingID) Then
             count += 1
             count += Me.ColorSpace.pdf4net_symbol00005(numberingID)
         End If

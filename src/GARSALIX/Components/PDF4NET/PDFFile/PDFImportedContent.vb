@@ -218,7 +218,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 		''' The resources get the document only for the duration of PreparePDF and are detached
 		''' afterwards.
 		''' </summary>
-		Friend Overrides Sub PreparePDF(ByVal outStream As System.IO.Stream, ByRef offset As Integer)
+		Friend Overrides Sub pdf4net_symbol00003(ByVal outStream As System.IO.Stream, ByRef offset As Integer)
 			If _ImportedPageResources Is Nothing = False Then
 				_ImportedPageResources.SetDocument(document)
 				_ImportedPageResources.PreparePDF(outStream, offset)
@@ -226,7 +226,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 			End If
 		End Sub
 
-		Friend Overrides Sub WritePDF(ByVal outStream As System.IO.Stream)
+		Friend Overrides Sub pdf4net_symbol00004(ByVal outStream As System.IO.Stream)
 			If _ImportedPageResources Is Nothing = False Then
 				_ImportedPageResources.WritePDF(outStream)
 			End If

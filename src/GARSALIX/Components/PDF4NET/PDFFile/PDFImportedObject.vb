@@ -199,19 +199,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 		' numbering, the write, the cross-reference entry and the count. Each name leads to the
 		' same step, so an override of any of them is reached through MyBase.
 
-		Friend Overridable Overloads Sub pdf4net_symbol00001(ByRef objectID As Int32)
-			Me.generateReference(objectID)
-		End Sub
-
 		Friend Overridable Sub pdf4net_symbol00003(ByVal stream As System.IO.Stream, ByRef objectID As Int32)
-			Me.saveToStream(stream, objectID)
-		End Sub
-
-		Friend Overridable Sub SaveObjectToStream(ByVal stream As System.IO.Stream, ByRef objectID As Int32)
-			Me.saveToStream(stream, objectID)
-		End Sub
-
-		Friend Overridable Sub WriteToStream(ByVal stream As System.IO.Stream, ByRef objectID As Int32)
 			Me.saveToStream(stream, objectID)
 		End Sub
 
@@ -219,43 +207,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 			Me.saveToXrefStream(stream)
 		End Sub
 
-		Friend Overridable Sub WriteProperties(ByVal stream As System.IO.Stream)
-			Me.saveToXrefStream(stream)
-		End Sub
-
-		Friend Overridable Sub ClearSaveState(ByVal stream As System.IO.Stream)
-			Me.saveToXrefStream(stream)
-		End Sub
-
-		Friend Overridable Sub RaiseFinished(ByVal stream As System.IO.Stream)
-			Me.saveToXrefStream(stream)
-		End Sub
-
-		Friend Overridable Sub Save(ByVal stream As System.IO.Stream, ByRef objectID As Int32)
-			Me.saveToStream(stream, objectID)
-		End Sub
-
-		Friend Overridable Sub init(ByVal stream As System.IO.Stream, ByRef objectID As Int32)
-			Me.saveToStream(stream, objectID)
-		End Sub
-
-		Friend Overridable Sub PreparePDF(ByVal stream As System.IO.Stream, ByRef objectID As Int32)
-			Me.saveToStream(stream, objectID)
-		End Sub
-
-		Friend Overridable Sub WritePDF(ByVal stream As System.IO.Stream)
-			Me.saveToXrefStream(stream)
-		End Sub
-
 		Friend Overridable Function pdf4net_symbol00005(ByVal sessionID As Guid) As Int32
-			Return Me.countObjects(sessionID)
-		End Function
-
-		Friend Overridable Function CountPDFObjects(ByVal sessionID As Guid) As Int32
-			Return Me.countObjects(sessionID)
-		End Function
-
-		Friend Overridable Function CountObject(ByVal sessionID As Guid) As Int32
 			Return Me.countObjects(sessionID)
 		End Function
 
@@ -276,15 +228,6 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 		Friend Function pdf4net_symbol00006() As Long
 			Return Me.StreamOffset
 		End Function
-
-		''' <summary>
-		''' The object number in the output file.
-		''' </summary>
-		Friend ReadOnly Property Number() As Long
-			Get
-				Return Me.objectID
-			End Get
-		End Property
 
 #End Region
 

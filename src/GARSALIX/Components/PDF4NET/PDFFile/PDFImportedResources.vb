@@ -189,9 +189,9 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
         ''' </summary>
         Friend Sub PreparePDF(ByVal stream As System.IO.Stream, ByRef objectID As Integer)
             For Each reference As PDFImportedReference In Me.AllReferences()
-                reference.ReferedObject.pdf4net_symbol00006(m_document)
+                reference.ReferedObject.SourceDocument = m_document
                 reference.ReferedObject.pdf4net_symbol00003(stream, objectID)
-                reference.ReferedObject.pdf4net_symbol00006(CType(Nothing, PDFDocument))
+                reference.ReferedObject.SourceDocument = Nothing
             Next
         End Sub
 

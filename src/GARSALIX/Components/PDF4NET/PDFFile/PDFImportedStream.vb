@@ -309,9 +309,9 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
             Me.objectID = objectID
             objectID += 1
             For Each child As PDFImportedObject In Me.Children
-                child.pdf4net_symbol00006(Me.document)
+                child.SourceDocument = Me.document
                 child.pdf4net_symbol00003(stream, objectID)
-                child.pdf4net_symbol00006(CType(Nothing, PDFDocument))
+                child.SourceDocument = Nothing
             Next
             Me.StreamOffset = CInt(stream.Position)
             Dim securityManager As PDFSecurityManager = Nothing

@@ -61,9 +61,9 @@ Public Class PDFSeparationInfo
         If Not Me.ColorantsFunctionsArray Is Nothing Then
             ' The child receives this object's document before it writes and Nothing afterwards,
             ' so it is bound to that document only for this write.
-            Me.ColorantsFunctionsArray.pdf4net_symbol00006(document)
+            Me.ColorantsFunctionsArray.SourceDocument = document
             Me.ColorantsFunctionsArray.pdf4net_symbol00003(stream, cur)
-            CType(Me.ColorantsFunctionsArray, PDFImportedObject).pdf4net_symbol00006(CType(Nothing, PDFDocument))
+            CType(Me.ColorantsFunctionsArray, PDFImportedObject).SourceDocument = Nothing
         End If
         MyBase.pdf4net_symbol00003(stream, cur)
         Dim sb As New System.Text.StringBuilder()
