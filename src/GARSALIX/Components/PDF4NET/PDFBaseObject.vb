@@ -341,8 +341,8 @@ Public Class PDFDocumentInformation
         Dim Version As String = String.Format("{0}.{1}.{2}.{3}", PDF4NETVersion.Major, PDF4NETVersion.Minor, PDF4NETVersion.Build, PDF4NETVersion.Revision)
         ' Overwrites any value set through SetProducer.
         m_Producer = "PDF4NET " & Version & " (http://www.pdfvendor.example/)"
-        Dim creationDateStr As String = DateUtils.DateUtil.FormatDate(m_CreationDate)
-        Dim modDateStr As String = DateUtils.DateUtil.FormatDate(m_ModDate)
+        Dim creationDateStr As String = PdfCore.PdfUtils.FormatPdfDate(m_CreationDate)
+        Dim modDateStr As String = PdfCore.PdfUtils.FormatPdfDate(m_ModDate)
         Dim sb As New StringBuilder
         sb.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf, objectID)
         ' Chr(47) is the slash that starts a PDF name. The 0 passed with the object id is the
@@ -391,8 +391,8 @@ Public Class PDFDocumentInformation
         Dim Version As String = String.Format("{0}.{1}.{2}.{3}", PDF4NETVersion.Major, PDF4NETVersion.Minor, PDF4NETVersion.Build, PDF4NETVersion.Revision)
         ' The Producer entry always reflects the assembly version at save time.
         m_Producer = "PDF4NET " & Version & " (http://www.pdfvendor.example/)"
-        Dim creationDateStr As String = DateUtils.DateUtil.FormatDate(m_CreationDate)
-        Dim modDateStr As String = DateUtils.DateUtil.FormatDate(m_ModDate)
+        Dim creationDateStr As String = PdfCore.PdfUtils.FormatPdfDate(m_CreationDate)
+        Dim modDateStr As String = PdfCore.PdfUtils.FormatPdfDate(m_ModDate)
         Dim sb As New StringBuilder
         sb.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf, objectID)
         sb.AppendFormat(Chr(47) & "Title {0}" & vbLf, PdfUtils.PdfStringUtil.GetSecureString(doc.SecurityManager, ObjectNumber, 0, DateUtils.DateUtil.ToUTF16String(m_Title)))

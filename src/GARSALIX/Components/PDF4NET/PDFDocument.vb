@@ -46,8 +46,8 @@ Namespace GARSALIX.Components.PDF4NET
         Private m_DocumentID As String = ""
 
         ''' <summary>
-        ''' The object counter of the writers that number objects while they write them (the
-        ''' Capacity, NextObjectID and FileOffset callers).
+        ''' The object counter of the writers that number objects while they write them
+        ''' (NextObjectID).
         ''' </summary>
         Private m_ObjectCounter As Long = 0
 
@@ -310,32 +310,6 @@ Namespace GARSALIX.Components.PDF4NET
             End Set
         End Property
 
-        Friend Property FileOffset() As Long
-            Get
-                Return m_ObjectCounter
-            End Get
-            Set(ByVal value As Long)
-                m_ObjectCounter = value
-            End Set
-        End Property
-
-        Friend Property objectSize() As Long
-            Get
-                Return m_ObjectCounter
-            End Get
-            Set(ByVal value As Long)
-                m_ObjectCounter = value
-            End Set
-        End Property
-
-        Friend Function pdf4net_symbol00004() As Integer
-            Return CInt(m_ObjectCounter)
-        End Function
-
-        Friend Sub pdf4net_symbol00002(ByVal value As Integer)
-            m_ObjectCounter = value
-        End Sub
-
 #End Region
 
 #Region " Pages "
@@ -372,8 +346,8 @@ Namespace GARSALIX.Components.PDF4NET
             m_PageTree.AddPage(index, page)
             ' A page holds three objects of its own: the page, its resources and its content.
             m_ObjectCounter += 3
-            If page.OpenAction IsNot Nothing Then RegisterAction(page.OpenAction)
-            If page.CloseAction IsNot Nothing Then RegisterAction(page.CloseAction)
+            If page.OpenAction IsNot Nothing Then AddAction(page.OpenAction)
+            If page.CloseAction IsNot Nothing Then AddAction(page.CloseAction)
         End Sub
 
         Friend Function InsertPage(ByVal index As Integer) As PDFPage
@@ -523,10 +497,6 @@ Namespace GARSALIX.Components.PDF4NET
             If action IsNot Nothing AndAlso Not m_Actions.Contains(action) Then
                 m_Actions.Add(action)
             End If
-        End Sub
-
-        Friend Sub RegisterAction(ByVal action As PDFAction)
-            AddAction(action)
         End Sub
 
         ''' <summary>

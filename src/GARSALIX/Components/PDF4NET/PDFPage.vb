@@ -192,7 +192,7 @@ Namespace GARSALIX.Components.PDF4NET
                 ' action assigned before that is not registered by this setter. Assigning Nothing
                 ' registers nothing.
                 If Not m_CloseAction Is Nothing AndAlso Not ownerDocument Is Nothing Then
-                    ownerDocument.RegisterAction(m_CloseAction)
+                    ownerDocument.AddAction(m_CloseAction)
                 End If
             End Set
         End Property
@@ -205,7 +205,7 @@ Namespace GARSALIX.Components.PDF4NET
                 m_OpenAction = Value
                 ' Registered only when an owner document exists, the same rule as CloseAction.
                 If Not m_OpenAction Is Nothing AndAlso Not ownerDocument Is Nothing Then
-                    ownerDocument.RegisterAction(m_OpenAction)
+                    ownerDocument.AddAction(m_OpenAction)
                 End If
             End Set
         End Property
@@ -696,7 +696,7 @@ Namespace GARSALIX.Components.PDF4NET
             Else
                 transitionString = m_Transition.ToString
             End If
-            Dim fileOffset As Long = Document.FileOffset
+            Dim fileOffset As Long = Document.NextObjectID
             Dim templateString As String = ""
             ' Template content is referenced only when ApplyTemplate is set and a template exists.
             If m_ApplyTemplate AndAlso Not m_Template Is Nothing Then
@@ -734,7 +734,7 @@ Namespace GARSALIX.Components.PDF4NET
 
 
             Dim annotationsString As String = Canvas.SaveLinkAnnotations(fileOffset).ToString & Me.GetAnnotationReferences(False)
-            Document.FileOffset = fileOffset
+            Document.NextObjectID = fileOffset
             ' /Annots is written when any reference exists. Link annotations come first, then
             ' markup annotations and widgets, then raw imported annotations.
             If ((Not rawAnnotations Is Nothing) AndAlso (rawAnnotations.Count > 0)) OrElse annotationsString.Length > 0 Then

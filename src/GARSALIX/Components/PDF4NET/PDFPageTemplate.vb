@@ -211,7 +211,7 @@ Public Class PDFPageTemplate
             ' document size, and the new value becomes this template's objectID.
             Dim canvasLength As Integer = previousLength
             MyBase.canvas.SaveObject(pdfStream, previousLength)
-            MyBase.ownerDocument.objectSize += (previousLength - canvasLength)
+            MyBase.ownerDocument.NextObjectID += (previousLength - canvasLength)
             MyBase.objectID = previousLength
         End If
     End Sub

@@ -191,7 +191,7 @@ Namespace GARSALIX.Components.PDF4NET
                 m_pagesArray.Remove(page)
                 Dim clouserObject3 As PDFDocument = m_document
                 ' Each removed page lowers the document counter by 3.
-                clouserObject3.pdf4net_symbol00002(clouserObject3.pdf4net_symbol00004() - 3)
+                clouserObject3.NextObjectID = clouserObject3.NextObjectID - 3
                 Return True
             Else
                 Return False
@@ -223,7 +223,7 @@ Namespace GARSALIX.Components.PDF4NET
             m_pagesArray.RemoveAt(index)
             Dim clouserObject4 As PDFDocument = m_document
             ' Same adjustment of 3 per page as in Remove.
-            clouserObject4.pdf4net_symbol00002(clouserObject4.pdf4net_symbol00004() - 3)
+            clouserObject4.NextObjectID = clouserObject4.NextObjectID - 3
         End Sub
 
         ''' <summary>
@@ -233,7 +233,7 @@ Namespace GARSALIX.Components.PDF4NET
             Dim clouserObject1 As PDFDocument = m_document
             ' The counter is reduced by 3 per page before the list is emptied; 4 pages lower it by
             ' 12. Count must be read before Clear runs, or the adjustment would be 0.
-            clouserObject1.pdf4net_symbol00002(clouserObject1.pdf4net_symbol00004() - (3 * m_pagesArray.Count))
+            clouserObject1.NextObjectID = clouserObject1.NextObjectID - (3 * m_pagesArray.Count)
             Dim clouserCount As Integer = 0
             Do While clouserCount < Count
                 ' Each page gets pdf4net_symbol00005() and its slot is set to Nothing before the
@@ -614,7 +614,7 @@ Namespace GARSALIX.Components.PDF4NET
                 index = index + 1
             Loop
             ' If objectId enters at 100 and leaves at 137, the document counter goes up by 37.
-            m_document.pdf4net_symbol00002(m_document.pdf4net_symbol00004() + (objectId - startObjectId))
+            m_document.NextObjectID = m_document.NextObjectID + (objectId - startObjectId)
         End Sub
 
         Friend Sub pdf4net_symbol00003(ByRef progress As Single, ByVal outputStream As Stream, ByRef objectId As Integer)
@@ -667,7 +667,7 @@ Namespace GARSALIX.Components.PDF4NET
 
                 index = index + 1
             Loop
-            m_document.pdf4net_symbol00002(m_document.pdf4net_symbol00004() + (objectId - startObjectId))
+            m_document.NextObjectID = m_document.NextObjectID + (objectId - startObjectId)
         End Sub
 
         Friend Sub pdf4net_symbol00004(ByRef progress As Single, ByVal outputStream As Stream, ByRef objectId As Integer)
@@ -705,7 +705,7 @@ Namespace GARSALIX.Components.PDF4NET
 
                 index = index + 1
             Loop
-            m_document.pdf4net_symbol00002(m_document.pdf4net_symbol00004() + (objectId - startObjectId))
+            m_document.NextObjectID = m_document.NextObjectID + (objectId - startObjectId)
         End Sub
 
         ''' <summary>

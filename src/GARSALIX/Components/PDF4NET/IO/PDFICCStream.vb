@@ -145,10 +145,10 @@ Namespace GARSALIX.Components.PDF4NET.IO
             ' /Length must be the size of the bytes actually written, after compression or
             ' encryption, not the size of the raw profile.
             If _document.UseCompression Then
-                streamData = CompressStream(_stream, _document.SecurityManager, CInt(Me.ObjectID))
+                streamData = Util.PDFUtil.EncryptBytes(_stream, _document.SecurityManager, CInt(Me.ObjectID))
                 sb.AppendFormat("/Length {0}" & vbLf & "/Filter /FlateDecode" & vbLf & ">>" & vbLf & "stream" & vbLf, streamData.Length)
             Else
-                streamData = EncryptStream(_document.SecurityManager, CInt(Me.ObjectID), 0, _stream)
+                streamData = Util.PDFUtil.EncryptBytes(_document.SecurityManager, CInt(Me.ObjectID), 0, _stream)
                 sb.AppendFormat("/Length {0}" & vbLf & ">>" & vbLf & "stream" & vbLf, streamData.Length)
             End If
 
@@ -231,12 +231,12 @@ Namespace GARSALIX.Components.PDF4NET.IO
 
             Dim streamData As Byte()
             If doc.UseCompression Then
-                streamData = CompressStream(_stream, doc.SecurityManager, CInt(Me.ObjectID))
+                streamData = Util.PDFUtil.EncryptBytes(_stream, doc.SecurityManager, CInt(Me.ObjectID))
                 ' The filter is written here as a one-element array. A reader treats it the same
                 ' as the single name.
                 sb.AppendFormat("/Length {0}" & vbLf & "/Filter [/FlateDecode]" & vbLf & ">>" & vbLf & "stream" & vbLf, streamData.Length)
             Else
-                streamData = EncryptStream(doc.SecurityManager, CInt(Me.ObjectID), 0, _stream)
+                streamData = Util.PDFUtil.EncryptBytes(doc.SecurityManager, CInt(Me.ObjectID), 0, _stream)
                 sb.AppendFormat("/Length {0}" & vbLf & ">>" & vbLf & "stream" & vbLf, streamData.Length)
             End If
 

@@ -573,17 +573,6 @@ Namespace GARSALIX.Components.PDF4NET.Security
         End Function
 
         ''' <summary>
-        ''' Encrypts (RC4: also decrypts) data for the object objId of generation objRevision.
-        ''' </summary>
-        Friend Function EncryptDecrypt(ByVal data As Byte(), ByVal objId As Integer, ByVal objRevision As Integer) As Byte()
-            Return encryptData(data, objId, objRevision)
-        End Function
-
-        Friend Function DecryptStateInfo(ByVal data As Byte(), ByVal objId As Integer, ByVal objRevision As Integer) As Byte()
-            Return decryptData(data, objId, objRevision)
-        End Function
-
-        ''' <summary>
         ''' The data encrypted for the object, as a hexadecimal PDF string.
         ''' </summary>
         Friend Function DoCrypt(ByVal objId As Integer, ByVal objRevision As Integer, ByVal data As Byte()) As String

@@ -90,21 +90,9 @@ Namespace GARSALIX.Components.PDF4NET.Util
     End Class
 
     ''' <summary>
-    ''' How an EncryptedStream packs its data: the Flate compression level.
+    ''' How an EncryptedStream packs its data (Flate, at the default level).
     ''' </summary>
     Friend Class PDFEncryptionAction
-
-        Private m_Level As System.IO.Compression.CompressionLevel = System.IO.Compression.CompressionLevel.Optimal
-
-        Friend Property Level() As System.IO.Compression.CompressionLevel
-            Get
-                Return m_Level
-            End Get
-            Set(ByVal value As System.IO.Compression.CompressionLevel)
-                m_Level = value
-            End Set
-        End Property
-
     End Class
 
     ''' <summary>
@@ -115,13 +103,11 @@ Namespace GARSALIX.Components.PDF4NET.Util
         Inherits Stream
 
         Private m_Output As Stream
-        Private m_Action As PDFEncryptionAction
         Private m_Buffer As New MemoryStream
         Private m_Finished As Boolean
 
         Friend Sub New(ByVal output As Stream, ByVal action As PDFEncryptionAction)
             m_Output = output
-            m_Action = action
         End Sub
 
         Public Overrides Sub Write(ByVal buffer As Byte(), ByVal offset As Integer, ByVal count As Integer)
@@ -132,23 +118,8 @@ Namespace GARSALIX.Components.PDF4NET.Util
         Friend Sub SetFinished()
             If m_Finished Then Return
             m_Finished = True
-            Dim data As Byte() = m_Buffer.ToArray()
-            Dim deflated As New MemoryStream
-            Using deflater As New System.IO.Compression.DeflateStream(deflated, m_Action.Level, True)
-                deflater.Write(data, 0, data.Length)
-            End Using
-            Dim a As Long = 1, b As Long = 0
-            For Each value As Byte In data
-                a = (a + value) Mod 65521
-                b = (b + a) Mod 65521
-            Next
-            m_Output.WriteByte(&H78)
-            m_Output.WriteByte(&H9C)
-            deflated.WriteTo(m_Output)
-            m_Output.WriteByte(CByte((b >> 8) And &HFF))
-            m_Output.WriteByte(CByte(b And &HFF))
-            m_Output.WriteByte(CByte((a >> 8) And &HFF))
-            m_Output.WriteByte(CByte(a And &HFF))
+            Dim data As Byte() = PDFDocument.Compress(m_Buffer.ToArray())
+            m_Output.Write(data, 0, data.Length)
             m_Output.Flush()
         End Sub
 

@@ -522,12 +522,12 @@ Friend Class PDFUtil
     Public Shared Function EncryptBytes(ByVal securityManager As GARSALIX.Components.PDF4NET.Security.PDFSecurityManager, _
         ByVal objNum As Integer, ByVal genNum As Integer, ByVal data As Byte()) As Byte()
         ' With no security manager or no data, returns the same array unchanged. DecryptBytes
-        ' makes the same EncryptDecrypt call.
+        ' makes the same encryptData call.
         If (securityManager Is Nothing) OrElse (data Is Nothing) Then
             Return data
         End If
 
-        Return securityManager.EncryptDecrypt(data, objNum, genNum)
+        Return securityManager.encryptData(data, objNum, genNum)
     End Function
 
     Public Shared Function DecryptBytes(ByVal securityManager As GARSALIX.Components.PDF4NET.Security.PDFSecurityManager, _
@@ -536,7 +536,7 @@ Friend Class PDFUtil
             Return data
         End If
 
-        Return securityManager.EncryptDecrypt(data, objNum, genNum)
+        Return securityManager.encryptData(data, objNum, genNum)
     End Function
 
     Public Shared Function DecryptStateInfo(ByVal securityManager As GARSALIX.Components.PDF4NET.Security.PDFSecurityManager, _
@@ -545,7 +545,7 @@ Friend Class PDFUtil
             Return data
         End If
 
-        Return securityManager.DecryptStateInfo(data, objNum, genNum)
+        Return securityManager.decryptData(data, objNum, genNum)
     End Function
 
 

@@ -103,13 +103,6 @@ Namespace GARSALIX.Components.PDF4NET.DateUtils
         End Sub
 
         ''' <summary>
-        ''' A PDF date, D:YYYYMMDDHHmmSS and the offset from UTC.
-        ''' </summary>
-        Friend Shared Function FormatDate(ByVal value As Date) As String
-            Return PdfCore.PdfUtils.FormatPdfDate(value)
-        End Function
-
-        ''' <summary>
         ''' ASCII text as it is; other text as the bytes of UTF-16BE with its byte order mark, one
         ''' character for each byte, as PDF text strings hold it.
         ''' </summary>
