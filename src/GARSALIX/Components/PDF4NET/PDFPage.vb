@@ -1964,16 +1964,6 @@ Namespace GARSALIX.Components.PDF4NET
             End Get
         End Property
 
-        ''' <summary>
-        ''' The color space of the owner document, RGB for a page without one.
-        ''' </summary>
-        Friend ReadOnly Property ColorSpace() As GARSALIX.Components.PDF4NET.ColorSpace
-            Get
-                If ownerDocument Is Nothing Then Return GARSALIX.Components.PDF4NET.ColorSpace.RGB
-                Return ownerDocument.ColorSpace
-            End Get
-        End Property
-
         Friend ReadOnly Property ObjectIdentifier() As Long
             Get
                 Return objectID

@@ -116,15 +116,8 @@ Namespace GARSALIX.Components.PDF4NET
         ''' Inserts straight into the list without going through the document. The index must lie
         ''' within 0..Count.
         ''' </summary>
-        Friend Sub pdf4net_symbol00001(ByVal index As Integer, ByVal page As PDFPage)
-            m_pagesArray.Insert(index, page)
-        End Sub
-
-        ''' <summary>
-        ''' Puts the page into the list at index; the document calls this when a page joins it.
-        ''' </summary>
         Friend Sub AddPage(ByVal index As Integer, ByVal page As PDFPage)
-            pdf4net_symbol00001(index, page)
+            m_pagesArray.Insert(index, page)
         End Sub
 
         ''' <summary>
