@@ -10,10 +10,10 @@ Imports GARSALIX.Components.PDF4NET.Security
 Public Class PartGTests
 
     ''' <summary>
-    ''' Saves a document of one A4 page carrying the annotations Setup adds, and returns the bytes
-    ''' as Latin-1 text, one character a byte.
+    ''' Saves a document of one A4 page carrying what Setup adds (annotations here, fields in
+    ''' PartFTests), and returns the bytes as Latin-1 text, one character a byte.
     ''' </summary>
-    Private Shared Function SaveWithAnnotations(ByVal Setup As Action(Of PDFDocument, PDFPage)) As String
+    Friend Shared Function SaveOnePage(ByVal Setup As Action(Of PDFDocument, PDFPage)) As String
         Dim myDocument As New PDFDocument()
         Dim myPage As New PDFPage()
         myDocument.Pages.Add(myPage)
@@ -29,7 +29,7 @@ Public Class PartGTests
     ''' <summary>
     ''' The text of object Number, from "Number 0 obj" to its "endobj".
     ''' </summary>
-    Private Shared Function GetObject(ByVal File As String, ByVal Number As Integer) As String
+    Friend Shared Function GetObject(ByVal File As String, ByVal Number As Integer) As String
         Dim myMatch As Match = Regex.Match(File, "(?m)^" & Number & " 0 obj.*?endobj", RegexOptions.Singleline)
         Assert.True(myMatch.Success, "object " & Number & " is missing")
         Return myMatch.Value
@@ -50,17 +50,17 @@ Public Class PartGTests
 
     <Fact>
     Public Sub PageKeepsATextAnnotationAndALinkToAWebAddress()
-        Dim myFile As String = SaveWithAnnotations(Sub(d, p)
-                                                       Dim myNote As New PDFTextAnnotation("Reviewer", "Please check (page 2)")
-                                                       myNote.Rectangle = New RectangleF(50, 50, 20, 20)
-                                                       p.Annotations.Add(myNote)
-                                                       Dim myLink As New PDFLinkAnnotation()
-                                                       myLink.Rectangle = New RectangleF(50, 100, 200, 20)
-                                                       Dim myUri As New PDFURIAction()
-                                                       myUri.URI = "https://contoso.example/a?b=1"
-                                                       myLink.Action = myUri
-                                                       p.Annotations.Add(myLink)
-                                                   End Sub)
+        Dim myFile As String = SaveOnePage(Sub(d, p)
+                                               Dim myNote As New PDFTextAnnotation("Reviewer", "Please check (page 2)")
+                                               myNote.Rectangle = New RectangleF(50, 50, 20, 20)
+                                               p.Annotations.Add(myNote)
+                                               Dim myLink As New PDFLinkAnnotation()
+                                               myLink.Rectangle = New RectangleF(50, 100, 200, 20)
+                                               Dim myUri As New PDFURIAction()
+                                               myUri.URI = "https://contoso.example/a?b=1"
+                                               myLink.Action = myUri
+                                               p.Annotations.Add(myLink)
+                                           End Sub)
         Dim myAnnotations As List(Of String) = GetPageAnnotations(myFile)
         Assert.Equal(2, myAnnotations.Count)
         Assert.Contains("/Subtype /Text", myAnnotations(0))
@@ -77,26 +77,26 @@ Public Class PartGTests
     <Fact>
     Public Sub RectangleIsMeasuredFromTheTopOfThePage()
         ' A4 is 842 points high: a box 100 below the top and 20 high spans y 722 to 742.
-        Dim myFile As String = SaveWithAnnotations(Sub(d, p)
-                                                       Dim myLink As New PDFLinkAnnotation()
-                                                       myLink.Rectangle = New RectangleF(50, 100, 200, 20)
-                                                       p.Annotations.Add(myLink)
-                                                   End Sub)
+        Dim myFile As String = SaveOnePage(Sub(d, p)
+                                               Dim myLink As New PDFLinkAnnotation()
+                                               myLink.Rectangle = New RectangleF(50, 100, 200, 20)
+                                               p.Annotations.Add(myLink)
+                                           End Sub)
         Assert.Contains("/Rect [50 722 250 742]", GetPageAnnotations(myFile)(0))
     End Sub
 
     <Fact>
     Public Sub ChainedActionsAreWrittenBeforeTheActionThatNamesThemInNext()
-        Dim myFile As String = SaveWithAnnotations(Sub(d, p)
-                                                       Dim myLink As New PDFLinkAnnotation()
-                                                       Dim myFirst As New PDFURIAction()
-                                                       myFirst.URI = "https://contoso.example/1"
-                                                       Dim mySecond As New PDFURIAction()
-                                                       mySecond.URI = "https://contoso.example/2"
-                                                       myFirst.Actions.Add(mySecond)
-                                                       myLink.Action = myFirst
-                                                       p.Annotations.Add(myLink)
-                                                   End Sub)
+        Dim myFile As String = SaveOnePage(Sub(d, p)
+                                               Dim myLink As New PDFLinkAnnotation()
+                                               Dim myFirst As New PDFURIAction()
+                                               myFirst.URI = "https://contoso.example/1"
+                                               Dim mySecond As New PDFURIAction()
+                                               mySecond.URI = "https://contoso.example/2"
+                                               myFirst.Actions.Add(mySecond)
+                                               myLink.Action = myFirst
+                                               p.Annotations.Add(myLink)
+                                           End Sub)
         Dim myFirstNumber As Integer = Integer.Parse(Regex.Match(GetPageAnnotations(myFile)(0), "/A (\d+) 0 R").Groups(1).Value)
         Dim myFirstObject As String = GetObject(myFile, myFirstNumber)
         Dim mySecondNumber As Integer = Integer.Parse(Regex.Match(myFirstObject, "/Next \[(\d+) 0 R").Groups(1).Value)
@@ -106,20 +106,20 @@ Public Class PartGTests
 
     <Fact>
     Public Sub NonLatinContentsAreUtf16AndLineBreaksBecomeCarriageReturns()
-        Dim myFile As String = SaveWithAnnotations(Sub(d, p)
-                                                       Dim myNote As New PDFTextAnnotation("", "Ω" & vbCrLf & "x")
-                                                       p.Annotations.Add(myNote)
-                                                   End Sub)
+        Dim myFile As String = SaveOnePage(Sub(d, p)
+                                               Dim myNote As New PDFTextAnnotation("", "Ω" & vbCrLf & "x")
+                                               p.Annotations.Add(myNote)
+                                           End Sub)
         Assert.Contains("/Contents (\376\377\003\251\000\015\000x)", GetPageAnnotations(myFile)(0))
     End Sub
 
     <Fact>
     Public Sub APopupIsWrittenBeforeItsNoteAndPointsBackAtIt()
-        Dim myFile As String = SaveWithAnnotations(Sub(d, p)
-                                                       Dim myNote As New PDFTextAnnotation("Reviewer", "See below")
-                                                       myNote.PopupRectangle = New RectangleF(100, 100, 150, 80)
-                                                       p.Annotations.Add(myNote)
-                                                   End Sub)
+        Dim myFile As String = SaveOnePage(Sub(d, p)
+                                               Dim myNote As New PDFTextAnnotation("Reviewer", "See below")
+                                               myNote.PopupRectangle = New RectangleF(100, 100, 150, 80)
+                                               p.Annotations.Add(myNote)
+                                           End Sub)
         Dim myAnnotations As List(Of String) = GetPageAnnotations(myFile)
         Assert.Equal(2, myAnnotations.Count)
         Assert.Contains("/Subtype /Popup", myAnnotations(0))
@@ -131,28 +131,28 @@ Public Class PartGTests
 
     <Fact>
     Public Sub AnEncryptedDocumentHidesTheWebAddress()
-        Dim myFile As String = SaveWithAnnotations(Sub(d, p)
-                                                       d.SecurityManager = New PDFSecurityManager()
-                                                       Dim myLink As New PDFLinkAnnotation()
-                                                       Dim myUri As New PDFURIAction()
-                                                       myUri.URI = "https://contoso.example/secret"
-                                                       myLink.Action = myUri
-                                                       p.Annotations.Add(myLink)
-                                                   End Sub)
+        Dim myFile As String = SaveOnePage(Sub(d, p)
+                                               d.SecurityManager = New PDFSecurityManager()
+                                               Dim myLink As New PDFLinkAnnotation()
+                                               Dim myUri As New PDFURIAction()
+                                               myUri.URI = "https://contoso.example/secret"
+                                               myLink.Action = myUri
+                                               p.Annotations.Add(myLink)
+                                           End Sub)
         Assert.DoesNotContain("contoso.example", myFile)
         Assert.Matches("/URI <[0-9A-F]+>", myFile)
     End Sub
 
     <Fact>
     Public Sub AMovieIsEmbeddedAndPlayedByARenditionAction()
-        Dim myFile As String = SaveWithAnnotations(Sub(d, p)
-                                                       Dim myMovie As New PDFMovieAnnotation()
-                                                       myMovie.MovieFile = "clip.mpg"
-                                                       myMovie.MovieData = New Byte() {0, 0, 1, 186}
-                                                       myMovie.MovieType = MovieType.Video_Mpeg
-                                                       myMovie.Duration = 5
-                                                       p.Annotations.Add(myMovie)
-                                                   End Sub)
+        Dim myFile As String = SaveOnePage(Sub(d, p)
+                                               Dim myMovie As New PDFMovieAnnotation()
+                                               myMovie.MovieFile = "clip.mpg"
+                                               myMovie.MovieData = New Byte() {0, 0, 1, 186}
+                                               myMovie.MovieType = MovieType.Video_Mpeg
+                                               myMovie.Duration = 5
+                                               p.Annotations.Add(myMovie)
+                                           End Sub)
         Dim myScreen As String = GetPageAnnotations(myFile)(0)
         Assert.Contains("/Subtype /Screen", myScreen)
         Dim myScreenNumber As String = Regex.Match(myScreen, "^(\d+) 0 obj").Groups(1).Value

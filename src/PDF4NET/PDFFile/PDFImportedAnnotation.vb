@@ -12,9 +12,6 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 	Friend Class PDFImportedDictionaryType
 		Inherits PDFImportedStream
 
-		Friend Sub New()
-		End Sub
-
 		''' <summary>
 		''' The text of a string entry, "" when the key is absent or holds no string.
 		''' </summary>
@@ -22,6 +19,14 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 			Dim value As Byte() = GetEntry(key)
 			If value Is Nothing OrElse value.Length = 0 OrElse (value(0) <> AscW("("c) AndAlso value(0) <> AscW("<"c)) Then Return ""
 			Return PdfCore.PdfUtils.DecodeText(PdfCore.PdfUtils.DecodeStringToken(value))
+		End Function
+
+		''' <summary>
+		''' The data of a stream with its filters undone; Nothing for a dictionary.
+		''' </summary>
+		Friend Function DecodeBytes() As Byte()
+			If Contents Is Nothing OrElse SourceFile Is Nothing Then Return Contents
+			Return SourceFile.DecodeStream(Contents, Dictionary)
 		End Function
 
 		''' <summary>
@@ -106,9 +111,6 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 	''' </summary>
 	Friend Class PDFImportedAnnotation
 		Inherits PDFImportedDictionaryType
-
-		Friend Sub New()
-		End Sub
 
 		Friend ReadOnly Property Subtype() As String
 			Get
@@ -410,9 +412,6 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 		Private m_subtype As String
 		Private m_destination As PDFRestoredDestination
 
-		Friend Sub New()
-		End Sub
-
 		''' <summary>
 		''' The subtype (/S), such as "/GoTo"; for a rendition action, the action read as the movie
 		''' it plays.
@@ -437,7 +436,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 		''' <summary>
 		''' The destination (/D).
 		''' </summary>
-		Friend Property D() As PDFRestoredDestination
+		Friend Property DestArray() As PDFRestoredDestination
 			Get
 				If m_destination IsNot Nothing Then Return m_destination
 				Return CType(GetView("/D", GetType(PDFRestoredDestination)), PDFRestoredDestination)
@@ -447,21 +446,9 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 			End Set
 		End Property
 
-		Friend ReadOnly Property DestArray() As PDFRestoredDestination
-			Get
-				Return D
-			End Get
-		End Property
-
 		Friend ReadOnly Property URI() As String
 			Get
 				Return GetText("/URI")
-			End Get
-		End Property
-
-		Friend ReadOnly Property DecodedURI() As String
-			Get
-				Return URI
 			End Get
 		End Property
 
@@ -583,9 +570,6 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 	Friend Class PDFRestoredDestination
 		Inherits PDFImportedDictionaryType
 
-		Friend Sub New()
-		End Sub
-
 		''' <summary>
 		''' The element at index of the destination array, as written; "" when absent.
 		''' </summary>
@@ -690,9 +674,6 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 	Friend Class PDFImportedMovieAction
 		Inherits PDFImportedDictionaryType
 
-		Friend Sub New()
-		End Sub
-
 		''' <summary>
 		''' The rendition's kind (/S): /MR for a media rendition.
 		''' </summary>
@@ -713,8 +694,8 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 		''' </summary>
 		Friend ReadOnly Property F() As String
 			Get
-				If Rendition Is Nothing Then Return ""
-				Return Rendition.FileName
+				If Rendition Is Nothing OrElse Rendition.C Is Nothing Then Return ""
+				Return Rendition.C.EncodedFilePath
 			End Get
 		End Property
 
@@ -730,9 +711,6 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 	''' </summary>
 	Friend Class PDFImportedRenditionDictionary
 		Inherits PDFImportedDictionaryType
-
-		Friend Sub New()
-		End Sub
 
 		''' <summary>
 		''' The content type (/CT), such as "video/mpeg".
@@ -752,13 +730,6 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 			End Get
 		End Property
 
-		Friend ReadOnly Property FileName() As String
-			Get
-				If C Is Nothing Then Return ""
-				Return C.FileName
-			End Get
-		End Property
-
 		Friend ReadOnly Property MH() As PDFImportedCriteria
 			Get
 				Return CType(GetView("/MH", GetType(PDFImportedCriteria)), PDFImportedCriteria)
@@ -767,46 +738,21 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 	End Class
 
 	''' <summary>
-	''' The data of a media clip: a file specification with its embedded file, or a stream.
+	''' The data of a media clip: a file specification with its embedded files (D), or a stream
+	''' (DecodeBytes).
 	''' </summary>
 	Friend Class PDFImportedMediaData
-		Inherits PDFImportedDictionaryType
+		Inherits PDFImportedFileSpec
 
-		Friend Sub New()
-		End Sub
-
-		''' <summary>
-		''' The data when the clip's data is a stream; Nothing for a file specification.
-		''' </summary>
-		Friend ReadOnly Property Data() As Byte()
-			Get
-				If Contents Is Nothing OrElse SourceFile Is Nothing Then Return Nothing
-				Return SourceFile.DecodeStream(Contents, Dictionary)
-			End Get
-		End Property
-
-		Friend ReadOnly Property FileName() As String
-			Get
-				If GetText("/UF") <> "" Then Return GetText("/UF")
-				Return GetText("/F")
-			End Get
-		End Property
-
-		''' <summary>
-		''' The embedded files (/EF) of the file specification.
-		''' </summary>
 		Friend ReadOnly Property D() As PDFImportedEmbeddedFiles
 			Get
-				Return CType(GetView("/EF", GetType(PDFImportedEmbeddedFiles)), PDFImportedEmbeddedFiles)
+				Return EF
 			End Get
 		End Property
 	End Class
 
 	Friend Class PDFImportedCriteria
 		Inherits PDFImportedDictionaryType
-
-		Friend Sub New()
-		End Sub
 
 		''' <summary>
 		''' The entries of the /C array.
@@ -824,9 +770,6 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 	Friend Class PDFRestoredTitle
 		Inherits PDFImportedDictionaryType
 
-		Friend Sub New()
-		End Sub
-
 		Friend ReadOnly Property Font() As PDFFontObject
 			Get
 				Return CType(GetView("/Font", GetType(PDFFontObject)), PDFFontObject)
@@ -841,9 +784,6 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 	Friend Class PDFImportedPlayParameters
 		Inherits PDFImportedDictionaryType
 
-		Friend Sub New()
-		End Sub
-
 		Friend ReadOnly Property Settings() As PDFImportedPlaySettings
 			Get
 				Dim result As PDFImportedStream = GetView("/BE", GetType(PDFImportedPlaySettings))
@@ -855,9 +795,6 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 
 	Friend Class PDFImportedPlaySettings
 		Inherits PDFImportedDictionaryType
-
-		Friend Sub New()
-		End Sub
 
 		''' <summary>
 		''' Whether the player shows its controls (/C): "true", "false" or "".
@@ -882,9 +819,6 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 	Friend Class PDFImportedMediaDuration
 		Inherits PDFImportedDictionaryType
 
-		Friend Sub New()
-		End Sub
-
 		Friend ReadOnly Property Subtype() As String
 			Get
 				Return GetName("/S")
@@ -900,9 +834,6 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 
 	Friend Class PDFImportedTimespan
 		Inherits PDFImportedDictionaryType
-
-		Friend Sub New()
-		End Sub
 
 		''' <summary>
 		''' The number of seconds (/V).
@@ -920,19 +851,13 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 	Friend Class PDFImportedFileSpec
 		Inherits PDFImportedDictionaryType
 
-		Friend Sub New()
-		End Sub
-
-		Friend ReadOnly Property F() As String
+		''' <summary>
+		''' The file name: /UF, else /F.
+		''' </summary>
+		Friend ReadOnly Property EncodedFilePath() As String
 			Get
 				If GetText("/UF") <> "" Then Return GetText("/UF")
 				Return GetText("/F")
-			End Get
-		End Property
-
-		Friend ReadOnly Property EncodedFilePath() As String
-			Get
-				Return F
 			End Get
 		End Property
 
@@ -949,9 +874,6 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 	Friend Class PDFImportedEmbeddedFiles
 		Inherits PDFImportedDictionaryType
 
-		Friend Sub New()
-		End Sub
-
 		Friend ReadOnly Property F() As PDFImportedEmbeddedFileStream
 			Get
 				Return CType(GetView("/F", GetType(PDFImportedEmbeddedFileStream)), PDFImportedEmbeddedFileStream)
@@ -965,29 +887,12 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 	Friend Class PDFImportedEmbeddedFileStream
 		Inherits PDFImportedDictionaryType
 
-		Friend Sub New()
-		End Sub
-
-		''' <summary>
-		''' The data with the stream's filters undone.
-		''' </summary>
-		Friend Function DecodeBytes() As Byte()
-			If Contents Is Nothing OrElse SourceFile Is Nothing Then Return Contents
-			Return SourceFile.DecodeStream(Contents, Dictionary)
-		End Function
-
 		''' <summary>
 		''' Where the file's bytes start in DecodeBytes: always 0, the data is the file.
 		''' </summary>
 		Friend ReadOnly Property DecodedStreamStart() As Integer
 			Get
 				Return 0
-			End Get
-		End Property
-
-		Friend ReadOnly Property StreamData() As Byte()
-			Get
-				Return DecodeBytes()
 			End Get
 		End Property
 
@@ -1025,9 +930,6 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 	Friend Class PDFImportedAppearance
 		Inherits PDFImportedDictionaryType
 
-		Friend Sub New()
-		End Sub
-
 		Friend ReadOnly Property N() As PDFImportedAppearanceStream
 			Get
 				Return CType(GetView("/N", GetType(PDFImportedAppearanceStream)), PDFImportedAppearanceStream)
@@ -1036,30 +938,10 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 	End Class
 
 	''' <summary>
-	''' An appearance stream (a form XObject) copied from a source file: its decoded content and
-	''' its resources.
+	''' An appearance stream (a form XObject) copied from a source file.
 	''' </summary>
 	Friend Class PDFImportedAppearanceStream
 		Inherits PDFImportedDictionaryType
-
-		Friend Sub New()
-		End Sub
-
-		Friend ReadOnly Property Content() As Byte()
-			Get
-				If Contents Is Nothing OrElse SourceFile Is Nothing Then Return Contents
-				Return SourceFile.DecodeStream(Contents, Dictionary)
-			End Get
-		End Property
-
-		''' <summary>
-		''' The resources dictionary (/Resources) of the form.
-		''' </summary>
-		Friend ReadOnly Property Resources() As PDFImportedStream
-			Get
-				Return GetView("/Resources", GetType(PDFImportedStream))
-			End Get
-		End Property
 	End Class
 
 End Namespace

@@ -209,7 +209,7 @@ Namespace GARSALIX.Components.PDF4NET.Actions
 
 		Friend Shared Function wrapURIAction(actionDictionary As PDFDictionary) As PDFURIAction
 			Dim action As New PDFURIAction()
-			action.URI = actionDictionary.DecodedURI
+			action.URI = actionDictionary.URI
 			Return action
 		End Function
 
@@ -219,8 +219,8 @@ Namespace GARSALIX.Components.PDF4NET.Actions
 			' filter. With neither, Script stays unset.
 			If actionDictionary.JS.Length > 0 Then
 				action.Script = actionDictionary.JS
-			ElseIf actionDictionary.Stream IsNot Nothing AndAlso actionDictionary.Stream.StreamData IsNot Nothing Then
-				Dim js As Byte() = PDFFile.DecodeData(actionDictionary.Stream.StreamData, actionDictionary.Stream.Filter)
+			ElseIf actionDictionary.Stream IsNot Nothing AndAlso actionDictionary.Stream.DecodeBytes() IsNot Nothing Then
+				Dim js As Byte() = PDFFile.DecodeData(actionDictionary.Stream.DecodeBytes(), actionDictionary.Stream.Filter)
 				action.Script = PdfCore.PdfUtils.DecodeText(js)
 			End If
 			Return action

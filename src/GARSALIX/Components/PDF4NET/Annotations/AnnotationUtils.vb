@@ -40,7 +40,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 		Friend Shared Function ImportContent(ByVal appearance As PDFFile.PDFImportedAppearanceStream) As PDFFile.PDFImportedContent
 			Dim content As New PDFFile.PDFImportedContent()
 			Dim data As New GARSALIX.Components.PDF4NET.PDFStream()
-			data.contents = appearance.Content
+			data.contents = appearance.DecodeBytes()
 			content.ContentStreams = New ArrayList()
 			content.ContentStreams.Add(data)
 			If appearance.SourceFile IsNot Nothing Then

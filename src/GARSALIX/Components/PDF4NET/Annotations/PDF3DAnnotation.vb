@@ -77,14 +77,14 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 				appearanceFXO.XObject.SaveObject(MyBase.page.Document, outputStream)
 			End If
 			If Not pdfStream Is Nothing Then
-				pdfStream.setPDFPage(MyBase.page.Document)
+				pdfStream.Document = MyBase.page.Document
 				pdfStream.writeStream(outputStream, objID)
-				pdfStream.setPDFPage(CType(Nothing, PDFDocument))
+				pdfStream.Document = Nothing
 			End If
 			If Not pdfActivation Is Nothing Then
-				pdfActivation.setPDFPage(MyBase.page.Document)
+				pdfActivation.Document = MyBase.page.Document
 				pdfActivation.writeStream(outputStream, objID)
-				pdfActivation.setPDFPage(CType(Nothing, PDFDocument))
+				pdfActivation.Document = Nothing
 			End If
 			MyBase.savePDFObjectToStream(outputStream, objID)
 			Dim aOut As New System.Text.StringBuilder()
@@ -176,11 +176,11 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 			End If
 
 			If Not pdfStream Is Nothing Then
-				pdfStream.assignObject(outputStream)
+				pdfStream.AssignObjectsToPage(outputStream)
 			End If
 
 			If Not pdfActivation Is Nothing Then
-				pdfActivation.assignObject(outputStream)
+				pdfActivation.AssignObjectsToPage(outputStream)
 			End If
 
 			MyBase.saveOffsetsToFile(outputStream)

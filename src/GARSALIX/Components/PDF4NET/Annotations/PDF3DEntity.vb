@@ -27,13 +27,6 @@ Public MustInherit Class PDF3DEntity
 	End Property
 
 	''' <summary>
-	''' Sets the document the entity is written for; Nothing once the write is done.
-	''' </summary>
-	Friend Sub setPDFPage(ByVal document As PDFDocument)
-		_document = document
-	End Sub
-
-	''' <summary>
 	''' Takes the next object number and records where the object starts. Each entity overrides
 	''' it, or SaveObject(Stream, Integer), to write its dictionary after this call and the
 	''' objects it refers to before it.
@@ -47,10 +40,6 @@ Public MustInherit Class PDF3DEntity
 	''' </summary>
 	Friend Overridable Sub AssignObjectsToPage(ByVal outputStream As System.IO.Stream)
 		MyBase._SaveXReference(outputStream)
-	End Sub
-
-	Friend Sub assignObject(ByVal outputStream As System.IO.Stream)
-		AssignObjectsToPage(outputStream)
 	End Sub
 
 #End Region

@@ -394,7 +394,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 						If renditionDict.C IsNot Nothing Then
 							' If the clip also has a file stream, the next step replaces this
 							' data, so embedded file bytes win over C.Data.
-							movieAnnotation.MovieData = renditionDict.C.Data
+							movieAnnotation.MovieData = renditionDict.C.DecodeBytes()
 						End If
 
 						If renditionDict.C IsNot Nothing AndAlso renditionDict.C.D IsNot Nothing AndAlso renditionDict.C.D.F IsNot Nothing Then
@@ -572,7 +572,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 
 			Dim importedFile As PDFImportedFileSpec = importedAnnotation.FS
 			If importedFile IsNot Nothing Then
-				fileAttachmentAnnotation.File = importedFile.F
+				fileAttachmentAnnotation.File = importedFile.EncodedFilePath
 				fileAttachmentAnnotation.FileData = ImportUtils.ExtractBytes(importedFile.EF.F.DecodeBytes(), importedFile.EF.F.DecodedStreamStart)
 				Dim createdDate As DateTime = PdfCore.PdfUtils.ParsePdfDate(importedFile.EF.F.CreationDate)
 				If createdDate <> DateTime.MinValue Then
@@ -650,7 +650,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 				End If
 			ElseIf importedAnnotation.Dest IsNot Nothing Then
 				Dim gotoActionDict As New PDFRestoredAction()
-				gotoActionDict.D = importedAnnotation.Dest
+				gotoActionDict.DestArray = importedAnnotation.Dest
 				gotoActionDict.S = "/GoTo"
 
 				linkAnnotation.Action = PDFAction.wrapPDFActionFromDictionary(gotoActionDict)
@@ -764,13 +764,6 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 		End Sub
 
 		''' <summary>
-		''' The page of the annotation, as the form fields reach it through a widget.
-		''' </summary>
-		Friend Overloads Function pdf4net_symbol00001() As PDFPage
-			Return page
-		End Function
-
-		''' <summary>
 		''' Takes the next object number from objectCount and records where the object starts.
 		''' Each annotation overrides it to write its popup or action before this call and its
 		''' dictionary after it.
@@ -803,17 +796,6 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 
 		Friend Overrides Sub pdf4net_symbol00004(ByVal outStream As Global.System.IO.Stream)
 			saveOffsetsToFile(outStream)
-		End Sub
-
-		''' <summary>
-		''' The widget annotation writes itself for an FDF file through these names.
-		''' </summary>
-		Friend Overridable Sub Serialize(ByVal stream As Global.System.IO.Stream, ByRef offset As Integer)
-			savePDFObjectToStream(stream, offset)
-		End Sub
-
-		Friend Overridable Sub Serialize(ByVal stream As Global.System.IO.Stream)
-			saveOffsetsToFile(stream)
 		End Sub
 
 #End Region
