@@ -209,15 +209,6 @@ Namespace GARSALIX.Components.PDF4NET
             End Set
         End Property
 
-        Friend Property NamesDictionary() As pdf4net_symbol000011.PDFNamesDictionary
-            Get
-                Return m_NamesDictionary
-            End Get
-            Set(ByVal value As pdf4net_symbol000011.PDFNamesDictionary)
-                m_NamesDictionary = value
-            End Set
-        End Property
-
         Friend ReadOnly Property PageTree() As PdfPageTree.PDFPagesNode
             Get
                 Return m_PageTree
@@ -627,10 +618,6 @@ Namespace GARSALIX.Components.PDF4NET
             If outputStream Is m_SaveStream Then m_Offsets(CLng(objectID)) = start
         End Sub
 
-        Friend Sub SaveSecuredStream(ByVal data As System.IO.Stream, ByVal outputStream As System.IO.Stream, ByVal objectID As Integer)
-            SaveStream(data, outputStream, objectID)
-        End Sub
-
         ''' <summary>
         ''' Flate (zlib) compression: a two-byte header, the deflated data, and the Adler-32
         ''' checksum of the input.
@@ -941,31 +928,7 @@ Namespace GARSALIX.Components.PDF4NET
             End Get
         End Property
 
-        Friend ReadOnly Property NextSaveSessionID() As Integer
-            Get
-                Return m_SaveSessionID
-            End Get
-        End Property
-
         Friend ReadOnly Property SessionID() As Integer
-            Get
-                Return m_SaveSessionID
-            End Get
-        End Property
-
-        Friend ReadOnly Property RenumberedDocumentValue() As Integer
-            Get
-                Return m_SaveSessionID
-            End Get
-        End Property
-
-        Friend ReadOnly Property CanvasIDGenerator() As Integer
-            Get
-                Return m_SaveSessionID
-            End Get
-        End Property
-
-        Friend ReadOnly Property ObjectNumber() As Integer
             Get
                 Return m_SaveSessionID
             End Get
@@ -977,16 +940,6 @@ Namespace GARSALIX.Components.PDF4NET
             End Get
         End Property
 
-        Friend ReadOnly Property PDFFile() As Integer
-            Get
-                Return m_SaveSessionID
-            End Get
-        End Property
-
-        Friend Function GetObjID() As Integer
-            Return m_SaveSessionID
-        End Function
-
         Friend Function GetSaveID() As Integer
             Return m_SaveSessionID
         End Function
@@ -995,30 +948,7 @@ Namespace GARSALIX.Components.PDF4NET
             Return m_SaveSessionID
         End Function
 
-        ''' <summary>
-        ''' Without an object number, the save session ID; with one, the recorded offset of that
-        ''' object, which setting records from the object's length.
-        ''' </summary>
-        Friend Property PDFObjectsOffsets(Optional ByVal objectID As Long = 0) As Long
-            Get
-                If objectID = 0 Then Return m_SaveSessionID
-                If m_Offsets.ContainsKey(objectID) Then Return CLng(m_Offsets(objectID))
-                Return -1
-            End Get
-            Set(ByVal value As Long)
-                UpdateCrossRefList(objectID, value)
-            End Set
-        End Property
-
         Friend Sub pdf4net_symbol00001(ByVal objectID As Long, ByVal length As Long)
-            UpdateCrossRefList(objectID, length)
-        End Sub
-
-        Friend Sub UpdateObjectLength(ByVal objectID As Long, ByVal length As Long)
-            UpdateCrossRefList(objectID, length)
-        End Sub
-
-        Friend Sub AddObjPos(ByVal objectID As Long, ByVal length As Long)
             UpdateCrossRefList(objectID, length)
         End Sub
 
@@ -1034,23 +964,11 @@ Namespace GARSALIX.Components.PDF4NET
             UpdateCrossRefList(objectID, length)
         End Sub
 
-        Friend Sub SetObjectOffset(ByVal objectID As Long, ByVal length As Long)
-            UpdateCrossRefList(objectID, length)
-        End Sub
-
         Friend Sub RecordObjectOffset(ByVal objectID As Long, ByVal length As Long)
             UpdateCrossRefList(objectID, length)
         End Sub
 
-        Friend Sub AddObjectToObjectOffsetList(ByVal objectID As Long, ByVal length As Long)
-            UpdateCrossRefList(objectID, length)
-        End Sub
-
         Friend Sub RegisterObjectLength(ByVal objectID As Long, ByVal length As Long)
-            UpdateCrossRefList(objectID, length)
-        End Sub
-
-        Friend Sub SaveNewObjectPositionAndLength(ByVal objectID As Long, ByVal length As Long)
             UpdateCrossRefList(objectID, length)
         End Sub
 
@@ -1070,31 +988,7 @@ Namespace GARSALIX.Components.PDF4NET
             UpdateCrossRefList(objectID, length)
         End Sub
 
-        Friend Sub OnPdfObjectGenerated(ByVal objectID As Long, ByVal length As Long)
-            UpdateCrossRefList(objectID, length)
-        End Sub
-
         Friend Sub SetObjectPosition(ByVal objectID As Long, ByVal length As Long)
-            UpdateCrossRefList(objectID, length)
-        End Sub
-
-        Friend Sub ConfirmObjectStreamInformation(ByVal objectID As Long, ByVal length As Long)
-            UpdateCrossRefList(objectID, length)
-        End Sub
-
-        Friend Sub SetObjectSizeFromSavingSession(ByVal objectID As Long, ByVal length As Long)
-            UpdateCrossRefList(objectID, length)
-        End Sub
-
-        Friend Sub UpdateSizeCount(ByVal objectID As Long, ByVal length As Long)
-            UpdateCrossRefList(objectID, length)
-        End Sub
-
-        Friend Sub SetPDFObjectLength(ByVal objectID As Long, ByVal length As Long)
-            UpdateCrossRefList(objectID, length)
-        End Sub
-
-        Friend Sub SetXRefItem(ByVal objectID As Long, ByVal length As Long)
             UpdateCrossRefList(objectID, length)
         End Sub
 

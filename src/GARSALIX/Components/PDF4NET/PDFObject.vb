@@ -108,19 +108,6 @@ Namespace GARSALIX.Components.PDF4NET
 			Return MatchesSaveMode(mode)
 		End Function
 
-		''' <summary>
-		''' The object number, under the names the callers use.
-		''' </summary>
-		Friend Function pdf4net_symbol00001() As Long
-			Return objectID
-		End Function
-
-		Friend ReadOnly Property ID() As Long
-			Get
-				Return objectID
-			End Get
-		End Property
-
 		Friend ReadOnly Property ReferenceID() As Long
 			Get
 				Return objectID
@@ -128,16 +115,6 @@ Namespace GARSALIX.Components.PDF4NET
 		End Property
 
 		Friend Function GetObjectID() As Long
-			Return objectID
-		End Function
-
-		Friend ReadOnly Property PDFObjectID() As Long
-			Get
-				Return objectID
-			End Get
-		End Property
-
-		Friend Function GetObjID() As Long
 			Return objectID
 		End Function
 
@@ -284,13 +261,6 @@ Namespace GARSALIX.Components.PDF4NET
 		End Sub
 
 		''' <summary>
-		''' Whether the object is already counted in the counting session (_IsCounted).
-		''' </summary>
-		Friend Function dsc(countingSessionID As Guid) As Boolean
-			Return _IsCounted(countingSessionID)
-		End Function
-
-		''' <summary>
 		''' The members of the writer that numbers objects as it writes them, under the names the
 		''' classes built on PDFObject override: each saves in stream (_SaveObjectInStream), writes
 		''' the cross-reference entry (_SaveXReference), numbers (_AssignObjectCodes) or counts
@@ -344,10 +314,6 @@ Namespace GARSALIX.Components.PDF4NET
 			_SaveObjectInStream(outStream, objectNumber)
 		End Sub
 
-		Friend Overridable Sub Load(outStream As Stream, ByRef objectNumber As Integer)
-			_SaveObjectInStream(outStream, objectNumber)
-		End Sub
-
 		Friend Overridable Sub PrepareForSave(outStream As Stream, ByRef objectNumber As Integer)
 			_SaveObjectInStream(outStream, objectNumber)
 		End Sub
@@ -369,10 +335,6 @@ Namespace GARSALIX.Components.PDF4NET
 		End Sub
 
 		Friend Overridable Sub WriteXrefToStream(outStream As Stream)
-			_SaveXReference(outStream)
-		End Sub
-
-		Friend Overridable Sub ParseFilePosition(outStream As Stream)
 			_SaveXReference(outStream)
 		End Sub
 

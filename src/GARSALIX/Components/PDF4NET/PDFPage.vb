@@ -1993,17 +1993,6 @@ Namespace GARSALIX.Components.PDF4NET
             Return Nothing
         End Function
 
-        Friend Function GetFieldAtLocation(ByVal bounds As RectangleF) As PDFField
-            Return GetFieldAt(bounds)
-        End Function
-
-        ''' <summary>
-        ''' Converts the page's imported annotations again, after the form data they show changed.
-        ''' </summary>
-        Friend Sub ForceUpdateVersion()
-            ImportAnnotations()
-        End Sub
-
         ''' <summary>
         ''' Takes the separation a layer or imported content brings as the page's own.
         ''' </summary>

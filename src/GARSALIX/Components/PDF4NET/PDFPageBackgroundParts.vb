@@ -73,7 +73,7 @@ Namespace GARSALIX.Components.PDF4NET
         Private m_PrintState As Boolean = True
         Private m_ExportState As Boolean = True
 
-        Friend Shadows Property ID() As PDFResourceTypes
+        Friend Property ID() As PDFResourceTypes
             Get
                 Return m_ID
             End Get
