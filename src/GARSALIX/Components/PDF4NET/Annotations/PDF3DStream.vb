@@ -91,7 +91,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             If Not String.IsNullOrEmpty(_onInstantiate) Then
                 ' The script is encoded as UTF-16BE with a leading U+FEFF mark, the form PDF uses
                 ' for Unicode text. For example, "a" becomes the bytes FE FF 00 61.
-                _onInstantiateReference.SetData(System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & _onInstantiate))
+                _onInstantiateReference.Content = System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & _onInstantiate)
                 ' The document reference is set only while the child is being saved and is cleared
                 ' afterwards.
                 _onInstantiateReference.document = document
@@ -248,7 +248,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             If (IsSaved(doc.GetSaveSessionID())) Then Return
 
             If Not String.IsNullOrEmpty(_onInstantiate) Then
-                _onInstantiateReference.SetData(System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & _onInstantiate))
+                _onInstantiateReference.Content = System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & _onInstantiate)
                 _onInstantiateReference.SaveObject(doc, pdfStream)
             End If
 

@@ -148,12 +148,8 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 			If _background IsNot Nothing Then parts.Add(_background)
 			If _renderMode IsNot Nothing Then parts.Add(_renderMode)
 			If _lightingScheme IsNot Nothing Then parts.Add(_lightingScheme)
-			For i As Integer = 0 To _crossSections.Count - 1
-				parts.Add(_crossSections(i))
-			Next
-			For i As Integer = 0 To _nodes.Count - 1
-				parts.Add(_nodes(i))
-			Next
+			parts.AddRange(_crossSections)
+			parts.AddRange(_nodes)
 			Return parts
 		End Function
 
@@ -179,23 +175,24 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 			If _background IsNot Nothing Then sb.AppendFormat("/BG {0} 0 R" & vbLf, _background.ObjectNumber)
 			If _renderMode IsNot Nothing Then sb.AppendFormat("/RM {0} 0 R" & vbLf, _renderMode.ObjectNumber)
 			If _lightingScheme IsNot Nothing Then sb.AppendFormat("/LS {0} 0 R" & vbLf, _lightingScheme.ObjectNumber)
-			If _crossSections.Count > 0 Then
-				sb.Append("/SA [")
-				For i As Integer = 0 To _crossSections.Count - 1
-					sb.AppendFormat("{0} 0 R ", _crossSections(i).ObjectNumber)
-				Next
-				sb.Append("]" & vbLf)
-			End If
-			If _nodes.Count > 0 Then
-				sb.Append("/NA [")
-				For i As Integer = 0 To _nodes.Count - 1
-					sb.AppendFormat("{0} 0 R ", _nodes(i).ObjectNumber)
-				Next
-				sb.Append("]" & vbLf)
-			End If
+			AppendReferences(sb, "/SA", _crossSections)
+			AppendReferences(sb, "/NA", _nodes)
 			sb.Append(">>" & vbLf & "endobj" & vbLf)
 			Return sb.ToString()
 		End Function
+
+		''' <summary>
+		''' An array of references to the objects of items, "/SA [5 0 R 6 0 R ]"; nothing when it
+		''' is empty.
+		''' </summary>
+		Private Shared Sub AppendReferences(ByVal sb As StringBuilder, ByVal key As String, ByVal items As CollectionBase)
+			If items.Count = 0 Then Return
+			sb.AppendFormat("{0} [", key)
+			For Each item As PDFBaseObject In items
+				sb.AppendFormat("{0} 0 R ", item.ObjectNumber)
+			Next
+			sb.Append("]" & vbLf)
+		End Sub
 
 		''' <summary>
 		''' Writes the parts, then the view, taking object numbers from objID.

@@ -131,7 +131,7 @@ Public MustInherit Class PDFBaseMarkupAnnotation
 		Set(ByVal value As PDFPopupAnnotation)
 			popupAnnotation = value
 			If popupAnnotation IsNot Nothing Then
-				popupAnnotation.AssignParent(Me)
+				popupAnnotation.ParentAnnotation = Me
 			End If
 		End Set
 	End Property
@@ -160,7 +160,7 @@ Public MustInherit Class PDFBaseMarkupAnnotation
 
 			popupAnnotation.Rectangle = pPopupRectangle
 			' The parent link is set on every assignment, even when the popup already existed.
-			popupAnnotation.AssignParent(Me)
+			popupAnnotation.ParentAnnotation = Me
 		End Set
 	End Property
 

@@ -9,10 +9,6 @@ Namespace PDFInternalObjects
 	Friend Class PDFDataStream
 		Inherits pdf4net_symbol00003.RawContentStreamObject
 
-		Friend Sub SetData(ByVal data As Byte())
-			Me.Content = data
-		End Sub
-
 		''' <summary>
 		''' Writes the stream taking its object number from objectNumber.
 		''' </summary>

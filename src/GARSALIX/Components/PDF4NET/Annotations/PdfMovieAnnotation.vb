@@ -182,11 +182,6 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             _appearanceTitleFont = font
         End Sub
 
-        Friend ReadOnly Property AppearanceTitleFont() As PDFFontObject
-            Get
-                Return _appearanceTitleFont
-            End Get
-        End Property
         Private _appearanceTitleFont As PDFFontObject
 
         Friend ReadOnly Property Dictionary() As PDFImportedDictionaryType
