@@ -5,9 +5,8 @@ Imports GARSALIX.Components.PDF4NET.Util
 
 Namespace pdf4net_symbol00001
     ''' <summary>
-    ''' Shared helpers the writers use for PDF strings, names and stream data: text to bytes, the
-    ''' string and hex string forms, encryption with the document's security manager, and the
-    ''' stream filters with their predictors (PDFUtil does the work).
+    ''' Shared helpers the writers use for PDF strings and names: text to bytes, the string and
+    ''' hex string forms, encrypted with the document's security manager (PDFUtil does that).
     ''' </summary>
     Friend NotInheritable Class pdf4net_symbol00009
 
@@ -144,14 +143,6 @@ Namespace pdf4net_symbol00001
             Return PDFUtil.EncryptBytes(securityManager, CInt(objNum), genNum, data)
         End Function
 
-        Public Shared Function pdf4net_symbol00002(ByVal securityManager As PDFSecurityManager, ByVal objNum As Integer, ByVal genNum As Integer, ByVal data As Byte()) As Byte()
-            Return PDFUtil.EncryptBytes(securityManager, objNum, genNum, data)
-        End Function
-
-        Public Shared Function encryptData(ByVal securityManager As PDFSecurityManager, ByVal objNum As Integer, ByVal genNum As Integer, ByVal data As Byte()) As Byte()
-            Return PDFUtil.EncryptBytes(securityManager, objNum, genNum, data)
-        End Function
-
         Public Shared Function EncryptStream(ByVal securityManager As PDFSecurityManager, ByVal objNum As Integer, ByVal genNum As Integer, ByVal data As Byte()) As Byte()
             Return PDFUtil.EncryptBytes(securityManager, objNum, genNum, data)
         End Function
@@ -165,47 +156,6 @@ Namespace pdf4net_symbol00001
 
         Public Shared Function EncryptStream(ByVal data As Byte(), ByVal securityManager As PDFSecurityManager, ByVal objNum As Integer) As Byte()
             Return PDFUtil.EncryptBytes(data, securityManager, objNum)
-        End Function
-
-        ''' <summary>ASCII85Decode.</summary>
-        Public Shared Function pdf4net_symbol00001(ByVal data As Byte()) As Byte()
-            Return PDFUtil.DecodeASCII85(data)
-        End Function
-
-        ''' <summary>RunLengthDecode.</summary>
-        Public Shared Function pdf4net_symbol00002(ByVal data As Byte()) As Byte()
-            Return PDFUtil.DecodeRunLength(data)
-        End Function
-
-        ''' <summary>ASCIIHexDecode.</summary>
-        Public Shared Function pdf4net_symbol00003(ByVal data As Byte()) As Byte()
-            Return PDFUtil.DecodeHexString(data)
-        End Function
-
-        ''' <summary>FlateDecode.</summary>
-        Public Shared Function pdf4net_symbol00004(ByVal data As Byte()) As Byte()
-            Return PDFUtil.DecodeFlateDecode(data)
-        End Function
-
-        ''' <summary>LZWDecode.</summary>
-        Public Shared Function pdf4net_symbol00005(ByVal data As Byte()) As Byte()
-            Return PDFUtil.DecodeLZWDecode(data)
-        End Function
-
-        ''' <summary>
-        ''' Decodes the data through the filters named, as "/FlateDecode" or "[/A85 /Fl]".
-        ''' </summary>
-        Public Shared Function pdf4net_symbol00001(ByVal data As Byte(), ByVal filter As String) As Byte()
-            If filter Is Nothing Then Return data
-            Return PDFUtil.DecodeStream(data, filter)
-        End Function
-
-        ''' <summary>
-        ''' Undoes a TIFF (2) or PNG (10 and up) predictor after Flate or LZW decoding.
-        ''' </summary>
-        Public Shared Function pdf4net_symbol00001(ByVal data As Byte(), ByVal predictor As Integer, ByVal bitsPerComponent As Integer, ByVal height As Integer, ByVal columns As Integer, ByVal colors As Integer) As Byte()
-            If predictor <= 1 Then Return data
-            Return PDFUtil.ApplyPredictor(data, predictor, bitsPerComponent, height, columns, colors)
         End Function
 
 #End Region

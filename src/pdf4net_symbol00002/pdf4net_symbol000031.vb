@@ -184,7 +184,7 @@ Namespace pdf4net_symbol00002
             ' Encrypted before the dictionary is built because /Length must give the byte count
             ' actually written. The object number and generation 0 are passed because the PDF
             ' standard security handler derives a per-object key from them.
-            Dim encryptedContent As Byte() = Global.pdf4net_symbol00001.pdf4net_symbol00009.encryptData(doc.SecurityManager, pdfObjectNumber, 0, xImageDataValue)
+            Dim encryptedContent As Byte() = Global.GARSALIX.Components.PDF4NET.Util.PDFUtil.EncryptBytes(doc.SecurityManager, pdfObjectNumber, 0, xImageDataValue)
             Dim objectContent As StringBuilder = New StringBuilder(64)
             objectContent.AppendFormat("{0} 0 obj" + vbLf & "<</Type /XObject" + vbLf & "/Subtype /Image" + vbLf & "/Width {1}" + vbLf & "/Height {2}" + vbLf & "/BitsPerComponent {3}" + vbLf & "/Length {4}" + vbLf, pdfObjectNumber, Me.widthValue, Me.heightValue, Me.bitsPerComponentValue, encryptedContent.Length)
             ' Each string field defaults to "" and an empty value omits its key. None may be set

@@ -50,10 +50,10 @@ Namespace pdf4net_symbol00003
 			Dim endObjectString As String = String.Concat(ChrW(10), "endstream", ChrW(10), "endobj", ChrW(10))
 			Dim streamDictionary As New StringBuilder()
 			If m_document.UseCompression Then
-				m_content = Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(m_content, m_document.SecurityManager, CInt(objectID))
+				m_content = Global.GARSALIX.Components.PDF4NET.Util.PDFUtil.EncryptBytes(m_content, m_document.SecurityManager, CInt(objectID))
 				streamDictionary.AppendFormat((String.Concat("{0} 0 obj", ChrW(10), "<<", ChrW(10), "/Length {1}", ChrW(10), "/Filter /FlateDecode", ChrW(10), ">>", ChrW(10), "stream", ChrW(10))), objectID, m_content.Length)
 			Else
-				m_content = Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(m_document.SecurityManager, CInt(objectID), 0, m_content)
+				m_content = Global.GARSALIX.Components.PDF4NET.Util.PDFUtil.EncryptBytes(m_document.SecurityManager, CInt(objectID), 0, m_content)
 				streamDictionary.AppendFormat((String.Concat("{0} 0 obj", ChrW(10), "<<", ChrW(10), "/Length {1}", ChrW(10), ">>", ChrW(10), "stream", ChrW(10))), objectID, m_content.Length)
 			End If
 			writeStringToStream(outputStream, streamDictionary.ToString())
@@ -72,7 +72,7 @@ Namespace pdf4net_symbol00003
 			Dim endObjectString As String = String.Concat(ChrW(10), "endstream", ChrW(10), "endobj", ChrW(10))
 			Dim streamDictionary As New StringBuilder()
 			If doc.UseCompression Then
-				m_content = Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(m_content, doc.SecurityManager, CInt(objectID))
+				m_content = Global.GARSALIX.Components.PDF4NET.Util.PDFUtil.EncryptBytes(m_content, doc.SecurityManager, CInt(objectID))
 				' /Length is read after the transform so it matches the bytes actually written;
 				' the /Filter entry appears only on this branch because only this branch
 				' compresses.
@@ -80,7 +80,7 @@ Namespace pdf4net_symbol00003
 			Else
 				' Uncompressed content still passes through the security manager, with generation
 				' 0 to match the "0 obj" header.
-				m_content = Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(doc.SecurityManager, CInt(objectID), 0, m_content)
+				m_content = Global.GARSALIX.Components.PDF4NET.Util.PDFUtil.EncryptBytes(doc.SecurityManager, CInt(objectID), 0, m_content)
 				streamDictionary.AppendFormat((String.Concat("{0} 0 obj", ChrW(10), "<<", ChrW(10), "/Length {1}", ChrW(10), ">>", ChrW(10), "stream", ChrW(10))), objectID, m_content.Length)
 			End If
 			' Start is taken before the header is written, so the recorded length covers

@@ -105,7 +105,7 @@ Namespace pdf4net_symbol00005
             If data IsNot Nothing Then
                 ' The security manager call is keyed on this object's ID with generation 0.
                 ' /Length below must be taken from its result.
-                data = Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(Me.document.SecurityManager, CInt(Me.objectID), 0, data)
+                data = Global.GARSALIX.Components.PDF4NET.Util.PDFUtil.EncryptBytes(Me.document.SecurityManager, CInt(Me.objectID), 0, data)
             End If
 
             Dim header As New StringBuilder
@@ -167,7 +167,7 @@ Namespace pdf4net_symbol00005
 
             Dim imgData As Byte() = Me.m_Content
             If imgData IsNot Nothing Then
-                imgData = Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(doc.SecurityManager, CInt(Me.objectID), 0, imgData)
+                imgData = Global.GARSALIX.Components.PDF4NET.Util.PDFUtil.EncryptBytes(doc.SecurityManager, CInt(Me.objectID), 0, imgData)
             End If
 
             Dim header As New StringBuilder

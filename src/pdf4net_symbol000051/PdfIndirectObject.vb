@@ -181,7 +181,7 @@ Inherits Global.pdf4net_symbol00008.pdf4net_symbol000011
         ' /Length is set from the returned array, not from _streamData, because the returned bytes
         ' are what gets written. They are produced with this object's number and generation 0.
         If Me._streamData IsNot Nothing Then
-            streamData = Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00002(securityManager, CInt(Me._objectNumber), 0, Me._streamData)
+            streamData = Global.GARSALIX.Components.PDF4NET.Util.PDFUtil.EncryptBytes(securityManager, CInt(Me._objectNumber), 0, Me._streamData)
             Me._dictionary.Items("/Length") = New Global.pdf4net_symbol00002.PdfNumber(streamData.Length)
         End If
 

@@ -421,7 +421,7 @@ Friend Class PDFImportedShading
         If encodedData IsNot Nothing Then
             ' The returned bytes are what get written. /Length must come from them rather than
             ' from Data, since the security step may change the size.
-            encodedData = Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(document.SecurityManager, CInt(objectID), 0, encodedData)
+            encodedData = Global.GARSALIX.Components.PDF4NET.Util.PDFUtil.EncryptBytes(document.SecurityManager, CInt(objectID), 0, encodedData)
         End If
 
         Dim sb As New System.Text.StringBuilder()
@@ -733,7 +733,7 @@ Friend Class PDFImportedShading
 
         If encodedData IsNot Nothing Then
             ' As in the stream writer, /Length below must use these returned bytes and not Data.
-            encodedData = Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(doc.SecurityManager, CInt(objectID), 0, encodedData)
+            encodedData = Global.GARSALIX.Components.PDF4NET.Util.PDFUtil.EncryptBytes(doc.SecurityManager, CInt(objectID), 0, encodedData)
         End If
 
         Dim sb As New System.Text.StringBuilder()

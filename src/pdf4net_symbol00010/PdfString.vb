@@ -53,7 +53,7 @@ Inherits Global.pdf4net_symbol00005.pdf4net_symbol00008
 
         ' Escaping runs after pdf4net_symbol00002, so it covers the bytes actually emitted.
         ' Position serves as the object number, with generation 0.
-        data = Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00002(securityManager, CInt(position), 0, data)
+        data = Global.GARSALIX.Components.PDF4NET.Util.PDFUtil.EncryptBytes(securityManager, CInt(position), 0, data)
         stream.WriteByte(CByte(Asc("(")))
         ' LF, CR, tab, 8 and 12 become two-character escapes. CR is escaped because a reader turns
         ' a raw line end inside a string into LF. Backslash and both parentheses get a backslash,

@@ -16,10 +16,6 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
             End Get
         End Property
 
-        Friend Function GetDefinition() As PDFPageResources
-            Return Me.Resources
-        End Function
-
         ''' <summary>
         ''' The resources as the page numbers and writes them: every copied resource object is in
         ''' Objects, wrapped in a PDFReferencedContent; the other lists stay Nothing.

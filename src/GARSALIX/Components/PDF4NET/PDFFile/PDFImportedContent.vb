@@ -9,6 +9,7 @@ Imports GARSALIX.Components.PDF4NET.Graphics.Shadings
 Imports GARSALIX.Components.PDF4NET.Graphics.Patterns
 Imports GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
 Imports System.Text
+Imports PDFParser = pdf4net_symbol000011.PDFSyntacticParser
 
 #End Region
 
@@ -201,10 +202,10 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 				Dim stream As PDFStreamEx
 				Dim bytes As Byte()
 				stream = CType(_ContentStreams(i), PDFStreamEx)
-				If stream.HFilters.Length = 0 Then
-					bytes = stream.FoundBuffer
+				If stream.Filter.Length = 0 Then
+					bytes = stream.Contents
 				Else
-					bytes = PDFStreamUtility.FilterStream(stream.FoundBuffer, stream.HFilters)
+					bytes = PDFObjectsFunctions.DecodeData(stream.Contents, stream.Filter)
 				End If
 				outStream.Write(bytes, 0, bytes.Length)
 			Next
@@ -296,17 +297,17 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 			If _ImportedPageResources Is Nothing Then
 				Return
 			End If
-			If _ImportedPageResources.ColorSpaces IsNot Nothing AndAlso _ImportedPageResources.ColorSpaces.Count > 0 Then
-				For i As Integer = 0 To _ImportedPageResources.ColorSpaces.Count - 1
+			If _ImportedPageResources.ColorSpacesReferences IsNot Nothing AndAlso _ImportedPageResources.ColorSpacesReferences.Count > 0 Then
+				For i As Integer = 0 To _ImportedPageResources.ColorSpacesReferences.Count - 1
 					Dim nameObject As GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject
 					Dim imported As PDFImportedColorSpace
 					Dim obj As Byte()
 					Dim separationColorSpace As PDFImportedSeparationColorSpace
-					nameObject = CType(_ImportedPageResources.ColorSpaces(i), GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject)
-					imported = TryCast(nameObject.ImportedObject, PDFImportedColorSpace)
+					nameObject = CType(_ImportedPageResources.ColorSpacesReferences(i), GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject)
+					imported = TryCast(nameObject.ReferedObject, PDFImportedColorSpace)
 					obj = If(imported Is Nothing, Nothing, imported.GetElement(1))
 					If imported IsNot Nothing AndAlso imported.Family = "/Separation" AndAlso obj IsNot Nothing Then
-						separationColorSpace = New PDFImportedSeparationColorSpace(System.Text.Encoding.ASCII.GetString(obj).Trim().Substring(1), nameObject.ObjString, Nothing)
+						separationColorSpace = New PDFImportedSeparationColorSpace(System.Text.Encoding.ASCII.GetString(obj).Trim().Substring(1), nameObject.ReferenceName, Nothing)
 						separationColorSpace.ImportedObject = imported
 						Me._ResourceManager.ColorSpaces.AddColorSpace(separationColorSpace)
 					End If
@@ -322,73 +323,73 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 		Friend Function GetStringList(ByVal type As String) As String
 			Dim stringBuilder As StringBuilder
 			stringBuilder = New StringBuilder()
-			If type = "/Font" AndAlso _ImportedPageResources.Fonts IsNot Nothing Then
-				For i As Integer = 0 To _ImportedPageResources.Fonts.Count - 1
+			If type = "/Font" AndAlso _ImportedPageResources.FontsReferences IsNot Nothing Then
+				For i As Integer = 0 To _ImportedPageResources.FontsReferences.Count - 1
 					Dim nameObject As GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject
 					Dim obj As PDFImportedObject
-					nameObject = CType(_ImportedPageResources.Fonts(i), GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject)
-					obj = nameObject.ImportedObject
-					stringBuilder.AppendFormat("{0} {1} 0 R" & vbLf, nameObject.ObjString, obj.ObjectNumber)
+					nameObject = CType(_ImportedPageResources.FontsReferences(i), GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject)
+					obj = nameObject.ReferedObject
+					stringBuilder.AppendFormat("{0} {1} 0 R" & vbLf, nameObject.ReferenceName, obj.ObjectNumber)
 				Next
 			End If
 
-			If type = "/XObject" AndAlso _ImportedPageResources.XObjects IsNot Nothing Then
-				For i As Integer = 0 To _ImportedPageResources.XObjects.Count - 1
+			If type = "/XObject" AndAlso _ImportedPageResources.XObjectsReferences IsNot Nothing Then
+				For i As Integer = 0 To _ImportedPageResources.XObjectsReferences.Count - 1
 					Dim nameObject As GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject
 					Dim stream As PDFImportedObject
-					nameObject = CType(_ImportedPageResources.XObjects(i), GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject)
-					stream = nameObject.ImportedObject
-					stringBuilder.AppendFormat("{0} {1} 0 R" & vbLf, nameObject.ObjString, stream.ObjectNumber)
+					nameObject = CType(_ImportedPageResources.XObjectsReferences(i), GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject)
+					stream = nameObject.ReferedObject
+					stringBuilder.AppendFormat("{0} {1} 0 R" & vbLf, nameObject.ReferenceName, stream.ObjectNumber)
 				Next
 			End If
 
-			If type = "/ExtGState" AndAlso _ImportedPageResources.ExtGStates IsNot Nothing Then
-				For i As Integer = 0 To _ImportedPageResources.ExtGStates.Count - 1
+			If type = "/ExtGState" AndAlso _ImportedPageResources.GraphicsStatesReferences IsNot Nothing Then
+				For i As Integer = 0 To _ImportedPageResources.GraphicsStatesReferences.Count - 1
 					Dim nameObject As GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject
 					Dim extGState As PDFImportedObject
-					nameObject = CType(_ImportedPageResources.ExtGStates(i), GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject)
-					extGState = nameObject.ImportedObject
-					stringBuilder.AppendFormat("{0} {1} 0 R" & vbLf, nameObject.ObjString, extGState.ObjectNumber)
+					nameObject = CType(_ImportedPageResources.GraphicsStatesReferences(i), GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject)
+					extGState = nameObject.ReferedObject
+					stringBuilder.AppendFormat("{0} {1} 0 R" & vbLf, nameObject.ReferenceName, extGState.ObjectNumber)
 				Next
 			End If
 
-			If type = "/ColorSpace" AndAlso _ImportedPageResources.ColorSpaces IsNot Nothing Then
-				For i As Integer = 0 To _ImportedPageResources.ColorSpaces.Count - 1
+			If type = "/ColorSpace" AndAlso _ImportedPageResources.ColorSpacesReferences IsNot Nothing Then
+				For i As Integer = 0 To _ImportedPageResources.ColorSpacesReferences.Count - 1
 					Dim nameObject As GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject
 					Dim obj As PDFImportedObject
-					nameObject = CType(_ImportedPageResources.ColorSpaces(i), GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject)
-					obj = nameObject.ImportedObject
-					stringBuilder.AppendFormat("{0} {1} 0 R" & vbLf, nameObject.ObjString, obj.ObjectNumber)
+					nameObject = CType(_ImportedPageResources.ColorSpacesReferences(i), GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject)
+					obj = nameObject.ReferedObject
+					stringBuilder.AppendFormat("{0} {1} 0 R" & vbLf, nameObject.ReferenceName, obj.ObjectNumber)
 				Next
 			End If
 
-			If type = "/Pattern" AndAlso _ImportedPageResources.Patterns IsNot Nothing Then
-				For i As Integer = 0 To _ImportedPageResources.Patterns.Count - 1
+			If type = "/Pattern" AndAlso _ImportedPageResources.PatternsReferences IsNot Nothing Then
+				For i As Integer = 0 To _ImportedPageResources.PatternsReferences.Count - 1
 					Dim nameObject As GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject
 					Dim stream As PDFImportedObject
-					nameObject = CType(_ImportedPageResources.Patterns(i), GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject)
-					stream = nameObject.ImportedObject
-					stringBuilder.AppendFormat("{0} {1} 0 R" & vbLf, nameObject.ObjString, stream.ObjectNumber)
+					nameObject = CType(_ImportedPageResources.PatternsReferences(i), GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject)
+					stream = nameObject.ReferedObject
+					stringBuilder.AppendFormat("{0} {1} 0 R" & vbLf, nameObject.ReferenceName, stream.ObjectNumber)
 				Next
 			End If
 
-			If type = "/Shading" AndAlso _ImportedPageResources.Shadings IsNot Nothing Then
-				For i As Integer = 0 To _ImportedPageResources.Shadings.Count - 1
+			If type = "/Shading" AndAlso _ImportedPageResources.ShadingsReferences IsNot Nothing Then
+				For i As Integer = 0 To _ImportedPageResources.ShadingsReferences.Count - 1
 					Dim nameObject As GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject
 					Dim obj As PDFImportedObject
-					nameObject = CType(_ImportedPageResources.Shadings(i), GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject)
-					obj = nameObject.ImportedObject
-					stringBuilder.AppendFormat("{0} {1} 0 R" & vbLf, nameObject.ObjString, obj.ObjectNumber)
+					nameObject = CType(_ImportedPageResources.ShadingsReferences(i), GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject)
+					obj = nameObject.ReferedObject
+					stringBuilder.AppendFormat("{0} {1} 0 R" & vbLf, nameObject.ReferenceName, obj.ObjectNumber)
 				Next
 			End If
 
-			If type = "/Properties" AndAlso _ImportedPageResources.Properties IsNot Nothing Then
-				For i As Integer = 0 To _ImportedPageResources.Properties.Count - 1
+			If type = "/Properties" AndAlso _ImportedPageResources.PropertiesReferences IsNot Nothing Then
+				For i As Integer = 0 To _ImportedPageResources.PropertiesReferences.Count - 1
 					Dim nameObject As GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject
 					Dim obj As PDFImportedObject
-					nameObject = CType(_ImportedPageResources.Properties(i), GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject)
-					obj = CType(nameObject.ImportedObject, PDFImportedObject)
-					stringBuilder.AppendFormat("{0} {1} 0 R" & vbLf, nameObject.ObjString, obj.ObjectNumber)
+					nameObject = CType(_ImportedPageResources.PropertiesReferences(i), GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject)
+					obj = CType(nameObject.ReferedObject, PDFImportedObject)
+					stringBuilder.AppendFormat("{0} {1} 0 R" & vbLf, nameObject.ReferenceName, obj.ObjectNumber)
 				Next
 			End If
 			Return stringBuilder.ToString()
@@ -408,12 +409,12 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 
 			' Only property entries whose imported object is a PDFLayer are listed; other
 			' marked-content properties are skipped.
-			If _ImportedPageResources.Properties IsNot Nothing Then
-				For i As Integer = 0 To _ImportedPageResources.Properties.Count - 1
+			If _ImportedPageResources.PropertiesReferences IsNot Nothing Then
+				For i As Integer = 0 To _ImportedPageResources.PropertiesReferences.Count - 1
 					Dim nameObject As GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject
 					Dim layer As PDFImportedLayer
-					nameObject = CType(_ImportedPageResources.Properties(i), GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject)
-					layer = TryCast(nameObject.ImportedObject, PDFImportedLayer)
+					nameObject = CType(_ImportedPageResources.PropertiesReferences(i), GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject)
+					layer = TryCast(nameObject.ReferedObject, PDFImportedLayer)
 					If layer IsNot Nothing Then
 						resultList.Add(layer.Name)
 					End If
@@ -435,19 +436,19 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 		Public Function ExtractLayer(ByVal layerName As String) As PDFImportedContent
 			Dim layerRef As PDFImportedContent = Nothing
 
-			If _ImportedPageResources.Properties IsNot Nothing Then
+			If _ImportedPageResources.PropertiesReferences IsNot Nothing Then
 				' key stays empty when no layer has the requested name, and Nothing is returned.
 				' With duplicate names the first entry wins.
 				Dim key As String = ""
 
-				For i As Integer = 0 To _ImportedPageResources.Properties.Count - 1
+				For i As Integer = 0 To _ImportedPageResources.PropertiesReferences.Count - 1
 					Dim nameObject As GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject
 					Dim layer As PDFImportedLayer
-					nameObject = CType(_ImportedPageResources.Properties(i), GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject)
-					layer = TryCast(nameObject.ImportedObject, PDFImportedLayer)
+					nameObject = CType(_ImportedPageResources.PropertiesReferences(i), GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject)
+					layer = TryCast(nameObject.ReferedObject, PDFImportedLayer)
 
 					If layer IsNot Nothing AndAlso layer.Name = layerName Then
-						key = nameObject.ObjString
+						key = nameObject.ReferenceName
 						Exit For
 					End If
 				Next
@@ -485,7 +486,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 			Dim stream As PDFStreamEx
 			Dim buff As Byte()
 			stream = CType(contents(0), PDFStreamEx)
-			buff = PDFStreamUtility.FilterStream(stream.FoundBuffer, stream.HFilters)
+			buff = PDFObjectsFunctions.DecodeData(stream.Contents, stream.Filter)
 			Dim i As Integer
 			Dim groupSeen As Integer
 			Dim firstPass As Boolean
@@ -507,14 +508,14 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 
 				If i + 2 < buff.Length AndAlso buff(i) = 47 AndAlso buff(i + 1) = 79 AndAlso buff(i + 2) = 67 Then
 					i += 3
-					While i < buff.Length AndAlso PDFStreamUtility.IsWhiteSpace(buff(i))
+					While i < buff.Length AndAlso PDFParser.IsWhitespace(buff(i))
 						i += 1
 					End While
 					emc = False
 					' Inside a matched group, any nested /OC name is consumed without being
 					' written, and a following BDC only raises the nesting count.
 					If groupSeen > 0 Then
-						While i < buff.Length AndAlso Not PDFStreamUtility.IsWhiteSpace(buff(i))
+						While i < buff.Length AndAlso Not PDFParser.IsWhitespace(buff(i))
 							i += 1
 						End While
 						emc = True
@@ -532,7 +533,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 					End If
 
 					If emc Then
-						While i < buff.Length AndAlso PDFStreamUtility.IsWhiteSpace(buff(i))
+						While i < buff.Length AndAlso PDFParser.IsWhitespace(buff(i))
 							i += 1
 						End While
 						If i + 2 < buff.Length AndAlso buff(i) = 66 AndAlso buff(i + 1) = 68 AndAlso buff(i + 2) = 67 Then
@@ -565,14 +566,14 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 					' consumed and nothing from it is copied. A q/Q-wrapped 6000 by 6000 rectangle
 					' from -3000,-3000 is then filled with 1 1 1 rg ahead of the group's content.
 					If firstPass Then
-						While PDFStreamUtility.IsWhiteSpace(buff(i)) OrElse buff(i) = 81
+						While PDFParser.IsWhitespace(buff(i)) OrElse buff(i) = 81
 							memStream.WriteByte(buff(i))
 							i += 1
 						End While
 						If buff(i) = 69 AndAlso buff(i + 1) = 77 AndAlso buff(i + 2) = 67 Then
 							groupSeen -= 1
 							i += 3
-							While i < buff.Length AndAlso (PDFStreamUtility.IsWhiteSpace(buff(i)) OrElse buff(i) = 81)
+							While i < buff.Length AndAlso (PDFParser.IsWhitespace(buff(i)) OrElse buff(i) = 81)
 								memStream.WriteByte(buff(i))
 								i += 1
 							End While
@@ -611,8 +612,8 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 			resultStream = New PDFStreamEx()
 			' The bytes pass through FilterStream with no security manager and are labelled
 			' /FlateDecode. That label and the encoding produced here must stay in step.
-			resultStream.setFoundStreamBuffer(PDFStreamUtility.FilterStream(ContentsFromPage, CType(Nothing, PDFSecurityManager), 0))
-			resultStream.setFilters("/FlateDecode")
+			resultStream.Contents = Util.PDFUtil.EncryptBytes(ContentsFromPage, CType(Nothing, PDFSecurityManager), 0)
+			resultStream.Filter = "/FlateDecode"
 
 			Dim res As ArrayList
 			res = New ArrayList()
@@ -649,11 +650,11 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 				If buffer(i) = 66 AndAlso Not hasLeftBrace Then
 					hadLeftBrace = False
 					hadRightBrace = False
-					If i = 0 OrElse (i > 0 AndAlso PDFStreamUtility.IsWhiteSpace(buffer(i - 1))) Then
+					If i = 0 OrElse (i > 0 AndAlso PDFParser.IsWhitespace(buffer(i - 1))) Then
 						hadLeftBrace = True
 					End If
 					If i + 2 < buffer.Length AndAlso buffer(i + 1) = 73 Then
-						If PDFStreamUtility.IsWhiteSpace(buffer(i + 2)) OrElse PDFStreamUtility.IsOfType_w(buffer(i + 2)) Then
+						If PDFParser.IsWhitespace(buffer(i + 2)) OrElse PDFParser.IsDelimiter(buffer(i + 2)) Then
 							hadRightBrace = True
 						End If
 					End If
@@ -666,10 +667,10 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 					Dim hasRightLetter As Boolean
 					hasLeftE = False
 					hasRightLetter = False
-					If i = 0 OrElse (i > 0 AndAlso PDFStreamUtility.IsWhiteSpace(buffer(i - 1))) Then
+					If i = 0 OrElse (i > 0 AndAlso PDFParser.IsWhitespace(buffer(i - 1))) Then
 						hasLeftE = True
 					End If
-					If i + 2 < buffer.Length AndAlso buffer(i + 1) = 73 AndAlso (PDFStreamUtility.IsWhiteSpace(buffer(i + 2)) OrElse PDFStreamUtility.IsOfType_w(buffer(i + 2))) Then
+					If i + 2 < buffer.Length AndAlso buffer(i + 1) = 73 AndAlso (PDFParser.IsWhitespace(buffer(i + 2)) OrElse PDFParser.IsDelimiter(buffer(i + 2))) Then
 						hasRightLetter = True
 					End If
 

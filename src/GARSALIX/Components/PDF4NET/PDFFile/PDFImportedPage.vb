@@ -599,10 +599,10 @@ Public Class PDFImportedPage
         Dim propValue As String = CType(imProp.Value, String)
 
         If Not PDFObjectsFunctions.CheckIsCustomProperty(propName) Then
-          Dim valBytes As Byte() = PDFObjectsFunctions.GetPDFUnicodeTextBytes(propValue)
+          Dim valBytes As Byte() = Util.PDFUtil.StringToUnicodeBytes(propValue)
           ' The page's own object number must already be final at this point, because the string
           ' encoding is tied to it.
-          Dim pdfStr As String = PDFObjectsFunctions.TextToPDFString(ownerDocument.SecurityManager, CInt(Me.ObjectID), 0, valBytes)
+          Dim pdfStr As String = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwd(ownerDocument.SecurityManager, CInt(Me.ObjectID), 0, valBytes)
 
           objStringBuffer.AppendFormat("/{0} {1}" & vbLf, PDFObjectsFunctions.ConvertStringToPDFName(propName), pdfStr)
         End If
@@ -801,8 +801,8 @@ Public Class PDFImportedPage
                 Dim propValue As String = CType(imProp.Value, String)
 
                 If Not PDFObjectsFunctions.CheckIsCustomProperty(propName) Then
-                    Dim valBytes As Byte() = PDFObjectsFunctions.GetPDFUnicodeTextBytes(propValue)
-                    Dim pdfStr As String = PDFObjectsFunctions.TextToPDFString(doc.SecurityManager, CInt(objectID), 0, valBytes)
+                    Dim valBytes As Byte() = Util.PDFUtil.StringToUnicodeBytes(propValue)
+                    Dim pdfStr As String = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwd(doc.SecurityManager, CInt(objectID), 0, valBytes)
 
                     objStringBuffer.AppendFormat("/{0} {1}" & vbLf, PDFObjectsFunctions.ConvertStringToPDFName(propName), pdfStr)
                 End If
@@ -1437,7 +1437,7 @@ Public Class PDFImportedPage
                         ' Flate-encoded bytes declared by Filter.
                         fontStream.StreamLength = fontFile.Length
                         fontStream.Filter = "/FlateDecode"
-                        fontStream.Contents = PDFObjectsFunctions.FlateEncode(fontFile, Nothing, 0)
+                        fontStream.Contents = Util.PDFUtil.EncryptBytes(fontFile, Nothing, 0)
                         fo.FontData.Buffer = fontStream
                         ret = True
                         Exit For

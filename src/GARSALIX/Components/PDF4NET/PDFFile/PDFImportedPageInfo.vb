@@ -109,17 +109,17 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 			If _Resources Is Nothing Then
 				Return
 			End If
-			If _Resources.ColorSpaces IsNot Nothing AndAlso _Resources.ColorSpaces.Count > 0 Then
-				For i As Integer = 0 To _Resources.ColorSpaces.Count - 1
+			If _Resources.ColorSpacesReferences IsNot Nothing AndAlso _Resources.ColorSpacesReferences.Count > 0 Then
+				For i As Integer = 0 To _Resources.ColorSpacesReferences.Count - 1
 					Dim nameObject As GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject
 					Dim imported As PDFImportedColorSpace
 					Dim obj As Byte()
 					Dim separationColorSpace As GARSALIX.Components.PDF4NET.Graphics.ColorSpaces.PDFImportedSeparationColorSpace
-					nameObject = CType(_Resources.ColorSpaces(i), GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject)
-					imported = TryCast(nameObject.ImportedObject, PDFImportedColorSpace)
+					nameObject = CType(_Resources.ColorSpacesReferences(i), GARSALIX.Components.PDF4NET.PDFFile.NonModel_Items.PDFNameObject)
+					imported = TryCast(nameObject.ReferedObject, PDFImportedColorSpace)
 					obj = If(imported Is Nothing, Nothing, imported.GetElement(1))
 					If imported IsNot Nothing AndAlso imported.Family = "/Separation" AndAlso obj IsNot Nothing Then
-						separationColorSpace = New Graphics.ColorSpaces.PDFImportedSeparationColorSpace(System.Text.Encoding.ASCII.GetString(obj).Trim().Substring(1), nameObject.ObjString, Nothing)
+						separationColorSpace = New Graphics.ColorSpaces.PDFImportedSeparationColorSpace(System.Text.Encoding.ASCII.GetString(obj).Trim().Substring(1), nameObject.ReferenceName, Nothing)
 						separationColorSpace.ImportedObject = imported
 						Me._ResourceManager.ColorSpaces.AddColorSpace(separationColorSpace)
 					End If

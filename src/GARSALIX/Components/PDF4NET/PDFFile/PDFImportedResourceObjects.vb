@@ -133,7 +133,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
             Dim dictionary As String = String.Format(System.Globalization.CultureInfo.InvariantCulture, _
                 "<</Type /XObject /Subtype /Image /Width {0} /Height {1} /ColorSpace {2} /BitsPerComponent 8 /Filter /FlateDecode>>", _
                 picture.Width, picture.Height, spaceName)
-            Me.Load(Nothing, -1, Encoding.ASCII.GetBytes(dictionary), PDFObjectsFunctions.FlateEncode(pixels, Nothing, 0))
+            Me.Load(Nothing, -1, Encoding.ASCII.GetBytes(dictionary), Util.PDFUtil.EncryptBytes(pixels, Nothing, 0))
         End Sub
 
     End Class

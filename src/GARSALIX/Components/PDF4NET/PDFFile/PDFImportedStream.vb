@@ -360,7 +360,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 
             Dim data As Byte() = m_contents
             If data IsNot Nothing AndAlso securityManager IsNot Nothing Then
-                data = Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(securityManager, CInt(objectID), 0, data)
+                data = Global.GARSALIX.Components.PDF4NET.Util.PDFUtil.EncryptBytes(securityManager, CInt(objectID), 0, data)
             End If
 
             Dim entries As New StringBuilder()

@@ -7,9 +7,9 @@ Imports PDFStringFunctions = pdf4net_symbol00001.pdf4net_symbol00009
 Namespace GARSALIX.Components.PDF4NET.PDFFile
 
     ''' <summary>
-    ''' Functions for objects read from PDF files: stream filters, text for page dictionaries and
-    ''' the Flate compression of new streams. Being a module, its members are reached through the
-    ''' namespace too (PDFFile.DecodeData).
+    ''' Functions for objects read from PDF files: stream filters and names for page
+    ''' dictionaries. Being a module, its members are reached through the namespace too
+    ''' (PDFFile.DecodeData).
     ''' </summary>
     Friend Module PDFObjectsFunctions
 
@@ -80,15 +80,15 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 
                 Select Case filter
                     Case "/FlateDecode", "/Fl"
-                        data = ApplyPredictor(PDFStringFunctions.pdf4net_symbol00004(data), parms)
+                        data = ApplyPredictor(Util.PDFUtil.DecodeFlateDecode(data), parms)
                     Case "/LZWDecode", "/LZW"
-                        data = ApplyPredictor(PDFStringFunctions.pdf4net_symbol00005(data), parms)
+                        data = ApplyPredictor(Util.PDFUtil.DecodeLZWDecode(data), parms)
                     Case "/ASCIIHexDecode", "/AHx"
-                        data = PDFStringFunctions.pdf4net_symbol00003(data)
+                        data = Util.PDFUtil.DecodeHexString(data)
                     Case "/ASCII85Decode", "/A85"
-                        data = PDFStringFunctions.pdf4net_symbol00001(data)
+                        data = Util.PDFUtil.DecodeASCII85(data)
                     Case "/RunLengthDecode", "/RL"
-                        data = PDFStringFunctions.pdf4net_symbol00002(data)
+                        data = Util.PDFUtil.DecodeRunLength(data)
                     Case Else
                         Return Nothing
                 End Select
@@ -107,32 +107,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
             If parms("/BitsPerComponent") IsNot Nothing Then bits = PDFParser.ParseInteger(parms("/BitsPerComponent"))
             If parms("/Columns") IsNot Nothing Then columns = PDFParser.ParseInteger(parms("/Columns"))
             ' The number of rows follows from the data, so the height is left open.
-            Return PDFStringFunctions.pdf4net_symbol00001(data, predictor, bits, Integer.MaxValue, columns, colors)
-        End Function
-
-        ''' <summary>
-        ''' Compresses data in the zlib format that FlateDecode reads, then encrypts it for the
-        ''' object when the document has a security manager.
-        ''' </summary>
-        Friend Function FlateEncode(ByVal data As Byte(), ByVal securityManager As GARSALIX.Components.PDF4NET.Security.PDFSecurityManager, ByVal objNum As Integer) As Byte()
-            Dim output As New MemoryStream()
-            ' zlib header: deflate with a 32K window, default level.
-            output.WriteByte(&H78)
-            output.WriteByte(&H9C)
-            Using deflater As New System.IO.Compression.DeflateStream(output, System.IO.Compression.CompressionMode.Compress, True)
-                deflater.Write(data, 0, data.Length)
-            End Using
-            Dim a As Long = 1, b As Long = 0
-            For Each value As Byte In data
-                a = (a + value) Mod 65521
-                b = (b + a) Mod 65521
-            Next
-            Dim adler As Long = (b << 16) Or a
-            output.WriteByte(CByte((adler >> 24) And 255))
-            output.WriteByte(CByte((adler >> 16) And 255))
-            output.WriteByte(CByte((adler >> 8) And 255))
-            output.WriteByte(CByte(adler And 255))
-            Return PDFStringFunctions.pdf4net_symbol00001(securityManager, objNum, 0, output.ToArray())
+            Return Util.PDFUtil.ApplyPredictor(data, predictor, bits, Integer.MaxValue, columns, colors)
         End Function
 
         ''' <summary>
@@ -141,17 +116,6 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
         ''' </summary>
         Friend Function CheckIsCustomProperty(ByVal name As String) As Boolean
             Return GARSALIX.Components.PDF4NET.Util.PDFUtil.IsPageKey("/" & name)
-        End Function
-
-        Friend Function GetPDFUnicodeTextBytes(ByVal text As String) As Byte()
-            Return PDFStringFunctions.pdf4net_symbol00001(text)
-        End Function
-
-        ''' <summary>
-        ''' The string object for text bytes, encrypted for the object when needed.
-        ''' </summary>
-        Friend Function TextToPDFString(ByVal securityManager As GARSALIX.Components.PDF4NET.Security.PDFSecurityManager, ByVal objNum As Integer, ByVal genNum As Integer, ByVal data As Byte()) As String
-            Return PDFStringFunctions.dwd(securityManager, objNum, genNum, data)
         End Function
 
         ''' <summary>
