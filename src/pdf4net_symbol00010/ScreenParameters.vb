@@ -78,12 +78,12 @@ Namespace pdf4net_symbol00010
             If isObjectSaved AndAlso stream Is lastSaveObjectStream Then
                 Return
             End If
-            ' The floating window goes out first. It is written between two pdf4net_symbol00006
+            ' The floating window goes out first. It is written between two SourceDocument
             ' calls, the first given this document and the second given Nothing.
             If floatingWindowValue IsNot Nothing Then
-                floatingWindowValue.pdf4net_symbol00006(document)
+                floatingWindowValue.SourceDocument = document
                 floatingWindowValue.pdf4net_symbol00003(stream, offset)
-                DirectCast(floatingWindowValue, GARSALIX.Components.PDF4NET.PDFFile.PDFImportedObject).pdf4net_symbol00006(CType(Nothing, GARSALIX.Components.PDF4NET.PDFDocument))
+                DirectCast(floatingWindowValue, GARSALIX.Components.PDF4NET.PDFFile.PDFImportedObject).SourceDocument = Nothing
             End If
             MyBase.pdf4net_symbol00003(stream, offset)
             Dim sb As StringBuilder = New StringBuilder()
@@ -127,7 +127,7 @@ Namespace pdf4net_symbol00010
             MyBase.pdf4net_symbol00005(sessionID)
             Dim counter As Int32 = 0
             If floatingWindowValue IsNot Nothing Then
-                If Not floatingWindowValue.dua(sessionID) Then
+                If Not floatingWindowValue.isObjectSavedToStream(sessionID) Then
                     counter += 1
                     counter += floatingWindowValue.pdf4net_symbol00005(sessionID)
                 End If

@@ -146,7 +146,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 
             ' Encryption is keyed by this object's number, so the ID must already be assigned.
             ' /Length is the byte count after encryption, not the length of Content.
-            Dim encodedData As Byte() = Global.pdf4net_symbol00001.pdf4net_symbol00009.EncryptStream(_content, document.SecurityManager, CInt(objectID))
+            Dim encodedData As Byte() = Util.PDFUtil.EncryptBytes(_content, document.SecurityManager, CInt(objectID))
             sb.Append("/Filter /FlateDecode" & vbLf)
             ' When EncryptData yields Nothing, /Length is 0 and the stream body is empty.
             sb.AppendFormat("/Length {0}" & vbLf, If(encodedData IsNot Nothing, encodedData.Length, 0))
@@ -291,7 +291,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
                 sb.Append("]" & vbLf)
             End If
 
-            Dim encodedData As Byte() = Global.pdf4net_symbol00001.pdf4net_symbol00009.EncryptStream(_content, doc.SecurityManager, CInt(objectID))
+            Dim encodedData As Byte() = Util.PDFUtil.EncryptBytes(_content, doc.SecurityManager, CInt(objectID))
             sb.Append("/Filter /FlateDecode" & vbLf)
             sb.AppendFormat("/Length {0}" & vbLf, If(encodedData IsNot Nothing, encodedData.Length, 0))
             sb.Append(">>" & vbLf & "stream" & vbLf)

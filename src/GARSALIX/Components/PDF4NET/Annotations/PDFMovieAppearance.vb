@@ -86,10 +86,10 @@ Namespace PdfStreams
 			Dim data As Byte() = m_data
 			Dim filter As String = Filter
 			If Not DoNotCompress AndAlso filter = "" Then
-				data = Global.pdf4net_symbol00001.pdf4net_symbol00009.EncryptStream(data, doc.SecurityManager, CInt(objectID))
+				data = GARSALIX.Components.PDF4NET.Util.PDFUtil.EncryptBytes(data, doc.SecurityManager, CInt(objectID))
 				filter = "/FlateDecode"
 			Else
-				data = Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(doc.SecurityManager, CInt(objectID), 0, data)
+				data = GARSALIX.Components.PDF4NET.Util.PDFUtil.EncryptBytes(doc.SecurityManager, CInt(objectID), 0, data)
 			End If
 			Dim sb As New StringBuilder()
 			sb.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf, objectID)
