@@ -77,7 +77,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 		Friend Property FieldFlags() As Long = Long.MaxValue
 		Friend Property SetFieldFlags() As Long = Long.MaxValue
 		Friend Property ClearFieldFlags() As Long = Long.MaxValue
-		Friend Property WidgetFlags() As Long = Long.MaxValue
+		Friend Property KidF() As Long = Long.MaxValue
 		Friend Property SetWidgetFlags() As Long = Long.MaxValue
 		Friend Property ClearWidgetFlags() As Long = Long.MaxValue
 
@@ -93,22 +93,13 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 		Friend Property AdditionalActions() As FDFAdditional
 
 		''' <summary>
-		''' The annotation flags of the field's own widget, Long.MaxValue when absent.
-		''' </summary>
-		Friend ReadOnly Property KidF() As Long
-			Get
-				Return WidgetFlags
-			End Get
-		End Property
-
-		''' <summary>
 		''' The annotation flags of the parent field, Long.MaxValue when there is no parent or it
 		''' holds none.
 		''' </summary>
 		Friend ReadOnly Property ParentF() As Long
 			Get
 				If Parent Is Nothing Then Return Long.MaxValue
-				Return Parent.WidgetFlags
+				Return Parent.KidF
 			End Get
 		End Property
 

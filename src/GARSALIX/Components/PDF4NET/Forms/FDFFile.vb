@@ -238,13 +238,13 @@ Public Class FDFFile
         Dim result As Single = defaultValue
         If (PDFHelper.IsIndirectReference(oFloatValue)) Then
             Dim oFloatIndirectValue As Byte() = GetIndirectValue(oFloatValue)
-            Dim oValue As Byte() = PDFHelper.Deref(oFloatIndirectValue)
+            Dim oValue As Byte() = PDFHelper.ReadObjectValue(oFloatIndirectValue)
             If PDFHelper.GetTypeOfToken(oValue) = PDFTokenType.Number Then
-                Dim stringValue As String = PDFHelper.GetNumber(oValue)
+                Dim stringValue As String = PDFHelper.ReadTokenString(oValue)
                 Return Single.Parse(stringValue, CultureInfo.InvariantCulture)
             Else
                 If PDFHelper.GetTypeOfToken(oValue) <> PDFTokenType.Null Then
-                    PDFHelper.ThrowError("Invalid number object.", oFloatIndirectValue, 0)
+                    PDFHelper.ThrowParserException("Invalid number object.", oFloatIndirectValue, 0)
                 End If
             End If
             Return result
@@ -253,7 +253,7 @@ Public Class FDFFile
             result = Single.Parse(Encoding.ASCII.GetString(oFloatValue))
         Else
             If PDFHelper.GetTypeOfToken(oFloatValue) <> PDFTokenType.Null Then
-                PDFHelper.ThrowError("Invalid number value.", oFloatValue, 0)
+                PDFHelper.ThrowParserException("Invalid number value.", oFloatValue, 0)
             End If
         End If
         Return result
@@ -267,13 +267,13 @@ Public Class FDFFile
         If (PDFHelper.IsIndirectReference(oIntValue)) Then
             Dim oIntIndirectValue As Byte() = GetIndirectValue(oIntValue)
 
-            Dim oValue As Byte() = PDFHelper.Deref(oIntIndirectValue)
+            Dim oValue As Byte() = PDFHelper.ReadObjectValue(oIntIndirectValue)
             If PDFHelper.GetTypeOfToken(oValue) = PDFTokenType.Number Then
-                Dim stringValue As String = PDFHelper.GetNumber(oValue)
+                Dim stringValue As String = PDFHelper.ReadTokenString(oValue)
                 Return Integer.Parse(stringValue, CultureInfo.InvariantCulture)
             Else
                 If PDFHelper.GetTypeOfToken(oValue) <> PDFTokenType.Null Then
-                    PDFHelper.ThrowError("Invalid number object.", oIntIndirectValue, 0)
+                    PDFHelper.ThrowParserException("Invalid number object.", oIntIndirectValue, 0)
                 End If
             End If
             Return result
@@ -282,7 +282,7 @@ Public Class FDFFile
             result = Integer.Parse(Encoding.ASCII.GetString(oIntValue))
         Else
             If PDFHelper.GetTypeOfToken(oIntValue) <> PDFTokenType.Null Then
-                PDFHelper.ThrowError("Invalid number value.", oIntValue, 0)
+                PDFHelper.ThrowParserException("Invalid number value.", oIntValue, 0)
             End If
         End If
         Return result
@@ -297,13 +297,13 @@ Public Class FDFFile
 
             Dim oLongIndirectValue As Byte() = GetIndirectValue(oLongValue)
 
-            Dim oValue As Byte() = PDFHelper.Deref(oLongIndirectValue)
+            Dim oValue As Byte() = PDFHelper.ReadObjectValue(oLongIndirectValue)
             If PDFHelper.GetTypeOfToken(oValue) = PDFTokenType.Number Then
-                Dim stringValue As String = PDFHelper.GetNumber(oValue)
+                Dim stringValue As String = PDFHelper.ReadTokenString(oValue)
                 Return Long.Parse(stringValue, CultureInfo.InvariantCulture)
             Else
                 If PDFHelper.GetTypeOfToken(oValue) <> PDFTokenType.Null Then
-                    PDFHelper.ThrowError("Invalid number object.", oLongIndirectValue, 0)
+                    PDFHelper.ThrowParserException("Invalid number object.", oLongIndirectValue, 0)
                 End If
             End If
             Return result
@@ -312,7 +312,7 @@ Public Class FDFFile
             result = Long.Parse(Encoding.ASCII.GetString(oLongValue))
         Else
             If PDFHelper.GetTypeOfToken(oLongValue) <> PDFTokenType.Null Then
-                PDFHelper.ThrowError("Invalid number value.", oLongValue, 0)
+                PDFHelper.ThrowParserException("Invalid number value.", oLongValue, 0)
             End If
         End If
         Return result
@@ -325,7 +325,7 @@ Public Class FDFFile
         Dim result As Byte() = value
         If (PDFHelper.IsIndirectReference(value)) Then
             Dim oTempValue As Byte() = GetIndirectValue(value)
-            result = PDFHelper.Deref(oTempValue)
+            result = PDFHelper.ReadObjectValue(oTempValue)
         End If
         Return result
     End Function
@@ -338,17 +338,17 @@ Public Class FDFFile
         If (PDFHelper.IsIndirectReference(oStrValue)) Then
             Dim oTempValue As Byte() = GetIndirectValue(oStrValue)
 
-            Dim oValue As Byte() = PDFHelper.Deref(oTempValue)
+            Dim oValue As Byte() = PDFHelper.ReadObjectValue(oTempValue)
             If PDFHelper.GetTypeOfToken(oValue) = PDFTokenType.String Then
                 '' Gets the object and generation numbers of the text.
-                PDFHelper.GetBounds(oStrValue, objectNumber, generationNumber)
+                PDFHelper.ParseReference(oStrValue, objectNumber, generationNumber)
 
                 ''Gets the string of the text.
                 result = PDFHelper.GetString(oValue)
             Else
                 ''If is not a string or null.
                 If PDFHelper.GetTypeOfToken(oValue) <> PDFTokenType.Null Then
-                    PDFHelper.ThrowError("Invalid string object.", oTempValue, 0)
+                    PDFHelper.ThrowParserException("Invalid string object.", oTempValue, 0)
                 End If
             End If
         Else
@@ -357,7 +357,7 @@ Public Class FDFFile
                 Array.Copy(oStrValue, 1, result, 0, result.Length)
             Else
                 If PDFHelper.GetTypeOfToken(oStrValue) <> PDFTokenType.Null Then
-                    PDFHelper.ThrowError("Invalid string value.", oStrValue, 0)
+                    PDFHelper.ThrowParserException("Invalid string value.", oStrValue, 0)
                 End If
             End If
         End If
@@ -389,15 +389,15 @@ Public Class FDFFile
         Dim dContent As Byte() = Nothing
         If (PDFHelper.IsIndirectReference(value)) Then
             Dim oTempValue As Byte() = GetIndirectValue(value)
-            Dim oContent As Byte() = PDFHelper.Deref(oTempValue)
+            Dim oContent As Byte() = PDFHelper.ReadObjectValue(oTempValue)
 
             If PDFHelper.GetTypeOfToken(oContent) = PDFTokenType.Array Then
                 ''Gets the object and generation numbers.
-                PDFHelper.GetBounds(value, objectNumber, generationNumber)
+                PDFHelper.ParseReference(value, objectNumber, generationNumber)
                 dContent = oContent
             Else
                 If PDFHelper.GetTypeOfToken(oContent) <> PDFTokenType.Null Then
-                    PDFHelper.ThrowError("Invalid string array object.", oTempValue, 0)
+                    PDFHelper.ThrowParserException("Invalid string array object.", oTempValue, 0)
                 End If
             End If
         Else
@@ -405,7 +405,7 @@ Public Class FDFFile
                 dContent = value
             Else
                 If PDFHelper.GetTypeOfToken(value) <> PDFTokenType.Null Then
-                    PDFHelper.ThrowError("Invalid string value.", value, 0)
+                    PDFHelper.ThrowParserException("Invalid string value.", value, 0)
                 End If
             End If
         End If
@@ -431,7 +431,7 @@ Public Class FDFFile
 
     Private Function GetIndirectValue(ByVal value As Byte()) As Byte()
         If PDFHelper.IsIndirectReference(value) Then
-            Dim PdfObjNo As Integer = PDFHelper.GetObjectNumber(value)
+            Dim PdfObjNo As Integer = PDFHelper.ParseInteger(value)
             Dim objKey As String = PdfObjNo.ToString(CultureInfo.InvariantCulture)
             Dim objInfo As Object() = CType(MapObjects(CObj(objKey)), Object())
 
@@ -462,7 +462,7 @@ Public Class FDFFile
     Private Function GetDictionary(ByVal value As Byte(), ByVal cache As Hashtable) As PDFDictionary
         If (PDFHelper.IsIndirectReference(value)) Then
             Dim oTempValue As Byte() = GetIndirectValue(value)
-            value = PDFHelper.Deref(oTempValue)
+            value = PDFHelper.ReadObjectValue(oTempValue)
         End If
         Return PDFHelper.GetDictionary(value, cache)
     End Function
@@ -471,7 +471,7 @@ Public Class FDFFile
         If value Is Nothing OrElse Not PDFHelper.IsIndirectReference(value) Then
             Return Nothing
         End If
-        Return PDFHelper.GetObjectNumber(value).ToString(CultureInfo.InvariantCulture)
+        Return PDFHelper.ParseInteger(value).ToString(CultureInfo.InvariantCulture)
     End Function
 
     Private Function IsObjectInProgress(ByVal value As Byte()) As Boolean
@@ -553,8 +553,8 @@ Public Class FDFFile
                 ''Objects
                 If (typeResult = PDFTokenType.ObjectStart) Then
 
-                    objNumber = PDFHelper.GetNumber(FileStream, Offset, Offset)
-                    GenerNumber = PDFHelper.GetNumber(FileStream, Offset, Offset)
+                    objNumber = PDFHelper.ParseInteger(FileStream, Offset, Offset)
+                    GenerNumber = PDFHelper.ParseInteger(FileStream, Offset, Offset)
 
                     Dim ObjectInfo As Object() = New Object(3) {}
                     MapObjects(CObj(objNumber.ToString(CultureInfo.InvariantCulture))) = CObj(ObjectInfo)
@@ -568,11 +568,11 @@ Public Class FDFFile
 
                 ''Trailer dictionaries
                 If (typeResult = PDFTokenType.Trailer) Then
-                    PDFHelper.SkipMarker(FileStream, Offset, Offset)
+                    PDFHelper.ReadTokenString(FileStream, Offset, Offset)
 
                     typeResult = PDFHelper.GetTypeOfToken(FileStream, Offset, 0)
                     If (typeResult = PDFTokenType.Dictionary) Then
-                        Dim trailerData As Byte() = PDFHelper.GetObject(FileStream, Offset, Offset)
+                        Dim trailerData As Byte() = PDFHelper.ReadDictionary(FileStream, Offset, Offset)
 
                         ''Stores this trailer dictionary for later
                         trailerDictsOffsets.Add(trailerData)
@@ -618,13 +618,13 @@ Public Class FDFFile
             Dim rootRef As New StringTokenizer(Encoding.ASCII.GetString(oData))
             ''--- Gets Root object from the reference object.
             If RootDict Is Nothing Then
-                Dim PdfObjNo As Integer = PDFHelper.GetObjectNumber(oData)
+                Dim PdfObjNo As Integer = PDFHelper.ParseInteger(oData)
                 Dim objKey As String = PdfObjNo.ToString(CultureInfo.InvariantCulture)
                 Dim objInfo As Object() = CType(MapObjects(CObj(objKey)), Object())
                 ''Throws away objects not present in the document.
                 If (Not objInfo Is Nothing) Then
                     Dim IndiValue As Byte() = GetIndirectValue(CInt(objInfo(0)))
-                    Dim directValue As Byte() = PDFHelper.Deref(IndiValue)
+                    Dim directValue As Byte() = PDFHelper.ReadObjectValue(IndiValue)
                     RootDict = PDFHelper.GetDictionary(directValue, CType(Nothing, Hashtable))
                 End If
             End If
@@ -646,7 +646,7 @@ Public Class FDFFile
         Dim Dict As PDFDictionary = GetDictionary(fdfDic, CType(Nothing, Hashtable))
 
         If (PDFHelper.IsIndirectReference(fdfDic)) Then
-            PDFHelper.GetBounds(fdfDic, objectNumber, generationNumber)
+            PDFHelper.ParseReference(fdfDic, objectNumber, generationNumber)
         End If
         op.Ff = GetFDFFilespec(Dict.GetValue("/F"), objectNumber, generationNumber)
         op.Fields = GetFDFFields(Dict.GetValue("/Fields"), op, Nothing, 0)
@@ -665,7 +665,7 @@ Public Class FDFFile
         Dim oValue As Byte()
         If (PDFHelper.IsIndirectReference(objIndirectValue)) Then
             oValue = GetIndirectValue(objFDFFields)
-            objIndirectValue = PDFHelper.Deref(oValue)
+            objIndirectValue = PDFHelper.ReadObjectValue(oValue)
         End If
         Dim result As New FDFFieldCollection()
         Dim arrayObjValue As ArrayList = PDFHelper.SplitValues(objIndirectValue)
@@ -708,7 +708,7 @@ Public Class FDFFile
             Pd = PDFHelper.GetTypeOfToken(objV)
             If (Pd = PDFTokenType.IndirectReference) Then
                 objV = GetIndirectValue(objV)
-                objV = PDFHelper.Deref(objV)
+                objV = PDFHelper.ReadObjectValue(objV)
             End If
             Pd = PDFHelper.GetTypeOfToken(objV)
             If (Pd = PDFTokenType.String) Then
@@ -723,7 +723,7 @@ Public Class FDFFile
         Result.FieldFlags = GetLong(FieldDic.GetValue("/Ff"), Long.MaxValue)
         Result.SetFieldFlags = GetLong(FieldDic.GetValue("/SetFf"), Long.MaxValue)
         Result.ClearFieldFlags = GetLong(FieldDic.GetValue("/ClrFf"), Long.MaxValue)
-        Result.WidgetFlags = GetLong(FieldDic.GetValue("/F"), Long.MaxValue)
+        Result.KidF = GetLong(FieldDic.GetValue("/F"), Long.MaxValue)
         Result.SetWidgetFlags = GetLong(FieldDic.GetValue("/SetF"), Long.MaxValue)
         Result.ClearWidgetFlags = GetLong(FieldDic.GetValue("/ClrF"), Long.MaxValue)
 
@@ -732,7 +732,7 @@ Public Class FDFFile
         If (Not oFldOpt Is Nothing) Then
             If (PDFHelper.IsIndirectReference(oFldOpt)) Then
                 oFldOpt = GetIndirectValue(oFldOpt)
-                oFldOpt = PDFHelper.Deref(oFldOpt)
+                oFldOpt = PDFHelper.ReadObjectValue(oFldOpt)
             End If
 
             If (PDFHelper.GetTypeOfToken(oFldOpt) = PDFTokenType.Array) Then
@@ -758,7 +758,7 @@ Public Class FDFFile
         End If
         Dim action As New FDFAction
         If (PDFHelper.IsIndirectReference(objFDFAction)) Then
-            PDFHelper.GetBounds(objFDFAction, objectNumber, generationNumber)
+            PDFHelper.ParseReference(objFDFAction, objectNumber, generationNumber)
         End If
         Dim actionDic As PDFDictionary = GetDictionary(objFDFAction, CType(Nothing, Hashtable))
 
@@ -768,8 +768,8 @@ Public Class FDFFile
         If entry IsNot Nothing Then
             If PDFHelper.GetTypeOfToken(entry) = PDFTokenType.IndirectReference Then
                 Dim indirectJS As Byte() = GetIndirectValue(entry)
-                If PDFHelper.GetTypeOfObject(indirectJS) = PDFTokenType.String Then
-                    Dim jsText As Byte() = PDFHelper.Deref(indirectJS)
+                If PDFHelper.GetObjectContentType(indirectJS) = PDFTokenType.String Then
+                    Dim jsText As Byte() = PDFHelper.ReadObjectValue(indirectJS)
                     jsText = PDFHelper.GetString(jsText)
                     action.JS = GetValue(jsText, "", objectNumber, generationNumber)
                 Else
@@ -791,7 +791,7 @@ Public Class FDFFile
         If entry IsNot Nothing Then
             If PDFHelper.IsIndirectReference(entry) Then
                 Dim indirectD As Byte() = GetIndirectValue(entry)
-                entry = PDFHelper.Deref(indirectD)
+                entry = PDFHelper.ReadObjectValue(indirectD)
             End If
             If PDFHelper.GetTypeOfToken(entry) = PDFTokenType.Array Then
                 action.Destination = GetDestination(entry)
@@ -806,8 +806,8 @@ Public Class FDFFile
         If entry IsNot Nothing Then
             If PDFHelper.GetTypeOfToken(entry) = PDFTokenType.IndirectReference Then
                 Dim indirectF As Byte() = GetIndirectValue(entry)
-                If PDFHelper.GetTypeOfObject(indirectF) = PDFTokenType.String Then
-                    Dim fileText As Byte() = PDFHelper.Deref(indirectF)
+                If PDFHelper.GetObjectContentType(indirectF) = PDFTokenType.String Then
+                    Dim fileText As Byte() = PDFHelper.ReadObjectValue(indirectF)
                     fileText = PDFHelper.GetString(fileText)
                     action.F = GetValue(fileText, "", objectNumber, generationNumber)
                 Else
@@ -832,7 +832,7 @@ Public Class FDFFile
         If entry IsNot Nothing Then
             If PDFHelper.IsIndirectReference(entry) Then
                 entry = GetIndirectValue(entry)
-                entry = PDFHelper.Deref(entry)
+                entry = PDFHelper.ReadObjectValue(entry)
             End If
             If PDFHelper.GetTypeOfToken(entry) = PDFTokenType.Array Then
                 action.Fields = GetValuesInArray(entry, objectNumber, generationNumber)
@@ -888,11 +888,11 @@ Public Class FDFFile
         End If
         Dim FfileSpec As New FDFFileSpecification
         Dim ffilespecValue As Byte() = GetIndirectValue(objFDFFilespec)
-        Dim ff As Byte() = PDFHelper.Deref(ffilespecValue)
+        Dim ff As Byte() = PDFHelper.ReadObjectValue(ffilespecValue)
         If PDFHelper.GetTypeOfToken(ff) = PDFTokenType.Dictionary Then
             Dim pdfDic As PDFDictionary = PDFHelper.GetDictionary(ff, CType(Nothing, Hashtable))
             If (PDFHelper.IsIndirectReference(objFDFFilespec)) Then
-                PDFHelper.GetBounds(objFDFFilespec, objectNumber, generationNumber)
+                PDFHelper.ParseReference(objFDFFilespec, objectNumber, generationNumber)
             End If
 
             FfileSpec.FS = GetValue(pdfDic.GetValue("/FS"), "")
@@ -928,11 +928,11 @@ Public Class FDFFile
 
         Dim result As New FDFStream
         Dim fstream As Byte() = GetIndirectValue(objFDFstream)
-        Dim dObject As Byte() = PDFHelper.Deref(fstream)
+        Dim dObject As Byte() = PDFHelper.ReadObjectValue(fstream)
         Dim sDict As PDFDictionary = PDFHelper.GetDictionary(dObject, CType(Nothing, Hashtable))
         Dim objIntOffset As Integer = -1
         Dim objIntlength As Integer = -1
-        PDFHelper.GetBounds(objFDFstream, objIntOffset, objIntlength)
+        PDFHelper.ParseReference(objFDFstream, objIntOffset, objIntlength)
         result.Subtype = GetValue(sDict.GetValue("/Subtype"), "")
         result.DL = GetInt(sDict.GetValue("/DL"), -1)
         Dim DLstream As Integer = GetInt(sDict.GetValue("/Length"), 0)
@@ -1003,11 +1003,11 @@ Public Class FDFFile
 
         Dim jsStream As New FDFJavaScriptStream
         Dim dObject As Byte() = GetIndirectValue(objJavaScript)
-        Dim Decs As Byte() = PDFHelper.Deref(dObject)
+        Dim Decs As Byte() = PDFHelper.ReadObjectValue(dObject)
         Dim dict As PDFDictionary = PDFHelper.GetDictionary(Decs, CType(Nothing, Hashtable))
         Dim u As Integer
         Dim V As Integer
-        PDFHelper.GetBounds(objJavaScript, u, V)
+        PDFHelper.ParseReference(objJavaScript, u, V)
         Dim DLstream As Integer = GetInt(dict.GetValue("/Length"), 0)
         jsStream.Filter = GetValue(dict.GetValue("/Filter"), "")
         jsStream.StreamDecode = PdfUtils.DecryptData(CType(Nothing, PDFSecurityManager), u, V, PDFHelper.Decode(dObject, DLstream))
@@ -1025,7 +1025,7 @@ Public Class FDFFile
         Dim text As String
         If PDFHelper.IsIndirectReference(value) Then
             Dim indirectValue As Byte() = GetIndirectValue(value)
-            Dim directValue As Byte() = PDFHelper.Deref(indirectValue)
+            Dim directValue As Byte() = PDFHelper.ReadObjectValue(indirectValue)
             text = Encoding.ASCII.GetString(directValue)
         Else
             text = Encoding.ASCII.GetString(value)
@@ -1055,7 +1055,7 @@ Public Class FDFFile
         Dim annotDic As PDFDictionary = GetDictionary(value, CType(Nothing, Hashtable))
         Dim objectNumber As Integer
         Dim generationNumber As Integer
-        PDFHelper.GetBounds(value, objectNumber, generationNumber)
+        PDFHelper.ParseReference(value, objectNumber, generationNumber)
         annotation.Page = GetInt(annotDic.GetValue("/Page"), -1)
         annotation.Subtype = GetValue(annotDic.GetValue("/Subtype"), "")
         If annotation.Subtype = "/Popup" AndAlso parent Is Nothing Then

@@ -8,21 +8,13 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 
     ''' <summary>
     ''' The lexical helpers the FDF reader parses its file with: the syntactic parser of the PDF
-    ''' reader, with the names the reader gives its operations.
+    ''' reader, and the reads of strings, arrays, dictionaries and streams the FDF file needs.
     ''' </summary>
     Friend Class PDFHelper
         Inherits pdf4net_symbol000011.PDFSyntacticParser
 
         Protected Sub New()
         End Sub
-
-        ''' <summary>
-        ''' The value of an object read from the file ("7 0 obj &lt;&lt;...&gt;&gt; endobj" gives
-        ''' the dictionary); any other value is returned as it is.
-        ''' </summary>
-        Friend Shared Function Deref(ByVal indirectValue As Byte()) As Byte()
-            Return ReadObjectValue(indirectValue)
-        End Function
 
         Friend Shared Function GetTypeOfToken(ByVal value As Byte()) As PDFTokenType
             Return GetTokenType(value)
@@ -31,41 +23,6 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         Friend Shared Function GetTypeOfToken(ByVal buffer As Byte(), ByVal offset As Integer, ByVal depth As Integer) As PDFTokenType
             Return GetTokenType(buffer, offset, depth)
         End Function
-
-        ''' <summary>
-        ''' The type of the value of an object read from the file.
-        ''' </summary>
-        Friend Shared Function GetTypeOfObject(ByVal indirectValue As Byte()) As PDFTokenType
-            Return GetObjectContentType(indirectValue)
-        End Function
-
-        ''' <summary>
-        ''' A number token as text.
-        ''' </summary>
-        Friend Shared Function GetNumber(ByVal value As Byte()) As String
-            Return ReadTokenString(value)
-        End Function
-
-        ''' <summary>
-        ''' Reads the integer at start; offset is left after it.
-        ''' </summary>
-        Friend Shared Function GetNumber(ByVal buffer As Byte(), ByVal start As Integer, ByRef offset As Integer) As Integer
-            Return ParseInteger(buffer, start, offset)
-        End Function
-
-        ''' <summary>
-        ''' The object number of a reference ("12 0 R" gives 12).
-        ''' </summary>
-        Friend Shared Function GetObjectNumber(ByVal reference As Byte()) As Integer
-            Return ParseInteger(reference)
-        End Function
-
-        ''' <summary>
-        ''' The object and generation numbers of a reference.
-        ''' </summary>
-        Friend Shared Sub GetBounds(ByVal reference As Byte(), ByRef objectNumber As Integer, ByRef generationNumber As Integer)
-            ParseReference(reference, objectNumber, generationNumber)
-        End Sub
 
         ''' <summary>
         ''' The bytes of a string value, without delimiters and escapes.
@@ -98,20 +55,6 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         End Function
 
         ''' <summary>
-        ''' Reads the dictionary at start; offset is left after it.
-        ''' </summary>
-        Friend Shared Function GetObject(ByVal buffer As Byte(), ByVal start As Integer, ByRef offset As Integer) As Byte()
-            Return ReadDictionary(buffer, start, offset)
-        End Function
-
-        ''' <summary>
-        ''' Skips the keyword at start ("trailer"); offset is left after it.
-        ''' </summary>
-        Friend Shared Sub SkipMarker(ByVal buffer As Byte(), ByVal start As Integer, ByRef offset As Integer)
-            ReadTokenString(buffer, start, offset)
-        End Sub
-
-        ''' <summary>
         ''' The data of a stream object read from the file, decoded by the filter its dictionary
         ''' names; length is the /Length of the stream.
         ''' </summary>
@@ -122,13 +65,6 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             If data Is Nothing OrElse filter Is Nothing OrElse GetTokenType(filter) <> PDFTokenType.Name Then Return data
             Return Util.PDFUtil.DecodeStream(data, Encoding.ASCII.GetString(filter).Trim())
         End Function
-
-        ''' <summary>
-        ''' Throws the parser's exception for data at position.
-        ''' </summary>
-        Friend Shared Sub ThrowError(ByVal message As String, ByVal data As Byte(), ByVal position As Integer)
-            ThrowParserException(message, data, position)
-        End Sub
     End Class
 
 #End Region
@@ -206,7 +142,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             copy.FieldFlags = field.FieldFlags
             copy.SetFieldFlags = field.SetFieldFlags
             copy.ClearFieldFlags = field.ClearFieldFlags
-            copy.WidgetFlags = field.WidgetFlags
+            copy.KidF = field.KidF
             copy.SetWidgetFlags = field.SetWidgetFlags
             copy.ClearWidgetFlags = field.ClearWidgetFlags
             copy.Options = field.Options

@@ -328,7 +328,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                     Dim aw As PDFWidgetAnnotation = TryCast(Me._kids(i), PDFWidgetAnnotation)
                     If Not aw Is Nothing Then
                         If Not Me._ownerPage Is Nothing Then
-                            If aw.OwnerPage Is Me._ownerPage Then res += 1
+                            If aw.ParentPage Is Me._ownerPage Then res += 1
                         Else
                             res += 1
                         End If
@@ -416,7 +416,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                         Return
                     End If
 
-                    If aw.OwnerPage Is Me._ownerPage Then
+                    If aw.ParentPage Is Me._ownerPage Then
                         Me._activeAnnotationIndex = i
                         Return
                     End If
@@ -438,7 +438,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                         Return
                     End If
 
-                    If aw.OwnerPage Is Me._ownerPage Then
+                    If aw.ParentPage Is Me._ownerPage Then
                         Me._activeAnnotationIndex = i
                         Return
                     End If
@@ -464,7 +464,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                         Exit For
                     End If
 
-                    If aw.OwnerPage Is Me._ownerPage Then
+                    If aw.ParentPage Is Me._ownerPage Then
                         nextIndex = i
                         Exit For
                     End If
@@ -496,7 +496,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                         Exit For
                     End If
 
-                    If aw.OwnerPage Is Me._ownerPage Then
+                    If aw.ParentPage Is Me._ownerPage Then
                         nextIndex = i
                         Exit For
                     End If

@@ -898,15 +898,6 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         End Property
 
         ''' <summary>
-        ''' Gets the page the annotation is placed on.
-        ''' </summary>
-        Friend ReadOnly Property OwnerPage() As PDFPage
-            Get
-                Return Me.page
-            End Get
-        End Property
-
-        ''' <summary>
         ''' Gets the page the annotation is placed on. Calculation order sorts widgets by the index
         ''' of this page in its document.
         ''' </summary>
