@@ -13,12 +13,16 @@ Public Class PartDTests
     ''' the bytes as Latin-1 text, one character a byte.
     ''' </summary>
     Private Shared Function SavePage(ByVal Draw As Action(Of PDFCanvas), Optional ByVal Compress As Boolean = False) As String
+        Return SaveDocumentPage(Sub(myPage) Draw(myPage.Canvas), Compress)
+    End Function
+
+    Private Shared Function SaveDocumentPage(ByVal Fill As Action(Of PDFPage), Optional ByVal Compress As Boolean = False) As String
         Dim myDocument As New PDFDocument()
         myDocument.UseCompression = Compress
         Dim myPage As New PDFPage()
         myDocument.Pages.Add(myPage)
         myPage.Size = PageSize.A4
-        Draw(myPage.Canvas)
+        Fill(myPage)
         Using myStream As New MemoryStream()
             myDocument.SaveToStream(myStream)
             myDocument.Dispose()
@@ -49,6 +53,18 @@ Public Class PartDTests
         Next
         Return myAll.ToString()
     End Function
+
+    ''' <summary>
+    ''' The form the content draws with Do is a form XObject object of the file, named in the
+    ''' page's /XObject resources by its number.
+    ''' </summary>
+    Private Shared Sub AssertFormIsWritten(ByVal File As String)
+        Dim myName As String = Regex.Match(StreamData(File), "/(Fm_\w+) Do").Groups(1).Value
+        Assert.NotEqual("", myName)
+        Dim myNumber As String = Regex.Match(File, "/" & myName & " (\d+) 0 R").Groups(1).Value
+        Assert.NotEqual("0", myNumber)
+        Assert.Matches("(?m)^" & myNumber & " 0 obj\s*<<\s*/Type /XObject\s*/Subtype /Form", File)
+    End Sub
 
     <Fact>
     Public Sub LineRectangleAndTextOfAPageAreItsContentOperators()
@@ -136,6 +152,42 @@ Public Class PartDTests
         Assert.Matches("/Subtype /Image\s+/Width 2\s+/Height 2", myFile)
         Assert.Matches("/XObject\s*<<\s*/Image_\w+ \d+ 0 R", myFile)
         Assert.Matches("/Image_\w+ Do", StreamData(myFile))
+    End Sub
+
+    <Fact>
+    Public Sub ALayerIsNamedOnceInThePageProperties()
+        Dim myFile As String = SavePage(Sub(myCanvas) myCanvas.Layers.Add("Notes").Canvas.DrawLine(New PDFPen(New PDFColor(CByte(0), CByte(0), CByte(0)), 1), 10, 10, 100, 10))
+        Dim myProperties As String = Regex.Match(myFile, "/Properties\s*<<(.*?)>>", RegexOptions.Singleline).Groups(1).Value
+        Assert.Equal(1, Regex.Matches(myProperties, "/OC_\w+ \d+ 0 R").Count)
+    End Sub
+
+    <Fact>
+    Public Sub APageBackgroundIsAFormDrawnOnThePage()
+        AssertFormIsWritten(SaveDocumentPage(Sub(myPage)
+                                                 Dim myBackground As New PDFPageBackground()
+                                                 myBackground.Canvas.DrawRectangle(New PDFBrush(New PDFColor(CByte(200), CByte(200), CByte(200))), 0, 0, 100, 100)
+                                                 myPage.Background = myBackground
+                                             End Sub))
+    End Sub
+
+    <Fact>
+    Public Sub AFormDrawnOnAPageIsWrittenWithIt()
+        AssertFormIsWritten(SavePage(Sub(myCanvas)
+                                         Dim myForm As New PDFFormXObject(100, 50)
+                                         myForm.Canvas.DrawText("In a form", New PDFFont(FontFace.Helvetica, 12), Nothing, New PDFBrush(New PDFColor(CByte(0), CByte(0), CByte(0))), 5, 5)
+                                         myCanvas.DrawFormXObject(myForm, 50, 50, 100, 50)
+                                     End Sub))
+    End Sub
+
+    <Fact>
+    Public Sub ImportedContentIsDrawnWithItsStreams()
+        Dim mySource As String = Path.GetTempFileName()
+        File.WriteAllText(mySource, SavePage(Sub(myCanvas) myCanvas.DrawText("Imported", New PDFFont(FontFace.Courier, 10), Nothing, New PDFBrush(New PDFColor(CByte(0), CByte(0), CByte(0))), 20, 20)), Text.Encoding.GetEncoding(28591))
+        Dim myImported As PDFFile.PDFFile = PDFFile.PDFFile.FromFile(mySource)
+        Dim myFile As String = SavePage(Sub(myCanvas) myCanvas.DrawImportedContent(myImported.ExtractPageContent(1), 0, 0, 300, 420))
+        File.Delete(mySource)
+        Assert.Contains("<496D706F72746564> Tj", StreamData(myFile))
+        Assert.Matches("/Font\s*<<\s*/Courier \d+ 0 R", myFile)
     End Sub
 
 End Class

@@ -46,6 +46,8 @@ Friend Class PDFExtGState
         mName = NamePrefix & GARSALIX.Components.PDF4NET.PDFObject.GetUniqueID()
         mStrokeOverprint = -1
         mFillOverprint = -1
+        ' A state that sets no blend mode keeps the default one and writes no /BM.
+        mBlendMode = GARSALIX.Components.PDF4NET.Graphics.Shapes.BlendMode.Normal
     End Sub
     Friend ReadOnly Property Name() As String
         Get

@@ -562,7 +562,8 @@ Partial Public NotInheritable Class PDFCanvas
                     ' Below 100, a graphics state is selected by the XObject's resource name. At
                     ' 100 no gs operator is written.
                     If ownerPage.Background.Opacity < 100 Then
-                        WriteObjectToStream(streamContents, String.Format("/{0} gs" & ControlChars.Lf, ownerPage.Background.pdfXObject.XObject.ResourceName))
+                        WriteObjectToStream(streamContents, String.Format("/{0} gs" & ControlChars.Lf, ownerPage.Background.GraphicsState.Name))
+                        If graphicStates.IndexOf(ownerPage.Background.GraphicsState) = -1 Then graphicStates.Add(ownerPage.Background.GraphicsState)
                     End If
                     Dim loc As RectangleF = ownerPage.Background.Location
 
@@ -587,7 +588,7 @@ Partial Public NotInheritable Class PDFCanvas
                     form.DisplayHeight = loc.Height
 
                     form.attachCanvas(Me)
-                    form.SaveObject(Nothing, streamContents)
+                    form.SaveObject(streamContents, 0)
                     WriteObjectToStream(streamContents, " Q " & ControlChars.Lf)
                 End If
             End If
@@ -611,7 +612,7 @@ Partial Public NotInheritable Class PDFCanvas
                     If layer.Layer.ContentStreams IsNot Nothing Then
                         ' add the imported content's streams
                         For n2 As Integer = 0 To layer.Layer.ContentStreams.Count - 1
-                            stream = CType(layer.Layer.ContentStreams(n2), PDFStream)
+                            stream = PDFStream.FromImported(layer.Layer.ContentStreams(n2))
                             streams.Add(stream)
                         Next n2
                     End If
@@ -781,7 +782,8 @@ Partial Public NotInheritable Class PDFCanvas
                 If isBackground Then
                     writeStringToStream(streamContents, " q " & ControlChars.Lf)
                     If ownerPage.Background.Opacity < 100 Then
-                        writeStringToStream(streamContents, String.Format("/{0} gs" & ControlChars.Lf, ownerPage.Background.pdfXObject.XObject.ResourceName))
+                        writeStringToStream(streamContents, String.Format("/{0} gs" & ControlChars.Lf, ownerPage.Background.GraphicsState.Name))
+                        If graphicStates.IndexOf(ownerPage.Background.GraphicsState) = -1 Then graphicStates.Add(ownerPage.Background.GraphicsState)
                     End If
                     Dim loc As RectangleF = ownerPage.Background.Location
                     If loc.IsEmpty Then
@@ -835,7 +837,7 @@ Partial Public NotInheritable Class PDFCanvas
                             newContentStreamID(1) = CInt(outputStream.Position)
                             newContentStreamID(2) = 0
                             streams.Add(newContentStreamID)
-                            Dim stream As PDFStream = CType(layer.Layer.ContentStreams(n2), PDFStream)
+                            Dim stream As PDFStream = PDFStream.FromImported(layer.Layer.ContentStreams(n2))
                             stream.Document = ownerPage.Document
                             Dim tmpids As Integer = gen
                             stream.SaveObject(outputStream, gen)

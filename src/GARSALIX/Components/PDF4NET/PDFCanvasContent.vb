@@ -82,7 +82,7 @@ Namespace GARSALIX.Components.PDF4NET
         End Property
 
         ''' <summary>
-        ''' The forms drawn on the canvas, each once.
+        ''' The forms drawn on the canvas, each once, and the page background it draws.
         ''' </summary>
         Private Function FormXObjects() As ArrayList
             Dim result As New ArrayList
@@ -90,7 +90,17 @@ Namespace GARSALIX.Components.PDF4NET
                 Dim form As PDFFormXObject = TryCast(gr, PDFFormXObject)
                 If form IsNot Nothing AndAlso result.IndexOf(form.XObject) = -1 Then result.Add(form.XObject)
             Next
+            If DrawsBackground() Then result.Add(ownerPage.Background.pdfXObject.XObject)
             Return result
+        End Function
+
+        ''' <summary>
+        ''' Whether CreateContentStream draws the page's background on this canvas: the page
+        ''' canvas does, not a layer, and on an imported page only a template overlay.
+        ''' </summary>
+        Private Function DrawsBackground() As Boolean
+            Return Visible AndAlso ownerPage IsNot Nothing AndAlso ownerPage.Background IsNot Nothing AndAlso Not isLayer AndAlso _
+                (isTemplateOverlay OrElse Not TypeOf ownerPage Is PDFImportedPage)
         End Function
 
         ''' <summary>
@@ -154,10 +164,11 @@ Namespace GARSALIX.Components.PDF4NET
         End Function
 
         ''' <summary>
-        ''' The optional content groups of the layers, for the /Properties resources.
+        ''' The canvas marks no content of its own as optional content: the groups of its layers
+        ''' are Layers.GetPropertiesReferences, which the page adds beside this.
         ''' </summary>
         Friend Function GetPropertiesReferences() As String
-            Return BuildLayerResources().ToString()
+            Return ""
         End Function
 
         ''' <summary>
@@ -188,8 +199,14 @@ Namespace GARSALIX.Components.PDF4NET
             If LayerCanvas Then CreateEndCanvasStream()
         End Sub
 
+        ''' <summary>
+        ''' Writes the content streams and the forms they draw.
+        ''' </summary>
         Friend Sub SaveContentStreams(ByVal doc As PDFDocument, ByVal stream As Stream)
             SaveStreams(doc, stream)
+            For Each form As PDFFormXObject In FormXObjects()
+                form.SaveObject(doc, stream)
+            Next
         End Sub
 
         ''' <summary>
@@ -199,12 +216,21 @@ Namespace GARSALIX.Components.PDF4NET
             Return BuildContentsStr()
         End Function
 
+        ''' <summary>
+        ''' Numbers the content streams and then the forms they draw (with the forms' resources).
+        ''' </summary>
         Friend Sub AssignIDToContentStreams(ByVal saveSessionID As Integer, ByRef pdfObjectID As Long, ByVal assignMode As Integer)
             AssignStreamID(saveSessionID, pdfObjectID, assignMode)
+            For Each form As PDFFormXObject In FormXObjects()
+                form.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
+            Next
         End Sub
 
         Friend Sub AssignContentStreamsToFirstPage(ByVal firstPageID As Integer)
             AssignStreamToFirstPage(firstPageID)
+            For Each form As PDFFormXObject In FormXObjects()
+                form.AssignObjectToFirstPage(firstPageID)
+            Next
         End Sub
 
         ''' <summary>

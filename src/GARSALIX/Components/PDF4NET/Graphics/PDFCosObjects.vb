@@ -168,6 +168,15 @@ Namespace GARSALIX.Components.PDF4NET
         End Sub
 
         ''' <summary>
+        ''' A content stream of the decoded data of a stream of imported content.
+        ''' </summary>
+        Friend Shared Function FromImported(ByVal imported As PDFFile.PDFImportedStream) As PDFStream
+            Dim stream As New PDFStream
+            stream.contents = PDFFile.PDFObjectsFunctions.DecodeData(imported.Contents, imported.Filter)
+            Return stream
+        End Function
+
+        ''' <summary>
         ''' The entries of the stream dictionary besides /Length and /Filter, by name.
         ''' </summary>
         Friend ReadOnly Property Dictionary() As Hashtable

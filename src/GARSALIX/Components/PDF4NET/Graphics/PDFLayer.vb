@@ -286,17 +286,17 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 Dim ip As PDFImportedContent = imp.Layer
 
                 'Fonts
-                If (ip.pdf4net_symbol00001().pdf4net_symbol00006() Is Nothing = False) Then
+                If (ip.Resources.Fonts Is Nothing = False) Then
 
                     ' Unlike the numbering and save passes, this pass has no mode check. Every
                     ' imported object is marked with firstPageID, even one already marked through
                     ' another layer.
                     Dim j As Integer
-                    Dim info As pdf4net_symbol00005.pdf4net_symbol00003 = Nothing
-                    For j = 0 To ip.pdf4net_symbol00001().pdf4net_symbol00006().Count - 1
+                    Dim info As PDFImportedReference = Nothing
+                    For j = 0 To ip.Resources.Fonts.Count - 1
 
-                        info = CType(ip.pdf4net_symbol00001().pdf4net_symbol00006()(j), pdf4net_symbol00005.pdf4net_symbol00003)
-                        Dim o As PDFImportedObject = CType(info.pdf4net_symbol00001(), PDFImportedObject)
+                        info = CType(ip.Resources.Fonts(j), PDFImportedReference)
+                        Dim o As PDFImportedObject = CType(info.ReferedObject, PDFImportedObject)
 
                         o.AssignObjectToFirstPage(firstPageID)
                     Next
@@ -304,14 +304,14 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 End If
 
                 'Shadings
-                If (ip.pdf4net_symbol00001().pdf4net_symbol00002() Is Nothing = False) Then
+                If (ip.Resources.XObjects Is Nothing = False) Then
 
                     Dim j As Integer
-                    Dim info As pdf4net_symbol00005.pdf4net_symbol00003 = Nothing
-                    For j = 0 To ip.pdf4net_symbol00001().pdf4net_symbol00002().Count - 1
+                    Dim info As PDFImportedReference = Nothing
+                    For j = 0 To ip.Resources.XObjects.Count - 1
 
-                        info = CType(ip.pdf4net_symbol00001().pdf4net_symbol00002()(j), pdf4net_symbol00005.pdf4net_symbol00003)
-                        Dim o As PDFImportedObject = CType(info.pdf4net_symbol00001(), PDFImportedObject)
+                        info = CType(ip.Resources.XObjects(j), PDFImportedReference)
+                        Dim o As PDFImportedObject = CType(info.ReferedObject, PDFImportedObject)
 
                         o.AssignObjectToFirstPage(firstPageID)
                     Next
@@ -319,13 +319,13 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 End If
 
                 'Color spaces
-                If (ip.pdf4net_symbol00001().pdf4net_symbol00007() Is Nothing = False) Then
+                If (ip.Resources.ExtGStates Is Nothing = False) Then
 
                     Dim j As Integer
-                    Dim info As pdf4net_symbol00005.pdf4net_symbol00003 = Nothing
-                    For j = 0 To ip.pdf4net_symbol00001().pdf4net_symbol00007().Count - 1
-                        info = CType(ip.pdf4net_symbol00001().pdf4net_symbol00007()(j), pdf4net_symbol00005.pdf4net_symbol00003)
-                        Dim o As PDFImportedObject = CType(info.pdf4net_symbol00001(), PDFImportedObject)
+                    Dim info As PDFImportedReference = Nothing
+                    For j = 0 To ip.Resources.ExtGStates.Count - 1
+                        info = CType(ip.Resources.ExtGStates(j), PDFImportedReference)
+                        Dim o As PDFImportedObject = CType(info.ReferedObject, PDFImportedObject)
 
 
                         o.AssignObjectToFirstPage(firstPageID)
@@ -335,13 +335,13 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 End If
 
                 'Annotations
-                If (ip.pdf4net_symbol00001().pdf4net_symbol00010() Is Nothing = False) Then
+                If (ip.Resources.ColorSpaces Is Nothing = False) Then
                     Dim j As Integer
-                    Dim info As pdf4net_symbol00005.pdf4net_symbol00003 = Nothing
-                    For j = 0 To ip.pdf4net_symbol00001().pdf4net_symbol00010().Count - 1
+                    Dim info As PDFImportedReference = Nothing
+                    For j = 0 To ip.Resources.ColorSpaces.Count - 1
 
-                        info = CType(ip.pdf4net_symbol00001().pdf4net_symbol00010()(j), pdf4net_symbol00005.pdf4net_symbol00003)
-                        Dim o As PDFImportedObject = CType(info.pdf4net_symbol00001(), PDFImportedObject)
+                        info = CType(ip.Resources.ColorSpaces(j), PDFImportedReference)
+                        Dim o As PDFImportedObject = CType(info.ReferedObject, PDFImportedObject)
 
                         ' Imported annotations are marked here together with the page resources,
                         ' so they follow the same first-page assignment as fonts and XObjects.
@@ -352,13 +352,13 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 End If
 
                 'Group XObject
-                If (ip.pdf4net_symbol00001().pdf4net_symbol00008() Is Nothing = False) Then
+                If (ip.Resources.Patterns Is Nothing = False) Then
                     Dim j As Integer
-                    Dim info As pdf4net_symbol00005.pdf4net_symbol00003 = Nothing
-                    For j = 0 To ip.pdf4net_symbol00001().pdf4net_symbol00008().Count - 1
+                    Dim info As PDFImportedReference = Nothing
+                    For j = 0 To ip.Resources.Patterns.Count - 1
 
-                        info = CType(ip.pdf4net_symbol00001().pdf4net_symbol00008()(j), pdf4net_symbol00005.pdf4net_symbol00003)
-                        Dim o As PDFImportedObject = CType(info.pdf4net_symbol00001(), PDFImportedObject)
+                        info = CType(ip.Resources.Patterns(j), PDFImportedReference)
+                        Dim o As PDFImportedObject = CType(info.ReferedObject, PDFImportedObject)
 
                         o.AssignObjectToFirstPage(firstPageID)
 
@@ -366,13 +366,13 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 End If
 
                 'Image XObject
-                If (ip.pdf4net_symbol00001().pdf4net_symbol00009() Is Nothing = False) Then
+                If (ip.Resources.Shadings Is Nothing = False) Then
                     Dim j As Integer
-                    Dim info As pdf4net_symbol00005.pdf4net_symbol00003 = Nothing
-                    For j = 0 To ip.pdf4net_symbol00001().pdf4net_symbol00009().Count - 1
+                    Dim info As PDFImportedReference = Nothing
+                    For j = 0 To ip.Resources.Shadings.Count - 1
 
-                        info = CType(ip.pdf4net_symbol00001().pdf4net_symbol00009()(j), pdf4net_symbol00005.pdf4net_symbol00003)
-                        Dim o As PDFImportedObject = CType(info.pdf4net_symbol00001(), PDFImportedObject)
+                        info = CType(ip.Resources.Shadings(j), PDFImportedReference)
+                        Dim o As PDFImportedObject = CType(info.ReferedObject, PDFImportedObject)
 
                         o.AssignObjectToFirstPage(firstPageID)
 
@@ -381,15 +381,15 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 End If
 
                 'Unknown XObjects
-                If (ip.pdf4net_symbol00001().pdf4net_symbol000011() Is Nothing = False) Then
+                If (ip.Resources.Properties Is Nothing = False) Then
                     Dim j As Integer
-                    Dim info As pdf4net_symbol00005.pdf4net_symbol00003 = Nothing
-                    For j = 0 To ip.pdf4net_symbol00001().pdf4net_symbol000011().Count - 1
+                    Dim info As PDFImportedReference = Nothing
+                    For j = 0 To ip.Resources.Properties.Count - 1
 
-                        info = CType(ip.pdf4net_symbol00001().pdf4net_symbol000011()(j), pdf4net_symbol00005.pdf4net_symbol00003)
+                        info = CType(ip.Resources.Properties(j), PDFImportedReference)
                         ' Objects of unrecognized XObject kinds are kept as plain imported objects
                         ' and are marked without a cast.
-                        Dim o As PDFImportedObject = info.pdf4net_symbol00001()
+                        Dim o As PDFImportedObject = info.ReferedObject
 
                         o.AssignObjectToFirstPage(firstPageID)
 
@@ -415,7 +415,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
         Friend Overloads Sub SaveObject(ByVal doc As GARSALIX.Components.PDF4NET.PDFDocument, ByVal stream As System.IO.Stream, ByVal mode As PDFSaveMode)
 
             'Check if layer has alrady been saved
-            If IsSaved(doc.pdf4net_symbol00001()) Then
+            If IsSaved(doc.GetSaveSessionID()) Then
                 ' Once the layer counts as saved for this document state, the whole subtree is
                 ' skipped, including its sub-layers and the properties object. A layer reached
                 ' twice is written only once.
@@ -542,14 +542,14 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 Dim ip As PDFImportedContent = imp.Layer
 
                 'Fonts
-                If (ip.pdf4net_symbol00001().pdf4net_symbol00006() Is Nothing = False) Then
+                If (ip.Resources.Fonts Is Nothing = False) Then
 
                     Dim j As Integer
-                    Dim info As pdf4net_symbol00005.pdf4net_symbol00003 = Nothing
-                    For j = 0 To ip.pdf4net_symbol00001().pdf4net_symbol00006().Count - 1
+                    Dim info As PDFImportedReference = Nothing
+                    For j = 0 To ip.Resources.Fonts.Count - 1
 
-                        info = CType(ip.pdf4net_symbol00001().pdf4net_symbol00006()(j), pdf4net_symbol00005.pdf4net_symbol00003)
-                        Dim o As PDFImportedObject = CType(info.pdf4net_symbol00001(), PDFImportedObject)
+                        info = CType(ip.Resources.Fonts(j), PDFImportedReference)
+                        Dim o As PDFImportedObject = CType(info.ReferedObject, PDFImportedObject)
 
                         ' A font used by several imported contents or layers passes this check
                         ' only while it still needs to be written in this mode.
@@ -561,14 +561,14 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
 
                 End If
                 'Shadings
-                If (ip.pdf4net_symbol00001().pdf4net_symbol00002() Is Nothing = False) Then
+                If (ip.Resources.XObjects Is Nothing = False) Then
 
                     Dim j As Integer
-                    Dim info As pdf4net_symbol00005.pdf4net_symbol00003 = Nothing
-                    For j = 0 To ip.pdf4net_symbol00001().pdf4net_symbol00002().Count - 1
+                    Dim info As PDFImportedReference = Nothing
+                    For j = 0 To ip.Resources.XObjects.Count - 1
 
-                        info = CType(ip.pdf4net_symbol00001().pdf4net_symbol00002()(j), pdf4net_symbol00005.pdf4net_symbol00003)
-                        Dim o As PDFImportedObject = CType(info.pdf4net_symbol00001(), PDFImportedObject)
+                        info = CType(ip.Resources.XObjects(j), PDFImportedReference)
+                        Dim o As PDFImportedObject = CType(info.ReferedObject, PDFImportedObject)
 
                         ' Shadings are checked directly, not through a PDFBaseObject cast as the
                         ' other categories are.
@@ -582,13 +582,13 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 End If
 
                 'Color spaces
-                If (ip.pdf4net_symbol00001().pdf4net_symbol00007() Is Nothing = False) Then
+                If (ip.Resources.ExtGStates Is Nothing = False) Then
 
                     Dim j As Integer
-                    Dim info As pdf4net_symbol00005.pdf4net_symbol00003 = Nothing
-                    For j = 0 To ip.pdf4net_symbol00001().pdf4net_symbol00007().Count - 1
-                        info = CType(ip.pdf4net_symbol00001().pdf4net_symbol00007()(j), pdf4net_symbol00005.pdf4net_symbol00003)
-                        Dim o As PDFImportedObject = CType(info.pdf4net_symbol00001(), PDFImportedObject)
+                    Dim info As PDFImportedReference = Nothing
+                    For j = 0 To ip.Resources.ExtGStates.Count - 1
+                        info = CType(ip.Resources.ExtGStates(j), PDFImportedReference)
+                        Dim o As PDFImportedObject = CType(info.ReferedObject, PDFImportedObject)
 
 
                         If CType(o, PDFBaseObject).pdf4net_symbol00001(mode) = True Then
@@ -601,14 +601,14 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 End If
 
                 'Annotations
-                If (ip.pdf4net_symbol00001().pdf4net_symbol00010() Is Nothing = False) Then
+                If (ip.Resources.ColorSpaces Is Nothing = False) Then
 
                     Dim j As Integer
-                    Dim info As pdf4net_symbol00005.pdf4net_symbol00003 = Nothing
-                    For j = 0 To ip.pdf4net_symbol00001().pdf4net_symbol00010().Count - 1
+                    Dim info As PDFImportedReference = Nothing
+                    For j = 0 To ip.Resources.ColorSpaces.Count - 1
 
-                        info = CType(ip.pdf4net_symbol00001().pdf4net_symbol00010()(j), pdf4net_symbol00005.pdf4net_symbol00003)
-                        Dim o As PDFImportedObject = CType(info.pdf4net_symbol00001(), PDFImportedObject)
+                        info = CType(ip.Resources.ColorSpaces(j), PDFImportedReference)
+                        Dim o As PDFImportedObject = CType(info.ReferedObject, PDFImportedObject)
 
                         If CType(o, PDFBaseObject).pdf4net_symbol00001(mode) Then
 
@@ -619,13 +619,13 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 End If
 
                 'Group XObject
-                If (ip.pdf4net_symbol00001().pdf4net_symbol00008() Is Nothing = False) Then
+                If (ip.Resources.Patterns Is Nothing = False) Then
                     Dim j As Integer
-                    Dim info As pdf4net_symbol00005.pdf4net_symbol00003 = Nothing
-                    For j = 0 To ip.pdf4net_symbol00001().pdf4net_symbol00008().Count - 1
+                    Dim info As PDFImportedReference = Nothing
+                    For j = 0 To ip.Resources.Patterns.Count - 1
 
-                        info = CType(ip.pdf4net_symbol00001().pdf4net_symbol00008()(j), pdf4net_symbol00005.pdf4net_symbol00003)
-                        Dim o As PDFImportedObject = CType(info.pdf4net_symbol00001(), PDFImportedObject)
+                        info = CType(ip.Resources.Patterns(j), PDFImportedReference)
+                        Dim o As PDFImportedObject = CType(info.ReferedObject, PDFImportedObject)
 
                         If CType(o, PDFBaseObject).pdf4net_symbol00001(mode) Then
 
@@ -637,14 +637,14 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 End If
 
                 'Image XObject
-                If (ip.pdf4net_symbol00001().pdf4net_symbol00009() Is Nothing = False) Then
+                If (ip.Resources.Shadings Is Nothing = False) Then
 
                     Dim j As Integer
-                    Dim info As pdf4net_symbol00005.pdf4net_symbol00003 = Nothing
-                    For j = 0 To ip.pdf4net_symbol00001().pdf4net_symbol00009().Count - 1
+                    Dim info As PDFImportedReference = Nothing
+                    For j = 0 To ip.Resources.Shadings.Count - 1
 
-                        info = CType(ip.pdf4net_symbol00001().pdf4net_symbol00009()(j), pdf4net_symbol00005.pdf4net_symbol00003)
-                        Dim o As PDFImportedObject = CType(info.pdf4net_symbol00001(), PDFImportedObject)
+                        info = CType(ip.Resources.Shadings(j), PDFImportedReference)
+                        Dim o As PDFImportedObject = CType(info.ReferedObject, PDFImportedObject)
 
                         If CType(o, PDFBaseObject).pdf4net_symbol00001(mode) Then
 
@@ -656,14 +656,14 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 End If
 
                 'Unknown XObjects
-                If (ip.pdf4net_symbol00001().pdf4net_symbol000011() Is Nothing = False) Then
+                If (ip.Resources.Properties Is Nothing = False) Then
 
                     Dim j As Integer
-                    Dim info As pdf4net_symbol00005.pdf4net_symbol00003 = Nothing
-                    For j = 0 To ip.pdf4net_symbol00001().pdf4net_symbol000011().Count - 1
+                    Dim info As PDFImportedReference = Nothing
+                    For j = 0 To ip.Resources.Properties.Count - 1
 
-                        info = CType(ip.pdf4net_symbol00001().pdf4net_symbol000011()(j), pdf4net_symbol00005.pdf4net_symbol00003)
-                        Dim o As PDFImportedObject = info.pdf4net_symbol00001()
+                        info = CType(ip.Resources.Properties(j), PDFImportedReference)
+                        Dim o As PDFImportedObject = info.ReferedObject
                         ' Unrecognized XObjects are written as plain imported objects, using the
                         ' same mode check as the typed categories.
                         If o.pdf4net_symbol00001(mode) = True Then
@@ -706,14 +706,14 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 Dim ip As PDFImportedContent = imp.Layer
 
                 'Fonts
-                If (ip.pdf4net_symbol00001().pdf4net_symbol00006() Is Nothing = False) Then
+                If (ip.Resources.Fonts Is Nothing = False) Then
 
                     Dim j As Integer
-                    Dim info As pdf4net_symbol00005.pdf4net_symbol00003 = Nothing
-                    For j = 0 To ip.pdf4net_symbol00001().pdf4net_symbol00006().Count - 1
+                    Dim info As PDFImportedReference = Nothing
+                    For j = 0 To ip.Resources.Fonts.Count - 1
 
-                        info = CType(ip.pdf4net_symbol00001().pdf4net_symbol00006()(j), pdf4net_symbol00005.pdf4net_symbol00003)
-                        Dim o As PDFImportedObject = CType(info.pdf4net_symbol00001(), PDFImportedObject)
+                        info = CType(ip.Resources.Fonts(j), PDFImportedReference)
+                        Dim o As PDFImportedObject = CType(info.ReferedObject, PDFImportedObject)
 
                         If CType(o, PDFBaseObject).pdf4net_symbol00001(mode) = True Then
 
@@ -727,14 +727,14 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
 
                 End If
                 'Shadings
-                If (ip.pdf4net_symbol00001().pdf4net_symbol00002() Is Nothing = False) Then
+                If (ip.Resources.XObjects Is Nothing = False) Then
 
                     Dim j As Integer
-                    Dim info As pdf4net_symbol00005.pdf4net_symbol00003 = Nothing
-                    For j = 0 To ip.pdf4net_symbol00001().pdf4net_symbol00002().Count - 1
+                    Dim info As PDFImportedReference = Nothing
+                    For j = 0 To ip.Resources.XObjects.Count - 1
 
-                        info = CType(ip.pdf4net_symbol00001().pdf4net_symbol00002()(j), pdf4net_symbol00005.pdf4net_symbol00003)
-                        Dim o As PDFImportedObject = CType(info.pdf4net_symbol00001(), PDFImportedObject)
+                        info = CType(ip.Resources.XObjects(j), PDFImportedReference)
+                        Dim o As PDFImportedObject = CType(info.ReferedObject, PDFImportedObject)
 
                         ' Shadings are checked without the PDFBaseObject cast, as in
                         ' SaveObjectAndResources.
@@ -748,13 +748,13 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 End If
 
                 'Color spaces
-                If (ip.pdf4net_symbol00001().pdf4net_symbol00007() Is Nothing = False) Then
+                If (ip.Resources.ExtGStates Is Nothing = False) Then
 
                     Dim j As Integer
-                    Dim info As pdf4net_symbol00005.pdf4net_symbol00003 = Nothing
-                    For j = 0 To ip.pdf4net_symbol00001().pdf4net_symbol00007().Count - 1
-                        info = CType(ip.pdf4net_symbol00001().pdf4net_symbol00007()(j), pdf4net_symbol00005.pdf4net_symbol00003)
-                        Dim o As PDFImportedObject = CType(info.pdf4net_symbol00001(), PDFImportedObject)
+                    Dim info As PDFImportedReference = Nothing
+                    For j = 0 To ip.Resources.ExtGStates.Count - 1
+                        info = CType(ip.Resources.ExtGStates(j), PDFImportedReference)
+                        Dim o As PDFImportedObject = CType(info.ReferedObject, PDFImportedObject)
 
 
                         If CType(o, PDFBaseObject).pdf4net_symbol00001(mode) = True Then
@@ -769,14 +769,14 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 End If
 
                 'Annotations
-                If (ip.pdf4net_symbol00001().pdf4net_symbol00010() Is Nothing = False) Then
+                If (ip.Resources.ColorSpaces Is Nothing = False) Then
 
                     Dim j As Integer
-                    Dim info As pdf4net_symbol00005.pdf4net_symbol00003 = Nothing
-                    For j = 0 To ip.pdf4net_symbol00001().pdf4net_symbol00010().Count - 1
+                    Dim info As PDFImportedReference = Nothing
+                    For j = 0 To ip.Resources.ColorSpaces.Count - 1
 
-                        info = CType(ip.pdf4net_symbol00001().pdf4net_symbol00010()(j), pdf4net_symbol00005.pdf4net_symbol00003)
-                        Dim o As PDFImportedObject = CType(info.pdf4net_symbol00001(), PDFImportedObject)
+                        info = CType(ip.Resources.ColorSpaces(j), PDFImportedReference)
+                        Dim o As PDFImportedObject = CType(info.ReferedObject, PDFImportedObject)
 
                         If CType(o, PDFBaseObject).pdf4net_symbol00001(mode) Then
 
@@ -787,13 +787,13 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 End If
 
                 'Group XObject
-                If (ip.pdf4net_symbol00001().pdf4net_symbol00008() Is Nothing = False) Then
+                If (ip.Resources.Patterns Is Nothing = False) Then
                     Dim j As Integer
-                    Dim info As pdf4net_symbol00005.pdf4net_symbol00003 = Nothing
-                    For j = 0 To ip.pdf4net_symbol00001().pdf4net_symbol00008().Count - 1
+                    Dim info As PDFImportedReference = Nothing
+                    For j = 0 To ip.Resources.Patterns.Count - 1
 
-                        info = CType(ip.pdf4net_symbol00001().pdf4net_symbol00008()(j), pdf4net_symbol00005.pdf4net_symbol00003)
-                        Dim o As PDFImportedObject = CType(info.pdf4net_symbol00001(), PDFImportedObject)
+                        info = CType(ip.Resources.Patterns(j), PDFImportedReference)
+                        Dim o As PDFImportedObject = CType(info.ReferedObject, PDFImportedObject)
 
                         If CType(o, PDFBaseObject).pdf4net_symbol00001(mode) Then
 
@@ -805,14 +805,14 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 End If
 
                 'Image XObject
-                If (ip.pdf4net_symbol00001().pdf4net_symbol00009() Is Nothing = False) Then
+                If (ip.Resources.Shadings Is Nothing = False) Then
 
                     Dim j As Integer
-                    Dim info As pdf4net_symbol00005.pdf4net_symbol00003 = Nothing
-                    For j = 0 To ip.pdf4net_symbol00001().pdf4net_symbol00009().Count - 1
+                    Dim info As PDFImportedReference = Nothing
+                    For j = 0 To ip.Resources.Shadings.Count - 1
 
-                        info = CType(ip.pdf4net_symbol00001().pdf4net_symbol00009()(j), pdf4net_symbol00005.pdf4net_symbol00003)
-                        Dim o As PDFImportedObject = CType(info.pdf4net_symbol00001(), PDFImportedObject)
+                        info = CType(ip.Resources.Shadings(j), PDFImportedReference)
+                        Dim o As PDFImportedObject = CType(info.ReferedObject, PDFImportedObject)
 
                         If CType(o, PDFBaseObject).pdf4net_symbol00001(mode) Then
 
@@ -824,14 +824,14 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 End If
 
                 'Unknown XObjects
-                If (ip.pdf4net_symbol00001().pdf4net_symbol000011() Is Nothing = False) Then
+                If (ip.Resources.Properties Is Nothing = False) Then
 
                     Dim j As Integer
-                    Dim info As pdf4net_symbol00005.pdf4net_symbol00003 = Nothing
-                    For j = 0 To ip.pdf4net_symbol00001().pdf4net_symbol000011().Count - 1
+                    Dim info As PDFImportedReference = Nothing
+                    For j = 0 To ip.Resources.Properties.Count - 1
 
-                        info = CType(ip.pdf4net_symbol00001().pdf4net_symbol000011()(j), pdf4net_symbol00005.pdf4net_symbol00003)
-                        Dim o As PDFImportedObject = info.pdf4net_symbol00001()
+                        info = CType(ip.Resources.Properties(j), PDFImportedReference)
+                        Dim o As PDFImportedObject = info.ReferedObject
                         ' Only unrecognized XObjects that still need numbering in this mode get an
                         ' ID, which matches the check used when they are written.
                         If o.pdf4net_symbol00001(mode) = True Then

@@ -93,52 +93,46 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
             End Get
         End Property
 
-        Friend Function GetImageReferences() As String
+        ''' <summary>
+        ''' The entries category gives for each layer's canvas that neither the canvas of the page
+        ''' nor an earlier layer has: a resource drawn on both is named once.
+        ''' </summary>
+        Private Function References(ByVal category As Func(Of PDFCanvas, String)) As String
+            Dim named As New List(Of String)(category(m_page.Canvas).Split(ChrW(10)))
             Dim sb As New StringBuilder
             For Each layer As PDFLayer In AllLayers()
-                sb.Append(layer.Canvas.GetImageReferences())
+                For Each entry As String In category(layer.Canvas).Split(New Char() {ChrW(10)}, StringSplitOptions.RemoveEmptyEntries)
+                    If Not named.Contains(entry) Then
+                        named.Add(entry)
+                        sb.Append(entry).Append(vbLf)
+                    End If
+                Next
             Next
             Return sb.ToString()
+        End Function
+
+        Friend Function GetImageReferences() As String
+            Return References(Function(canvas) canvas.GetImageReferences())
         End Function
 
         Friend Function GetFormReferences() As String
-            Dim sb As New StringBuilder
-            For Each layer As PDFLayer In AllLayers()
-                sb.Append(layer.Canvas.GetFormReferences())
-            Next
-            Return sb.ToString()
+            Return References(Function(canvas) canvas.GetFormReferences())
         End Function
 
         Friend Function GetFontReferences() As String
-            Dim sb As New StringBuilder
-            For Each layer As PDFLayer In AllLayers()
-                sb.Append(layer.Canvas.GetFontReferences())
-            Next
-            Return sb.ToString()
+            Return References(Function(canvas) canvas.GetFontReferences())
         End Function
 
         Friend Function GetPatternReferences() As String
-            Dim sb As New StringBuilder
-            For Each layer As PDFLayer In AllLayers()
-                sb.Append(layer.Canvas.GetPatternReferences())
-            Next
-            Return sb.ToString()
+            Return References(Function(canvas) canvas.GetPatternReferences())
         End Function
 
         Friend Function GetGraphicStateReferences() As String
-            Dim sb As New StringBuilder
-            For Each layer As PDFLayer In AllLayers()
-                sb.Append(layer.Canvas.GetGraphicStateReferences())
-            Next
-            Return sb.ToString()
+            Return References(Function(canvas) canvas.GetGraphicStateReferences())
         End Function
 
         Friend Function GetColorSpaceReferences() As String
-            Dim sb As New StringBuilder
-            For Each layer As PDFLayer In AllLayers()
-                sb.Append(layer.Canvas.GetColorSpaceReferences())
-            Next
-            Return sb.ToString()
+            Return References(Function(canvas) canvas.GetColorSpaceReferences())
         End Function
 
         ''' <summary>
@@ -152,33 +146,47 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
             Return sb.ToString()
         End Function
 
-        ' The resource entries of the layers, by category, for PDFCanvas.BuildPageResourcesStr.
+        ''' <summary>
+        ''' The entries under key ("/Font", "/XObject", ...) of the resources of the imported
+        ''' content drawn on the layers and the layers nested in them, for
+        ''' PDFCanvas.BuildPageResourcesStr; the layers' own resources are Get*References.
+        ''' </summary>
+        Private Function ImportedEntries(ByVal key As String) As String
+            Dim sb As New StringBuilder
+            For i As Integer = 0 To Me.Count - 1
+                Dim resources As String = Me.Item(i).Canvas.BuildPageResourcesStr()
+                Dim start As Integer = resources.IndexOf(key & " <<") + key.Length + 3
+                sb.Append(resources, start, resources.IndexOf(">>", start) - start)
+            Next
+            Return sb.ToString()
+        End Function
+
         Friend Function strXObject() As String
-            Return GetImageReferences() & GetFormReferences()
+            Return ImportedEntries("/XObject")
         End Function
 
         Friend Function strFont() As String
-            Return GetFontReferences()
+            Return ImportedEntries("/Font")
         End Function
 
         Friend Function strExtGState() As String
-            Return GetGraphicStateReferences()
+            Return ImportedEntries("/ExtGState")
         End Function
 
         Friend Function strColorSpace() As String
-            Return GetColorSpaceReferences()
+            Return ImportedEntries("/ColorSpace")
         End Function
 
         Friend Function strPattern() As String
-            Return GetPatternReferences()
+            Return ImportedEntries("/Pattern")
         End Function
 
         Friend Function strShading() As String
-            Return ""
+            Return ImportedEntries("/Shading")
         End Function
 
         Friend Function strProperties() As String
-            Return GetPropertiesReferences()
+            Return ImportedEntries("/Properties")
         End Function
 
 #End Region
