@@ -8,29 +8,6 @@ Imports GARSALIX.Components.PDF4NET.Forms
 Public Class PartFTests
 
     ''' <summary>
-    ''' Saves a document of one A4 page carrying the fields Setup adds, and returns the bytes as
-    ''' Latin-1 text, one character a byte.
-    ''' </summary>
-    Private Shared Function SaveWithFields(ByVal Setup As Action(Of PDFDocument, PDFPage)) As String
-        Dim myDocument As New PDFDocument()
-        Dim myPage As New PDFPage()
-        myDocument.Pages.Add(myPage)
-        myPage.Size = PageSize.A4
-        Setup(myDocument, myPage)
-        Using myStream As New MemoryStream()
-            myDocument.SaveToStream(myStream)
-            myDocument.Dispose()
-            Return Text.Encoding.GetEncoding(28591).GetString(myStream.ToArray())
-        End Using
-    End Function
-
-    Private Shared Function GetObject(ByVal File As String, ByVal Number As Integer) As String
-        Dim myMatch As Match = Regex.Match(File, "(?m)^" & Number & " 0 obj.*?endobj", RegexOptions.Singleline)
-        Assert.True(myMatch.Success, "object " & Number & " is missing")
-        Return myMatch.Value
-    End Function
-
-    ''' <summary>
     ''' The objects an array entry of an object refers to ("/Fields [4 0 R 9 0 R]").
     ''' </summary>
     Private Shared Function GetReferenced(ByVal File As String, ByVal Holder As String, ByVal Key As String) As List(Of String)
@@ -38,7 +15,7 @@ Public Class PartFTests
         Assert.True(myArray.Success, Key & " is missing")
         Dim myResult As New List(Of String)
         For Each myReference As Match In Regex.Matches(myArray.Groups(1).Value, "(\d+) 0 R")
-            myResult.Add(GetObject(File, Integer.Parse(myReference.Groups(1).Value)))
+            myResult.Add(PartGTests.GetObject(File, Integer.Parse(myReference.Groups(1).Value)))
         Next
         Return myResult
     End Function
@@ -46,7 +23,7 @@ Public Class PartFTests
     Private Shared Function GetFormFields(ByVal File As String) As List(Of String)
         Dim myForm As Match = Regex.Match(File, "/AcroForm (\d+) 0 R")
         Assert.True(myForm.Success, "the catalog has no /AcroForm")
-        Return GetReferenced(File, GetObject(File, Integer.Parse(myForm.Groups(1).Value)), "/Fields")
+        Return GetReferenced(File, PartGTests.GetObject(File, Integer.Parse(myForm.Groups(1).Value)), "/Fields")
     End Function
 
     Private Shared Function NewTextBox(ByVal Name As String, ByVal Value As String) As PDFTextBoxField
@@ -58,13 +35,13 @@ Public Class PartFTests
 
     <Fact>
     Public Sub PageKeepsATextFieldAndACheckBoxWithTheirValues()
-        Dim myFile As String = SaveWithFields(Sub(d, p)
-                                                  p.Fields.Add(NewTextBox("name", "Jane (Doe)"))
-                                                  Dim myCheck As New PDFCheckBoxField("agreed")
-                                                  myCheck.CheckedNormalAppearance.Rectangle = New RectangleF(50, 150, 15, 15)
-                                                  myCheck.Checked = True
-                                                  p.Fields.Add(myCheck)
-                                              End Sub)
+        Dim myFile As String = PartGTests.SaveOnePage(Sub(d, p)
+                                                          p.Fields.Add(NewTextBox("name", "Jane (Doe)"))
+                                                          Dim myCheck As New PDFCheckBoxField("agreed")
+                                                          myCheck.CheckedNormalAppearance.Rectangle = New RectangleF(50, 150, 15, 15)
+                                                          myCheck.Checked = True
+                                                          p.Fields.Add(myCheck)
+                                                      End Sub)
         Dim myFields As List(Of String) = GetFormFields(myFile)
         Assert.Equal(2, myFields.Count)
         Assert.Contains("/FT /Tx", myFields(0))
@@ -85,16 +62,16 @@ Public Class PartFTests
         ' The text field's appearance draws its value.
         Dim myAppearance As Match = Regex.Match(myWidgets(0), "/AP <</N (\d+) 0 R")
         Assert.True(myAppearance.Success)
-        Assert.Contains("/Subtype /Form", GetObject(myFile, Integer.Parse(myAppearance.Groups(1).Value)))
+        Assert.Contains("/Subtype /Form", PartGTests.GetObject(myFile, Integer.Parse(myAppearance.Groups(1).Value)))
     End Sub
 
     <Fact>
     Public Sub AnUncheckedBoxIsOffAndShowsTheOffAppearance()
-        Dim myFile As String = SaveWithFields(Sub(d, p)
-                                                  Dim myCheck As New PDFCheckBoxField("agreed")
-                                                  myCheck.ExportValue = "Accepted"
-                                                  p.Fields.Add(myCheck)
-                                              End Sub)
+        Dim myFile As String = PartGTests.SaveOnePage(Sub(d, p)
+                                                          Dim myCheck As New PDFCheckBoxField("agreed")
+                                                          myCheck.ExportValue = "Accepted"
+                                                          p.Fields.Add(myCheck)
+                                                      End Sub)
         Dim myField As String = GetFormFields(myFile)(0)
         Assert.Contains("/V /Off", myField)
         Dim myWidget As String = GetReferenced(myFile, myField, "/Kids")(0)
@@ -104,7 +81,7 @@ Public Class PartFTests
 
     <Fact>
     Public Sub ADottedNameMakesAGroupFieldWithTheLastPartAsKid()
-        Dim myFile As String = SaveWithFields(Sub(d, p) p.Fields.Add(NewTextBox("address.city", "Bern")))
+        Dim myFile As String = PartGTests.SaveOnePage(Sub(d, p) p.Fields.Add(NewTextBox("address.city", "Bern")))
         Dim myGroup As String = GetFormFields(myFile)(0)
         Assert.Contains("/T (address)", myGroup)
         Dim myKid As String = GetReferenced(myFile, myGroup, "/Kids")(0)
@@ -114,10 +91,10 @@ Public Class PartFTests
 
     <Fact>
     Public Sub TwoFieldsOfOneNameBecomeOneFieldWithTwoWidgets()
-        Dim myFile As String = SaveWithFields(Sub(d, p)
-                                                  p.Fields.Add(NewTextBox("total", "12"))
-                                                  p.Fields.Add(NewTextBox("total", "12"))
-                                              End Sub)
+        Dim myFile As String = PartGTests.SaveOnePage(Sub(d, p)
+                                                          p.Fields.Add(NewTextBox("total", "12"))
+                                                          p.Fields.Add(NewTextBox("total", "12"))
+                                                      End Sub)
         Dim myFields As List(Of String) = GetFormFields(myFile)
         Assert.Equal(1, myFields.Count)
         Assert.Equal(2, GetReferenced(myFile, myFields(0), "/Kids").Count)
@@ -125,14 +102,14 @@ Public Class PartFTests
 
     <Fact>
     Public Sub FlagsAndMaxLenAreWrittenAndTheValueIsCut()
-        Dim myFile As String = SaveWithFields(Sub(d, p)
-                                                  Dim myField As PDFTextBoxField = NewTextBox("code", "")
-                                                  myField.MaxLen = 4
-                                                  myField.Multiline = True
-                                                  myField.Value = "abcdef"
-                                                  myField.ReadOnly = True
-                                                  p.Fields.Add(myField)
-                                              End Sub)
+        Dim myFile As String = PartGTests.SaveOnePage(Sub(d, p)
+                                                          Dim myField As PDFTextBoxField = NewTextBox("code", "")
+                                                          myField.MaxLen = 4
+                                                          myField.Multiline = True
+                                                          myField.Value = "abcdef"
+                                                          myField.ReadOnly = True
+                                                          p.Fields.Add(myField)
+                                                      End Sub)
         Dim myDictionary As String = GetFormFields(myFile)(0)
         ' Read-only is 1 and multiline 4096.
         Assert.Contains("/Ff 4097", myDictionary)
@@ -164,19 +141,19 @@ Public Class PartFTests
 
     <Fact>
     Public Sub ChoiceFieldsKeepTheirItemsAndSelection()
-        Dim myFile As String = SaveWithFields(Sub(d, p)
-                                                  Dim myList As New PDFListBoxField("fruit")
-                                                  myList.Appearance.Rectangle = New RectangleF(50, 100, 150, 60)
-                                                  myList.Items.Add(New PDFListItem("Apple", "a"))
-                                                  myList.Items.Add(New PDFListItem("Pear", "p"))
-                                                  myList.SelectedIndex = 1
-                                                  p.Fields.Add(myList)
-                                                  Dim myCombo As New PDFDropDownListField("city")
-                                                  myCombo.Appearance.Rectangle = New RectangleF(50, 200, 150, 20)
-                                                  myCombo.Items.Add(New PDFListItem("Paris", "PA"))
-                                                  myCombo.SelectedIndex = 0
-                                                  p.Fields.Add(myCombo)
-                                              End Sub)
+        Dim myFile As String = PartGTests.SaveOnePage(Sub(d, p)
+                                                          Dim myList As New PDFListBoxField("fruit")
+                                                          myList.Appearance.Rectangle = New RectangleF(50, 100, 150, 60)
+                                                          myList.Items.Add(New PDFListItem("Apple", "a"))
+                                                          myList.Items.Add(New PDFListItem("Pear", "p"))
+                                                          myList.SelectedIndex = 1
+                                                          p.Fields.Add(myList)
+                                                          Dim myCombo As New PDFDropDownListField("city")
+                                                          myCombo.Appearance.Rectangle = New RectangleF(50, 200, 150, 20)
+                                                          myCombo.Items.Add(New PDFListItem("Paris", "PA"))
+                                                          myCombo.SelectedIndex = 0
+                                                          p.Fields.Add(myCombo)
+                                                      End Sub)
         Dim myFields As List(Of String) = GetFormFields(myFile)
         ' A list box has no flag bits here; a combo box has Combo, 1 << 17.
         Assert.Contains("/Ff 0", myFields(0))
@@ -190,17 +167,17 @@ Public Class PartFTests
 
     <Fact>
     Public Sub ARadioFieldKeepsItsCheckedItem()
-        Dim myFile As String = SaveWithFields(Sub(d, p)
-                                                  Dim myRadio As New PDFRadioButtonListField("color")
-                                                  For i As Integer = 0 To 2
-                                                      Dim myItem As New PDFRadioButtonItem()
-                                                      myItem.Value = "c" & i
-                                                      myItem.CheckedNormalAppearance.Rectangle = New RectangleF(50 + i * 30, 100, 15, 15)
-                                                      myRadio.Items.Add(myItem)
-                                                  Next
-                                                  myRadio.Items(1).Checked = True
-                                                  p.Fields.Add(myRadio)
-                                              End Sub)
+        Dim myFile As String = PartGTests.SaveOnePage(Sub(d, p)
+                                                          Dim myRadio As New PDFRadioButtonListField("color")
+                                                          For i As Integer = 0 To 2
+                                                              Dim myItem As New PDFRadioButtonItem()
+                                                              myItem.Value = "c" & i
+                                                              myItem.CheckedNormalAppearance.Rectangle = New RectangleF(50 + i * 30, 100, 15, 15)
+                                                              myRadio.Items.Add(myItem)
+                                                          Next
+                                                          myRadio.Items(1).Checked = True
+                                                          p.Fields.Add(myRadio)
+                                                      End Sub)
         Dim myField As String = GetFormFields(myFile)(0)
         ' Radio 1 << 15 and NoToggleToOff 1 << 14.
         Assert.Contains("/Ff 49152", myField)
@@ -288,15 +265,15 @@ Public Class PartFTests
         Dim mySignature As New GARSALIX.Components.PDF4NET.Security.PDFDigitalSignature()
         mySignature.Certificate = New Global.System.Security.Cryptography.X509Certificates.X509Certificate2(Convert.FromBase64String(myPfx), "partf", Global.System.Security.Cryptography.X509Certificates.X509KeyStorageFlags.Exportable)
         mySignature.Reason = "Test"
-        Dim myFile As String = SaveWithFields(Sub(d, p)
-                                                  Dim mySigned As New PDFSignatureField("signature")
-                                                  mySigned.Appearance.Rectangle = New RectangleF(50, 100, 150, 40)
-                                                  mySigned.Signature = mySignature
-                                                  p.Fields.Add(mySigned)
-                                              End Sub)
+        Dim myFile As String = PartGTests.SaveOnePage(Sub(d, p)
+                                                          Dim mySigned As New PDFSignatureField("signature")
+                                                          mySigned.Appearance.Rectangle = New RectangleF(50, 100, 150, 40)
+                                                          mySigned.Signature = mySignature
+                                                          p.Fields.Add(mySigned)
+                                                      End Sub)
         Dim myField As String = GetFormFields(myFile)(0)
         Assert.Contains("/FT /Sig", myField)
-        Dim myValue As String = GetObject(myFile, Integer.Parse(Regex.Match(myField, "/V (\d+) 0 R").Groups(1).Value))
+        Dim myValue As String = PartGTests.GetObject(myFile, Integer.Parse(Regex.Match(myField, "/V (\d+) 0 R").Groups(1).Value))
         Assert.Contains("/Type /Sig", myValue)
         ' adbe.pkcs7.sha1: the signed data holds the SHA-1 digest of the bytes /ByteRange names.
         Dim myRange As Match = Regex.Match(myValue, "/ByteRange \[\s*(\d+)\s+(\d+)\s+(\d+)\s+(\d+)\s*\]")
@@ -313,14 +290,14 @@ Public Class PartFTests
 
     <Fact>
     Public Sub TheBackgroundAndTheTextStayInsideTheWidgetsBox()
-        Dim myFile As String = SaveWithFields(Sub(d, p)
-                                                  d.UseCompression = False
-                                                  Dim myField As PDFTextBoxField = NewTextBox("name", "Jane")
-                                                  myField.Appearance.BackColor = New GARSALIX.Components.PDF4NET.Graphics.PDFColor(CByte(220), CByte(220), CByte(255))
-                                                  p.Fields.Add(myField)
-                                              End Sub)
+        Dim myFile As String = PartGTests.SaveOnePage(Sub(d, p)
+                                                          d.UseCompression = False
+                                                          Dim myField As PDFTextBoxField = NewTextBox("name", "Jane")
+                                                          myField.Appearance.BackColor = New GARSALIX.Components.PDF4NET.Graphics.PDFColor(CByte(220), CByte(220), CByte(255))
+                                                          p.Fields.Add(myField)
+                                                      End Sub)
         Dim myWidget As String = GetReferenced(myFile, GetFormFields(myFile)(0), "/Kids")(0)
-        Dim myForm As String = GetObject(myFile, Integer.Parse(Regex.Match(myWidget, "/AP <</N (\d+) 0 R").Groups(1).Value))
+        Dim myForm As String = PartGTests.GetObject(myFile, Integer.Parse(Regex.Match(myWidget, "/AP <</N (\d+) 0 R").Groups(1).Value))
         ' The form's content moves the origin to the top edge (20 high), the background is
         ' drawn down from there, and the text is placed after moving the origin back down.
         Assert.Contains("1 0 0 1 0 20.0000 cm", myForm)

@@ -230,7 +230,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 			Next i
 
 			' Imports annotations
-			Dim fdfPDFAnnots As ArrayList = fdfFile.Subsection.GetAnnots()
+			Dim fdfPDFAnnots As ArrayList = fdfFile.Subsection.Annots
 			' Annotations are imported even when some field failed. The page refresh runs whenever
 			' the body yields an annotation list, even an empty one.
 			If fdfPDFAnnots IsNot Nothing Then
