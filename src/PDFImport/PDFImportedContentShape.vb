@@ -88,11 +88,11 @@ Namespace PDFImport
             Dim importedPage As PDFImportedPage = TryCast(ownerCanvas.Page, PDFImportedPage)
             If importedPage IsNot Nothing Then
                 ' The page's source rotation is undone before the frame transform is applied.
-                If importedPage.SourceRotation = 90 Then
+                If importedPage.RotationDegree = 90 Then
                     sb.Append("0 1 -1 0 0 0 cm" & vbLf)
                     sb.AppendFormat("1 0 0 1 0 {0:0.####} cm" & vbLf, -ownerCanvas.LogicalUnit.ToPDFUnitY(ownerCanvas.Page.Height))
                 End If
-                If importedPage.SourceRotation = -90 OrElse importedPage.SourceRotation = 270 Then
+                If importedPage.RotationDegree = -90 OrElse importedPage.RotationDegree = 270 Then
                     sb.AppendFormat("1 0 0 1 0 {0:0.####} cm" & vbLf, ownerCanvas.Page.LogicalUnit.ToPDFUnitY(importedPage.Width))
                     sb.Append("0 -1 1 0 0 0 cm" & vbCr)
                 End If
@@ -161,13 +161,13 @@ Namespace PDFImport
             sb.Append(vbLf & "Q" & vbLf & "q" & vbLf)
             If TypeOf ownerCanvas.Page Is PDFImportedPage Then
                 Dim importedPage As PDFImportedPage = DirectCast(ownerCanvas.Page, PDFImportedPage)
-                If importedPage.SourceRotation = 0 Then
+                If importedPage.RotationDegree = 0 Then
                     sb.AppendFormat("1 0 0 1 0 {0:0.####} cm" & vbLf, importedPage.MediaBox.LLY + ownerCanvas.Page.LogicalUnit.ToPDFUnitY(importedPage.Height))
                 End If
-                If importedPage.SourceRotation = 90 Then
+                If importedPage.RotationDegree = 90 Then
                     sb.Append("0 1 -1 0 0 0 cm" & vbLf)
                 End If
-                If importedPage.SourceRotation = -90 OrElse importedPage.SourceRotation = 270 Then
+                If importedPage.RotationDegree = -90 OrElse importedPage.RotationDegree = 270 Then
                     sb.AppendFormat("1 0 0 1 {0:0.####} {1:0.####} cm" & vbLf, ownerCanvas.Page.LogicalUnit.ToPDFUnitY(importedPage.Height), ownerCanvas.Page.LogicalUnit.ToPDFUnitY(importedPage.Width))
                     sb.Append("0 -1 1 0 0 0 cm" & vbCr)
                 End If

@@ -42,18 +42,6 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
             End Get
         End Property
 
-        Friend ReadOnly Property DictionaryRotateValue() As Integer
-            Get
-                Return RotationDegree
-            End Get
-        End Property
-
-        Friend ReadOnly Property SourceRotation() As Integer
-            Get
-                Return RotationDegree
-            End Get
-        End Property
-
         Friend Function pdf4net_symbol00004() As Integer
             Return RotationDegree
         End Function
