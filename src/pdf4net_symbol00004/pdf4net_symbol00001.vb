@@ -23,7 +23,7 @@ Namespace pdf4net_symbol00004
         Private mDescendantStartOffset As Integer
         Private mToUnicodeObjectID As Integer
         Private parentDocument As PDFDocument
-        Private mFontID As String = "Font_" & GenerateUniqueID()
+        Private mFontID As String = "Font_" & _NewCodeID()
 
         Public Sub New(ByVal fontType As String, ByVal baseFont As String, ByVal firstChar As Byte, ByVal lastChar As Byte, _
                        ByVal charWidths As String, ByVal fontEncoding As String, ByVal fontDescriptor As Global.pdf4net_symbol00005.pdf4net_symbol000041)
@@ -334,7 +334,7 @@ Namespace pdf4net_symbol00004
             ' Dependencies are written first: the font descriptor, then the descendant CID font
             ' and ToUnicode stream. This dictionary comes last. Each write records its byte length
             ' through SetXrefEntry.
-            If Not IsSaved(doc.SaveSessionID) Then
+            If Not IsSaved(doc.GetSaveSessionID()) Then
                 If Not mFontDescriptor Is Nothing AndAlso mFontType <> "BuiltIn" Then mFontDescriptor.SaveObject(doc, pdfStream)
                 MyBase.SaveObject(doc, pdfStream)
                 If mFontType = "Type0" Then
@@ -356,7 +356,7 @@ Namespace pdf4net_symbol00004
                     Dim endPos As Long = pdfStream.Position
                     ' The recorded value is the number of bytes this object occupied, measured
                     ' from the stream position before and after the write.
-                    doc.SetXrefEntry(mDescendantObjectID, endPos - startPos)
+                    doc.UpdateCrossRefList(mDescendantObjectID, endPos - startPos)
                     Dim gToC As Hashtable = mFontDescriptor.GetGlypsToChars
                     mDescendantObject = New Global.pdf4net_symbol00005.pdf4net_symbol00004(gToC)
                     ' The ToUnicode stream takes the number reserved in AssignObjectID and the
@@ -381,7 +381,7 @@ Namespace pdf4net_symbol00004
                     Dim startPos As Long = pdfStream.Position
                     WriteObjectToStream(pdfStream, sb)
                     Dim endPos As Long = pdfStream.Position
-                    doc.SetXrefEntry(mDescendantObjectID, endPos - startPos)
+                    doc.UpdateCrossRefList(mDescendantObjectID, endPos - startPos)
                 End If
                 Dim s As New System.Text.StringBuilder
                 If mFontType = "BuiltIn" Then
@@ -463,7 +463,7 @@ Namespace pdf4net_symbol00004
                 Dim startOffset As Long = pdfStream.Position
                 WriteObjectToStream(pdfStream, s)
                 Dim endOffset As Long = pdfStream.Position
-                doc.SetXrefEntry(objectID, endOffset - startOffset)
+                doc.UpdateCrossRefList(objectID, endOffset - startOffset)
             End If
         End Sub
 
@@ -733,7 +733,7 @@ Namespace pdf4net_symbol00005
             pdfStream.Write(outBuf, 0, outBuf.Length)
             WriteObjectToStream(pdfStream, ControlChars.Lf & "endstream" & ControlChars.Lf & "endobj" & ControlChars.Lf)
             Dim endPos As Long = pdfStream.Position
-            doc.SetXrefEntry(objectID, endPos - startPos)
+            doc.UpdateCrossRefList(objectID, endPos - startPos)
 
         End Sub
 

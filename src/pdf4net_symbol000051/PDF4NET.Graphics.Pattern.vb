@@ -214,7 +214,7 @@ Friend Class TilingPatternObject
     Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As System.IO.Stream)
         ' The state is checked against the document's value rather than a stream, unlike the other
         ' save method.
-        If Me.IsSaved(doc.pdf4net_symbol00001()) Then
+        If Me.IsSaved(doc.GetSaveSessionID()) Then
             Return
         End If
         MyBase.SaveObject(doc, pdfStream)
@@ -265,7 +265,7 @@ Friend Class TilingPatternObject
         Dim endOffset As Long = pdfStream.Position
         ' Reports the number of bytes this object took, for example 412 when the position moves
         ' from 1000 to 1412.
-        doc.pdf4net_symbol00001(Me.objectID, (endOffset - startOffset))
+        doc.UpdateCrossRefList(Me.objectID, (endOffset - startOffset))
     End Sub
 
 #End Region

@@ -75,12 +75,12 @@ Namespace pdf4net_symbol00009
         End Sub
 
         Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As System.IO.Stream)
-            If Me.IsSaved(doc.SaveSessionID) Then Return
+            If Me.IsSaved(doc.GetSaveSessionID()) Then Return
             MyBase.SaveObject(doc, pdfStream)
             Dim start As Long = pdfStream.Position
             Dim bytes As Byte() = Encoding.ASCII.GetBytes(GetDictionary(Me.objectID, doc.ColorSpace))
             pdfStream.Write(bytes, 0, bytes.Length)
-            doc.RegisterObjectLength(Me.objectID, pdfStream.Position - start)
+            doc.UpdateCrossRefList(Me.objectID, pdfStream.Position - start)
         End Sub
     End Class
 End Namespace

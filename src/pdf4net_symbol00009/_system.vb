@@ -43,7 +43,7 @@ Friend Class PDFExtGState
     Private mFillAlpha As Single = -1
     Public Sub New()
         ' The unique ID gives each instance a distinct name. The gs operator uses this name.
-        mName = NamePrefix & GARSALIX.Components.PDF4NET.PDFObject.GetUniqueID()
+        mName = NamePrefix & GARSALIX.Components.PDF4NET.PDFObject._NewCodeID()
         mStrokeOverprint = -1
         mFillOverprint = -1
         ' A state that sets no blend mode keeps the default one and writes no /BM.
@@ -148,7 +148,7 @@ Friend Class PDFExtGState
     ''' both methods.
     ''' </summary>
     Protected Friend Overrides Sub SaveObject(ByVal doc As GARSALIX.Components.PDF4NET.PDFDocument, ByVal pdfStream As IO.Stream)
-        If IsSaved(doc.SaveSessionID) Then Return
+        If IsSaved(doc.GetSaveSessionID()) Then Return
         MyBase.SaveObject(doc, pdfStream)
         Dim ah As New System.Text.StringBuilder()
         ah.AppendFormat("{0} 0 obj" & Chr(10) & "<<" & Chr(10) & "/Type /ExtGState" & Chr(10), objectID)
@@ -176,7 +176,7 @@ Friend Class PDFExtGState
         WriteObjectToStream(pdfStream, ah)
         Dim endPosition As Long = pdfStream.Position
 
-        doc.AddObjectLength(objectID, endPosition - startPosition)
+        doc.UpdateCrossRefList(objectID, endPosition - startPosition)
     End Sub
     ''' <summary>
     ''' The name is not compared, so two states with the same settings are equal. Unset and false

@@ -40,7 +40,7 @@ Namespace GARSALIX.Components.PDF4NET
         Private m_isMask As Boolean
         Private m_imageBounds As RectangleF
         Private m_imageData As ImageData
-        Private m_name As String = PDFObject.NewObjectName()
+        Private m_name As String = PDFObject._NewCodeID()
         Private m_useTransparency As Boolean = True
         ' Object number of the soft mask written for the alpha channel.
         Private m_smaskID As Integer = -1
@@ -526,7 +526,7 @@ Namespace GARSALIX.Components.PDF4NET
                         Dim iMask As Graphics.Shapes.Transparency.PDFImageMask = CType(m_imageMask, Graphics.Shapes.Transparency.PDFImageMask)
 
                         ' Image mask
-                        maskEntry = iMask.ImageRef.ReferenceID & " 0 R"
+                        maskEntry = iMask.ImageRef.ObjectNumber & " 0 R"
                     End If
 
                     ' An alpha-channel mask also gets its reference from the image-mask branch
@@ -1104,7 +1104,7 @@ Namespace GARSALIX.Components.PDF4NET
                 & "/ColorSpace /DeviceGray" & ControlChars.Lf _
                 & "/DecodeParms <</K -1 /Columns {1} /Rows {2} /BlackIs1 false>>" & ControlChars.Lf _
                 & ">>" & ControlChars.Lf _
-                & "stream" & ControlChars.Lf, Me.ReferenceID, Me.ImageWidth, Me.ImageHeight, Me.ccittImage.Length)
+                & "stream" & ControlChars.Lf, Me.ObjectNumber, Me.ImageWidth, Me.ImageHeight, Me.ccittImage.Length)
 
             Me.WriteStringToStream(stream, sb.ToString())
             stream.Write(Me.ccittImage, 0, Me.ccittImage.Length)
@@ -1134,7 +1134,7 @@ Namespace GARSALIX.Components.PDF4NET
                 & "/Decode [0 1 0 1 0 1]" & ControlChars.Lf _
                 & "/ColorSpace /DeviceRGB" & ControlChars.Lf _
                 & ">>" & ControlChars.Lf _
-                & "stream" & ControlChars.Lf, Me.ReferenceID, Me.ImageWidth, Me.ImageHeight, imgData.Length)
+                & "stream" & ControlChars.Lf, Me.ObjectNumber, Me.ImageWidth, Me.ImageHeight, imgData.Length)
 
             Me.WriteStringToStream(stream, sb.ToString())
             stream.Write(imgData, 0, imgData.Length)
@@ -1164,7 +1164,7 @@ Namespace GARSALIX.Components.PDF4NET
                 & "/Decode [0 1 0 1 0 1]" & ControlChars.Lf _
                 & "/ColorSpace /DeviceRGB" & ControlChars.Lf _
                 & ">>" & ControlChars.Lf _
-                & "stream" & ControlChars.Lf, Me.ReferenceID, Me.ImageWidth, Me.ImageHeight, imgData.Length)
+                & "stream" & ControlChars.Lf, Me.ObjectNumber, Me.ImageWidth, Me.ImageHeight, imgData.Length)
 
             Me.WriteStringToStream(stream, sb.ToString())
             stream.Write(imgData, 0, imgData.Length)
@@ -1194,7 +1194,7 @@ Namespace GARSALIX.Components.PDF4NET
                 & "/Decode [0 1 0 1 0 1]" & ControlChars.Lf _
                 & "/ColorSpace /DeviceRGB" & ControlChars.Lf _
                 & ">>" & ControlChars.Lf _
-                & "stream" & ControlChars.Lf, Me.ReferenceID, Me.ImageWidth, Me.ImageHeight, imgData.Length)
+                & "stream" & ControlChars.Lf, Me.ObjectNumber, Me.ImageWidth, Me.ImageHeight, imgData.Length)
 
             Me.WriteStringToStream(stream, sb.ToString())
             stream.Write(imgData, 0, imgData.Length)
@@ -1330,7 +1330,7 @@ Namespace GARSALIX.Components.PDF4NET
                     & "/ColorSpace /DeviceGray" & ControlChars.Lf _
                     & "/DecodeParms <</K -1 /Columns {1} /Rows {2} /BlackIs1 false>>" & ControlChars.Lf _
                     & ">>" & ControlChars.Lf _
-                    & "stream" & ControlChars.Lf, Me.ReferenceID, width, height, encData.Length)
+                    & "stream" & ControlChars.Lf, Me.ObjectNumber, width, height, encData.Length)
 
                 Me.WriteStringToStream(stream, sb.ToString())
                 stream.Write(encData, 0, encData.Length)
@@ -1458,7 +1458,7 @@ Namespace GARSALIX.Components.PDF4NET
         ''' Writing is delegated to m_imageData, so CreateImageData must have run first.
         ''' </summary>
         Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As Stream)
-            If Me.IsSaved(doc.SaveSessionID) Then
+            If Me.IsSaved(doc.GetSaveSessionID()) Then
                 Return
             End If
 
@@ -1474,9 +1474,9 @@ Namespace GARSALIX.Components.PDF4NET
 
             If img IsNot Nothing Then
                 If TypeOf img Is Graphics.Shapes.Transparency.PDFAlphaChannelMask Then
-                    maskAlphaID = CInt(img.ImageRef.ReferenceID)
+                    maskAlphaID = CInt(img.ImageRef.ObjectNumber)
                 Else
-                    maskID = CInt(img.ImageRef.ReferenceID)
+                    maskID = CInt(img.ImageRef.ObjectNumber)
                 End If
             End If
 

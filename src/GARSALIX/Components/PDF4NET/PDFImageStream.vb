@@ -305,7 +305,7 @@ Namespace GARSALIX.Components.PDF4NET
             output.Write(bytes, 0, bytes.Length)
             Dim tail As Byte() = Encoding.ASCII.GetBytes(vbLf & "endstream" & vbLf & "endobj" & vbLf)
             output.Write(tail, 0, tail.Length)
-            If doc IsNot Nothing Then doc.RegisterObjectLength(objectID, output.Position - start)
+            If doc IsNot Nothing Then doc.UpdateCrossRefList(objectID, output.Position - start)
         End Sub
     End Class
 

@@ -330,7 +330,7 @@ Namespace GARSALIX.Components.PDF4NET.Functions
             WriteObjectToStream(pdfStream, "endobj" & ControlChars.Lf)
 
             Dim objectEnd As Long = pdfStream.Position
-            doc.AddObjectEntry(objectID, objectEnd - objectPosition)
+            doc.UpdateCrossRefList(objectID, objectEnd - objectPosition)
 
         End Sub
 

@@ -195,7 +195,7 @@ Namespace GARSALIX.Components.PDF4NET.Functions
             WriteObjectToStream(pdfStream, builder)
 
             Dim objectEnd As Long = pdfStream.Position
-            doc.AddObjectEntry(objectID, objectEnd - objectPosition)
+            doc.UpdateCrossRefList(objectID, objectEnd - objectPosition)
         End Sub
 
         ''' <summary>

@@ -70,7 +70,7 @@ Namespace GARSALIX.Components.PDF4NET.Functions
 			If Me.functions_Renamed.Count > 0 Then
 				sb.Append("/Functions [")
 				For i = 0 To Me.functions_Renamed.Count - 1
-					sb.AppendFormat("{0} 0 R ", CType(Me.functions_Renamed(i), PDFBaseObject).GetObjectID())
+					sb.AppendFormat("{0} 0 R ", CType(Me.functions_Renamed(i), PDFBaseObject).ObjectNumber)
 				Next
 				sb.Append("]" & ControlChars.Lf)
 			End If
@@ -118,7 +118,7 @@ Namespace GARSALIX.Components.PDF4NET.Functions
 		End Sub
 
 		Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As System.IO.Stream)
-			If IsSaved(doc.GetSaveID()) Then Return
+			If IsSaved(doc.GetSaveSessionID()) Then Return
 			For i As Integer = 0 To Me.functions_Renamed.Count - 1
 				Me.functions_Renamed(i).SaveObject(doc, pdfStream)
 			Next
@@ -142,7 +142,7 @@ Namespace GARSALIX.Components.PDF4NET.Functions
 			If Me.functions_Renamed.Count > 0 Then
 				sb.Append("/Functions [")
 				For i As Integer = 0 To Me.functions_Renamed.Count - 1
-					sb.AppendFormat("{0} 0 R ", CType(Me.functions_Renamed(i), PDFBaseObject).GetObjectID())
+					sb.AppendFormat("{0} 0 R ", CType(Me.functions_Renamed(i), PDFBaseObject).ObjectNumber)
 				Next i
 				sb.Append("]" & ControlChars.Lf)
 			End If
@@ -164,7 +164,7 @@ Namespace GARSALIX.Components.PDF4NET.Functions
 			Dim startPos As Long = pdfStream.Position
 			WriteObjectToStream(pdfStream, sb)
 			Dim endPos As Long = pdfStream.Position
-			doc.SetOffset(objectID, endPos - startPos)
+			doc.UpdateCrossRefList(objectID, endPos - startPos)
 		End Sub
 
 		''' <summary>

@@ -68,7 +68,7 @@ Namespace GARSALIX.Components.PDF4NET.Functions
 		End Sub
 
 		Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As System.IO.Stream)
-			If IsSaved(doc.GetSaveID()) Then Return
+			If IsSaved(doc.GetSaveSessionID()) Then Return
 			MyBase.SaveObject(doc, pdfStream)
 			Dim sb As StringBuilder = New StringBuilder()
 			sb.AppendFormat("{0} 0 obj" & ControlChars.Lf & "<</FunctionType 4" & ControlChars.Lf, Me.objectID)
@@ -102,7 +102,7 @@ Namespace GARSALIX.Components.PDF4NET.Functions
 			End If
 			WriteObjectToStream(pdfStream, "endobj" & ControlChars.Lf)
 			Dim endPos As Long = pdfStream.Position
-			doc.SetOffset(objectID, endPos - startPos)
+			doc.UpdateCrossRefList(objectID, endPos - startPos)
 		End Sub
 
 		Public Overrides Function Equals(ByVal obj As Object) As Boolean

@@ -256,11 +256,11 @@ Namespace GARSALIX.Components.PDF4NET
         ''' Writes the stream under the number given to it, once per save.
         ''' </summary>
         Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As Stream)
-            If IsSaved(doc.SaveSessionID) Then Return
+            If IsSaved(doc.GetSaveSessionID()) Then Return
             MyBase.SaveObject(doc, pdfStream)
             Dim start As Long = pdfStream.Position
             Write(pdfStream, doc.SecurityManager)
-            doc.RegisterObjectLength(objectID, pdfStream.Position - start)
+            doc.UpdateCrossRefList(objectID, pdfStream.Position - start)
         End Sub
 
         ''' <summary>

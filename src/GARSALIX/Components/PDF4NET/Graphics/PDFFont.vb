@@ -551,7 +551,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
 
             ' When IsSaved is true, neither the base call nor the offset record happens, so this
             ' path never writes the object twice.
-            If Me.IsSaved(doc.pdf4net_symbol00001()) Then
+            If Me.IsSaved(doc.GetSaveSessionID()) Then
                 Return
             End If
 

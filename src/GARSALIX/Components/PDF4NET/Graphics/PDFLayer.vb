@@ -184,7 +184,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 Dim font As PDFFontResource = CType(itm.Value, PDFFontResource)
 
                 'Check if font fas already been saved and if not
-                If CType(font, PDFBaseObject).pdf4net_symbol00001(mode) = True Then
+                If CType(font, PDFBaseObject).MatchesSaveMode(mode) = True Then
 
                     ' The mode check above keeps a font that several layers share from being
                     ' numbered again in the same pass.
@@ -196,7 +196,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
             For j As Integer = 0 To _canvas.Images.Count - 1
                 Dim acroForm As PDFImageData = TryCast(_canvas.Images(j), PDFImageData)
                 'Check if acro form has already been saved and if not
-                If CType(acroForm, PDFBaseObject).pdf4net_symbol00001(mode) = True Then
+                If CType(acroForm, PDFBaseObject).MatchesSaveMode(mode) = True Then
 
                     acroForm.AssignObjectID(objID, ntentsEndOffset, generation)
 
@@ -206,7 +206,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
             For s As Integer = 0 To _canvas.Patterns.Count - 1
                 Dim soft As PDFCustomBrush = CType(_canvas.Patterns(s), PDFCustomBrush)
                 'Check if soft mask has already been saved and if not
-                If CType(soft.Pattern, PDFBaseObject).pdf4net_symbol00001(mode) = True Then
+                If CType(soft.Pattern, PDFBaseObject).MatchesSaveMode(mode) = True Then
 
                     ' The saved check is made on the soft mask object returned by the brush, not
                     ' on the brush, because that object is the one that is numbered.
@@ -218,7 +218,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
             For sh As Integer = 0 To _canvas.Shadings.Count - 1
                 Dim shading As PDFObject = CType(_canvas.Shadings(sh), PDFObject)
                 'Check if shading has already been saved and if not
-                If CType(shading, PDFBaseObject).pdf4net_symbol00001(mode) = True Then
+                If CType(shading, PDFBaseObject).MatchesSaveMode(mode) = True Then
 
                     shading.AssignObjectID(objID, ntentsEndOffset, generation)
 
@@ -234,7 +234,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 If (imported Is Nothing = False) Then
 
                     'Check if color space fas already been saved and if not
-                    If CType(imported, PDFBaseObject).pdf4net_symbol00001(mode) = True Then
+                    If CType(imported, PDFBaseObject).MatchesSaveMode(mode) = True Then
 
                         ' The saved check is made on the wrapper, but the inner object is what
                         ' gets the number. Code that looks at the wrapper's state to decide on
@@ -245,7 +245,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 Else
 
                     'Check if color space fas already been saved and if not
-                    If CType(colorSpace, PDFBaseObject).pdf4net_symbol00001(mode) = True Then
+                    If CType(colorSpace, PDFBaseObject).MatchesSaveMode(mode) = True Then
 
                         colorSpace.AssignObjectID(objID, ntentsEndOffset, generation)
 
@@ -436,7 +436,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 Dim font As PDFFontResource = TryCast(itm.Value, PDFFontResource)
 
                 'Check if font fas already been saved and if not
-                If CType(font, PDFBaseObject).pdf4net_symbol00001(mode) = True Then
+                If CType(font, PDFBaseObject).MatchesSaveMode(mode) = True Then
 
                     ' The same mode check as in AssignObjectID decides what is written. An object
                     ' numbered in that pass is therefore also written in this one, as long as the
@@ -450,7 +450,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 Dim acroForm As PDFImageData = TryCast(_canvas.Images(j), PDFImageData)
 
                 'Check if acro form has already been saved and if not
-                If CType(acroForm, PDFBaseObject).pdf4net_symbol00001(mode) = True Then
+                If CType(acroForm, PDFBaseObject).MatchesSaveMode(mode) = True Then
 
                     acroForm.SaveObject(doc, stream)
 
@@ -461,7 +461,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 Dim soft As PDFCustomBrush = CType(_canvas.Patterns(s), PDFCustomBrush)
 
                 'Check if soft mask has already been saved and if not
-                If CType(soft.Pattern, PDFBaseObject).pdf4net_symbol00001(mode) = True Then
+                If CType(soft.Pattern, PDFBaseObject).MatchesSaveMode(mode) = True Then
 
                     ' The object written is the one returned by the brush, which is the same
                     ' object that was numbered.
@@ -474,7 +474,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 Dim shading As PDFObject = CType(_canvas.Shadings(sh), PDFObject)
 
                 'Check if shading has already been saved and if not
-                If CType(shading, PDFBaseObject).pdf4net_symbol00001(mode) = True Then
+                If CType(shading, PDFBaseObject).MatchesSaveMode(mode) = True Then
 
                     shading.SaveObject(doc, stream)
 
@@ -490,7 +490,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 If (imported Is Nothing = False) Then
 
                     'Check if color space fas already been saved and if not
-                    If CType(imported, PDFBaseObject).pdf4net_symbol00001(mode) = True Then
+                    If CType(imported, PDFBaseObject).MatchesSaveMode(mode) = True Then
 
                         ' Only the inner object of an imported separation color space is written,
                         ' while the saved check looks at the wrapper.
@@ -501,7 +501,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 Else
 
                     'Check if color space fas already been saved and if not
-                    If CType(colorSpace, PDFBaseObject).pdf4net_symbol00001(mode) = True Then
+                    If CType(colorSpace, PDFBaseObject).MatchesSaveMode(mode) = True Then
 
                         colorSpace.SaveObject(doc, stream)
 
@@ -553,7 +553,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
 
                         ' A font used by several imported contents or layers passes this check
                         ' only while it still needs to be written in this mode.
-                        If CType(o, PDFBaseObject).pdf4net_symbol00001(mode) = True Then
+                        If CType(o, PDFBaseObject).MatchesSaveMode(mode) = True Then
 
                             o.SaveObject(doc, stream)
                         End If
@@ -572,7 +572,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
 
                         ' Shadings are checked directly, not through a PDFBaseObject cast as the
                         ' other categories are.
-                        If o.pdf4net_symbol00001(mode) = True Then
+                        If o.MatchesSaveMode(mode) = True Then
 
                             o.SaveObject(doc, stream)
 
@@ -591,7 +591,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                         Dim o As PDFImportedObject = CType(info.ReferedObject, PDFImportedObject)
 
 
-                        If CType(o, PDFBaseObject).pdf4net_symbol00001(mode) = True Then
+                        If CType(o, PDFBaseObject).MatchesSaveMode(mode) = True Then
 
                             o.SaveObject(doc, stream)
 
@@ -610,7 +610,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                         info = CType(ip.Resources.ColorSpaces(j), PDFImportedReference)
                         Dim o As PDFImportedObject = CType(info.ReferedObject, PDFImportedObject)
 
-                        If CType(o, PDFBaseObject).pdf4net_symbol00001(mode) Then
+                        If CType(o, PDFBaseObject).MatchesSaveMode(mode) Then
 
                             o.SaveObject(doc, stream)
 
@@ -627,7 +627,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                         info = CType(ip.Resources.Patterns(j), PDFImportedReference)
                         Dim o As PDFImportedObject = CType(info.ReferedObject, PDFImportedObject)
 
-                        If CType(o, PDFBaseObject).pdf4net_symbol00001(mode) Then
+                        If CType(o, PDFBaseObject).MatchesSaveMode(mode) Then
 
                             o.SaveObject(doc, stream)
 
@@ -646,7 +646,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                         info = CType(ip.Resources.Shadings(j), PDFImportedReference)
                         Dim o As PDFImportedObject = CType(info.ReferedObject, PDFImportedObject)
 
-                        If CType(o, PDFBaseObject).pdf4net_symbol00001(mode) Then
+                        If CType(o, PDFBaseObject).MatchesSaveMode(mode) Then
 
                             o.SaveObject(doc, stream)
 
@@ -666,7 +666,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                         Dim o As PDFImportedObject = info.ReferedObject
                         ' Unrecognized XObjects are written as plain imported objects, using the
                         ' same mode check as the typed categories.
-                        If o.pdf4net_symbol00001(mode) = True Then
+                        If o.MatchesSaveMode(mode) = True Then
 
                             o.SaveObject(doc, stream)
 
@@ -715,7 +715,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                         info = CType(ip.Resources.Fonts(j), PDFImportedReference)
                         Dim o As PDFImportedObject = CType(info.ReferedObject, PDFImportedObject)
 
-                        If CType(o, PDFBaseObject).pdf4net_symbol00001(mode) = True Then
+                        If CType(o, PDFBaseObject).MatchesSaveMode(mode) = True Then
 
                             ' The parentheses make objID an expression. If the callee's parameter
                             ' is ByRef, any change it makes is not passed back here.
@@ -738,7 +738,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
 
                         ' Shadings are checked without the PDFBaseObject cast, as in
                         ' SaveObjectAndResources.
-                        If o.pdf4net_symbol00001(mode) = True Then
+                        If o.MatchesSaveMode(mode) = True Then
 
                             o.AssignObjectID((objID), ntentsEndOffset, generation)
 
@@ -757,7 +757,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                         Dim o As PDFImportedObject = CType(info.ReferedObject, PDFImportedObject)
 
 
-                        If CType(o, PDFBaseObject).pdf4net_symbol00001(mode) = True Then
+                        If CType(o, PDFBaseObject).MatchesSaveMode(mode) = True Then
 
                             ' objID is passed without parentheses here. It is still ByVal in this
                             ' method, so the caller's variable is unaffected either way.
@@ -778,7 +778,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                         info = CType(ip.Resources.ColorSpaces(j), PDFImportedReference)
                         Dim o As PDFImportedObject = CType(info.ReferedObject, PDFImportedObject)
 
-                        If CType(o, PDFBaseObject).pdf4net_symbol00001(mode) Then
+                        If CType(o, PDFBaseObject).MatchesSaveMode(mode) Then
 
                             o.AssignObjectID((objID), ntentsEndOffset, generation)
 
@@ -795,7 +795,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                         info = CType(ip.Resources.Patterns(j), PDFImportedReference)
                         Dim o As PDFImportedObject = CType(info.ReferedObject, PDFImportedObject)
 
-                        If CType(o, PDFBaseObject).pdf4net_symbol00001(mode) Then
+                        If CType(o, PDFBaseObject).MatchesSaveMode(mode) Then
 
                             o.AssignObjectID((objID), ntentsEndOffset, generation)
 
@@ -814,7 +814,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                         info = CType(ip.Resources.Shadings(j), PDFImportedReference)
                         Dim o As PDFImportedObject = CType(info.ReferedObject, PDFImportedObject)
 
-                        If CType(o, PDFBaseObject).pdf4net_symbol00001(mode) Then
+                        If CType(o, PDFBaseObject).MatchesSaveMode(mode) Then
 
                             o.AssignObjectID((objID), ntentsEndOffset, generation)
 
@@ -834,7 +834,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                         Dim o As PDFImportedObject = info.ReferedObject
                         ' Only unrecognized XObjects that still need numbering in this mode get an
                         ' ID, which matches the check used when they are written.
-                        If o.pdf4net_symbol00001(mode) = True Then
+                        If o.MatchesSaveMode(mode) = True Then
 
                             o.AssignObjectID((objID), ntentsEndOffset, generation)
 

@@ -298,7 +298,7 @@ Namespace pdf4net_symbol00005
         Private m_layer As GARSALIX.Components.PDF4NET.Graphics.PDFLayer
         Private m_name As String = ""
         Private m_visible As Boolean = True
-        Private m_resourceName As String = "OC_" & GARSALIX.Components.PDF4NET.PDFObject.GenerateUniqueID()
+        Private m_resourceName As String = "OC_" & GARSALIX.Components.PDF4NET.PDFObject._NewCodeID()
 
         Friend Sub New(ByVal layer As GARSALIX.Components.PDF4NET.Graphics.PDFLayer)
             m_layer = layer
@@ -341,13 +341,13 @@ Namespace pdf4net_symbol00005
         ''' Writes "&lt;&lt; /Type /OCG /Name (name) &gt;&gt;".
         ''' </summary>
         Protected Friend Overrides Sub SaveObject(ByVal doc As GARSALIX.Components.PDF4NET.PDFDocument, ByVal pdfStream As System.IO.Stream)
-            If IsSaved(doc.SaveSessionID) Then Return
+            If IsSaved(doc.GetSaveSessionID()) Then Return
             MyBase.SaveObject(doc, pdfStream)
             Dim text As String = GARSALIX.Components.PDF4NET.PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, System.Text.Encoding.GetEncoding(1252).GetBytes(m_name))
             Dim s As String = String.Format(System.Globalization.CultureInfo.InvariantCulture, "{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /OCG" & vbLf & "/Name {1}" & vbLf & ">>" & vbLf & "endobj" & vbLf, objectID, text)
             Dim start As Long = pdfStream.Position
             WriteObjectToStream(pdfStream, s)
-            doc.RegisterObjectLength(objectID, pdfStream.Position - start)
+            doc.UpdateCrossRefList(objectID, pdfStream.Position - start)
         End Sub
     End Class
 End Namespace

@@ -123,14 +123,14 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
         End Sub
 
         Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As Stream)
-            If IsSaved(doc.SaveSessionID) Then Return
+            If IsSaved(doc.GetSaveSessionID()) Then Return
             For i As Integer = 0 To m_colorants.Count - 1
                 m_colorants(i).SaveObject(doc, pdfStream)
             Next
             MyBase.SaveObject(doc, pdfStream)
             Dim start As Long = pdfStream.Position
             WriteObjectToStream(pdfStream, GetDictionary())
-            doc.RegisterObjectLength(ObjectID, pdfStream.Position - start)
+            doc.UpdateCrossRefList(ObjectID, pdfStream.Position - start)
         End Sub
     End Class
 
@@ -181,11 +181,11 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
         End Sub
 
         Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As Stream)
-            If IsSaved(doc.SaveSessionID) Then Return
+            If IsSaved(doc.GetSaveSessionID()) Then Return
             MyBase.SaveObject(doc, pdfStream)
             Dim start As Long = pdfStream.Position
             WriteObjectToStream(pdfStream, GetText(doc.SecurityManager))
-            doc.RegisterObjectLength(ObjectID, pdfStream.Position - start)
+            doc.UpdateCrossRefList(ObjectID, pdfStream.Position - start)
         End Sub
     End Class
 

@@ -186,7 +186,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
                 _baseColorSpace.Document = document
                 _baseColorSpace.Save(ntentsEndOffset, offsetOfEndPrecedingObject)
                 _baseColorSpace.Document = Nothing
-                baseColorSpaceText = _baseColorSpace.GetObjectID() & " 0 R"
+                baseColorSpaceText = _baseColorSpace.ObjectNumber & " 0 R"
             Else
                 baseColorSpaceText = dSpace.ColorSpaceName
             End If
@@ -205,7 +205,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
             ' With a base of ID 7, MaxIndex 3 and a table of ID 6, this writes "[/Indexed 7 0 R 3
             ' 6 0 R]".
             value.AppendFormat("[/Indexed {0} {1} {2} 0 R]" _
-                    & vbLf, baseColorSpaceText, _maxIndex, _lookupTable.GetObjectID())
+                    & vbLf, baseColorSpaceText, _maxIndex, _lookupTable.ObjectNumber)
             value.AppendFormat("endobj" & vbLf)
 
             writeStringToStream(ntentsEndOffset, value.ToString())
@@ -322,7 +322,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
 
 
             ' if object is saved yet
-            If IsSaved(doc.SessionID) Then
+            If IsSaved(doc.GetSaveSessionID()) Then
                 ' An object already saved in this document session is not written again.
                 Return
             End If
@@ -334,7 +334,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
                 ' The base and the table are saved first, so their IDs are set when the references
                 ' are written.
                 _baseColorSpace.SaveObject(doc, pdfStream)
-                baseColorSpaceText = _baseColorSpace.GetObjectID() & " 0 R"
+                baseColorSpaceText = _baseColorSpace.ObjectNumber & " 0 R"
             Else
                 baseColorSpaceText = dSpace.ColorSpaceName
             End If
@@ -348,7 +348,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
 
             value.AppendFormat("{0} 0 obj" & vbLf, objectID)
             value.AppendFormat("[/Indexed {0} {1} {2} 0 R]" _
-                 & vbLf, baseColorSpaceText, _maxIndex, _lookupTable.GetObjectID())
+                 & vbLf, baseColorSpaceText, _maxIndex, _lookupTable.ObjectNumber)
             value.AppendFormat("endobj" & vbLf)
 
             ' The difference between the stream positions after and before the write is the
@@ -358,7 +358,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
             WriteObjectToStream(pdfStream, value)
 
             Dim savedLength As Long = pdfStream.Position
-            doc.SetObjectPosition(objectID, savedLength - objPosition)
+            doc.UpdateCrossRefList(objectID, savedLength - objPosition)
         End Sub
 
         Public Overrides Function Equals(ByVal obj As Object) As Boolean

@@ -157,7 +157,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
 
 		Protected Friend Overrides Sub SaveObject(doc As PDFDocument, pdfStream As System.IO.Stream)
 			' Each color space is written at most once per document ID.
-			If IsSaved(doc.SaveSessionID) Then
+			If IsSaved(doc.GetSaveSessionID()) Then
 				Return
 			End If
 
@@ -189,7 +189,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
 			WriteObjectToStream(pdfStream, sb)
 
 			Dim length = pdfStream.Position - offset
-			doc.RecordObjectOffset(objectID, length)
+			doc.UpdateCrossRefList(objectID, length)
 		End Sub
 
 		''' <summary>

@@ -11,7 +11,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
 		''' Each instance gets its own "CS_" prefixed ID when it is created. This ID is the resource
 		''' name that the CS and cs operators below refer to.
 		''' </summary>
-		Protected m_uniqueID As String = "CS_" & PDFObject.GenerateUniqueID()
+		Protected m_uniqueID As String = "CS_" & PDFObject._NewCodeID()
 
 		Public Sub New()
 		End Sub

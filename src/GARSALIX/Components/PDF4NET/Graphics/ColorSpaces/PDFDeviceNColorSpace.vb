@@ -271,7 +271,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
         Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As System.IO.Stream)
             ' Returns at once if this object was already written in the current save session,
             ' which avoids duplicate objects.
-            If IsSaved(doc.CurrentSaveSessionID) Then
+            If IsSaved(doc.GetSaveSessionID()) Then
                 Return
             End If
             ' alternate color space
@@ -311,7 +311,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
             Dim pos As Long = pdfStream.Position
             WriteObjectToStream(pdfStream, sb)
             Dim newPos As Long = pdfStream.Position
-            doc.SaveItemRecord(ObjectID, newPos - pos)
+            doc.UpdateCrossRefList(ObjectID, newPos - pos)
 
         End Sub
 #End Region

@@ -154,7 +154,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
 
         Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As System.IO.Stream)
             ' Skips the write if this object was already saved in the current session.
-            If IsSaved(doc.CurrentSaveSessionID) Then
+            If IsSaved(doc.GetSaveSessionID()) Then
                 Return
             End If
 
@@ -170,7 +170,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
             Dim newPos As Long = pdfStream.Position
             ' Records only this array object's byte span, since the profile stream was recorded
             ' separately.
-            doc.SaveItemRecord(ObjectID, newPos - pos)
+            doc.UpdateCrossRefList(ObjectID, newPos - pos)
 
         End Sub
 

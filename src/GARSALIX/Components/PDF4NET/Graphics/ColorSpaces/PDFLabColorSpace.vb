@@ -138,7 +138,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
         Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, _
             ByVal pdfStream As Stream)
             ' if object is saved yet
-            If IsSaved(doc.SessionID) Then
+            If IsSaved(doc.GetSaveSessionID()) Then
                 Return
             End If
             MyBase.SaveObject(doc, pdfStream)
@@ -172,7 +172,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
             WriteObjectToStream(pdfStream, value)
 
             Dim savedLength As Long = pdfStream.Position
-            doc.SetObjectPosition(objectID, savedLength - objPosition)
+            doc.UpdateCrossRefList(objectID, savedLength - objPosition)
         End Sub
 
 

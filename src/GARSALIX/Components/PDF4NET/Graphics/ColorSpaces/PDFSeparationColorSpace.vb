@@ -196,7 +196,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
 
         Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As System.IO.Stream)
             ' Skips the write if this object was already saved in the current session.
-            If IsSaved(doc.CurrentSaveSessionID) Then
+            If IsSaved(doc.GetSaveSessionID()) Then
                 Return
             End If
             Dim alternateColorSpaceString As String = ""
@@ -226,7 +226,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
             ' Only this array object's bytes are recorded, because the children were recorded when
             ' they were written.
             Dim newPos As Long = pdfStream.Position
-            doc.SaveItemRecord(ObjectID, newPos - pos)
+            doc.UpdateCrossRefList(ObjectID, newPos - pos)
 
         End Sub
 

@@ -381,7 +381,7 @@ Namespace pdf4net_symbol00005
         ''' Writes the descriptor dictionary, then the font program it refers to.
         ''' </summary>
         Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As Stream)
-            If IsSaved(doc.SaveSessionID) Then Return
+            If IsSaved(doc.GetSaveSessionID()) Then Return
             MyBase.SaveObject(doc, pdfStream)
             Dim sb As New StringBuilder(256)
             sb.AppendFormat(CultureInfo.InvariantCulture, "{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /FontDescriptor" & vbLf & "/FontName /{1}" & vbLf & "/Flags {2}" & vbLf & "/FontBBox {3}" & vbLf & _
@@ -400,7 +400,7 @@ Namespace pdf4net_symbol00005
             sb.Append(">>" & vbLf & "endobj" & vbLf)
             Dim start As Long = pdfStream.Position
             WriteObjectToStream(pdfStream, sb)
-            doc.RegisterObjectLength(objectID, pdfStream.Position - start)
+            doc.UpdateCrossRefList(objectID, pdfStream.Position - start)
             If m_fontFile IsNot Nothing Then
                 ' A two-byte TrueType font embeds only the glyphs its texts use.
                 If m_font IsNot Nothing AndAlso m_font.IsUnicode AndAlso m_differentGlyphs.Count > 0 Then
@@ -495,7 +495,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
         ''' Writes the program as a stream; the document compresses and encrypts it.
         ''' </summary>
         Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As Stream)
-            If IsSaved(doc.SaveSessionID) Then Return
+            If IsSaved(doc.GetSaveSessionID()) Then Return
             MyBase.SaveObject(doc, pdfStream)
             Dim bytes As Byte() = If(m_data, New Byte() {})
             Dim filter As String = ""
@@ -515,7 +515,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
             WriteObjectToStream(pdfStream, String.Format(CultureInfo.InvariantCulture, "{0} 0 obj" & vbLf & "<<" & vbLf & "/Length {1}" & vbLf & "{2}{3}>>" & vbLf & "stream" & vbLf, objectID, bytes.Length, filter, extra))
             pdfStream.Write(bytes, 0, bytes.Length)
             WriteObjectToStream(pdfStream, vbLf & "endstream" & vbLf & "endobj" & vbLf)
-            doc.RegisterObjectLength(objectID, pdfStream.Position - start)
+            doc.UpdateCrossRefList(objectID, pdfStream.Position - start)
         End Sub
     End Class
 End Namespace

@@ -17,7 +17,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 
         Private m_content As PDFFormXObject
         Protected m_canvas As FormXObjectCanvas
-        Private m_name As String = "Fm_" & PDFObject.GenerateUniqueID()
+        Private m_name As String = "Fm_" & PDFObject._NewCodeID()
         Private m_scaleWidth As Single = -1
         Private m_scaleHeight As Single = -1
         Private m_orientation As Single
@@ -311,7 +311,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
                 m_content.SaveObject(doc, pdfStream)
                 Return
             End If
-            If IsSaved(doc.SaveSessionID) Then Return
+            If IsSaved(doc.GetSaveSessionID()) Then Return
             MyBase.SaveObject(doc, pdfStream)
 
             Dim content As New MemoryStream
@@ -352,7 +352,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             WriteObjectToStream(pdfStream, sb)
             pdfStream.Write(data, 0, data.Length)
             WriteObjectToStream(pdfStream, vbLf & "endstream" & vbLf & "endobj" & vbLf)
-            doc.RegisterObjectLength(objectID, pdfStream.Position - start)
+            doc.UpdateCrossRefList(objectID, pdfStream.Position - start)
 
             For Each resource As PDFObject In m_canvas.ResourceObjects()
                 resource.SaveObject(doc, pdfStream)

@@ -195,7 +195,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
         Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, _
                                                   ByVal pdfStream As Stream)
             '''if already saved then return.
-            If Me.IsSaved(doc.SaveSessionID) Then Return
+            If Me.IsSaved(doc.GetSaveSessionID()) Then Return
             '''save base object...
             MyBase.SaveObject(doc, pdfStream)
             '''create a link action...
@@ -243,7 +243,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             Me.WriteObjectToStream(pdfStream, sb)
             Dim endOffset As Long = pdfStream.Position
             '''Save link length into document
-            doc.RegisterObjectLength(objectID, endOffset - offset)
+            doc.UpdateCrossRefList(objectID, endOffset - offset)
         End Sub
 
 #End Region
@@ -362,7 +362,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             ' from the top into a height from the bottom. A height of 792 and a TopDestination of
             ' 100 give 695 before ToPDFUnitY.
             sb.AppendFormat("/S /GoTo /D [{0} 0 R /XYZ -4 {1:0.####} null]", _
-                            Me.DestinationPage.ObjectIdentifier, _
+                            Me.DestinationPage.ObjectNumber, _
                             Me.DestinationPage.Canvas.Page.ToPDFUnitY((Me.DestinationPage.Canvas.Page.Height - Me.TopDestination + 3)))
             CreateLinkDictionary = sb.ToString
         End Function
