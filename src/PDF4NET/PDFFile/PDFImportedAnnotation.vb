@@ -29,18 +29,9 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 			Return SourceFile.DecodeStream(Contents, Dictionary)
 		End Function
 
-		''' <summary>
-		''' The value of an entry as written, such as "[0 0 1]" or "/Note"; "" when absent.
-		''' </summary>
-		Friend Function GetRaw(ByVal key As String) As String
-			Dim value As Byte() = GetEntry(key)
-			If value Is Nothing Then Return ""
-			Return Encoding.ASCII.GetString(value).Trim()
-		End Function
-
 		Friend Function GetNumber(ByVal key As String, ByVal absent As Single) As Single
 			Dim result As Single
-			If Single.TryParse(GetRaw(key), NumberStyles.Float, CultureInfo.InvariantCulture, result) Then Return result
+			If Single.TryParse(GetName(key), NumberStyles.Float, CultureInfo.InvariantCulture, result) Then Return result
 			Return absent
 		End Function
 
@@ -132,7 +123,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 		''' </summary>
 		Friend ReadOnly Property Rect() As String
 			Get
-				Return GetRaw("/Rect")
+				Return GetName("/Rect")
 			End Get
 		End Property
 
@@ -196,7 +187,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 		''' </summary>
 		Friend ReadOnly Property Open() As String
 			Get
-				Return GetRaw("/Open")
+				Return GetName("/Open")
 			End Get
 		End Property
 
@@ -205,7 +196,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 		''' </summary>
 		Friend ReadOnly Property C() As String
 			Get
-				Return GetRaw("/C")
+				Return GetName("/C")
 			End Get
 		End Property
 
@@ -219,7 +210,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 				Dim result As New PDFBorderStyleDictionary()
 				result.Width = style.GetNumber("/W", 1.0F)
 				result.Style = style.GetName("/S")
-				result.DashPattern = style.GetRaw("/D")
+				result.DashPattern = style.GetName("/D")
 				Return result
 			End Get
 		End Property
@@ -229,7 +220,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 		''' </summary>
 		Friend ReadOnly Property BS() As String
 			Get
-				Return GetRaw("/Border")
+				Return GetName("/Border")
 			End Get
 		End Property
 
@@ -256,7 +247,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 
 		Friend ReadOnly Property QuadPoints() As String
 			Get
-				Return GetRaw("/QuadPoints")
+				Return GetName("/QuadPoints")
 			End Get
 		End Property
 
@@ -312,7 +303,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 		''' </summary>
 		Friend ReadOnly Property PageReference() As String
 			Get
-				Return GetRaw("/P")
+				Return GetName("/P")
 			End Get
 		End Property
 
@@ -457,7 +448,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 		''' </summary>
 		Friend ReadOnly Property [Next]() As ArrayList
 			Get
-				If GetRaw("/Next").StartsWith("[") Then Return GetViews("/Next", GetType(PDFRestoredAction))
+				If GetName("/Next").StartsWith("[") Then Return GetViews("/Next", GetType(PDFRestoredAction))
 				Dim result As New ArrayList()
 				Dim nextAction As PDFImportedStream = GetView("/Next", GetType(PDFRestoredAction))
 				If nextAction IsNot Nothing Then result.Add(nextAction)
@@ -471,7 +462,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 		''' </summary>
 		Friend ReadOnly Property file() As PDFImportedFileSpec
 			Get
-				If GetRaw("/F").StartsWith("(") OrElse GetRaw("/F").StartsWith("<") AndAlso Not GetRaw("/F").StartsWith("<<") Then Return Nothing
+				If GetName("/F").StartsWith("(") OrElse GetName("/F").StartsWith("<") AndAlso Not GetName("/F").StartsWith("<<") Then Return Nothing
 				Return CType(GetView("/F", GetType(PDFImportedFileSpec)), PDFImportedFileSpec)
 			End Get
 		End Property
@@ -549,7 +540,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 		''' </summary>
 		Friend ReadOnly Property Flag() As String
 			Get
-				Return GetRaw("/H")
+				Return GetName("/H")
 			End Get
 		End Property
 
@@ -801,7 +792,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 		''' </summary>
 		Friend ReadOnly Property ShowControls() As String
 			Get
-				Return GetRaw("/C")
+				Return GetName("/C")
 			End Get
 		End Property
 
