@@ -222,7 +222,7 @@ Inherits Global.pdf4net_symbol00005.pdf4net_symbol00008
         name.NameValue = value
     End Sub
     Public Sub SetDate(ByVal key As String, ByVal value As Date)
-        Me.SetString(key, Global.pdf4net_symbol00004.pdf4net_symbol000061.pdf4net_symbol00001(value))
+        Me.SetString(key, Global.PdfCore.PdfUtils.FormatPdfDate(value))
     End Sub
     ''' <summary>
     ''' Nothing is stored as an empty string. BinaryValue is cleared because writing prefers it over

@@ -498,7 +498,7 @@ Friend Class PDFSyntacticParser
 
     Dim b(offset - s - 1) As Byte
     Array.Copy(buff, s, b, 0, b.Length)
-    b = PDFStringHelper.ehj(b)
+    b = PdfCore.PdfUtils.DecodeStringToken(b)
 
     ''   //then return possible leading zeros (like these 00Some more text.) 
     '' as hex string (#0000536f6d65206d6f726520

@@ -56,7 +56,7 @@ Friend Class z
     If (Me.groupNameText <> "") Then
       ' The name is encoded with this group's number and generation 0, so the ID must be assigned
       ' before this runs. An empty name leaves /Name out.
-      Dim encodedName As String = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwd(Me.document.SecurityManager, CInt(Me.objectID), 0, Global.pdf4net_symbol00004.pdf4net_symbol000061.ehi(Me.groupNameText))
+      Dim encodedName As String = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwd(Me.document.SecurityManager, CInt(Me.objectID), 0, Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(Me.groupNameText))
 
       sb.AppendFormat("/Name {0}" & ControlChars.Lf, encodedName)
     End If
@@ -111,7 +111,7 @@ Friend Class z
 
     'name
     If (Me.groupNameText <> "") Then
-      Dim encodedName As String = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwd(doc.SecurityManager, CInt(Me.objectID), 0, Global.pdf4net_symbol00004.pdf4net_symbol000061.ehi(Me.groupNameText))
+      Dim encodedName As String = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwd(doc.SecurityManager, CInt(Me.objectID), 0, Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(Me.groupNameText))
 
       sb.AppendFormat("/Name {0}" & ControlChars.Lf, encodedName)
     End If

@@ -46,7 +46,7 @@ Inherits Global.pdf4net_symbol00005.pdf4net_symbol00008
         Return Me._stringValue
     End Function
     Public Overloads Overrides Sub pdf4net_symbol00001(ByVal xrefId As Integer, ByVal securityManager As PDFSecurityManager, ByVal stream As Stream, ByVal position As Long)
-        Dim data() As Byte = Global.pdf4net_symbol00004.pdf4net_symbol000061.ehi(Me._stringValue)
+        Dim data() As Byte = Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(Me._stringValue)
         If Me._binaryValue IsNot Nothing Then
             data = Me._binaryValue
         End If

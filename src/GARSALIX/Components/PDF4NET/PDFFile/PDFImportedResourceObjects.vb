@@ -270,11 +270,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
             Get
                 Dim value As Byte() = Me.GetEntry("/Name")
                 If value Is Nothing Then Return ""
-                Dim text As Byte() = Global.pdf4net_symbol00004.pdf4net_symbol000061.ehj(value)
-                If text.Length >= 2 AndAlso text(0) = &HFE AndAlso text(1) = &HFF Then
-                    Return Encoding.BigEndianUnicode.GetString(text, 2, text.Length - 2)
-                End If
-                Return Encoding.GetEncoding(1252).GetString(text)
+                Return Global.PdfCore.PdfUtils.DecodeText(Global.PdfCore.PdfUtils.DecodeStringToken(value))
             End Get
         End Property
 

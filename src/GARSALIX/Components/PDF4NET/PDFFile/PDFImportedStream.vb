@@ -419,7 +419,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
                     If securityManager IsNot Nothing AndAlso (first = Asc("("c) OrElse (first = Asc("<"c) AndAlso Not PDFFile.IsPair(value, start, [end], Asc("<"c)))) Then
                         ' A string is written again as hex, encrypted for the new number.
                         output.Write(value, copied, start - copied)
-                        Dim text As Byte() = Global.pdf4net_symbol00004.pdf4net_symbol000061.ehj(PDFFile.Slice(value, start, [end] - start))
+                        Dim text As Byte() = Global.PdfCore.PdfUtils.DecodeStringToken(PDFFile.Slice(value, start, [end] - start))
                         WriteText(output, Global.pdf4net_symbol00001.pdf4net_symbol00009.dwe(securityManager, CInt(objectID), 0, text))
                         copied = [end]
                     End If
