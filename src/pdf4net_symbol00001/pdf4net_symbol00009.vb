@@ -94,10 +94,6 @@ Namespace pdf4net_symbol00001
             Return sb.ToString()
         End Function
 
-        Public Shared Function dwd(ByVal securityManager As PDFSecurityManager, ByVal objNum As Long, ByVal genNum As Integer, ByVal data As Byte()) As String
-            Return dwd(securityManager, CInt(objNum), genNum, data)
-        End Function
-
         Public Shared Function EncryptString(ByVal securityManager As PDFSecurityManager, ByVal objNum As Integer, ByVal genNum As Integer, ByVal data As Byte()) As String
             Return dwd(securityManager, objNum, genNum, data)
         End Function
@@ -137,10 +133,6 @@ Namespace pdf4net_symbol00001
         ''' </summary>
         Public Shared Function pdf4net_symbol00001(ByVal securityManager As PDFSecurityManager, ByVal objNum As Integer, ByVal genNum As Integer, ByVal data As Byte()) As Byte()
             Return PDFUtil.EncryptBytes(securityManager, objNum, genNum, data)
-        End Function
-
-        Public Shared Function pdf4net_symbol00001(ByVal securityManager As PDFSecurityManager, ByVal objNum As Long, ByVal genNum As Integer, ByVal data As Byte()) As Byte()
-            Return PDFUtil.EncryptBytes(securityManager, CInt(objNum), genNum, data)
         End Function
 
         Public Shared Function EncryptStream(ByVal securityManager As PDFSecurityManager, ByVal objNum As Integer, ByVal genNum As Integer, ByVal data As Byte()) As Byte()

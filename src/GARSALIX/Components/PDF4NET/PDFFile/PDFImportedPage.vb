@@ -604,7 +604,7 @@ Public Class PDFImportedPage
           ' encoding is tied to it.
           Dim pdfStr As String = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwd(ownerDocument.SecurityManager, CInt(Me.ObjectID), 0, valBytes)
 
-          objStringBuffer.AppendFormat("/{0} {1}" & vbLf, PDFObjectsFunctions.ConvertStringToPDFName(propName), pdfStr)
+          objStringBuffer.AppendFormat("/{0} {1}" & vbLf, PdfUtils.PdfStringUtil.ConvertName(propName), pdfStr)
         End If
       End If
     Next
@@ -804,7 +804,7 @@ Public Class PDFImportedPage
                     Dim valBytes As Byte() = Util.PDFUtil.StringToUnicodeBytes(propValue)
                     Dim pdfStr As String = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwd(doc.SecurityManager, CInt(objectID), 0, valBytes)
 
-                    objStringBuffer.AppendFormat("/{0} {1}" & vbLf, PDFObjectsFunctions.ConvertStringToPDFName(propName), pdfStr)
+                    objStringBuffer.AppendFormat("/{0} {1}" & vbLf, PdfUtils.PdfStringUtil.ConvertName(propName), pdfStr)
                 End If
             End If
         Next

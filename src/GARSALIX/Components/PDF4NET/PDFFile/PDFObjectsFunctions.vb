@@ -1,14 +1,12 @@
-Imports System.IO
 Imports System.Text
 Imports PDFParser = pdf4net_symbol000011.PDFSyntacticParser
 Imports PDFDictionary = pdf4net_symbol000041.pdf4net_symbol00005
-Imports PDFStringFunctions = pdf4net_symbol00001.pdf4net_symbol00009
 
 Namespace GARSALIX.Components.PDF4NET.PDFFile
 
     ''' <summary>
-    ''' Functions for objects read from PDF files: stream filters and names for page
-    ''' dictionaries. Being a module, its members are reached through the namespace too
+    ''' Functions for objects read from PDF files: stream filters, and the keys a custom page
+    ''' property may not take. Being a module, its members are reached through the namespace too
     ''' (PDFFile.DecodeData).
     ''' </summary>
     Friend Module PDFObjectsFunctions
@@ -116,13 +114,6 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
         ''' </summary>
         Friend Function CheckIsCustomProperty(ByVal name As String) As Boolean
             Return GARSALIX.Components.PDF4NET.Util.PDFUtil.IsPageKey("/" & name)
-        End Function
-
-        ''' <summary>
-        ''' The text as the body of a PDF name (without the slash): "My Key" gives "My#20Key".
-        ''' </summary>
-        Friend Function ConvertStringToPDFName(ByVal text As String) As String
-            Return PDFStringFunctions.dwh(text).Substring(1)
         End Function
 
         Friend Function ConcatBytes(ByVal first As Byte(), ByVal second As Byte()) As Byte()
