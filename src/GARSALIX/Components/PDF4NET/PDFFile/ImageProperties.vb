@@ -25,13 +25,10 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
             hasAlpha = m_image.GetEntry("/SMask") IsNot Nothing
             If m_image.Contents Is Nothing Then Return Nothing
             Dim filter As String = m_image.Filter
-            If filter.Contains("/DCTDecode") OrElse filter.Contains("/DCT") Then
-                Dim data As Byte() = m_image.Contents
-                If Not (filter = "/DCTDecode" OrElse filter = "/DCT" OrElse filter = "[/DCTDecode]") Then
-                    ' The filters before the JPEG one are undone first.
-                    Return Nothing
-                End If
-                Using stream As New MemoryStream(data)
+            If filter.Contains("/DCT") Then
+                ' JPEG data behind other filters is not read.
+                If Not (filter = "/DCTDecode" OrElse filter = "/DCT" OrElse filter = "[/DCTDecode]") Then Return Nothing
+                Using stream As New MemoryStream(m_image.Contents)
                     Return New Bitmap(Image.FromStream(stream))
                 End Using
             End If
