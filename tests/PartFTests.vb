@@ -130,13 +130,19 @@ Public Class PartFTests
         Dim myPage As New PDFPage()
         myDocument.Pages.Add(myPage)
         myPage.Fields.Add(NewTextBox("person.name", ""))
+        Dim myCombo As New PDFDropDownListField("city")
+        myCombo.Items.Add(New PDFListItem("Paris", "PA"))
+        myCombo.Items.Add(New PDFListItem("Rome", "RO"))
+        myPage.Fields.Add(myCombo)
+        ' The drop-down list's entry has neither flags (/Ff) nor kids of its own.
         Dim myFdf As String = "%FDF-1.2" & vbLf &
-            "1 0 obj" & vbLf & "<< /FDF << /Fields [ << /T (person) /Kids [ << /T (name) /V (Jane) >> ] >> ] >> >>" & vbLf & "endobj" & vbLf &
+            "1 0 obj" & vbLf & "<< /FDF << /Fields [ << /T (person) /Kids [ << /T (name) /V (Jane) >> ] >> << /T (city) /V (RO) >> ] >> >>" & vbLf & "endobj" & vbLf &
             "trailer" & vbLf & "<< /Root 1 0 R >>" & vbLf & "%%EOF" & vbLf
         Using myStream As New MemoryStream(Text.Encoding.ASCII.GetBytes(myFdf))
             myDocument.Form.ImportData(FDFFile.FromStream(myStream))
         End Using
         Assert.Equal("Jane", myDocument.Fields("person.name").Value)
+        Assert.Equal("RO", myDocument.Fields("city").Value)
     End Sub
 
     <Fact>

@@ -103,6 +103,17 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 			End Get
 		End Property
 
+		''' <summary>
+		''' A copy of the field named fullName. Its kids are its widgets (kids without a name),
+		''' an empty collection when it has none, as the form fields' Import reads them.
+		''' </summary>
+		Friend Function Clone(ByVal fullName As String) As FDFField
+			Dim copy As FDFField = DirectCast(MemberwiseClone(), FDFField)
+			copy.fieldName = fullName
+			If copy.Kids Is Nothing Then copy.Kids = New FDFFieldCollection()
+			Return copy
+		End Function
+
 	End Class
 
 #End Region

@@ -133,31 +133,8 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                 Next
             End If
             If hasSubfields Then Return
-            Dim copy As New FDFField()
-            copy.fieldName = fullName
-            copy.fieldValue = field.Value
-            copy.dictionary = field.dictionary
-            copy.Parent = field.Parent
-            copy.Level = field.Level
-            copy.FieldFlags = field.FieldFlags
-            copy.SetFieldFlags = field.SetFieldFlags
-            copy.ClearFieldFlags = field.ClearFieldFlags
-            copy.KidF = field.KidF
-            copy.SetWidgetFlags = field.SetWidgetFlags
-            copy.ClearWidgetFlags = field.ClearWidgetFlags
-            copy.Options = field.Options
-            copy.RichValue = field.RichValue
-            copy.Action = field.Action
-            copy.AdditionalActions = field.AdditionalActions
-            target.add(copy)
+            target.add(field.Clone(fullName))
         End Sub
-
-        ''' <summary>
-        ''' The annotations to add to the pages, Nothing when the file holds none.
-        ''' </summary>
-        Friend Function GetAnnots() As ArrayList
-            Return Annots
-        End Function
     End Class
 
     ''' <summary>
