@@ -64,11 +64,11 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
             If _registry <> "" Then
                 ' Generation 0 matches the header, so the per-object encryption key agrees with
                 ' the object's number.
-                Dim st As String = Me.Document.SecurityManager.DoCrypt(CInt(Me.objectID), 0, System.Text.Encoding.ASCII.GetBytes(_registry))
+                Dim st As String = PdfUtils.EncryptString(Me.Document.SecurityManager, CInt(Me.objectID), 0, System.Text.Encoding.ASCII.GetBytes(_registry))
                 sb.AppendFormat("/Registry {0}" & vbLf, st)
             End If
             If _ordering <> "" Then
-                Dim st As String = Me.Document.SecurityManager.DoCrypt(CInt(Me.objectID), 0, System.Text.Encoding.ASCII.GetBytes(_ordering))
+                Dim st As String = PdfUtils.EncryptString(Me.Document.SecurityManager, CInt(Me.objectID), 0, System.Text.Encoding.ASCII.GetBytes(_ordering))
                 sb.AppendFormat("/Ordering {0}" & vbLf, st)
             End If
             If _supplement <> -1 Then
@@ -80,7 +80,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
         End Sub
 
         Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As Stream)
-            ' Once IsSaved reports true for RenumberedDocumentValue, nothing is written again.
+            ' Once IsSaved reports true for the save session, nothing is written again.
             If IsSaved(doc.GetSaveSessionID()) Then Exit Sub
             MyBase.SaveObject(doc, pdfStream)
 
@@ -88,12 +88,12 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
             sb.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf, Me.objectID)
 
             If _registry <> "" Then
-                Dim st As String = doc.SecurityManager.DoCrypt(CInt(objectID), 0, System.Text.Encoding.ASCII.GetBytes(_registry))
+                Dim st As String = PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, System.Text.Encoding.ASCII.GetBytes(_registry))
                 sb.AppendFormat("/Registry {0}" & vbLf, st)
             End If
 
             If _ordering <> "" Then
-                Dim st As String = doc.SecurityManager.DoCrypt(CInt(objectID), 0, System.Text.Encoding.ASCII.GetBytes(_ordering))
+                Dim st As String = PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, System.Text.Encoding.ASCII.GetBytes(_ordering))
                 sb.AppendFormat("/Ordering {0}" & vbLf, st)
             End If
 

@@ -39,7 +39,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
             If _panose IsNot Nothing Then
                 ' Uses this object's number and generation 0 to match the "{0} 0 obj" header,
                 ' because the PDF per-object key is derived from both.
-                Dim st As String = Me.Document.SecurityManager.DoCrypt(CInt(objectID), 0, _panose)
+                Dim st As String = PdfUtils.EncryptString(Me.Document.SecurityManager, CInt(objectID), 0, _panose)
                 sb.AppendFormat("/Panose {0}" & vbLf, st)
             End If
 
@@ -55,7 +55,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
             Dim sb As New StringBuilder()
             sb.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf, Me.objectID)
             If _panose IsNot Nothing Then
-                Dim st As String = doc.SecurityManager.DoCrypt(CInt(objectID), 0, _panose)
+                Dim st As String = PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, _panose)
                 sb.AppendFormat("/Panose {0}" & vbLf, st)
             End If
             sb.Append(">>" + vbLf + "endobj" & vbLf)
