@@ -295,6 +295,24 @@ Public Class PartFTests
     End Sub
 
     <Fact>
+    Public Sub FlatteningDrawsTheFieldsOnThePageAndDropsTheForm()
+        Dim myFile As String = PartGTests.SaveOnePage(Sub(d, p)
+                                                          d.UseCompression = False
+                                                          p.Fields.Add(NewTextBox("name", "Jane"))
+                                                          d.Form.FlattenFormFields()
+                                                      End Sub)
+        Assert.DoesNotContain("/AcroForm", myFile)
+        Assert.DoesNotContain("/Subtype /Widget", myFile)
+        ' The page draws the field's appearance, a form XObject written with the page.
+        Dim myName As String = Regex.Match(myFile, "/(Fm_\w+) Do").Groups(1).Value
+        Assert.NotEqual("", myName)
+        Dim myForm As String = PartGTests.GetObject(myFile, Integer.Parse(Regex.Match(myFile, "/" & myName & " (\d+) 0 R").Groups(1).Value))
+        Assert.Contains("/Subtype /Form", myForm)
+        ' The value "Jane", written as a hex string.
+        Assert.Contains("<4A616E65> Tj", myForm)
+    End Sub
+
+    <Fact>
     Public Sub TheBackgroundAndTheTextStayInsideTheWidgetsBox()
         Dim myFile As String = PartGTests.SaveOnePage(Sub(d, p)
                                                           d.UseCompression = False
