@@ -570,12 +570,6 @@ Namespace GARSALIX.Components.PDF4NET
             Return m_SaveSessionID
         End Function
 
-        Friend ReadOnly Property SaveSessionID() As Integer
-            Get
-                Return m_SaveSessionID
-            End Get
-        End Property
-
         ''' <summary>
         ''' Records where the object just written starts: its length back from the stream's
         ''' present position. Callers pass the length right after writing the object.
@@ -922,31 +916,11 @@ Namespace GARSALIX.Components.PDF4NET
         ' The writers of the objects name the save session and the recording of an object's place
         ' in many ways; each name below is the save session ID or UpdateCrossRefList.
 
-        Friend ReadOnly Property CurrentSaveSessionID() As Integer
-            Get
-                Return m_SaveSessionID
-            End Get
-        End Property
-
-        Friend ReadOnly Property SessionID() As Integer
-            Get
-                Return m_SaveSessionID
-            End Get
-        End Property
-
         Friend ReadOnly Property Stream() As Integer
             Get
                 Return m_SaveSessionID
             End Get
         End Property
-
-        Friend Function GetSaveID() As Integer
-            Return m_SaveSessionID
-        End Function
-
-        Friend Function pdf4net_symbol00001() As Integer
-            Return m_SaveSessionID
-        End Function
 
         Friend Sub pdf4net_symbol00001(ByVal objectID As Long, ByVal length As Long)
             UpdateCrossRefList(objectID, length)
@@ -956,39 +930,7 @@ Namespace GARSALIX.Components.PDF4NET
             UpdateCrossRefList(objectID, length)
         End Sub
 
-        Friend Sub SetXrefEntry(ByVal objectID As Long, ByVal length As Long)
-            UpdateCrossRefList(objectID, length)
-        End Sub
-
-        Friend Sub SaveItemRecord(ByVal objectID As Long, ByVal length As Long)
-            UpdateCrossRefList(objectID, length)
-        End Sub
-
-        Friend Sub RecordObjectOffset(ByVal objectID As Long, ByVal length As Long)
-            UpdateCrossRefList(objectID, length)
-        End Sub
-
-        Friend Sub RegisterObjectLength(ByVal objectID As Long, ByVal length As Long)
-            UpdateCrossRefList(objectID, length)
-        End Sub
-
-        Friend Sub AddObjectLength(ByVal objectID As Long, ByVal length As Long)
-            UpdateCrossRefList(objectID, length)
-        End Sub
-
-        Friend Sub SetOffset(ByVal objectID As Long, ByVal length As Long)
-            UpdateCrossRefList(objectID, length)
-        End Sub
-
-        Friend Sub AddObjectEntry(ByVal objectID As Long, ByVal length As Long)
-            UpdateCrossRefList(objectID, length)
-        End Sub
-
         Friend Sub AddObjectToXrefTable(ByVal objectID As Long, ByVal length As Long)
-            UpdateCrossRefList(objectID, length)
-        End Sub
-
-        Friend Sub SetObjectPosition(ByVal objectID As Long, ByVal length As Long)
             UpdateCrossRefList(objectID, length)
         End Sub
 

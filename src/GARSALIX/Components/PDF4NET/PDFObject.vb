@@ -104,19 +104,11 @@ Namespace GARSALIX.Components.PDF4NET
 			Me.saveSessionID = doc.GetSaveSessionID()
 		End Sub
 
-		Friend Function pdf4net_symbol00001(mode As PDFSaveMode) As Boolean
-			Return MatchesSaveMode(mode)
-		End Function
-
 		Friend ReadOnly Property ReferenceID() As Long
 			Get
 				Return objectID
 			End Get
 		End Property
-
-		Friend Function GetObjectID() As Long
-			Return objectID
-		End Function
 
 		Protected Sub WriteObjectToStream(pdfStream As Stream, objectData As StringBuilder)
 			WriteObjectToStream(pdfStream, objectData.ToString())
@@ -234,21 +226,6 @@ Namespace GARSALIX.Components.PDF4NET
 			writeStringToStream(outStream, [String].Format("{0:0000000000} 00000 n " & Convert.ToChar(10), Me.inStreamOffset))
 		End Sub
 
-
-		''' <summary>
-		''' A unique name for a resource, under the names the callers use.
-		''' </summary>
-		Friend Shared Function GenerateUniqueID() As String
-			Return _NewCodeID()
-		End Function
-
-		Friend Shared Function GetUniqueID() As String
-			Return _NewCodeID()
-		End Function
-
-		Friend Shared Function NewObjectName() As String
-			Return _NewCodeID()
-		End Function
 
 		''' <summary>
 		''' The document an object is written for, bound by the stream-order writer for the time of

@@ -1964,12 +1964,6 @@ Namespace GARSALIX.Components.PDF4NET
             End Get
         End Property
 
-        Friend ReadOnly Property ObjectIdentifier() As Long
-            Get
-                Return objectID
-            End Get
-        End Property
-
         ''' <summary>
         ''' A vertical length in the page's logical unit, in PDF points.
         ''' </summary>

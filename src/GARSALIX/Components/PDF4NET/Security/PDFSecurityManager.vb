@@ -572,13 +572,6 @@ Namespace GARSALIX.Components.PDF4NET.Security
             Return res
         End Function
 
-        ''' <summary>
-        ''' The data encrypted for the object, as a hexadecimal PDF string.
-        ''' </summary>
-        Friend Function DoCrypt(ByVal objId As Integer, ByVal objRevision As Integer, ByVal data As Byte()) As String
-            Return GARSALIX.Components.PDF4NET.PdfUtils.EncryptString(Me, objId, objRevision, data)
-        End Function
-
         Friend Overrides Sub pdf4net_symbol00003(ByVal outStream As Stream, ByRef len As Integer)
             MyBase.pdf4net_symbol00003(outStream, len)
 
