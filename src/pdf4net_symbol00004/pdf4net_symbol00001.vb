@@ -502,6 +502,13 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
             End Try
         End Sub
 
+        ''' <summary>
+        ''' The metrics a font descriptor gives.
+        ''' </summary>
+        Friend Sub New(ByVal d As Global.pdf4net_symbol00005.pdf4net_symbol000041)
+            Me.New(d.FontName, d.Ascent, d.Descent, d.Leading, d.CapHeight, d.XHeight, d.StemV, d.StemH, d.AverageWidth, d.MaxWidth, d.FontBBox)
+        End Sub
+
         Public ReadOnly Property Name() As String
             Get
                 Return mFontName

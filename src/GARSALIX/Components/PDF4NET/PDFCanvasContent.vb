@@ -286,15 +286,6 @@ Namespace GARSALIX.Components.PDF4NET
         End Sub
 
         ''' <summary>
-        ''' Makes a form XObject drawn elsewhere (a field's appearance) part of the page: the
-        ''' document and the page keep it, its fonts are registered with the document.
-        ''' </summary>
-        Friend Sub RegisterFormXObject(ByVal form As PDFFormXObject)
-            If form Is Nothing OrElse Page Is Nothing Then Return
-            SaveGraphics_PDFFormXObject_Inner(form)
-        End Sub
-
-        ''' <summary>
         ''' Whether this is the under-canvas of an imported page (drawn beneath it): the imported
         ''' page's own content belongs to its page canvas only.
         ''' </summary>
@@ -377,10 +368,6 @@ Namespace GARSALIX.Components.PDF4NET
         ''' </summary>
         Friend Function GetAnnotationReferences(ByRef nextObjectID As Long) As StringBuilder
             Return LinkAnnotationsStr(nextObjectID)
-        End Function
-
-        Friend Function GetAnnotationReferences() As String
-            Return LinkAnnotationsStr()
         End Function
 
         ''' <summary>

@@ -114,12 +114,6 @@ Namespace GARSALIX.Components.PDF4NET
             Me.Brush = Nothing
         End Sub
 
-        Friend ReadOnly Property IsStart() As Boolean
-            Get
-                Return m_start
-            End Get
-        End Property
-
         Friend Overrides Sub pdf4net_symbol00003(ByVal stream As Stream, ByRef index As Integer)
             writeStringToStream(stream, If(m_start, "q" & vbLf, "Q" & vbLf))
             If Not m_start Then

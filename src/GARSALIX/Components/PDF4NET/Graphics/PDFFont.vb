@@ -34,16 +34,16 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
             End If
 
             Me.fontMetrics = New Fonts.PDFFontMetrics( _
-                fontProperties.pdf4net_symbol00006(), _
-                fontProperties.pdf4net_symbol00001(), _
-                fontProperties.pdf4net_symbol00002(), _
-                fontProperties.pdf4net_symbol00005(), _
-                fontProperties.pdf4net_symbol00008(), _
-                fontProperties.pdf4net_symbol00009(), _
-                fontProperties.pdf4net_symbol00010(), _
-                fontProperties.pdf4net_symbol000011(), _
+                fontProperties.FontName, _
+                fontProperties.Ascent, _
+                fontProperties.Descent, _
+                fontProperties.Leading, _
+                fontProperties.CapHeight, _
+                fontProperties.XHeight, _
+                fontProperties.StemV, _
+                fontProperties.StemH, _
                 fontProperties.AverageWidth, _
-                fontProperties.pdf4net_symbol00007(), _
+                fontProperties.MaxWidth, _
                 fontProperties.FontBBox _
             )
         End Sub
@@ -78,16 +78,16 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
             ' The argument list is the same in every place metrics are built: the constructors,
             ' Bold, Italic and RefreshMetrics. Some getters appear twice in it.
             Me.fontMetrics = New Fonts.PDFFontMetrics( _
-                fontProperties.pdf4net_symbol00006(), _
-                fontProperties.pdf4net_symbol00001(), _
-                fontProperties.pdf4net_symbol00002(), _
-                fontProperties.pdf4net_symbol00005(), _
-                fontProperties.pdf4net_symbol00008(), _
-                fontProperties.pdf4net_symbol00009(), _
-                fontProperties.pdf4net_symbol00010(), _
-                fontProperties.pdf4net_symbol000011(), _
+                fontProperties.FontName, _
+                fontProperties.Ascent, _
+                fontProperties.Descent, _
+                fontProperties.Leading, _
+                fontProperties.CapHeight, _
+                fontProperties.XHeight, _
+                fontProperties.StemV, _
+                fontProperties.StemH, _
                 fontProperties.AverageWidth, _
-                fontProperties.pdf4net_symbol00007(), _
+                fontProperties.MaxWidth, _
                 fontProperties.FontBBox _
             )
         End Sub
@@ -146,16 +146,16 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
             Dim fontProperties As pdf4net_symbol00005.pdf4net_symbol000041 = Me.FontDefinition.FontDescriptor
 
             Me.fontMetrics = New Fonts.PDFFontMetrics( _
-                fontProperties.pdf4net_symbol00006(), _
-                fontProperties.pdf4net_symbol00001(), _
-                fontProperties.pdf4net_symbol00002(), _
-                fontProperties.pdf4net_symbol00005(), _
-                fontProperties.pdf4net_symbol00008(), _
-                fontProperties.pdf4net_symbol00009(), _
-                fontProperties.pdf4net_symbol00010(), _
-                fontProperties.pdf4net_symbol000011(), _
+                fontProperties.FontName, _
+                fontProperties.Ascent, _
+                fontProperties.Descent, _
+                fontProperties.Leading, _
+                fontProperties.CapHeight, _
+                fontProperties.XHeight, _
+                fontProperties.StemV, _
+                fontProperties.StemH, _
                 fontProperties.AverageWidth, _
-                fontProperties.pdf4net_symbol00007(), _
+                fontProperties.MaxWidth, _
                 fontProperties.FontBBox _
             )
         End Sub
@@ -181,16 +181,16 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
             Me.definition = font.FontDefinition
             Dim fontProperties As pdf4net_symbol00005.pdf4net_symbol000041 = Me.FontDefinition.FontDescriptor
             Me.fontMetrics = New Fonts.PDFFontMetrics( _
-                fontProperties.pdf4net_symbol00006(), _
-                fontProperties.pdf4net_symbol00001(), _
-                fontProperties.pdf4net_symbol00002(), _
-                fontProperties.pdf4net_symbol00005(), _
-                fontProperties.pdf4net_symbol00008(), _
-                fontProperties.pdf4net_symbol00009(), _
-                fontProperties.pdf4net_symbol00010(), _
-                fontProperties.pdf4net_symbol000011(), _
+                fontProperties.FontName, _
+                fontProperties.Ascent, _
+                fontProperties.Descent, _
+                fontProperties.Leading, _
+                fontProperties.CapHeight, _
+                fontProperties.XHeight, _
+                fontProperties.StemV, _
+                fontProperties.StemH, _
                 fontProperties.AverageWidth, _
-                fontProperties.pdf4net_symbol00007(), _
+                fontProperties.MaxWidth, _
                 fontProperties.FontBBox _
             )
         End Sub
@@ -297,16 +297,16 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                     Me.definition = Me.CreateFontData(Me.FontIndex)
                     Dim fontProperties As pdf4net_symbol00005.pdf4net_symbol000041 = Me.definition.FontDescriptor
                     Me.fontMetrics = New Fonts.PDFFontMetrics( _
-                        fontProperties.pdf4net_symbol00006(), _
-                        fontProperties.pdf4net_symbol00001(), _
-                        fontProperties.pdf4net_symbol00002(), _
-                        fontProperties.pdf4net_symbol00005(), _
-                        fontProperties.pdf4net_symbol00008(), _
-                        fontProperties.pdf4net_symbol00009(), _
-                        fontProperties.pdf4net_symbol00010(), _
-                        fontProperties.pdf4net_symbol000011(), _
+                        fontProperties.FontName, _
+                        fontProperties.Ascent, _
+                        fontProperties.Descent, _
+                        fontProperties.Leading, _
+                        fontProperties.CapHeight, _
+                        fontProperties.XHeight, _
+                        fontProperties.StemV, _
+                        fontProperties.StemH, _
                         fontProperties.AverageWidth, _
-                        fontProperties.pdf4net_symbol00007(), _
+                        fontProperties.MaxWidth, _
                         fontProperties.FontBBox _
                     )
                 End If
@@ -330,16 +330,16 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                     Me.definition = Me.CreateFontData(Me.FontIndex)
                     Dim fontProperties As pdf4net_symbol00005.pdf4net_symbol000041 = Me.definition.FontDescriptor
                     Me.fontMetrics = New Fonts.PDFFontMetrics( _
-                        fontProperties.pdf4net_symbol00006(), _
-                        fontProperties.pdf4net_symbol00001(), _
-                        fontProperties.pdf4net_symbol00002(), _
-                        fontProperties.pdf4net_symbol00005(), _
-                        fontProperties.pdf4net_symbol00008(), _
-                        fontProperties.pdf4net_symbol00009(), _
-                        fontProperties.pdf4net_symbol00010(), _
-                        fontProperties.pdf4net_symbol000011(), _
+                        fontProperties.FontName, _
+                        fontProperties.Ascent, _
+                        fontProperties.Descent, _
+                        fontProperties.Leading, _
+                        fontProperties.CapHeight, _
+                        fontProperties.XHeight, _
+                        fontProperties.StemV, _
+                        fontProperties.StemH, _
                         fontProperties.AverageWidth, _
-                        fontProperties.pdf4net_symbol00007(), _
+                        fontProperties.MaxWidth, _
                         fontProperties.FontBBox _
                     )
                 End If
@@ -473,16 +473,16 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
             Me.definition = Me.CreateFontData(Me.FontIndex)
             Dim sd As pdf4net_symbol00005.pdf4net_symbol000041 = Me.definition.FontDescriptor
             Me.fontMetrics = New Fonts.PDFFontMetrics( _
-                sd.pdf4net_symbol00006(), _
-                sd.pdf4net_symbol00001(), _
-                sd.pdf4net_symbol00002(), _
-                sd.pdf4net_symbol00005(), _
-                sd.pdf4net_symbol00008(), _
-                sd.pdf4net_symbol00009(), _
-                sd.pdf4net_symbol00010(), _
-                sd.pdf4net_symbol000011(), _
+                sd.FontName, _
+                sd.Ascent, _
+                sd.Descent, _
+                sd.Leading, _
+                sd.CapHeight, _
+                sd.XHeight, _
+                sd.StemV, _
+                sd.StemH, _
                 sd.AverageWidth, _
-                sd.pdf4net_symbol00007(), _
+                sd.MaxWidth, _
                 sd.FontBBox _
             )
         End Sub
@@ -577,7 +577,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
 
             ' The recorded value is the byte count of this dictionary alone. For example,
             ' positions 1000 and 1120 record 120 against objectID.
-            doc.pdf4net_symbol00001(objectID, endOffset - calculatedOffset)
+            doc.UpdateCrossRefList(objectID, endOffset - calculatedOffset)
         End Sub
     End Class
 
@@ -607,19 +607,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
             ' with the default face, are replaced here.
             Dim fontProperties As pdf4net_symbol00004.pdf4net_symbol000021 = Me.FontDefinition
 
-            Me.fontMetrics = New PDFFontMetrics( _
-                fontProperties.FontDescriptor.pdf4net_symbol00006(), _
-                fontProperties.FontDescriptor.pdf4net_symbol00001(), _
-                fontProperties.FontDescriptor.pdf4net_symbol00002(), _
-                fontProperties.FontDescriptor.pdf4net_symbol00005(), _
-                fontProperties.FontDescriptor.pdf4net_symbol00008(), _
-                fontProperties.FontDescriptor.pdf4net_symbol00009(), _
-                fontProperties.FontDescriptor.pdf4net_symbol00010(), _
-                fontProperties.FontDescriptor.pdf4net_symbol000011(), _
-                fontProperties.FontDescriptor.AverageWidth, _
-                fontProperties.FontDescriptor.pdf4net_symbol00007(), _
-                fontProperties.FontDescriptor.FontBBox _
-            )
+            Me.fontMetrics = New PDFFontMetrics(fontProperties.FontDescriptor)
         End Sub
 
         ''' <summary>
@@ -640,19 +628,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
 
             Dim fontProperties As pdf4net_symbol00004.pdf4net_symbol000021 = Me.FontDefinition
 
-            Me.fontMetrics = New PDFFontMetrics( _
-                fontProperties.FontDescriptor.pdf4net_symbol00006(), _
-                fontProperties.FontDescriptor.pdf4net_symbol00001(), _
-                fontProperties.FontDescriptor.pdf4net_symbol00002(), _
-                fontProperties.FontDescriptor.pdf4net_symbol00005(), _
-                fontProperties.FontDescriptor.pdf4net_symbol00008(), _
-                fontProperties.FontDescriptor.pdf4net_symbol00009(), _
-                fontProperties.FontDescriptor.pdf4net_symbol00010(), _
-                fontProperties.FontDescriptor.pdf4net_symbol000011(), _
-                fontProperties.FontDescriptor.AverageWidth, _
-                fontProperties.FontDescriptor.pdf4net_symbol00007(), _
-                fontProperties.FontDescriptor.FontBBox _
-            )
+            Me.fontMetrics = New PDFFontMetrics(fontProperties.FontDescriptor)
         End Sub
 
         Public Property CJKFontFace() As CJKFontFace

@@ -157,42 +157,6 @@ Namespace pdf4net_symbol00005
             End Get
         End Property
 
-        ' The metrics under the names the font constructors read them by.
-        Friend Function pdf4net_symbol00001() As Single
-            Return m_ascent
-        End Function
-
-        Friend Function pdf4net_symbol00002() As Single
-            Return m_descent
-        End Function
-
-        Friend Function pdf4net_symbol00005() As Single
-            Return m_leading
-        End Function
-
-        Friend Function pdf4net_symbol00006() As String
-            Return m_fontName
-        End Function
-
-        Friend Function pdf4net_symbol00007() As Single
-            Return m_maxWidth
-        End Function
-
-        Friend Function pdf4net_symbol00008() As Single
-            Return m_capHeight
-        End Function
-
-        Friend Function pdf4net_symbol00009() As Single
-            Return m_xHeight
-        End Function
-
-        Friend Function pdf4net_symbol00010() As Single
-            Return m_stemV
-        End Function
-
-        Friend Function pdf4net_symbol000011() As Single
-            Return m_stemH
-        End Function
 #End Region
 
 #Region "CID fonts and embedding"
@@ -211,16 +175,7 @@ Namespace pdf4net_symbol00005
         ''' <summary>
         ''' The embedded font program, or Nothing when the font is not embedded.
         ''' </summary>
-        Friend Property FontFile() As PDFFontFile
-            Get
-                Return m_fontFile
-            End Get
-            Set(ByVal value As PDFFontFile)
-                m_fontFile = value
-            End Set
-        End Property
-
-        Friend ReadOnly Property FontFile2() As PDFFontFile
+        Friend ReadOnly Property FontFile() As PDFFontFile
             Get
                 Return m_fontFile
             End Get

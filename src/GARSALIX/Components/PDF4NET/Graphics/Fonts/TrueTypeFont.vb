@@ -62,7 +62,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
 			Dim fontFile As PDFFileBuffer = ReadFontData()
 			Me.SetFontResource(fontFile, embed)
 			Dim fDict As pdf4net_symbol00004.pdf4net_symbol000021 = Me.FontDefinition
-			Me.fontMetrics = CreateMetrics(fDict.FontDescriptor)
+			Me.fontMetrics = New PDFFontMetrics(fDict.FontDescriptor)
 
 	   End Sub
 
@@ -83,7 +83,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
 			Dim fontFile As PDFFileBuffer = ReadFontData()
 			Me.SetFontResource(fontFile, embed)
 			Dim fDict As pdf4net_symbol00004.pdf4net_symbol000021 = Me.FontDefinition
-			Me.fontMetrics = CreateMetrics(fDict.FontDescriptor)
+			Me.fontMetrics = New PDFFontMetrics(fDict.FontDescriptor)
 		End Sub
 
 
@@ -115,7 +115,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
 			End If
 
 			Dim fDict As pdf4net_symbol00004.pdf4net_symbol000021 = Me.FontDefinition
-			Me.fontMetrics = CreateMetrics(fDict.FontDescriptor)
+			Me.fontMetrics = New PDFFontMetrics(fDict.FontDescriptor)
 		End Sub
 
       ''' <summary>
@@ -141,7 +141,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
 			Me.unicode = font.IsUnicode
 			Me.IsSubset = font.IsSubset
 			Dim fDict As pdf4net_symbol00004.pdf4net_symbol000021 = Me.FontDefinition
-			Me.fontMetrics = CreateMetrics(fDict.FontDescriptor)
+			Me.fontMetrics = New PDFFontMetrics(fDict.FontDescriptor)
 		End Sub
 
 		''' <summary>
@@ -186,7 +186,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
 
 			Dim f As New FontDescriptor(fontName, flags, fontBBox, italicAngle, ascent, descent, leading, capHeight, xHeight, stemV, stemH, averageWidth, maxWidth, missingWidth)
 			Me.definition = New pdf4net_symbol00004.pdf4net_symbol000021("TrueType", fontName, CByte(firstChar), &HFF, fontWidths, fontEncoding, f)
-			Me.fontMetrics = CreateMetrics(f)
+			Me.fontMetrics = New PDFFontMetrics(f)
 
 		End Sub
 

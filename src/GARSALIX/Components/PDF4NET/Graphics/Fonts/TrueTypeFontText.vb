@@ -6,13 +6,6 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
     Partial Public Class TrueTypeFont
 
         ''' <summary>
-        ''' The metrics of the font from its descriptor.
-        ''' </summary>
-        Private Shared Function CreateMetrics(ByVal d As Global.pdf4net_symbol00005.pdf4net_symbol000041) As PDFFontMetrics
-            Return New PDFFontMetrics(d.FontName, d.Ascent, d.Descent, d.Leading, d.CapHeight, d.XHeight, d.StemV, d.StemH, d.AverageWidth, d.MaxWidth, d.FontBBox)
-        End Function
-
-        ''' <summary>
         ''' Whether texts of the font are written with two-byte glyph codes (a Type 0 font with
         ''' Identity-H); otherwise with one-byte WinAnsi codes.
         ''' </summary>

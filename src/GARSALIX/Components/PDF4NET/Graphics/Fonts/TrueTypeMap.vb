@@ -134,24 +134,6 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts.TrueType
             End Get
         End Property
 
-        Friend ReadOnly Property NumGlyphs() As Integer
-            Get
-                Return m_numGlyphs
-            End Get
-        End Property
-
-        Friend ReadOnly Property IsSymbolic() As Boolean
-            Get
-                Return m_symbolic
-            End Get
-        End Property
-
-        Friend ReadOnly Property IsCff() As Boolean
-            Get
-                Return m_isCff
-            End Get
-        End Property
-
 #Region "Reading"
 
         Private Function U16(ByVal pos As Integer) As Integer

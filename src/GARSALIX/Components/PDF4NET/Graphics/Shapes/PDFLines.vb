@@ -27,18 +27,6 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             Me.New(pen, pt1.X, pt1.Y, pt2.X, pt2.Y)
         End Sub
 
-        Public ReadOnly Property StartPoint() As PDFPoint
-            Get
-                Return pointsList(0)
-            End Get
-        End Property
-
-        Public ReadOnly Property EndPoint() As PDFPoint
-            Get
-                Return pointsList(1)
-            End Get
-        End Property
-
         ''' <summary>
         ''' Writes "x1 y1 m x2 y2 l S" after the pen settings; without a pen nothing is drawn.
         ''' </summary>
