@@ -134,24 +134,6 @@ Namespace GARSALIX.Components.PDF4NET
             End Get
         End Property
 
-        ''' <summary>
-        ''' Gets the files attached to the document (written in the names dictionary).
-        ''' </summary>
-        Public ReadOnly Property Attachments() As PDFDocumentAttachmentCollection
-            Get
-                Return m_NamesDictionary.Attachments
-            End Get
-        End Property
-
-        ''' <summary>
-        ''' Gets the document-level JavaScript blocks (written in the names dictionary).
-        ''' </summary>
-        Public ReadOnly Property JavaScript() As PDFJavaScriptCollection
-            Get
-                Return m_NamesDictionary.JavaScript
-            End Get
-        End Property
-
         Public ReadOnly Property PageLabels() As PageNumberingRangeCollection
             Get
                 Return m_PageLabels
@@ -921,10 +903,6 @@ Namespace GARSALIX.Components.PDF4NET
                 Return m_SaveSessionID
             End Get
         End Property
-
-        Friend Sub pdf4net_symbol00001(ByVal objectID As Long, ByVal length As Long)
-            UpdateCrossRefList(objectID, length)
-        End Sub
 
         Friend Sub UpdateXRefTable(ByVal objectID As Long, ByVal length As Long)
             UpdateCrossRefList(objectID, length)
