@@ -85,10 +85,6 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 		''' The /Opt entries of a choice field, as strings or as [export value, text] lists.
 		''' </summary>
 		Friend Property Options() As ArrayList
-		''' <summary>
-		''' The rich text value (/RV), "" when absent.
-		''' </summary>
-		Friend Property RichValue() As String = ""
 		Friend Property Action() As FDFAction
 		Friend Property AdditionalActions() As FDFAdditional
 

@@ -458,9 +458,6 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         End Property
 
         ''' <summary>
-        ''' Returns a PDFRadioButtonListField object with same properties.
-        ''' </summary>
-        ''' <summary>
         ''' A clone takes the original's items (the widgets it already holds), so the checked
         ''' item is selected again, and the export values.
         ''' </summary>
@@ -473,6 +470,9 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             Me.exportValuesList = radio.exportValuesList
         End Sub
 
+        ''' <summary>
+        ''' Returns a PDFRadioButtonListField object with same properties.
+        ''' </summary>
         Friend Overrides Function Clone() As PDFField
             Dim result As New PDFRadioButtonListField(name)
             ' The clone starts with no kids, no items and no selection. Only settings and actions
