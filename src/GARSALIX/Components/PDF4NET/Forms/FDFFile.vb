@@ -363,7 +363,7 @@ Public Class FDFFile
         End If
 
         'Performs the decryption, if required
-        result = PdfUtils.DecryptData(CType(Nothing, PDFSecurityManager), objectNumber, generationNumber, result)
+        result = Util.PDFUtil.DecryptStateInfo(CType(Nothing, PDFSecurityManager), objectNumber, generationNumber, result)
 
         'Recodes the string
         Return PdfCore.PdfUtils.DecodeText(result)
@@ -937,7 +937,7 @@ Public Class FDFFile
         result.DL = GetInt(sDict.GetValue("/DL"), -1)
         Dim DLstream As Integer = GetInt(sDict.GetValue("/Length"), 0)
         result.Filter = GetValue(sDict.GetValue("/Filter"), "")
-        result.StreamDecode = PdfUtils.DecryptData(CType(Nothing, PDFSecurityManager), objIntOffset, objIntlength, PDFHelper.Decode(fstream, DLstream))
+        result.StreamDecode = Util.PDFUtil.DecryptStateInfo(CType(Nothing, PDFSecurityManager), objIntOffset, objIntlength, PDFHelper.Decode(fstream, DLstream))
         Return result
     End Function
 
@@ -1010,7 +1010,7 @@ Public Class FDFFile
         PDFHelper.ParseReference(objJavaScript, u, V)
         Dim DLstream As Integer = GetInt(dict.GetValue("/Length"), 0)
         jsStream.Filter = GetValue(dict.GetValue("/Filter"), "")
-        jsStream.StreamDecode = PdfUtils.DecryptData(CType(Nothing, PDFSecurityManager), u, V, PDFHelper.Decode(dObject, DLstream))
+        jsStream.StreamDecode = Util.PDFUtil.DecryptStateInfo(CType(Nothing, PDFSecurityManager), u, V, PDFHelper.Decode(dObject, DLstream))
         Return jsStream
     End Function
 

@@ -308,7 +308,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                 Dim pageRotation = 0
                 ' Only imported pages supply a rotation. Any other page draws with rotation 0.
                 If TypeOf CType(checkAppearance, PDFFieldAppearance).WidgetAnnotation.Page Is pdf4net.PDFFile.PDFImportedPage Then
-                    pageRotation = CType(CType(checkAppearance, PDFFieldAppearance).WidgetAnnotation.Page, pdf4net.PDFFile.PDFImportedPage).Rotation
+                    pageRotation = CType(CType(checkAppearance, PDFFieldAppearance).WidgetAnnotation.Page, pdf4net.PDFFile.PDFImportedPage).RotationDegree
                 End If
                 Dim boundaries As SizeF = AdjustAppearanceCoordinateSystem(checkAppearance, pageRotation)
                 Dim dwz As Single = 0

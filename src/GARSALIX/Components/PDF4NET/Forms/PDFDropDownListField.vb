@@ -196,7 +196,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 
                     Dim pageRotation = 0
                     If TypeOf CType(da, PDFFieldAppearance).WidgetAnnotation.Page Is pdf4net.PDFFile.PDFImportedPage Then
-                        pageRotation = CType(CType(da, PDFFieldAppearance).WidgetAnnotation.Page, pdf4net.PDFFile.PDFImportedPage).Rotation
+                        pageRotation = CType(CType(da, PDFFieldAppearance).WidgetAnnotation.Page, pdf4net.PDFFile.PDFImportedPage).RotationDegree
                     End If
                     Dim boundaries As SizeF = AdjustAppearanceCoordinateSystem(da, pageRotation)
                     Dim dwz As Single = 0

@@ -1060,22 +1060,22 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             ' object's document set first.
             If Not (keyPressed Is Nothing) Then
                 keyPressed.Document = doc
-                keyPressed.WriteToStream(pdfStream, lengthOfBytesWritten)
+                keyPressed.Save(pdfStream, lengthOfBytesWritten)
             End If
 
             If Not (formatAction Is Nothing) Then
                 formatAction.Document = doc
-                formatAction.WriteToStream(pdfStream, lengthOfBytesWritten)
+                formatAction.Save(pdfStream, lengthOfBytesWritten)
             End If
 
             If Not (validateAction Is Nothing) Then
                 validateAction.Document = doc
-                validateAction.WriteToStream(pdfStream, lengthOfBytesWritten)
+                validateAction.Save(pdfStream, lengthOfBytesWritten)
             End If
 
             If Not (calculateAction Is Nothing) Then
                 calculateAction.Document = doc
-                calculateAction.WriteToStream(pdfStream, lengthOfBytesWritten)
+                calculateAction.Save(pdfStream, lengthOfBytesWritten)
             End If
 
             Dim builder As New System.Text.StringBuilder()
@@ -1093,10 +1093,10 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         End Sub
 
         Friend Overrides Sub WriteToStream(ByVal pdfStream As System.IO.Stream)
-            If Not (keyPressed Is Nothing) Then keyPressed.WriteToStream(pdfStream)
-            If Not (formatAction Is Nothing) Then formatAction.WriteToStream(pdfStream)
-            If Not (validateAction Is Nothing) Then validateAction.WriteToStream(pdfStream)
-            If Not (calculateAction Is Nothing) Then calculateAction.WriteToStream(pdfStream)
+            If Not (keyPressed Is Nothing) Then keyPressed.SetPositionInFile(pdfStream)
+            If Not (formatAction Is Nothing) Then formatAction.SetPositionInFile(pdfStream)
+            If Not (validateAction Is Nothing) Then validateAction.SetPositionInFile(pdfStream)
+            If Not (calculateAction Is Nothing) Then calculateAction.SetPositionInFile(pdfStream)
             MyBase.WriteToStream(pdfStream)
         End Sub
 

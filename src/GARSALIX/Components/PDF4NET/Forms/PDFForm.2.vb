@@ -160,7 +160,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 
                     Dim pageRotation As Integer = 0
                     If TypeOf signatureAppearance.WidgetAnnotation.Page Is PDFImportedPage Then
-                        pageRotation = TryCast(signatureAppearance.WidgetAnnotation.Page, PDFImportedPage).Rotation
+                        pageRotation = TryCast(signatureAppearance.WidgetAnnotation.Page, PDFImportedPage).RotationDegree
                     End If
 
                     Dim newSize As SizeF = AdjustAppearanceCoordinateSystem(signatureAppearance, pageRotation)
@@ -714,7 +714,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                     widgetAppearance.FormXObject.Canvas.Prepare(document)
                     Dim pageRotation As Integer = 0
                     If TypeOf widgetAppearance.WidgetAnnotation.Page Is PDFImportedPage Then
-                        pageRotation = (TryCast(widgetAppearance.WidgetAnnotation.Page, PDFImportedPage)).Rotation
+                        pageRotation = (TryCast(widgetAppearance.WidgetAnnotation.Page, PDFImportedPage)).RotationDegree
                     End If
 
                     Dim newSize As SizeF = AdjustAppearanceCoordinateSystem(widgetAppearance, pageRotation)

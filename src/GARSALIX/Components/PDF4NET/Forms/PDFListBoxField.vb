@@ -176,7 +176,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 
 					Dim absolutePageIndex As Integer = 0
 					If TypeOf appearance.Page Is PDFImportedPage Then
-						absolutePageIndex = TryCast(appearance.Page, PDFImportedPage).Rotation
+						absolutePageIndex = TryCast(appearance.Page, PDFImportedPage).RotationDegree
 					End If
 
 					Dim canvasSize As SizeF = AdjustAppearanceCoordinateSystem(appearance, absolutePageIndex)

@@ -637,7 +637,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 
 			' Page rotation is taken only from imported pages. Pages created in code use 0.
 			If TypeOf DirectCast(pbAppearance, PDFFieldAppearance).WidgetAnnotation.Page Is PDFFile.PDFImportedPage Then
-				pageRotation = DirectCast(DirectCast(pbAppearance, PDFFieldAppearance).WidgetAnnotation.Page, PDFFile.PDFImportedPage).Rotation
+				pageRotation = DirectCast(DirectCast(pbAppearance, PDFFieldAppearance).WidgetAnnotation.Page, PDFFile.PDFImportedPage).RotationDegree
 			End If
 
 			Dim bounds As SizeF = Me.AdjustAppearanceCoordinateSystem(pbAppearance, pageRotation)

@@ -579,7 +579,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                 Dim FContent As Integer = 0
                 ' Imported pages pass their rotation so the appearance is drawn in the page's
                 ' orientation. Other pages use 0.
-                If TypeOf CType(appearance, PDFFieldAppearance).WidgetAnnotation.Page Is PDFImportedPage Then FContent = CType(CType(appearance, PDFFieldAppearance).WidgetAnnotation.Page, PDFImportedPage).rotation
+                If TypeOf CType(appearance, PDFFieldAppearance).WidgetAnnotation.Page Is PDFImportedPage Then FContent = CType(CType(appearance, PDFFieldAppearance).WidgetAnnotation.Page, PDFImportedPage).RotationDegree
                 Dim newSize As SizeF = AdjustAppearanceCoordinateSystem(appearance, FContent)
                 Dim borderLeft As Single = 0
                 Dim borderBottom As Single = 0
