@@ -734,12 +734,12 @@ Namespace GARSALIX.Components.PDF4NET
 
         Friend Function GetFontDictionaryEntries() As StringBuilder
             Dim retval As New StringBuilder("")
-            Dim pdfFont As PDFFont = Nothing
+            Dim pdfFont As PDFFontResource = Nothing
             ' Each used font gets one entry. Hashtable order is not defined, so the order of
             ' entries can change from run to run.
             For Each nde As DictionaryEntry In Me.usedFonts
-                pdfFont = TryCast(nde.Value, PDFFont)
-                retval.AppendFormat("/{0} {1} 0 R" & vbLf, pdfFont.Name, pdfFont.ObjectBase)
+                pdfFont = TryCast(nde.Value, PDFFontResource)
+                retval.AppendFormat("/{0} {1} 0 R" & vbLf, pdfFont.Name, pdfFont.ObjectNumber)
             Next
 
             If pdfXOContents IsNot Nothing AndAlso pdfXOContents.Fonts IsNot Nothing AndAlso pdfXOContents.Fonts.Count > 0 Then

@@ -1,5 +1,6 @@
 Imports System.IO
 Imports System.Text
+Imports System.Globalization
 
 Imports GARSALIX.Components.PDF4NET.Graphics
 Imports GARSALIX.Components.PDF4NET.Graphics.Shapes
@@ -146,6 +147,52 @@ Namespace GARSALIX.Components.PDF4NET
                 Return usedFonts
             End Get
         End Property
+
+        ''' <summary>
+        ''' The forms the graphics draw, each once.
+        ''' </summary>
+        Friend Overridable Function FormXObjects() As ArrayList
+            Dim result As New ArrayList
+            For Each gr As Object In graphics
+                Dim form As PDFFormXObject = TryCast(gr, PDFFormXObject)
+                If form IsNot Nothing AndAlso result.IndexOf(form.XObject) = -1 Then result.Add(form.XObject)
+            Next
+            Return result
+        End Function
+
+        ' The entries of the resource dictionaries of the content, "/name n 0 R" a line.
+
+        Friend Function GetImageReferences() As String
+            Dim sb As New StringBuilder
+            For Each image As PDFImageData In images
+                sb.AppendFormat(CultureInfo.InvariantCulture, "/Image_{0} {1} 0 R" & vbLf, image.Name, image.ObjectNumber)
+            Next
+            Return sb.ToString()
+        End Function
+
+        Friend Function GetFormReferences() As String
+            Dim sb As New StringBuilder
+            For Each form As PDFFormXObject In FormXObjects()
+                sb.AppendFormat(CultureInfo.InvariantCulture, "/{0} {1} 0 R" & vbLf, form.ResourceName, form.ObjectNumber)
+            Next
+            Return sb.ToString()
+        End Function
+
+        Friend Function GetFontReferences() As String
+            Return GetFontDictionaryEntries().ToString()
+        End Function
+
+        Friend Function GetPatternReferences() As String
+            Return GetPatternDictionaryEntries().ToString()
+        End Function
+
+        Friend Function GetGraphicStateReferences() As String
+            Return GetGraphicStateDictionaryEntries().ToString()
+        End Function
+
+        Friend Function GetColorSpaceReferences() As String
+            Return GetColorSpaceDictionaryEntries().ToString()
+        End Function
 
 #End Region
 

@@ -82,14 +82,10 @@ Namespace GARSALIX.Components.PDF4NET
         End Property
 
         ''' <summary>
-        ''' The forms drawn on the canvas, each once, and the page background it draws.
+        ''' The forms drawn on the canvas and the page background it draws.
         ''' </summary>
-        Private Function FormXObjects() As ArrayList
-            Dim result As New ArrayList
-            For Each gr As Object In graphics
-                Dim form As PDFFormXObject = TryCast(gr, PDFFormXObject)
-                If form IsNot Nothing AndAlso result.IndexOf(form.XObject) = -1 Then result.Add(form.XObject)
-            Next
+        Friend Overrides Function FormXObjects() As ArrayList
+            Dim result As ArrayList = MyBase.FormXObjects()
             If DrawsBackground() Then result.Add(ownerPage.Background.pdfXObject.XObject)
             Return result
         End Function
@@ -101,66 +97,6 @@ Namespace GARSALIX.Components.PDF4NET
         Private Function DrawsBackground() As Boolean
             Return Visible AndAlso ownerPage IsNot Nothing AndAlso ownerPage.Background IsNot Nothing AndAlso Not isLayer AndAlso _
                 (isTemplateOverlay OrElse Not TypeOf ownerPage Is PDFImportedPage)
-        End Function
-
-        ''' <summary>
-        ''' "/Image_name n 0 R" for each image XObject.
-        ''' </summary>
-        Friend Function GetImageReferences() As String
-            Dim sb As New StringBuilder
-            For Each image As PDFImageData In images
-                sb.AppendFormat(CultureInfo.InvariantCulture, "/Image_{0} {1} 0 R" & vbLf, image.Name, image.ObjectNumber)
-            Next
-            Return sb.ToString()
-        End Function
-
-        Friend Function GetFormReferences() As String
-            Dim sb As New StringBuilder
-            For Each form As PDFFormXObject In FormXObjects()
-                sb.AppendFormat(CultureInfo.InvariantCulture, "/{0} {1} 0 R" & vbLf, form.ResourceName, form.ObjectNumber)
-            Next
-            Return sb.ToString()
-        End Function
-
-        Friend Function GetFontReferences() As String
-            Dim sb As New StringBuilder
-            For Each entry As DictionaryEntry In usedFonts
-                Dim font As PDFFontResource = TryCast(entry.Value, PDFFontResource)
-                If font IsNot Nothing Then sb.AppendFormat(CultureInfo.InvariantCulture, "/{0} {1} 0 R" & vbLf, font.Name, font.ObjectNumber)
-            Next
-            Return sb.ToString()
-        End Function
-
-        Friend Function GetPatternReferences() As String
-            Dim sb As New StringBuilder
-            For Each brush As PDFCustomBrush In patterns
-                sb.AppendFormat(CultureInfo.InvariantCulture, "/{0} {1} 0 R" & vbLf, brush.Pattern.Name, brush.Pattern.ObjectNumber)
-            Next
-            Return sb.ToString()
-        End Function
-
-        Friend Function GetGraphicStateReferences() As String
-            Dim sb As New StringBuilder
-            For Each gs As PDFGraphicState In graphicStates
-                sb.AppendFormat(CultureInfo.InvariantCulture, "/{0} {1} 0 R" & vbLf, gs.Name, gs.ObjectNumber)
-            Next
-            Return sb.ToString()
-        End Function
-
-        ''' <summary>
-        ''' An imported separation refers to the object number of its imported colour space.
-        ''' </summary>
-        Friend Function GetColorSpaceReferences() As String
-            Dim sb As New StringBuilder
-            For Each cs As GARSALIX.Components.PDF4NET.Graphics.ColorSpaces.PDFColorSpace In colorSpaces
-                Dim imported As GARSALIX.Components.PDF4NET.Graphics.ColorSpaces.PDFImportedSeparationColorSpace = TryCast(cs, GARSALIX.Components.PDF4NET.Graphics.ColorSpaces.PDFImportedSeparationColorSpace)
-                If imported IsNot Nothing Then
-                    sb.AppendFormat(CultureInfo.InvariantCulture, "/{0} {1} 0 R" & vbLf, cs.UniqueID, imported.ImportedObject.ObjectNumber)
-                Else
-                    sb.AppendFormat(CultureInfo.InvariantCulture, "/{0} {1} 0 R" & vbLf, cs.UniqueID, cs.ObjectNumber)
-                End If
-            Next
-            Return sb.ToString()
         End Function
 
         ''' <summary>

@@ -119,13 +119,6 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
             End Get
         End Property
 
-        ''' <summary>
-        ''' The metrics of a font described by the descriptor.
-        ''' </summary>
-        Friend Shared Function MetricsOf(ByVal d As Global.pdf4net_symbol00005.pdf4net_symbol000041) As Fonts.PDFFontMetrics
-            Return New Fonts.PDFFontMetrics(d.FontName, d.Ascent, d.Descent, d.Leading, d.CapHeight, d.XHeight, d.StemV, d.StemH, d.AverageWidth, d.MaxWidth, d.FontBBox)
-        End Function
-
         Friend Function GetResource() As PDFFontResource
             Return Me.pdfFont
         End Function
@@ -196,12 +189,6 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
         Friend ReadOnly Property FontDescriptor() As Global.pdf4net_symbol00005.pdf4net_symbol000041
             Get
                 Return Me.FontDefinition.FontDescriptor
-            End Get
-        End Property
-
-        Friend ReadOnly Property ObjectBase() As Long
-            Get
-                Return Me.ObjectNumber
             End Get
         End Property
 

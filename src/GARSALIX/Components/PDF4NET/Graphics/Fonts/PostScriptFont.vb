@@ -96,7 +96,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
             ' CByte throws OverflowException if the first or last code falls outside 0 to 255.
             Me.definition = New pdf4net_symbol00004.pdf4net_symbol000021("Type1", fontName, CByte(metrics.FirstChar), CByte(metrics.LastChar), sb.ToString(), encNm, desc)
             Dim fontObject As pdf4net_symbol00004.pdf4net_symbol000021 = Me.pdf4net_symbol00005()
-            Me.fontMetrics = MetricsOf(fontObject.FontDescriptor)
+            Me.fontMetrics = New PDFFontMetrics(fontObject.FontDescriptor)
         End Sub
 
         ''' <summary>
@@ -117,7 +117,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
             Me.widths = font.widths
 
             Dim fontObject As pdf4net_symbol00004.pdf4net_symbol000021 = Me.pdf4net_symbol00005()
-            Me.fontMetrics = MetricsOf(fontObject.FontDescriptor)
+            Me.fontMetrics = New PDFFontMetrics(fontObject.FontDescriptor)
 
         End Sub
         ''' <summary>

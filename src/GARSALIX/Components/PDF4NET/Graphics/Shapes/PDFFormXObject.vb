@@ -509,10 +509,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             For Each cs As Object In colorSpaces
                 result.Add(cs)
             Next
-            For Each gr As Object In graphics
-                Dim inner As PDFFormXObject = TryCast(gr, PDFFormXObject)
-                If inner IsNot Nothing AndAlso result.IndexOf(inner.XObject) = -1 Then result.Add(inner.XObject)
-            Next
+            result.AddRange(FormXObjects())
             Return result
         End Function
 
@@ -521,51 +518,14 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
         ''' resource dictionary.
         ''' </summary>
         Friend Function GetResourceEntries() As String
-            Dim sb As New StringBuilder
-            If usedFonts.Count > 0 Then
-                sb.Append("/Font <<")
-                For Each entry As DictionaryEntry In usedFonts
-                    Dim font As PDFFontResource = TryCast(entry.Value, PDFFontResource)
-                    If font IsNot Nothing Then sb.AppendFormat(CultureInfo.InvariantCulture, " /{0} {1} 0 R", font.Name, font.ObjectNumber)
-                Next
-                sb.Append(" >>" & vbLf)
-            End If
-            Dim xobjects As New StringBuilder
-            For Each image As Object In images
-                Dim data As PDFImageData = TryCast(image, PDFImageData)
-                If data IsNot Nothing Then xobjects.AppendFormat(CultureInfo.InvariantCulture, " /Image_{0} {1} 0 R", data.Name, data.ObjectNumber)
-            Next
-            Dim forms As New ArrayList
-            For Each gr As Object In graphics
-                Dim inner As PDFFormXObject = TryCast(gr, PDFFormXObject)
-                If inner IsNot Nothing AndAlso forms.IndexOf(inner.XObject) = -1 Then
-                    forms.Add(inner.XObject)
-                    xobjects.AppendFormat(CultureInfo.InvariantCulture, " /{0} {1} 0 R", inner.ResourceName, inner.XObject.ObjectNumber)
-                End If
-            Next
-            If xobjects.Length > 0 Then sb.Append("/XObject <<" & xobjects.ToString() & " >>" & vbLf)
-            If patterns.Count > 0 Then
-                sb.Append("/Pattern <<")
-                For Each brush As PDFCustomBrush In patterns
-                    sb.AppendFormat(CultureInfo.InvariantCulture, " /{0} {1} 0 R", brush.Pattern.Name, brush.Pattern.ObjectNumber)
-                Next
-                sb.Append(" >>" & vbLf)
-            End If
-            If graphicStates.Count > 0 Then
-                sb.Append("/ExtGState <<")
-                For Each gs As PDFGraphicState In graphicStates
-                    sb.AppendFormat(CultureInfo.InvariantCulture, " /{0} {1} 0 R", gs.Name, gs.ObjectNumber)
-                Next
-                sb.Append(" >>" & vbLf)
-            End If
-            If colorSpaces.Count > 0 Then
-                sb.Append("/ColorSpace <<")
-                For Each cs As GARSALIX.Components.PDF4NET.Graphics.ColorSpaces.PDFColorSpace In colorSpaces
-                    sb.AppendFormat(CultureInfo.InvariantCulture, " /{0} {1} 0 R", cs.UniqueID, cs.ObjectNumber)
-                Next
-                sb.Append(" >>" & vbLf)
-            End If
-            Return sb.ToString()
+            Return Entries("/Font", GetFontReferences()) & Entries("/XObject", GetImageReferences() & GetFormReferences()) & _
+                Entries("/Pattern", GetPatternReferences()) & Entries("/ExtGState", GetGraphicStateReferences()) & _
+                Entries("/ColorSpace", GetColorSpaceReferences())
+        End Function
+
+        Private Shared Function Entries(ByVal key As String, ByVal references As String) As String
+            If references.Length = 0 Then Return ""
+            Return key & " <<" & vbLf & references & ">>" & vbLf
         End Function
 
     End Class

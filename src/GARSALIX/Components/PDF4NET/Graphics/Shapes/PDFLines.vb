@@ -9,14 +9,10 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
     ''' </summary>
     <System.Runtime.InteropServices.ComVisible(True)> _
     Public Class PDFLine
-        Inherits PDFGraphic
+        Inherits PDFLines
 
         Public Sub New(ByVal pen As PDFPen, ByVal x1 As Single, ByVal y1 As Single, ByVal x2 As Single, ByVal y2 As Single)
-            Me.Pen = pen
-            ' A line is only stroked.
-            Me.Brush = Nothing
-            Me.mPointsCount = 2
-            Me.pointsList = New PDFPoint() {New PDFPoint(x1, y1), New PDFPoint(x2, y2)}
+            MyBase.New(pen, New PDFPoint() {New PDFPoint(x1, y1), New PDFPoint(x2, y2)})
         End Sub
 
         Public Sub New(ByVal pen As PDFPen, ByVal pt1 As PointF, ByVal pt2 As PointF)
@@ -27,16 +23,40 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             Me.New(pen, pt1.X, pt1.Y, pt2.X, pt2.Y)
         End Sub
 
-        ''' <summary>
-        ''' Writes "x1 y1 m x2 y2 l S" after the pen settings; without a pen nothing is drawn.
-        ''' </summary>
+    End Class
+
+    ''' <summary>
+    ''' Represents connected straight lines through a list of points.
+    ''' </summary>
+    <System.Runtime.InteropServices.ComVisible(True)> _
+    Public Class PDFLines
+        Inherits PDFGraphic
+
+        Public Sub New(ByVal pen As PDFPen, ByVal points As PointF())
+            Me.New(pen, If(points Is Nothing, Nothing, Array.ConvertAll(points, Function(pt) New PDFPoint(pt))))
+        End Sub
+
+        Public Sub New(ByVal pen As PDFPen, ByVal points As PDFPoint())
+            If points Is Nothing Then Throw New System.ArgumentNullException("points", "Points array can not be null.")
+            If points.Length < 2 Then Throw New System.ArgumentException("Points array must have at least 2 values.", "points")
+            Me.Pen = pen
+            Me.Brush = Nothing
+            Me.mPointsCount = points.Length
+            Me.pointsList = New PDFPoint(points.Length - 1) {}
+            For i As Integer = 0 To points.Length - 1
+                Me.pointsList(i) = New PDFPoint(points(i).X, points(i).Y)
+            Next
+        End Sub
+
         Friend Overrides Sub pdf4net_symbol00003(ByVal stream As Stream, ByRef index As Integer)
             If Me.Pen Is Nothing Then Exit Sub
             Dim baseIndex As Integer = 0
             MyBase.pdf4net_symbol00003(stream, baseIndex)
             Dim sb As New StringBuilder(64)
-            sb.Append(PDFLine.MoveTo(ownerCanvas, pointsList(0)))
-            sb.Append(PDFLine.LineTo(ownerCanvas, pointsList(1)))
+            sb.Append(MoveTo(ownerCanvas, pointsList(0)))
+            For i As Integer = 1 To mPointsCount - 1
+                sb.Append(LineTo(ownerCanvas, pointsList(i)))
+            Next
             sb.Append("S" & vbLf)
             writeStringToStream(stream, sb.ToString())
         End Sub
@@ -69,52 +89,6 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
     End Class
 
     ''' <summary>
-    ''' Represents connected straight lines through a list of points.
-    ''' </summary>
-    <System.Runtime.InteropServices.ComVisible(True)> _
-    Public Class PDFLines
-        Inherits PDFGraphic
-
-        Public Sub New(ByVal pen As PDFPen, ByVal points As PointF())
-            If points Is Nothing Then Throw New System.ArgumentNullException("points", "Points array can not be null.")
-            If points.Length < 2 Then Throw New System.ArgumentException("Points array must have at least 2 values.", "points")
-            Me.Pen = pen
-            Me.Brush = Nothing
-            Me.mPointsCount = points.Length
-            Me.pointsList = New PDFPoint(points.Length - 1) {}
-            For i As Integer = 0 To points.Length - 1
-                Me.pointsList(i) = New PDFPoint(points(i))
-            Next
-        End Sub
-
-        Public Sub New(ByVal pen As PDFPen, ByVal points As PDFPoint())
-            If points Is Nothing Then Throw New System.ArgumentNullException("points", "Points array can not be null.")
-            If points.Length < 2 Then Throw New System.ArgumentException("Points array must have at least 2 values.", "points")
-            Me.Pen = pen
-            Me.Brush = Nothing
-            Me.mPointsCount = points.Length
-            Me.pointsList = New PDFPoint(points.Length - 1) {}
-            For i As Integer = 0 To points.Length - 1
-                Me.pointsList(i) = New PDFPoint(points(i).X, points(i).Y)
-            Next
-        End Sub
-
-        Friend Overrides Sub pdf4net_symbol00003(ByVal stream As Stream, ByRef index As Integer)
-            If Me.Pen Is Nothing Then Exit Sub
-            Dim baseIndex As Integer = 0
-            MyBase.pdf4net_symbol00003(stream, baseIndex)
-            Dim sb As New StringBuilder(64)
-            sb.Append(PDFLine.MoveTo(ownerCanvas, pointsList(0)))
-            For i As Integer = 1 To mPointsCount - 1
-                sb.Append(PDFLine.LineTo(ownerCanvas, pointsList(i)))
-            Next
-            sb.Append("S" & vbLf)
-            writeStringToStream(stream, sb.ToString())
-        End Sub
-
-    End Class
-
-    ''' <summary>
     ''' Represents a cubic Bezier curve from the first to the fourth point, the second and third
     ''' being its control points.
     ''' </summary>
@@ -142,8 +116,8 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             Dim baseIndex As Integer = 0
             MyBase.pdf4net_symbol00003(stream, baseIndex)
             Dim sb As New StringBuilder(96)
-            sb.Append(PDFLine.MoveTo(ownerCanvas, pointsList(0)))
-            sb.Append(PDFLine.CurveTo(ownerCanvas, pointsList(1), pointsList(2), pointsList(3)))
+            sb.Append(PDFLines.MoveTo(ownerCanvas, pointsList(0)))
+            sb.Append(PDFLines.CurveTo(ownerCanvas, pointsList(1), pointsList(2), pointsList(3)))
             sb.Append("S" & vbLf)
             writeStringToStream(stream, sb.ToString())
         End Sub
