@@ -753,7 +753,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         ''' <summary>
         ''' The name of this annotation's appearance state.
         ''' </summary>
-        Friend Property State() As String
+        Friend Property Value() As String
             Get
                 Return Me.appearanceState
             End Get
@@ -882,19 +882,6 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             Get
                 Return CType(appearances(Me.m_activeAppearanceIndex), PDFFieldAppearance)
             End Get
-        End Property
-
-        ''' <summary>
-        ''' Gets or sets the appearance state: the export value of the on state, or "Off". It is
-        ''' the name written as /AS.
-        ''' </summary>
-        Friend Property Value() As String
-            Get
-                Return Me.appearanceState
-            End Get
-            Set(ByVal value As String)
-                Me.appearanceState = If(value Is Nothing, "", value)
-            End Set
         End Property
 
         ''' <summary>
