@@ -396,10 +396,6 @@ Namespace GARSALIX.Components.PDF4NET.Actions
 			count += 1
 		End Sub
 
-		Friend Overrides Sub WriteToStream(ByVal fs As Stream, ByRef eofPos As Integer)
-			Save(fs, eofPos)
-		End Sub
-
 #End Region
 	End Class
 End Namespace

@@ -154,7 +154,7 @@ Public Class PDFResetFormAction
 
 		' The byte length between the start and end positions is recorded for this object's
 		' cross-reference entry.
-		doc.updateXRefTable(Me.objectID, objsEndPos - objsStartPos)
+		doc.UpdateCrossRefList(Me.objectID, objsEndPos - objsStartPos)
 
 	End Sub
 

@@ -345,7 +345,7 @@ Public Class PDFSubmitFormAction
 		objsEndPos = pdfStream.Position
 
 		' The byte length of the object just written is recorded for its cross-reference entry.
-		doc.updateXRefTable(Me.objectID, objsEndPos - objsStartPos)
+		doc.UpdateCrossRefList(Me.objectID, objsEndPos - objsStartPos)
 
 	End Sub
 

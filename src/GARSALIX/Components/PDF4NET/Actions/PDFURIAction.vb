@@ -89,7 +89,7 @@ Public Class PDFURIAction
 		objsEndPos = pdfStream.Position
 
 		' The byte length of the object just written is recorded for the cross-reference table.
-		doc.updateXRefTable(Me.objectID, objsEndPos - objsStartPos)
+		doc.UpdateCrossRefList(Me.objectID, objsEndPos - objsStartPos)
 	End Sub
 
 #End Region

@@ -231,7 +231,7 @@ Public Class PDF3DActivation
 		objsEndPos = pdfStream.Position
 
 		' The byte length of the written object goes to the cross-reference table.
-		doc.updateXRefTable(objectID, objsEndPos - objsStartPos)
+		doc.UpdateCrossRefList(objectID, objsEndPos - objsStartPos)
 	End Sub
 
 #End Region

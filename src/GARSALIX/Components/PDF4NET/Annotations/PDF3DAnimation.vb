@@ -117,7 +117,7 @@ Public Class PDF3DAnimation
 		WriteObjectToStream(pdfStream, sb)
 		objsEndPos = pdfStream.Position
 
-		doc.updateXRefTable(objectID, objsEndPos - objsStartPos)
+		doc.UpdateCrossRefList(objectID, objsEndPos - objsStartPos)
 	End Sub
 
 #End Region

@@ -314,7 +314,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             WriteObjectToStream(pdfStream, content)
             Dim [end] As Long = pdfStream.Position
 
-            doc.AddObjectToXREFTable(objectID, [end] - start)
+            doc.UpdateCrossRefList(objectID, [end] - start)
         End Sub
     End Class
 End Namespace

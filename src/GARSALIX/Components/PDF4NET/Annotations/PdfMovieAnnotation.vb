@@ -131,7 +131,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
                             ' document, this setter leaves PosterImage untouched.
                             Dim imageXObject As PDFImageStream = _poster.createImageDefinition()
                             imageXObject.Document = page.Document
-                            page.Document.Objects.Add(imageXObject)
+                            page.Document.XObjectCollection.Add(imageXObject)
                             _posterImage = imageXObject
                         End If
                     End If
