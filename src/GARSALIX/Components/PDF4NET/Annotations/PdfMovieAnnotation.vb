@@ -256,7 +256,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             ' the form box follows the rotated page.
             If TypeOf page Is PDFImportedPage Then
                 Dim ip As PDFImportedPage = page
-                If ip.Rotate = 90 OrElse ip.Rotate = -90 OrElse ip.Rotate = 270 Then
+                If ip.RotationDegree = 90 OrElse ip.RotationDegree = -90 OrElse ip.RotationDegree = 270 Then
                     w = height
                     h = width
                 End If
