@@ -1091,16 +1091,16 @@ Partial Public NotInheritable Class PDFCanvas
 
         If graphic.GetType.Equals(GetType(PDFTextWebLink)) Then
             ' The link's line goes through Add, so it is stored and cached like any other graphic.
-            Add(CType(graphic, PDFTextWebLink).TextObject)
+            Add(CType(graphic, PDFTextWebLink).Line)
         End If
         If graphic.GetType().Equals(GetType(PDFTextDocLink)) Then
-            Add(CType(graphic, PDFTextDocLink).pdfTL)
+            Add(CType(graphic, PDFTextDocLink).Line)
         End If
         If graphic.GetType().Equals(GetType(PDFTextRemoteDocLink)) Then
-            Add(CType(graphic, PDFTextRemoteDocLink).TextObject)
+            Add(CType(graphic, PDFTextRemoteDocLink).Line)
         End If
         If graphic.GetType().Equals(GetType(PDFTextFileLink)) Then
-            Add(CType(graphic, PDFTextFileLink).pdfTfL)
+            Add(CType(graphic, PDFTextFileLink).Line)
         End If
     End Sub
 

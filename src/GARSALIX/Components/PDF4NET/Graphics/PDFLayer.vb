@@ -61,7 +61,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
         ''' <summary>
         ''' Internal function that returns the specific properties of the layer.
         ''' </summary>
-        Friend Function PropertiesProvider() As pdf4net_symbol00005.pdf4net_symbol000021
+        Friend Function ContentGroup() As pdf4net_symbol00005.pdf4net_symbol000021
             Return _objProperties
         End Function
 

@@ -256,15 +256,6 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
     Partial Public Class PDFLayer
 
         ''' <summary>
-        ''' The optional content group the layer's content is marked with.
-        ''' </summary>
-        Friend ReadOnly Property ContentGroup() As pdf4net_symbol00005.pdf4net_symbol000021
-            Get
-                Return Me.PropertiesProvider()
-            End Get
-        End Property
-
-        ''' <summary>
         ''' Numbers the resources of the layer (and nested layers) and its content group.
         ''' </summary>
         Friend Sub AssignIDToResources(ByVal saveSessionID As Integer, ByRef pdfObjectID As Long, ByVal assignMode As Integer, ByVal saveMode As PDFSaveMode)

@@ -436,7 +436,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
                         Me.Brush = part.Brush
                         _font = part.Font
                         If part.TagText.Length > 0 AndAlso (part.Pen IsNot Nothing OrElse part.Brush IsNot Nothing) Then
-                            MyBase.WriteGraphicsStateToStream(stream)
+                            MyBase.writeGraphicSettings(stream)
                             Dim sb As New StringBuilder(128)
                             sb.AppendFormat(CultureInfo.InvariantCulture, "BT" & vbLf & "/{0} {1:0.####} Tf" & vbLf & "{2}" & vbLf, part.Font.GetResource().GetName(), part.Font.Size, getTextRenderingMode())
                             sb.AppendFormat(CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} {2:0.####} {3:0.####} {4:0.####} {5:0.####} Tm" & vbLf, cosA, sinA, -sinA, cosA, px, py)
@@ -469,7 +469,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             Dim savedBrush As PDFBrush = Me.Brush
             Me.Pen = New PDFPen(color, Math.Max(0.5F, font.Size * 0.05F))
             Me.Brush = Nothing
-            MyBase.WriteGraphicsStateToStream(stream)
+            MyBase.writeGraphicSettings(stream)
             Dim offsets As New ArrayList()
             If font.Underline Then offsets.Add(-font.Size * 0.14F)
             If font.Strikethrough Then offsets.Add(FontMetrics.GetFontAscent(font) / 3.0F)

@@ -755,7 +755,7 @@ Public Class PDFHTMLTextBox
                     index = -tag.Font.Size / 4.0F
                 End If
                 Dim renderingMode As String = getTextRenderingMode()
-                WriteGraphicsStateToStream(st)
+                writeGraphicSettings(st)
 
                 If TextToDraw IsNot Nothing AndAlso TextToDraw.Length > 0 Then
                     ' Tw is left out for two-byte fonts, since their spacing is already in the TJ
@@ -810,7 +810,7 @@ Public Class PDFHTMLTextBox
                     ' Decoration lines use a 0.5 pen in the font colour, and the part's own pen is
                     ' put back afterwards.
                     Pen = New PDFPen(If(tag.Brush IsNot Nothing, tag.Brush.Color, tag.Pen.Color), 0.5F)
-                    WriteGraphicsStateToStream(st)
+                    writeGraphicSettings(st)
                     Dim symbol As StringBuilder = New StringBuilder(64)
                     If tag.Font.Underline Then
                         ' Underline 

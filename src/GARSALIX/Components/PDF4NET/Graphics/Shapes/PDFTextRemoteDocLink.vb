@@ -35,7 +35,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 			Me.txt = New PDFText
 		End Sub
 
-		Friend ReadOnly Property TextObject() As PDFText
+		Friend ReadOnly Property Line() As PDFText
 			Get
 				Return txt
 			End Get

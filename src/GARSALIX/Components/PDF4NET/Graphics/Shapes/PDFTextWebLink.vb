@@ -36,7 +36,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 			Me.txt = New PDFText(text, font, pen, brush, x, y, 0, align)
 		End Sub
 
-		Friend ReadOnly Property TextObject() As PDFText
+		Friend ReadOnly Property Line() As PDFText
 			Get
 				Return txt
 			End Get

@@ -509,7 +509,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
         ''' <summary>
         ''' Gives code in this assembly the inner PDFText.
         ''' </summary>
-        Friend ReadOnly Property pdfTL() As PDFText
+        Friend ReadOnly Property Line() As PDFText
             Get
                 Return pdfT
             End Get
@@ -700,7 +700,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 #End Region
 
 #Region "Implementation"
-        Friend ReadOnly Property pdfTfL() As PDFText
+        Friend ReadOnly Property Line() As PDFText
             Get
                 Return pdfTf
             End Get
