@@ -225,7 +225,7 @@ Public Class PartFTests
             "<< /Type /Catalog /Pages 2 0 R /AcroForm << /Fields [4 0 R 5 0 R 6 0 R 7 0 R] /DA (/Helv 0 Tf 0 g) >> >>",
             "<< /Type /Pages /Kids [3 0 R] /Count 1 >>",
             "<< /Type /Page /Parent 2 0 R /MediaBox [0 0 612 792] /Annots [4 0 R 5 0 R 6 0 R 8 0 R 9 0 R] >>",
-            "<< /Type /Annot /Subtype /Widget /FT /Tx /T (fullname) /V (Ada) /Rect [100 700 300 720] /DA (/Helv 12 Tf 0 g) >>",
+            "<< /Type /Annot /Subtype /Widget /FT /Tx /T (fullname) /V (Ada) /Rect [100 700 300 720] /DA (/Helv 12 Tf 0 0 1 rg) /MK << /BG [1 1 0] >> >>",
             "<< /Type /Annot /Subtype /Widget /FT /Btn /T (subscribe) /V /Yes /AS /Yes /Rect [100 650 115 665] /AP << /N << /Yes 10 0 R /Off 10 0 R >> >> >>",
             "<< /Type /Annot /Subtype /Widget /FT /Ch /Ff 131072 /T (country) /V (CH) /Opt [[(DE)(Germany)] [(CH)(Switzerland)]] /Rect [100 600 250 620] >>",
             "<< /FT /Btn /Ff 49152 /T (size) /V /M /Kids [8 0 R 9 0 R] >>",
@@ -236,7 +236,7 @@ Public Class PartFTests
         Dim myFields As List(Of String) = GetFormFields(Text.Encoding.GetEncoding(28591).GetString(File.ReadAllBytes(myMerged)))
         Directory.Delete(myFolder, True)
         Assert.Equal(4, myFields.Count)
-        Assert.Contains(myFields, Function(f) f.Contains("/T (fullname)") AndAlso f.Contains("/V (Ada)"))
+        Assert.Contains(myFields, Function(f) f.Contains("/T (fullname)") AndAlso f.Contains("/V (Ada)") AndAlso f.Contains(" 0 0 1 rg"))
         Assert.Contains(myFields, Function(f) f.Contains("/T (subscribe)") AndAlso f.Contains("/V /Yes"))
         Assert.Contains(myFields, Function(f) f.Contains("/T (country)") AndAlso f.Contains("/V (CH)") AndAlso f.Contains("/Ff 131072"))
         ' The two widgets of the radio field come back as one field with both kids.

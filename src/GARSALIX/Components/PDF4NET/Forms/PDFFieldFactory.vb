@@ -30,7 +30,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         Friend Function CreateField(ByVal annotation As PDFImportedAnnotation) As PDFField
             If annotation Is Nothing OrElse annotation.Subtype <> "/Widget" Then Return Nothing
 
-            Dim fieldType As String = GetInheritedName(annotation, "/FT")
+            Dim fieldType As String = GetInheritedString(annotation, "/FT")
             Dim flags As Long = CLng(GetInheritedNumber(annotation, "/Ff", 0))
             Dim fullName As String = GetFullName(annotation)
             If fullName.Length = 0 Then Return Nothing
@@ -146,12 +146,12 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             Dim characteristics As pdf4net_symbol000041.pdf4net_symbol00005 = GetDictionary(annotation, "/MK")
             If Not characteristics Is Nothing Then
                 widget.RotationAngle = CInt(ParseNumber(characteristics("/R"), 0))
-                Dim borderColor As PDFColor = ParseColor(characteristics("/BC"))
+                Dim borderColor As PDFColor = PDFColor.Parse(characteristics.GetText("/BC"))
                 If Not borderColor Is Nothing Then
                     widget.FieldBorder = New PDFFieldBorder()
                     widget.FieldBorder.Color = borderColor
                 End If
-                widget.BackgroundColor = ParseColor(characteristics("/BG"))
+                widget.BackgroundColor = PDFColor.Parse(characteristics.GetText("/BG"))
             End If
 
             Dim borderStyle As pdf4net_symbol000041.pdf4net_symbol00005 = GetDictionary(annotation, "/BS")
@@ -185,10 +185,9 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                     face = GetFontFace(tokens(i - 2))
                     size = ParseNumber(Encoding.ASCII.GetBytes(tokens(i - 1)), 0)
                 ElseIf tokens(i) = "g" AndAlso i >= 1 Then
-                    Dim gray As Byte = ToColorByte(tokens(i - 1))
-                    appearance.ForeColor = New PDFColor(gray, gray, gray)
+                    appearance.ForeColor = PDFColor.Parse(tokens(i - 1))
                 ElseIf tokens(i) = "rg" AndAlso i >= 3 Then
-                    appearance.ForeColor = New PDFColor(ToColorByte(tokens(i - 3)), ToColorByte(tokens(i - 2)), ToColorByte(tokens(i - 1)))
+                    appearance.ForeColor = PDFColor.Parse(String.Join(" ", tokens, i - 3, 3))
                 End If
             Next
             If TypeOf field Is PDFCheckBoxField OrElse TypeOf field Is PDFRadioButtonListField Then
@@ -308,10 +307,6 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             Return Encoding.ASCII.GetString(value).Trim()
         End Function
 
-        Private Function GetInheritedName(ByVal annotation As PDFImportedAnnotation, ByVal key As String) As String
-            Return GetInheritedString(annotation, key)
-        End Function
-
         ''' <summary>
         ''' The text of a string entry; "" when absent or not a string.
         ''' </summary>
@@ -360,33 +355,6 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             Dim result As Single
             If Single.TryParse(Encoding.ASCII.GetString(value).Trim(), NumberStyles.Float, CultureInfo.InvariantCulture, result) Then Return result
             Return absent
-        End Function
-
-        ''' <summary>
-        ''' A colour array of /MK: [g], [r g b] or [c m y k] with components from 0 to 1; Nothing
-        ''' for an empty or absent array (transparent).
-        ''' </summary>
-        Private Shared Function ParseColor(ByVal value As Byte()) As PDFColor
-            If value Is Nothing OrElse PDFParser.GetTokenType(value) <> PDFTokenType.Array Then Return Nothing
-            Dim components As ArrayList = PDFParser.ParseArray(value)
-            Dim c(components.Count - 1) As Single
-            For i As Integer = 0 To components.Count - 1
-                c(i) = ParseNumber(CType(components(i), Byte()), 0)
-            Next
-            Select Case c.Length
-                Case 1
-                    Return New PDFColor(CByte(c(0) * 255), CByte(c(0) * 255), CByte(c(0) * 255))
-                Case 3
-                    Return New PDFColor(CByte(c(0) * 255), CByte(c(1) * 255), CByte(c(2) * 255))
-                Case 4
-                    Return New PDFColor(c(0), c(1), c(2), c(3))
-            End Select
-            Return Nothing
-        End Function
-
-        Private Shared Function ToColorByte(ByVal component As String) As Byte
-            Dim value As Single = ParseNumber(Encoding.ASCII.GetBytes(component), 0)
-            Return CByte(Math.Max(0, Math.Min(1, value)) * 255)
         End Function
 
         ''' <summary>
