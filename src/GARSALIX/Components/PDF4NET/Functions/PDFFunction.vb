@@ -132,14 +132,6 @@ Namespace GARSALIX.Components.PDF4NET.Functions
             WriteXrefToStream(outStream)
         End Sub
 
-        Friend Overrides Sub Save(ByVal outStream As System.IO.Stream, ByRef objectNumber As Integer)
-            WriteObjectToStream(outStream, objectNumber)
-        End Sub
-
-        Friend Overrides Sub WriteTrailer(ByVal outStream As System.IO.Stream)
-            WriteXrefToStream(outStream)
-        End Sub
-
         Friend Shared Function FromPDFObject(ByVal pdfElement As PDFItem) As PDFFunction
             ' Accepts a bare dictionary or a stream, and reads /FunctionType from the dictionary.
             ' A missing type reads as -1, and any type other than 0, 2 or 4 returns Nothing.

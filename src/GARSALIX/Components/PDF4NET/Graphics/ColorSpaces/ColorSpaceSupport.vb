@@ -12,15 +12,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
         ''' </summary>
         Protected Shared Function GetPDFName(ByVal name As String) As String
             If name Is Nothing Then Return ""
-            Dim sb As New StringBuilder(name.Length)
-            For Each b As Byte In Encoding.UTF8.GetBytes(name)
-                If b < 33 OrElse b > 126 OrElse "()<>[]{}/%#".IndexOf(ChrW(b)) >= 0 Then
-                    sb.Append("#").Append(b.ToString("X2", CultureInfo.InvariantCulture))
-                Else
-                    sb.Append(ChrW(b))
-                End If
-            Next
-            Return sb.ToString()
+            Return PdfUtils.PdfStringUtil.ConvertName(name)
         End Function
 
         ''' <summary>
@@ -74,15 +66,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
             sb.AppendFormat(CultureInfo.InvariantCulture, "{0} 0 obj" & vbLf & "<</Colorants <<", ObjectID)
             For i As Integer = 0 To m_colorants.Count - 1
                 Dim cs As PDFSeparationColorSpace = m_colorants(i)
-                Dim name As New StringBuilder()
-                For Each b As Byte In Encoding.UTF8.GetBytes(If(cs.Colorant, ""))
-                    If b < 33 OrElse b > 126 OrElse "()<>[]{}/%#".IndexOf(ChrW(b)) >= 0 Then
-                        name.Append("#").Append(b.ToString("X2", CultureInfo.InvariantCulture))
-                    Else
-                        name.Append(ChrW(b))
-                    End If
-                Next
-                sb.AppendFormat(CultureInfo.InvariantCulture, "/{0} {1} 0 R ", name.ToString(), cs.ObjectID)
+                sb.AppendFormat(CultureInfo.InvariantCulture, "/{0} {1} 0 R ", PdfUtils.PdfStringUtil.ConvertName(If(cs.Colorant, "")), cs.ObjectID)
             Next
             sb.Append(">> >>" & vbLf & "endobj" & vbLf)
             Return sb.ToString()

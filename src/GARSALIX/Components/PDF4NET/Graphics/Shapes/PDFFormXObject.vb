@@ -443,12 +443,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
         ''' </summary>
         Friend Sub Prepare(ByVal doc As PDFDocument)
             Me.FormData.FormXObject.Document = doc
-            graphics.Clear()
-            usedFonts.Clear()
-            images.Clear()
-            patterns.Clear()
-            graphicStates.Clear()
-            colorSpaces.Clear()
+            Clear()
         End Sub
 
         Friend ReadOnly Property FontTable() As Hashtable

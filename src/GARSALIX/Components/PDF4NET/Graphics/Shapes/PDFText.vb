@@ -169,14 +169,9 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             Dim textHeight As Single = FontExtensions.GetLineHeight(_font)
             Dim ascent As Single = FontExtensions.GetAscent(_font)
 
-            ' Top of the text box below (X, Y), in text space units.
-            Dim boxTop As Single = 0
-            If (textAlign And TextAlign.Middle) = TextAlign.Middle Then boxTop = textHeight / 2.0F
-            If (textAlign And TextAlign.Bottom) = TextAlign.Bottom Then boxTop = textHeight
-            Dim dx As Single = 0
-            If (textAlign And TextAlign.Center) = TextAlign.Center Then dx = -textWidth / 2.0F
-            If (textAlign And TextAlign.Right) = TextAlign.Right Then dx = -textWidth
-            Dim dy As Single = boxTop - ascent
+            Dim offset As PointF = AlignOffset(textWidth, textHeight)
+            Dim dx As Single = offset.X
+            Dim dy As Single = offset.Y - ascent
 
             Dim angle As Double = textOrientation * Math.PI / 180.0
             Dim cosA As Single = CSng(Math.Cos(angle))
@@ -212,6 +207,18 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             writeStringToStream(stream, sb.ToString())
         End Sub
 
+        ''' <summary>
+        ''' Where the text box lies from the aligned point, in text space units: X left of it
+        ''' (negative or 0) and Y the depth of the box top below it.
+        ''' </summary>
+        Private Function AlignOffset(ByVal textWidth As Single, ByVal textHeight As Single) As PointF
+            Dim offset As PointF
+            If (textAlign And TextAlign.Middle) = TextAlign.Middle Then offset.Y = textHeight / 2.0F
+            If (textAlign And TextAlign.Bottom) = TextAlign.Bottom Then offset.Y = textHeight
+            If (textAlign And TextAlign.Center) = TextAlign.Center Then offset.X = -textWidth / 2.0F
+            If (textAlign And TextAlign.Right) = TextAlign.Right Then offset.X = -textWidth
+            Return offset
+        End Function
 
         ''' <summary>
         ''' The box of the text in canvas units: from the aligned start to the end of the text,
@@ -232,14 +239,9 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
                 If unitX = 0 Then unitX = 1
                 If unitY = 0 Then unitY = 1
             End If
-            Dim boxTop As Single = 0
-            If (textAlign And TextAlign.Middle) = TextAlign.Middle Then boxTop = textHeight / 2.0F
-            If (textAlign And TextAlign.Bottom) = TextAlign.Bottom Then boxTop = textHeight
-            Dim dx As Single = 0
-            If (textAlign And TextAlign.Center) = TextAlign.Center Then dx = -textWidth / 2.0F
-            If (textAlign And TextAlign.Right) = TextAlign.Right Then dx = -textWidth
-            Dim left As Single = Me.X + dx / unitX
-            Dim top As Single = Me.Y - boxTop / unitY
+            Dim offset As PointF = AlignOffset(textWidth, textHeight)
+            Dim left As Single = Me.X + offset.X / unitX
+            Dim top As Single = Me.Y - offset.Y / unitY
             Return New PDFPoint() {New PDFPoint(left, top), New PDFPoint(left + textWidth / unitX, top + textHeight / unitY)}
         End Function
 
