@@ -24,53 +24,44 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
 
 #Region "Resource counts and references"
 
+        ''' <summary>
+        ''' The sum of count over the canvases of the layers.
+        ''' </summary>
+        Private Function Total(ByVal count As Func(Of PDFCanvas, Integer)) As Integer
+            Dim n As Integer = 0
+            For Each layer As PDFLayer In AllLayers()
+                n += count(layer.Canvas)
+            Next
+            Return n
+        End Function
+
         Friend ReadOnly Property FontsCount() As Integer
             Get
-                Dim n As Integer = 0
-                For Each layer As PDFLayer In AllLayers()
-                    n += layer.Canvas.Fonts.Count
-                Next
-                Return n
+                Return Total(Function(canvas) canvas.Fonts.Count)
             End Get
         End Property
 
         Friend ReadOnly Property ImagesCount() As Integer
             Get
-                Dim n As Integer = 0
-                For Each layer As PDFLayer In AllLayers()
-                    n += layer.Canvas.ImagesCount
-                Next
-                Return n
+                Return Total(Function(canvas) canvas.ImagesCount)
             End Get
         End Property
 
         Friend ReadOnly Property FormsCount() As Integer
             Get
-                Dim n As Integer = 0
-                For Each layer As PDFLayer In AllLayers()
-                    n += layer.Canvas.FormsCount
-                Next
-                Return n
+                Return Total(Function(canvas) canvas.FormsCount)
             End Get
         End Property
 
         Friend ReadOnly Property PatternsCount() As Integer
             Get
-                Dim n As Integer = 0
-                For Each layer As PDFLayer In AllLayers()
-                    n += layer.Canvas.Patterns.Count
-                Next
-                Return n
+                Return Total(Function(canvas) canvas.Patterns.Count)
             End Get
         End Property
 
         Friend ReadOnly Property GraphicStatesCount() As Integer
             Get
-                Dim n As Integer = 0
-                For Each layer As PDFLayer In AllLayers()
-                    n += layer.Canvas.GraphicStates.Count
-                Next
-                Return n
+                Return Total(Function(canvas) canvas.GraphicStates.Count)
             End Get
         End Property
 
@@ -85,11 +76,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
 
         Friend ReadOnly Property FormContentsCount() As Integer
             Get
-                Dim n As Integer = 0
-                For Each layer As PDFLayer In AllLayers()
-                    n += layer.Canvas.FormContents.Count
-                Next
-                Return n
+                Return Total(Function(canvas) canvas.FormContents.Count)
             End Get
         End Property
 
