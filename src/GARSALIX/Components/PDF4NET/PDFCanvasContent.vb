@@ -181,7 +181,7 @@ Namespace GARSALIX.Components.PDF4NET
         ''' states, numbered from objID (patterns and colour spaces are written by their own
         ''' passes).
         ''' </summary>
-        Friend Sub SaveResourceObjects(ByVal stream As Stream, ByRef objID As Integer)
+        Friend Sub WriteResourceReferences(ByVal stream As Stream, ByRef objID As Integer)
             For Each entry As DictionaryEntry In usedFonts
                 Dim font As PDFFontResource = TryCast(entry.Value, PDFFontResource)
                 If font Is Nothing Then Continue For
@@ -197,9 +197,9 @@ Namespace GARSALIX.Components.PDF4NET
         End Sub
 
         ''' <summary>
-        ''' The cross-reference entries of the objects SaveResourceObjects wrote, in its order.
+        ''' The cross-reference entries of the objects WriteResourceReferences wrote, in its order.
         ''' </summary>
-        Friend Sub SaveResourceObjectsXRef(ByVal stream As Stream)
+        Friend Sub WriteResourceReferences(ByVal stream As Stream)
             For Each entry As DictionaryEntry In usedFonts
                 Dim font As PDFFontResource = TryCast(entry.Value, PDFFontResource)
                 If font IsNot Nothing Then font.pdf4net_symbol00004(stream)

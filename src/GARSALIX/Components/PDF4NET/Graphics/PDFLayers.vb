@@ -665,9 +665,9 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
             Dim i As Integer
             For i = 0 To Me.m_layers.Count - 1
                 Dim layer As PDFLayer = DirectCast(Me.m_layers(i), PDFLayer)
-                layer.Canvas.SaveContent(stream, offset)
+                layer.Canvas.SaveCanvas(stream, offset)
                 layer.Canvas.Layers.WriteCanvasReferences(stream, offset)
-                layer.Canvas.SaveResourceObjects(stream, offset)
+                layer.Canvas.WriteResourceReferences(stream, offset)
             Next
         End Sub
         Friend Sub WriteCanvasReferences(ByVal stream As Stream)
@@ -675,7 +675,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
             Dim i As Integer
             For i = 0 To Me.m_layers.Count - 1
                 Dim layer As PDFLayer = DirectCast(Me.m_layers(i), PDFLayer)
-                layer.Canvas.SaveResourceObjectsXRef(stream)
+                layer.Canvas.WriteResourceReferences(stream)
                 layer.Canvas.Layers.WriteCanvasReferences(stream)
                 layer.Canvas.SaveContentXRef(stream)
             Next
