@@ -655,7 +655,7 @@ Namespace pdf4net_symbol00005
             writeStringToStream(istream, str.ToString)
             ' The stream is encrypted with its own object number, so /Length must give the
             ' encrypted byte count and not the length of the plain CMap text.
-            Dim outBuf() As Byte = Global.pdf4net_symbol00001.pdf4net_symbol00009.EncryptStream(parentDocument.SecurityManager, CInt(Me.ObjectID), 0, istream.ToArray)
+            Dim outBuf() As Byte = Global.GARSALIX.Components.PDF4NET.Util.PDFUtil.EncryptBytes(parentDocument.SecurityManager, CInt(Me.ObjectID), 0, istream.ToArray)
             writeStringToStream(xrefStream, ObjectID.ToString(Globalization.CultureInfo.InvariantCulture) & " 0 obj" & ControlChars.Lf & "<<" & ControlChars.Lf & _
         "/Length " & outBuf.Length.ToString(Globalization.CultureInfo.InvariantCulture) & ControlChars.Lf & _
         ">>" & ControlChars.Lf & "stream" & ControlChars.Lf)
@@ -728,7 +728,7 @@ Namespace pdf4net_symbol00005
 
 
             WriteObjectToStream(istream, str)
-            Dim outBuf() As Byte = Global.pdf4net_symbol00001.pdf4net_symbol00009.EncryptStream(istream.ToArray, doc.SecurityManager, CInt(objectID))
+            Dim outBuf() As Byte = Global.GARSALIX.Components.PDF4NET.Util.PDFUtil.EncryptBytes(istream.ToArray, doc.SecurityManager, CInt(objectID))
             Dim sheader As String = objectID & " 0 obj" & ControlChars.Lf & "<<" & ControlChars.Lf & _
             "/Filter /FlateDecode" & ControlChars.Lf & _
             "/Length " & outBuf.Length & ControlChars.Lf & _

@@ -158,7 +158,7 @@ Friend Class TilingPatternObject
             If pdfDocument.UseCompression Then
                 ' This runs before /Length is formatted, so the length counts the compressed bytes
                 ' actually written.
-                content = Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(content, pdfDocument.SecurityManager, CInt(Me.objectID))
+                content = Global.GARSALIX.Components.PDF4NET.Util.PDFUtil.EncryptBytes(content, pdfDocument.SecurityManager, CInt(Me.objectID))
                 sb.Append("/Filter /FlateDecode" + vbLf)
             End If
             sb.AppendFormat("/Length {0}" + vbLf, content.Length)
@@ -223,12 +223,12 @@ Friend Class TilingPatternObject
         Dim content As Byte() = Me.GetPatternContent(doc.ColorSpace)
         If Not (content Is Nothing) Then
             If doc.UseCompression Then
-                content = Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(content, doc.SecurityManager, CInt(Me.objectID))
+                content = Global.GARSALIX.Components.PDF4NET.Util.PDFUtil.EncryptBytes(content, doc.SecurityManager, CInt(Me.objectID))
                 sb.Append("/Filter /FlateDecode" + vbLf)
             Else
                 ' Content that is not compressed still goes through this overload, and /Length is
                 ' taken from its result.
-                content = Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(doc.SecurityManager, CInt(Me.objectID), 0, content)
+                content = Global.GARSALIX.Components.PDF4NET.Util.PDFUtil.EncryptBytes(doc.SecurityManager, CInt(Me.objectID), 0, content)
             End If
             sb.AppendFormat("/Length {0}" + vbLf, content.Length)
         End If

@@ -953,7 +953,7 @@ Partial Public NotInheritable Class PDFCanvas
         If ownerPage.ApplyTemplate AndAlso ownerPage.Template IsNot Nothing Then
             ' Template links are numbered from the document's current Capacity, also two apart,
             ' and do not move nextObjectID.
-            Dim templateStartCapacity As Long = Page.Document.Capacity
+            Dim templateStartCapacity As Long = Page.Document.NextObjectID
             n1 = 0
             Do While n1 < ownerPage.Template.Canvas.LinkAnnotations.Count
                 ' write link reference
@@ -1042,7 +1042,7 @@ Partial Public NotInheritable Class PDFCanvas
             linkList.Add(graphic)
             Dim doc As PDFDocument = Page.Document
             ' Reserves the two object numbers per link that LinkAnnotationsStr counts on.
-            doc.Capacity = doc.Capacity + 2
+            doc.NextObjectID = doc.NextObjectID + 2
         End If
 
         CachePattern(graphic)

@@ -491,7 +491,7 @@ Namespace GARSALIX.Components.PDF4NET
                     & "/BitsPerComponent {4}" & ControlChars.Lf _
                     & "/Length {5}" & ControlChars.Lf _
                     & "/Decode {6}" & ControlChars.Lf _
-                    , ReferenceID, image.Width, image.Height, filter, bpc, imgData.Length, decode)
+                    , ObjectNumber, image.Width, image.Height, filter, bpc, imgData.Length, decode)
 
                 If Me.Interpolate Then
                     sb.Append("/Interpolate true" & ControlChars.Lf)

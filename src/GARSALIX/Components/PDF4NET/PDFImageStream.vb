@@ -277,7 +277,7 @@ Namespace GARSALIX.Components.PDF4NET
 
             Dim bytes As Byte() = Data
             If bytes Is Nothing Then bytes = New Byte() {}
-            bytes = PDFObject.EncryptStream(security, objectID, 0, bytes)
+            bytes = Util.PDFUtil.EncryptBytes(security, objectID, 0, bytes)
 
             Dim sb As New StringBuilder(256)
             sb.AppendFormat(CultureInfo.InvariantCulture, "{0} 0 obj" & vbLf & "<</Type /XObject" & vbLf & "/Subtype /Image" & vbLf & "/Width {1}" & vbLf & "/Height {2}" & vbLf & "/BitsPerComponent {3}" & vbLf, objectID, Width, Height, BPC)
@@ -321,7 +321,7 @@ Namespace GARSALIX.Components.PDF4NET
         ''' manager.
         ''' </summary>
         Friend Shared Function Encrypt(ByVal securityManager As Security.PDFSecurityManager, ByVal objectNumber As Integer, ByVal generation As Integer, ByVal data As Byte()) As Byte()
-            Return PDFObject.EncryptStream(securityManager, objectNumber, generation, data)
+            Return Util.PDFUtil.EncryptBytes(securityManager, objectNumber, generation, data)
         End Function
 
         ''' <summary>
@@ -329,7 +329,7 @@ Namespace GARSALIX.Components.PDF4NET
         ''' objectNumber when a security manager is given.
         ''' </summary>
         Friend Shared Function Encrypt(ByVal data As Byte(), ByVal securityManager As Security.PDFSecurityManager, ByVal objectNumber As Integer) As Byte()
-            Return PDFObject.CompressStream(data, securityManager, objectNumber)
+            Return Util.PDFUtil.EncryptBytes(data, securityManager, objectNumber)
         End Function
     End Class
 

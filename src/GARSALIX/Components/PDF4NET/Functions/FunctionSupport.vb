@@ -24,7 +24,7 @@ Namespace GARSALIX.Components.PDF4NET.Functions
         ''' </summary>
         Friend Shared Function GetStreamBytes(ByVal data As Byte(), ByVal securityManager As Security.PDFSecurityManager, ByVal objectNumber As Integer) As Byte()
             If data Is Nothing Then Return New Byte() {}
-            Return PDFObject.CompressStream(data, securityManager, objectNumber)
+            Return Util.PDFUtil.EncryptBytes(data, securityManager, objectNumber)
         End Function
 
         ''' <summary>

@@ -253,7 +253,7 @@ Namespace GARSALIX.Components.PDF4NET.Functions
         ''' through AddObjectEntry.
         ''' </summary>
         Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As System.IO.Stream)
-            If Me.IsSaved(doc.Stream) Then
+            If Me.IsSaved(doc.GetSaveSessionID()) Then
                 Return
             End If
 

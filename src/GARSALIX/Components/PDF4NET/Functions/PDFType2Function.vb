@@ -145,7 +145,7 @@ Namespace GARSALIX.Components.PDF4NET.Functions
         ''' objectPosition and objectEnd.
         ''' </summary>
         Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As System.IO.Stream)
-            If Me.IsSaved(doc.Stream) Then
+            If Me.IsSaved(doc.GetSaveSessionID()) Then
                 Return
             End If
             MyBase.SaveObject(doc, pdfStream)

@@ -44,7 +44,7 @@ Namespace GARSALIX.Components.PDF4NET.Functions
 				sb.Append("]" & ControlChars.Lf)
 			End If
 
-			Dim dcont As Byte() = PDFObject.CompressStream(Me.m_stream, Me.document.SecurityManager, CInt(Me.objectID))
+			Dim dcont As Byte() = Util.PDFUtil.EncryptBytes(Me.m_stream, Me.document.SecurityManager, CInt(Me.objectID))
 			If dcont IsNot Nothing Then
 				sb.Append("/Filter /FlateDecode" & ControlChars.Lf)
 				sb.AppendFormat("/Length {0}" & ControlChars.Lf, dcont.Length)
@@ -87,7 +87,7 @@ Namespace GARSALIX.Components.PDF4NET.Functions
 				sb.Append("]" & ControlChars.Lf)
 			End If
 
-			Dim dcont As Byte() = PDFObject.CompressStream(Me.m_stream, doc.SecurityManager, CInt(Me.objectID))
+			Dim dcont As Byte() = Util.PDFUtil.EncryptBytes(Me.m_stream, doc.SecurityManager, CInt(Me.objectID))
 			If dcont IsNot Nothing Then
 				sb.Append("/Filter /FlateDecode" & ControlChars.Lf)
 				sb.AppendFormat("/Length {0}" & ControlChars.Lf, dcont.Length)

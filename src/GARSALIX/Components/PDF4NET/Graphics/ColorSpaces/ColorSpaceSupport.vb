@@ -146,7 +146,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
         End Property
 
         Private Function GetText(ByVal security As Security.PDFSecurityManager) As String
-            Dim bytes As Byte() = PDFObject.EncryptStream(security, CInt(ObjectID), 0, m_value)
+            Dim bytes As Byte() = Util.PDFUtil.EncryptBytes(security, CInt(ObjectID), 0, m_value)
             Dim sb As New StringBuilder(bytes.Length * 2 + 32)
             sb.AppendFormat(CultureInfo.InvariantCulture, "{0} 0 obj" & vbLf & "<", ObjectID)
             For Each b As Byte In bytes
