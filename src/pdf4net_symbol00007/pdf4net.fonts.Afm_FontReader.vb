@@ -52,49 +52,49 @@ Namespace pdf4net_symbol00007
 					Exit Do
 				End If
 
-				Dim tag As New Global.pdf4net_symbol000021.pdf4net_symbol00008(line)
-				Select Case tag.pdf4net_symbol00001()
+				Dim tag As New Global.pdf4net_symbol000021.StringTokenizer(line)
+				Select Case tag.NextToken()
 					Case "FontName"
-						info.FontName = tag.pdf4net_symbol00001()
+						info.FontName = tag.NextToken()
 					Case "FullName"
-						info.FullName = tag.pdf4net_symbol00001()
+						info.FullName = tag.NextToken()
 					Case "FamilyName"
-						info.FamilyName = tag.pdf4net_symbol00001()
+						info.FamilyName = tag.NextToken()
 					Case "Weight"
-						info.Weight = tag.pdf4net_symbol00001()
+						info.Weight = tag.NextToken()
 
 					Case "FontBBox"
-						info.FontBBox.LLX = Single.Parse(tag.pdf4net_symbol00001())
-						info.FontBBox.LLY = Single.Parse(tag.pdf4net_symbol00001())
-						info.FontBBox.URX = Single.Parse(tag.pdf4net_symbol00001())
-						info.FontBBox.URY = Single.Parse(tag.pdf4net_symbol00001())
+						info.FontBBox.LLX = Single.Parse(tag.NextToken())
+						info.FontBBox.LLY = Single.Parse(tag.NextToken())
+						info.FontBBox.URX = Single.Parse(tag.NextToken())
+						info.FontBBox.URY = Single.Parse(tag.NextToken())
 
 					Case "EncodingScheme"
-						info.EncodingScheme = tag.pdf4net_symbol00001()
+						info.EncodingScheme = tag.NextToken()
 					Case "CharacterSet"
-						info.CharacterSet = tag.pdf4net_symbol00001()
+						info.CharacterSet = tag.NextToken()
 					Case "CapHeight"
-						info.CapHeight = Single.Parse(tag.pdf4net_symbol00001())
+						info.CapHeight = Single.Parse(tag.NextToken())
 					Case "XHeight"
-						info.XHeight = Single.Parse(tag.pdf4net_symbol00001())
+						info.XHeight = Single.Parse(tag.NextToken())
 					Case "Ascender"
-						info.Ascender = Single.Parse(tag.pdf4net_symbol00001())
+						info.Ascender = Single.Parse(tag.NextToken())
 					Case "Descender"
-						info.Descender = Single.Parse(tag.pdf4net_symbol00001())
+						info.Descender = Single.Parse(tag.NextToken())
 					Case "StdHW"
-						info.StdHW = Single.Parse(tag.pdf4net_symbol00001())
+						info.StdHW = Single.Parse(tag.NextToken())
 					Case "StdVW"
-						info.StdVW = Single.Parse(tag.pdf4net_symbol00001())
+						info.StdVW = Single.Parse(tag.NextToken())
 
 					Case "UnderlinePosition"
-						info.UnderlinePosition = Single.Parse(tag.pdf4net_symbol00001())
+						info.UnderlinePosition = Single.Parse(tag.NextToken())
 					Case "UnderlineThickness"
-						info.UnderlineThickness = Single.Parse(tag.pdf4net_symbol00001())
+						info.UnderlineThickness = Single.Parse(tag.NextToken())
 
 					Case "ItalicAngle"
-						info.ItalicAngle = Single.Parse(tag.pdf4net_symbol00001())
+						info.ItalicAngle = Single.Parse(tag.NextToken())
 					Case "IsFixedPitch"
-						info.IsFixedPitch = Boolean.Parse(tag.pdf4net_symbol00001())
+						info.IsFixedPitch = Boolean.Parse(tag.NextToken())
 
 					Case "StartCharMetrics"
 						found = True
@@ -128,18 +128,18 @@ Namespace pdf4net_symbol00007
 
 				Dim m As New Global.pdf4net_symbol00010.CharMetric()
 
-				Dim ff As New Global.pdf4net_symbol000021.pdf4net_symbol00008(line, ";"c)
-				Dim tag1 As New Global.pdf4net_symbol000021.pdf4net_symbol00008(ff.pdf4net_symbol00001())
-				tag1.pdf4net_symbol00001()
-				m.Code = Integer.Parse(tag1.pdf4net_symbol00001())
+				Dim ff As New Global.pdf4net_symbol000021.StringTokenizer(line, ";"c)
+				Dim tag1 As New Global.pdf4net_symbol000021.StringTokenizer(ff.NextToken())
+				tag1.NextToken()
+				m.Code = Integer.Parse(tag1.NextToken())
 
-				tag1 = New Global.pdf4net_symbol000021.pdf4net_symbol00008(ff.pdf4net_symbol00001())
-				tag1.pdf4net_symbol00001()
-				m.Width = Single.Parse(tag1.pdf4net_symbol00001())
+				tag1 = New Global.pdf4net_symbol000021.StringTokenizer(ff.NextToken())
+				tag1.NextToken()
+				m.Width = Single.Parse(tag1.NextToken())
 
-				tag1 = New Global.pdf4net_symbol000021.pdf4net_symbol00008(ff.pdf4net_symbol00001())
-				tag1.pdf4net_symbol00001()
-				m.Name = tag1.pdf4net_symbol00001()
+				tag1 = New Global.pdf4net_symbol000021.StringTokenizer(ff.NextToken())
+				tag1.NextToken()
+				m.Name = tag1.NextToken()
 
 				' Entries with code -1 are still added to CharMetrics. They are left out of the
 				' code range, the space width and the max advance.

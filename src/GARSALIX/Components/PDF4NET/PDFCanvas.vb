@@ -151,65 +151,65 @@ Partial Public NotInheritable Class PDFCanvas
             Dim importedLayer As PDFImportedContentLayer = CType(contentLayers(n1), PDFImportedContentLayer)
             Dim importedContent As PDFImportedContent = importedLayer.Layer
 
-            If importedContent.ImportedPageResource IsNot Nothing Then
+            If importedContent.Resources IsNot Nothing Then
 
-                If importedContent.ImportedPageResource.Fonts IsNot Nothing Then
+                If importedContent.Resources.FontsReferences IsNot Nothing Then
                     Dim n2 As Integer = 0
-                    Do While n2 < importedContent.ImportedPageResource.Fonts.Count
-                        Dim pdfDictionaryEntry As PDFImportedReference = CType(importedContent.ImportedPageResource.Fonts(n2), PDFImportedReference)
+                    Do While n2 < importedContent.Resources.FontsReferences.Count
+                        Dim pdfDictionaryEntry As PDFImportedReference = CType(importedContent.Resources.FontsReferences(n2), PDFImportedReference)
                         Dim pdfName As PDFImportedObject = pdfDictionaryEntry.ReferedObject
                         sb.AppendFormat("{0} {1} 0 R" & ControlChars.Lf, ResourceKey(pdfDictionaryEntry), pdfName.ObjectID)
                         n2 = n2 + 1
                     Loop
                 End If
-                If importedContent.ImportedPageResource.XObjects IsNot Nothing Then
+                If importedContent.Resources.XObjectsReferences IsNot Nothing Then
                     Dim n3 As Integer = 0
-                    Do While n3 < importedContent.ImportedPageResource.XObjects.Count
-                        Dim pdfDictionaryEntry As PDFImportedReference = CType(importedContent.ImportedPageResource.XObjects(n3), PDFImportedReference)
+                    Do While n3 < importedContent.Resources.XObjectsReferences.Count
+                        Dim pdfDictionaryEntry As PDFImportedReference = CType(importedContent.Resources.XObjectsReferences(n3), PDFImportedReference)
                         Dim pdfXObject As PDFImportedObject = pdfDictionaryEntry.ReferedObject
                         sb1.AppendFormat("{0} {1} 0 R" & ControlChars.Lf, ResourceKey(pdfDictionaryEntry), pdfXObject.ObjectID)
                         n3 = n3 + 1
                     Loop
                 End If
-                If importedContent.ImportedPageResource.ExtGStates IsNot Nothing Then
+                If importedContent.Resources.GraphicsStatesReferences IsNot Nothing Then
                     Dim n4 As Integer = 0
-                    Do While n4 < importedContent.ImportedPageResource.ExtGStates.Count
-                        Dim pdfDictionaryEntry As PDFImportedReference = CType(importedContent.ImportedPageResource.ExtGStates(n4), PDFImportedReference)
+                    Do While n4 < importedContent.Resources.GraphicsStatesReferences.Count
+                        Dim pdfDictionaryEntry As PDFImportedReference = CType(importedContent.Resources.GraphicsStatesReferences(n4), PDFImportedReference)
                         Dim pDExtGState As PDFImportedObject = pdfDictionaryEntry.ReferedObject
                         sb2.AppendFormat("{0} {1} 0 R" & ControlChars.Lf, ResourceKey(pdfDictionaryEntry), pDExtGState.ObjectID)
                         n4 = n4 + 1
                     Loop
                 End If
-                If importedContent.ImportedPageResource.ColorSpaces IsNot Nothing Then
+                If importedContent.Resources.ColorSpacesReferences IsNot Nothing Then
                     Dim n5 As Integer = 0
-                    Do While n5 < importedContent.ImportedPageResource.ColorSpaces.Count
-                        Dim pdfDictionaryEntry As PDFImportedReference = CType(importedContent.ImportedPageResource.ColorSpaces(n5), PDFImportedReference)
+                    Do While n5 < importedContent.Resources.ColorSpacesReferences.Count
+                        Dim pdfDictionaryEntry As PDFImportedReference = CType(importedContent.Resources.ColorSpacesReferences(n5), PDFImportedReference)
                         Dim pdfColorSpace As PDFImportedObject = pdfDictionaryEntry.ReferedObject
                         sbC1.AppendFormat("{0} {1} 0 R" & ControlChars.Lf, ResourceKey(pdfDictionaryEntry), pdfColorSpace.ObjectID)
                         n5 = n5 + 1
                     Loop
                 End If
-                If importedContent.ImportedPageResource.Patterns IsNot Nothing Then
+                If importedContent.Resources.PatternsReferences IsNot Nothing Then
                     Dim n6 As Integer = 0
-                    Do While n6 < importedContent.ImportedPageResource.Patterns.Count
-                        Dim pdfDictionaryEntry As PDFImportedReference = CType(importedContent.ImportedPageResource.Patterns(n6), PDFImportedReference)
+                    Do While n6 < importedContent.Resources.PatternsReferences.Count
+                        Dim pdfDictionaryEntry As PDFImportedReference = CType(importedContent.Resources.PatternsReferences(n6), PDFImportedReference)
                         Dim pdfPattern As PDFImportedObject = pdfDictionaryEntry.ReferedObject
                         sbPT.AppendFormat("{0} {1} 0 R" & ControlChars.Lf, ResourceKey(pdfDictionaryEntry), pdfPattern.ObjectID)
                         n6 = n6 + 1
                     Loop
                 End If
-                If importedContent.ImportedPageResource.Shadings IsNot Nothing Then
+                If importedContent.Resources.ShadingsReferences IsNot Nothing Then
                     Dim n7 As Integer = 0
-                    Do While n7 < importedContent.ImportedPageResource.Shadings.Count
-                        Dim pdfDictionaryEntry As PDFImportedReference = CType(importedContent.ImportedPageResource.Shadings(n7), PDFImportedReference)
+                    Do While n7 < importedContent.Resources.ShadingsReferences.Count
+                        Dim pdfDictionaryEntry As PDFImportedReference = CType(importedContent.Resources.ShadingsReferences(n7), PDFImportedReference)
                         Dim pdfShading As PDFImportedObject = pdfDictionaryEntry.ReferedObject
                         sbSH.AppendFormat("{0} {1} 0 R" & ControlChars.Lf, ResourceKey(pdfDictionaryEntry), pdfShading.ObjectID)
                         n7 = n7 + 1
                     Loop
                 End If
-                If importedContent.ImportedPageResource.Properties IsNot Nothing Then
-                    For n8 As Integer = 0 To importedContent.ImportedPageResource.Properties.Count - 1
-                        Dim pdfDictionaryEntry As PDFImportedReference = CType(importedContent.ImportedPageResource.Properties(n8), PDFImportedReference)
+                If importedContent.Resources.PropertiesReferences IsNot Nothing Then
+                    For n8 As Integer = 0 To importedContent.Resources.PropertiesReferences.Count - 1
+                        Dim pdfDictionaryEntry As PDFImportedReference = CType(importedContent.Resources.PropertiesReferences(n8), PDFImportedReference)
                         Dim obj As PDFImportedObject = pdfDictionaryEntry.ReferedObject
                         sbPR.AppendFormat("{0} {1} 0 R" & ControlChars.Lf, ResourceKey(pdfDictionaryEntry), obj.ObjectID)
                     Next n8
@@ -519,19 +519,19 @@ Partial Public NotInheritable Class PDFCanvas
                 ' Canvas coordinates run from the top, so the origin moves up by the media box
                 ' top; URY 792 gives "1 0 0 1 0 792 cm". Rotation values other than 0, 90, -90,
                 ' 180, -180 and 270 add no transform.
-                If ipage.Rotate = 0 Then
+                If ipage.RotationDegree = 0 Then
                     Dim posTop As Single = ipage.MediaBox.URY
                     content.AppendFormat("1 0 0 1 0 {0:0.####} cm" & ControlChars.Lf, posTop)
                 End If
-                If ipage.Rotate = 180 OrElse ipage.Rotate = -180 Then
+                If ipage.RotationDegree = 180 OrElse ipage.RotationDegree = -180 Then
                     content.Append("-1 0 0 -1 0 0 cm" & ControlChars.Lf)
                     ' With LLX 0 and URX 612, this shifts the origin by -612 after the half turn.
                     content.AppendFormat("1 0 0 1 {0} 0 cm" & ControlChars.Lf, -(ipage.MediaBox.URX - ipage.MediaBox.LLX))
                 End If
-                If ipage.Rotate = 90 Then
+                If ipage.RotationDegree = 90 Then
                     content.Append("0 1 -1 0 0 0 cm" & ControlChars.Lf)
                 End If
-                If ipage.Rotate = -90 OrElse ipage.Rotate = 270 Then
+                If ipage.RotationDegree = -90 OrElse ipage.RotationDegree = 270 Then
                     content.AppendFormat("1 0 0 1 {0:0.####} {1:0.####} cm" & ControlChars.Lf, ipage.MediaBox.URX - ipage.MediaBox.LLX, ipage.MediaBox.URY - ipage.MediaBox.LLY)
                     content.Append("0 -1 1 0 0 0 cm" & ControlChars.Cr)
                 End If
@@ -743,21 +743,21 @@ Partial Public NotInheritable Class PDFCanvas
             If TypeOf ownerPage Is PDFImportedPage Then
                 Dim iPage As PDFImportedPage = CType(ownerPage, PDFImportedPage)
 
-                If iPage.Rotate = 0 Then
+                If iPage.RotationDegree = 0 Then
                     Dim posTop As Single = iPage.MediaBox.URY
                     content.AppendFormat("1 0 0 1 0 {0:0.####} cm" & ControlChars.Lf, posTop)
                 End If
-                If iPage.Rotate = 180 OrElse iPage.Rotate = -180 Then
+                If iPage.RotationDegree = 180 OrElse iPage.RotationDegree = -180 Then
                     content.Append("-1 0 0 -1 0 0 cm" & ControlChars.Lf)
                     content.AppendFormat("1 0 0 1 {0:0.####} {1:0.####} cm" & ControlChars.Lf, -iPage.MediaBox.URX, -iPage.MediaBox.LLY)
                 End If
-                If iPage.Rotate = 90 Then
+                If iPage.RotationDegree = 90 Then
                     content.Append("0 1 -1 0 0 0 cm" & ControlChars.Lf)
                     If iPage.MediaBox.LLX <> 0 OrElse iPage.MediaBox.LLY <> 0 Then
                         content.AppendFormat("1 0 0 1 {0:0.####} {1:0.####} cm" & ControlChars.Lf, iPage.MediaBox.LLY, -iPage.MediaBox.LLX)
                     End If
                 End If
-                If iPage.Rotate = -90 OrElse iPage.Rotate = 270 Then
+                If iPage.RotationDegree = -90 OrElse iPage.RotationDegree = 270 Then
                     content.AppendFormat("1 0 0 1 {0:0.####} {1:0.####} cm" & ControlChars.Lf, iPage.MediaBox.URX, iPage.MediaBox.URY)
                     content.Append("0 -1 1 0 0 0 cm" & ControlChars.Cr)
                 End If

@@ -286,16 +286,16 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 Dim ip As PDFImportedContent = imp.Layer
 
                 'Fonts
-                If (ip.Resources.Fonts Is Nothing = False) Then
+                If (ip.Resources.FontsReferences Is Nothing = False) Then
 
                     ' Unlike the numbering and save passes, this pass has no mode check. Every
                     ' imported object is marked with firstPageID, even one already marked through
                     ' another layer.
                     Dim j As Integer
                     Dim info As PDFImportedReference = Nothing
-                    For j = 0 To ip.Resources.Fonts.Count - 1
+                    For j = 0 To ip.Resources.FontsReferences.Count - 1
 
-                        info = CType(ip.Resources.Fonts(j), PDFImportedReference)
+                        info = CType(ip.Resources.FontsReferences(j), PDFImportedReference)
                         Dim o As PDFImportedObject = CType(info.ReferedObject, PDFImportedObject)
 
                         o.AssignObjectToFirstPage(firstPageID)
@@ -304,13 +304,13 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 End If
 
                 'Shadings
-                If (ip.Resources.XObjects Is Nothing = False) Then
+                If (ip.Resources.XObjectsReferences Is Nothing = False) Then
 
                     Dim j As Integer
                     Dim info As PDFImportedReference = Nothing
-                    For j = 0 To ip.Resources.XObjects.Count - 1
+                    For j = 0 To ip.Resources.XObjectsReferences.Count - 1
 
-                        info = CType(ip.Resources.XObjects(j), PDFImportedReference)
+                        info = CType(ip.Resources.XObjectsReferences(j), PDFImportedReference)
                         Dim o As PDFImportedObject = CType(info.ReferedObject, PDFImportedObject)
 
                         o.AssignObjectToFirstPage(firstPageID)
@@ -319,12 +319,12 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 End If
 
                 'Color spaces
-                If (ip.Resources.ExtGStates Is Nothing = False) Then
+                If (ip.Resources.GraphicsStatesReferences Is Nothing = False) Then
 
                     Dim j As Integer
                     Dim info As PDFImportedReference = Nothing
-                    For j = 0 To ip.Resources.ExtGStates.Count - 1
-                        info = CType(ip.Resources.ExtGStates(j), PDFImportedReference)
+                    For j = 0 To ip.Resources.GraphicsStatesReferences.Count - 1
+                        info = CType(ip.Resources.GraphicsStatesReferences(j), PDFImportedReference)
                         Dim o As PDFImportedObject = CType(info.ReferedObject, PDFImportedObject)
 
 
@@ -335,12 +335,12 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 End If
 
                 'Annotations
-                If (ip.Resources.ColorSpaces Is Nothing = False) Then
+                If (ip.Resources.ColorSpacesReferences Is Nothing = False) Then
                     Dim j As Integer
                     Dim info As PDFImportedReference = Nothing
-                    For j = 0 To ip.Resources.ColorSpaces.Count - 1
+                    For j = 0 To ip.Resources.ColorSpacesReferences.Count - 1
 
-                        info = CType(ip.Resources.ColorSpaces(j), PDFImportedReference)
+                        info = CType(ip.Resources.ColorSpacesReferences(j), PDFImportedReference)
                         Dim o As PDFImportedObject = CType(info.ReferedObject, PDFImportedObject)
 
                         ' Imported annotations are marked here together with the page resources,
@@ -352,12 +352,12 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 End If
 
                 'Group XObject
-                If (ip.Resources.Patterns Is Nothing = False) Then
+                If (ip.Resources.PatternsReferences Is Nothing = False) Then
                     Dim j As Integer
                     Dim info As PDFImportedReference = Nothing
-                    For j = 0 To ip.Resources.Patterns.Count - 1
+                    For j = 0 To ip.Resources.PatternsReferences.Count - 1
 
-                        info = CType(ip.Resources.Patterns(j), PDFImportedReference)
+                        info = CType(ip.Resources.PatternsReferences(j), PDFImportedReference)
                         Dim o As PDFImportedObject = CType(info.ReferedObject, PDFImportedObject)
 
                         o.AssignObjectToFirstPage(firstPageID)
@@ -366,12 +366,12 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 End If
 
                 'Image XObject
-                If (ip.Resources.Shadings Is Nothing = False) Then
+                If (ip.Resources.ShadingsReferences Is Nothing = False) Then
                     Dim j As Integer
                     Dim info As PDFImportedReference = Nothing
-                    For j = 0 To ip.Resources.Shadings.Count - 1
+                    For j = 0 To ip.Resources.ShadingsReferences.Count - 1
 
-                        info = CType(ip.Resources.Shadings(j), PDFImportedReference)
+                        info = CType(ip.Resources.ShadingsReferences(j), PDFImportedReference)
                         Dim o As PDFImportedObject = CType(info.ReferedObject, PDFImportedObject)
 
                         o.AssignObjectToFirstPage(firstPageID)
@@ -381,12 +381,12 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 End If
 
                 'Unknown XObjects
-                If (ip.Resources.Properties Is Nothing = False) Then
+                If (ip.Resources.PropertiesReferences Is Nothing = False) Then
                     Dim j As Integer
                     Dim info As PDFImportedReference = Nothing
-                    For j = 0 To ip.Resources.Properties.Count - 1
+                    For j = 0 To ip.Resources.PropertiesReferences.Count - 1
 
-                        info = CType(ip.Resources.Properties(j), PDFImportedReference)
+                        info = CType(ip.Resources.PropertiesReferences(j), PDFImportedReference)
                         ' Objects of unrecognized XObject kinds are kept as plain imported objects
                         ' and are marked without a cast.
                         Dim o As PDFImportedObject = info.ReferedObject
@@ -542,13 +542,13 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 Dim ip As PDFImportedContent = imp.Layer
 
                 'Fonts
-                If (ip.Resources.Fonts Is Nothing = False) Then
+                If (ip.Resources.FontsReferences Is Nothing = False) Then
 
                     Dim j As Integer
                     Dim info As PDFImportedReference = Nothing
-                    For j = 0 To ip.Resources.Fonts.Count - 1
+                    For j = 0 To ip.Resources.FontsReferences.Count - 1
 
-                        info = CType(ip.Resources.Fonts(j), PDFImportedReference)
+                        info = CType(ip.Resources.FontsReferences(j), PDFImportedReference)
                         Dim o As PDFImportedObject = CType(info.ReferedObject, PDFImportedObject)
 
                         ' A font used by several imported contents or layers passes this check
@@ -561,13 +561,13 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
 
                 End If
                 'Shadings
-                If (ip.Resources.XObjects Is Nothing = False) Then
+                If (ip.Resources.XObjectsReferences Is Nothing = False) Then
 
                     Dim j As Integer
                     Dim info As PDFImportedReference = Nothing
-                    For j = 0 To ip.Resources.XObjects.Count - 1
+                    For j = 0 To ip.Resources.XObjectsReferences.Count - 1
 
-                        info = CType(ip.Resources.XObjects(j), PDFImportedReference)
+                        info = CType(ip.Resources.XObjectsReferences(j), PDFImportedReference)
                         Dim o As PDFImportedObject = CType(info.ReferedObject, PDFImportedObject)
 
                         ' Shadings are checked directly, not through a PDFBaseObject cast as the
@@ -582,12 +582,12 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 End If
 
                 'Color spaces
-                If (ip.Resources.ExtGStates Is Nothing = False) Then
+                If (ip.Resources.GraphicsStatesReferences Is Nothing = False) Then
 
                     Dim j As Integer
                     Dim info As PDFImportedReference = Nothing
-                    For j = 0 To ip.Resources.ExtGStates.Count - 1
-                        info = CType(ip.Resources.ExtGStates(j), PDFImportedReference)
+                    For j = 0 To ip.Resources.GraphicsStatesReferences.Count - 1
+                        info = CType(ip.Resources.GraphicsStatesReferences(j), PDFImportedReference)
                         Dim o As PDFImportedObject = CType(info.ReferedObject, PDFImportedObject)
 
 
@@ -601,13 +601,13 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 End If
 
                 'Annotations
-                If (ip.Resources.ColorSpaces Is Nothing = False) Then
+                If (ip.Resources.ColorSpacesReferences Is Nothing = False) Then
 
                     Dim j As Integer
                     Dim info As PDFImportedReference = Nothing
-                    For j = 0 To ip.Resources.ColorSpaces.Count - 1
+                    For j = 0 To ip.Resources.ColorSpacesReferences.Count - 1
 
-                        info = CType(ip.Resources.ColorSpaces(j), PDFImportedReference)
+                        info = CType(ip.Resources.ColorSpacesReferences(j), PDFImportedReference)
                         Dim o As PDFImportedObject = CType(info.ReferedObject, PDFImportedObject)
 
                         If CType(o, PDFBaseObject).MatchesSaveMode(mode) Then
@@ -619,12 +619,12 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 End If
 
                 'Group XObject
-                If (ip.Resources.Patterns Is Nothing = False) Then
+                If (ip.Resources.PatternsReferences Is Nothing = False) Then
                     Dim j As Integer
                     Dim info As PDFImportedReference = Nothing
-                    For j = 0 To ip.Resources.Patterns.Count - 1
+                    For j = 0 To ip.Resources.PatternsReferences.Count - 1
 
-                        info = CType(ip.Resources.Patterns(j), PDFImportedReference)
+                        info = CType(ip.Resources.PatternsReferences(j), PDFImportedReference)
                         Dim o As PDFImportedObject = CType(info.ReferedObject, PDFImportedObject)
 
                         If CType(o, PDFBaseObject).MatchesSaveMode(mode) Then
@@ -637,13 +637,13 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 End If
 
                 'Image XObject
-                If (ip.Resources.Shadings Is Nothing = False) Then
+                If (ip.Resources.ShadingsReferences Is Nothing = False) Then
 
                     Dim j As Integer
                     Dim info As PDFImportedReference = Nothing
-                    For j = 0 To ip.Resources.Shadings.Count - 1
+                    For j = 0 To ip.Resources.ShadingsReferences.Count - 1
 
-                        info = CType(ip.Resources.Shadings(j), PDFImportedReference)
+                        info = CType(ip.Resources.ShadingsReferences(j), PDFImportedReference)
                         Dim o As PDFImportedObject = CType(info.ReferedObject, PDFImportedObject)
 
                         If CType(o, PDFBaseObject).MatchesSaveMode(mode) Then
@@ -656,13 +656,13 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 End If
 
                 'Unknown XObjects
-                If (ip.Resources.Properties Is Nothing = False) Then
+                If (ip.Resources.PropertiesReferences Is Nothing = False) Then
 
                     Dim j As Integer
                     Dim info As PDFImportedReference = Nothing
-                    For j = 0 To ip.Resources.Properties.Count - 1
+                    For j = 0 To ip.Resources.PropertiesReferences.Count - 1
 
-                        info = CType(ip.Resources.Properties(j), PDFImportedReference)
+                        info = CType(ip.Resources.PropertiesReferences(j), PDFImportedReference)
                         Dim o As PDFImportedObject = info.ReferedObject
                         ' Unrecognized XObjects are written as plain imported objects, using the
                         ' same mode check as the typed categories.
@@ -706,13 +706,13 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 Dim ip As PDFImportedContent = imp.Layer
 
                 'Fonts
-                If (ip.Resources.Fonts Is Nothing = False) Then
+                If (ip.Resources.FontsReferences Is Nothing = False) Then
 
                     Dim j As Integer
                     Dim info As PDFImportedReference = Nothing
-                    For j = 0 To ip.Resources.Fonts.Count - 1
+                    For j = 0 To ip.Resources.FontsReferences.Count - 1
 
-                        info = CType(ip.Resources.Fonts(j), PDFImportedReference)
+                        info = CType(ip.Resources.FontsReferences(j), PDFImportedReference)
                         Dim o As PDFImportedObject = CType(info.ReferedObject, PDFImportedObject)
 
                         If CType(o, PDFBaseObject).MatchesSaveMode(mode) = True Then
@@ -727,13 +727,13 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
 
                 End If
                 'Shadings
-                If (ip.Resources.XObjects Is Nothing = False) Then
+                If (ip.Resources.XObjectsReferences Is Nothing = False) Then
 
                     Dim j As Integer
                     Dim info As PDFImportedReference = Nothing
-                    For j = 0 To ip.Resources.XObjects.Count - 1
+                    For j = 0 To ip.Resources.XObjectsReferences.Count - 1
 
-                        info = CType(ip.Resources.XObjects(j), PDFImportedReference)
+                        info = CType(ip.Resources.XObjectsReferences(j), PDFImportedReference)
                         Dim o As PDFImportedObject = CType(info.ReferedObject, PDFImportedObject)
 
                         ' Shadings are checked without the PDFBaseObject cast, as in
@@ -748,12 +748,12 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 End If
 
                 'Color spaces
-                If (ip.Resources.ExtGStates Is Nothing = False) Then
+                If (ip.Resources.GraphicsStatesReferences Is Nothing = False) Then
 
                     Dim j As Integer
                     Dim info As PDFImportedReference = Nothing
-                    For j = 0 To ip.Resources.ExtGStates.Count - 1
-                        info = CType(ip.Resources.ExtGStates(j), PDFImportedReference)
+                    For j = 0 To ip.Resources.GraphicsStatesReferences.Count - 1
+                        info = CType(ip.Resources.GraphicsStatesReferences(j), PDFImportedReference)
                         Dim o As PDFImportedObject = CType(info.ReferedObject, PDFImportedObject)
 
 
@@ -769,13 +769,13 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 End If
 
                 'Annotations
-                If (ip.Resources.ColorSpaces Is Nothing = False) Then
+                If (ip.Resources.ColorSpacesReferences Is Nothing = False) Then
 
                     Dim j As Integer
                     Dim info As PDFImportedReference = Nothing
-                    For j = 0 To ip.Resources.ColorSpaces.Count - 1
+                    For j = 0 To ip.Resources.ColorSpacesReferences.Count - 1
 
-                        info = CType(ip.Resources.ColorSpaces(j), PDFImportedReference)
+                        info = CType(ip.Resources.ColorSpacesReferences(j), PDFImportedReference)
                         Dim o As PDFImportedObject = CType(info.ReferedObject, PDFImportedObject)
 
                         If CType(o, PDFBaseObject).MatchesSaveMode(mode) Then
@@ -787,12 +787,12 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 End If
 
                 'Group XObject
-                If (ip.Resources.Patterns Is Nothing = False) Then
+                If (ip.Resources.PatternsReferences Is Nothing = False) Then
                     Dim j As Integer
                     Dim info As PDFImportedReference = Nothing
-                    For j = 0 To ip.Resources.Patterns.Count - 1
+                    For j = 0 To ip.Resources.PatternsReferences.Count - 1
 
-                        info = CType(ip.Resources.Patterns(j), PDFImportedReference)
+                        info = CType(ip.Resources.PatternsReferences(j), PDFImportedReference)
                         Dim o As PDFImportedObject = CType(info.ReferedObject, PDFImportedObject)
 
                         If CType(o, PDFBaseObject).MatchesSaveMode(mode) Then
@@ -805,13 +805,13 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 End If
 
                 'Image XObject
-                If (ip.Resources.Shadings Is Nothing = False) Then
+                If (ip.Resources.ShadingsReferences Is Nothing = False) Then
 
                     Dim j As Integer
                     Dim info As PDFImportedReference = Nothing
-                    For j = 0 To ip.Resources.Shadings.Count - 1
+                    For j = 0 To ip.Resources.ShadingsReferences.Count - 1
 
-                        info = CType(ip.Resources.Shadings(j), PDFImportedReference)
+                        info = CType(ip.Resources.ShadingsReferences(j), PDFImportedReference)
                         Dim o As PDFImportedObject = CType(info.ReferedObject, PDFImportedObject)
 
                         If CType(o, PDFBaseObject).MatchesSaveMode(mode) Then
@@ -824,13 +824,13 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 End If
 
                 'Unknown XObjects
-                If (ip.Resources.Properties Is Nothing = False) Then
+                If (ip.Resources.PropertiesReferences Is Nothing = False) Then
 
                     Dim j As Integer
                     Dim info As PDFImportedReference = Nothing
-                    For j = 0 To ip.Resources.Properties.Count - 1
+                    For j = 0 To ip.Resources.PropertiesReferences.Count - 1
 
-                        info = CType(ip.Resources.Properties(j), PDFImportedReference)
+                        info = CType(ip.Resources.PropertiesReferences(j), PDFImportedReference)
                         Dim o As PDFImportedObject = info.ReferedObject
                         ' Only unrecognized XObjects that still need numbering in this mode get an
                         ' ID, which matches the check used when they are written.

@@ -630,9 +630,9 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                         ' The parent is this page's document only while the references are
                         ' written, and is set back to Nothing right after. The imported content is
                         ' therefore not left attached once the write is done.
-                        canvasObject.ImportedContent.pdf4net_symbol00006(Me.m_page.Document)
+                        canvasObject.ImportedContent.SourceDocument = Me.m_page.Document
                         canvasObject.ImportedContent.pdf4net_symbol00003(stream, offset)
-                        canvasObject.ImportedContent.pdf4net_symbol00006(CType(Nothing, PDFDocument))
+                        canvasObject.ImportedContent.SourceDocument = Nothing
                     Next
                 End If
                 layer.Canvas.Layers.WriteImportedContentsReferences(stream, offset)
