@@ -155,10 +155,16 @@ Public Class PartDTests
     End Sub
 
     <Fact>
-    Public Sub ALayerIsNamedOnceInThePageProperties()
-        Dim myFile As String = SavePage(Sub(myCanvas) myCanvas.Layers.Add("Notes").Canvas.DrawLine(New PDFPen(New PDFColor(CByte(0), CByte(0), CByte(0)), 1), 10, 10, 100, 10))
+    Public Sub ALayerAndItsPageNameEachResourceOnce()
+        Dim myFile As String = SavePage(Sub(myCanvas)
+                                            Dim myBlack As New PDFBrush(New PDFColor(CByte(0), CByte(0), CByte(0)))
+                                            myCanvas.DrawText("Page", New PDFFont(FontFace.Helvetica, 12), Nothing, myBlack, 10, 10)
+                                            myCanvas.Layers.Add("Notes").Canvas.DrawText("Layer", New PDFFont(FontFace.Helvetica, 12), Nothing, myBlack, 10, 30)
+                                        End Sub)
         Dim myProperties As String = Regex.Match(myFile, "/Properties\s*<<(.*?)>>", RegexOptions.Singleline).Groups(1).Value
         Assert.Equal(1, Regex.Matches(myProperties, "/OC_\w+ \d+ 0 R").Count)
+        Dim myFonts As String = Regex.Match(myFile, "/Font\s*<<(.*?)>>", RegexOptions.Singleline).Groups(1).Value
+        Assert.Equal(1, Regex.Matches(myFonts, "/Helvetica \d+ 0 R").Count)
     End Sub
 
     <Fact>
