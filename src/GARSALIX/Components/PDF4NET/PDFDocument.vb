@@ -222,12 +222,6 @@ Namespace GARSALIX.Components.PDF4NET
             End Get
         End Property
 
-        Friend ReadOnly Property Objects() As ArrayList
-            Get
-                Return m_Objects
-            End Get
-        End Property
-
         ''' <summary>
         ''' Fonts shared by the whole document, keyed by base font and subtype.
         ''' </summary>
@@ -263,15 +257,6 @@ Namespace GARSALIX.Components.PDF4NET
             Get
                 Return m_Signatures
             End Get
-        End Property
-
-        Friend Property Capacity() As Long
-            Get
-                Return m_ObjectCounter
-            End Get
-            Set(ByVal value As Long)
-                m_ObjectCounter = value
-            End Set
         End Property
 
         Friend Property NextObjectID() As Long
@@ -890,27 +875,6 @@ Namespace GARSALIX.Components.PDF4NET
                 Return md5.ComputeHash(Encoding.ASCII.GetBytes(seed))
             End Using
         End Function
-
-#End Region
-
-#Region " Members under the names their callers use "
-
-        ' The writers of the objects name the save session and the recording of an object's place
-        ' in many ways; each name below is the save session ID or UpdateCrossRefList.
-
-        Friend ReadOnly Property Stream() As Integer
-            Get
-                Return m_SaveSessionID
-            End Get
-        End Property
-
-        Friend Sub UpdateXRefTable(ByVal objectID As Long, ByVal length As Long)
-            UpdateCrossRefList(objectID, length)
-        End Sub
-
-        Friend Sub AddObjectToXrefTable(ByVal objectID As Long, ByVal length As Long)
-            UpdateCrossRefList(objectID, length)
-        End Sub
 
 #End Region
 

@@ -104,12 +104,6 @@ Namespace GARSALIX.Components.PDF4NET
 			Me.saveSessionID = doc.GetSaveSessionID()
 		End Sub
 
-		Friend ReadOnly Property ReferenceID() As Long
-			Get
-				Return objectID
-			End Get
-		End Property
-
 		Protected Sub WriteObjectToStream(pdfStream As Stream, objectData As StringBuilder)
 			WriteObjectToStream(pdfStream, objectData.ToString())
 		End Sub
@@ -337,21 +331,6 @@ Namespace GARSALIX.Components.PDF4NET
 			writeStringToStream(outputStream, [String].Format("{0:0000000000} 00000 n " & Convert.ToChar(10), Me.inStreamOffset))
 		End Sub
 
-
-		''' <summary>
-		''' The data Flate-compressed, then encrypted for the object when a security manager is given.
-		''' </summary>
-		Friend Shared Function CompressStream(data As Byte(), securityManager As Security.PDFSecurityManager, objectNumber As Integer) As Byte()
-			Return EncryptStream(securityManager, objectNumber, 0, PDFDocument.Compress(data))
-		End Function
-
-		''' <summary>
-		''' The data encrypted for the object, or the data itself without a security manager.
-		''' </summary>
-		Friend Shared Function EncryptStream(securityManager As Security.PDFSecurityManager, objectNumber As Integer, generation As Integer, data As Byte()) As Byte()
-			If securityManager Is Nothing Then Return data
-			Return securityManager.encryptData(data, objectNumber, generation)
-		End Function
 
 		Protected Sub writeStringToStream(outputStream As Stream, stringData As String)
 			Dim data As Byte() = UTF8Encoding.UTF8.GetBytes(stringData)

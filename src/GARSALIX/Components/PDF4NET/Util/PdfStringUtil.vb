@@ -49,11 +49,6 @@ Namespace GARSALIX.Components.PDF4NET
             Return sb.ToString()
         End Function
 
-        Friend Shared Function DecryptData(ByVal securityManager As PDFSecurityManager, ByVal objectID As Integer, ByVal generation As Integer, ByVal data As Byte()) As Byte()
-            If securityManager Is Nothing Then Return data
-            Return securityManager.decryptData(data, objectID, generation)
-        End Function
-
         Friend NotInheritable Class PdfStringUtil
 
             Private Sub New()
