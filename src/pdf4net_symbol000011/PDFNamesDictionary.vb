@@ -88,9 +88,9 @@ Friend Class PDFNamesDictionary
       dest = CType(_dests(i), Global.pdf4net_symbol000031.ImportedDestination)
       ' The destination gets this document only for the duration of its own write, and is cleared
       ' afterwards.
-      dest.pdf4net_symbol00006(Me.doc)
+      dest.SourceDocument = Me.doc
       dest.pdf4net_symbol00003(stream, pdfObjCnt)
-      CType(dest, PDFImportedObject).pdf4net_symbol00006(CType(Nothing, PDFDocument))
+      CType(dest, PDFImportedObject).SourceDocument = Nothing
     Next
 
     Dim resultBuilder As New StringBuilder()

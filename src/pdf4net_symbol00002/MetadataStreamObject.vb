@@ -38,7 +38,7 @@ Friend Class MetadataStreamObject
         Dim securityManager As GARSALIX.Components.PDF4NET.Security.PDFSecurityManager = If(
         (Document.SecurityManager Is Nothing OrElse Not Document.SecurityManager.EncryptMetadata), Nothing, Document.SecurityManager)
         Dim data As Byte() =
-            Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(
+            GARSALIX.Components.PDF4NET.Util.PDFUtil.EncryptBytes(
             securityManager,
          CInt(Me.ObjectNumber), 0, metadataStream.ToArray)
         metadataStream.Close()
@@ -74,7 +74,7 @@ Friend Class MetadataStreamObject
         (doc.SecurityManager Is Nothing OrElse Not doc.SecurityManager.EncryptMetadata),
         Nothing, Document.SecurityManager)
         Dim data As Byte() =
-            Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(
+            GARSALIX.Components.PDF4NET.Util.PDFUtil.EncryptBytes(
             securityManager,
          CInt(objectID), 0, metadataStream.ToArray)
         metadataStream.Close()

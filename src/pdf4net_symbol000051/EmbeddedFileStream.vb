@@ -76,7 +76,7 @@ Inherits PDFImportedObject
 		If data IsNot Nothing Then
 			' Data goes through the security handler with this object's number and generation 0,
 			' matching the "0 obj" header written below.
-			data = Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(document.SecurityManager, CInt(Me.objectID), 0, data)
+			data = GARSALIX.Components.PDF4NET.Util.PDFUtil.EncryptBytes(document.SecurityManager, CInt(Me.objectID), 0, data)
 		End If
 		sb.AppendFormat("{0} 0 obj" & ChrW(10) & "<</Type /EmbeddedFile" & ChrW(10), Me.objectID)
 		' Subtype and Filter are written verbatim after their keys, so they must already be PDF
@@ -114,7 +114,7 @@ Inherits PDFImportedObject
 
 		Dim data As Byte() = Me.m_StreamData
 		If data IsNot Nothing Then
-			data = Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(doc.SecurityManager, CInt(Me.objectID), 0, data)
+			data = GARSALIX.Components.PDF4NET.Util.PDFUtil.EncryptBytes(doc.SecurityManager, CInt(Me.objectID), 0, data)
 		End If
 
 		Dim sb As New StringBuilder

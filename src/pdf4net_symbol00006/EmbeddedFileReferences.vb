@@ -57,24 +57,24 @@ Inherits PDFImportedObject
         ' Each referenced stream is passed this object's document before it writes and Nothing
         ' right after, and is written before this dictionary.
         If Me.m_windows IsNot Nothing Then
-            m_windows.pdf4net_symbol00006(document)
+            m_windows.SourceDocument = document
             m_windows.pdf4net_symbol00003(stream, objectCount)
-            DirectCast(m_windows, PDFImportedObject).pdf4net_symbol00006(CType(Nothing, PDFDocument))
+            DirectCast(m_windows, PDFImportedObject).SourceDocument = Nothing
         End If
         If Me.m_dos IsNot Nothing Then
-            m_dos.pdf4net_symbol00006(document)
+            m_dos.SourceDocument = document
             m_dos.pdf4net_symbol00003(stream, objectCount)
-            DirectCast(m_dos, PDFImportedObject).pdf4net_symbol00006(CType(Nothing, PDFDocument))
+            DirectCast(m_dos, PDFImportedObject).SourceDocument = Nothing
         End If
         If Me.m_mac IsNot Nothing Then
-            m_mac.pdf4net_symbol00006(document)
+            m_mac.SourceDocument = document
             m_mac.pdf4net_symbol00003(stream, objectCount)
-            DirectCast(m_mac, PDFImportedObject).pdf4net_symbol00006(CType(Nothing, PDFDocument))
+            DirectCast(m_mac, PDFImportedObject).SourceDocument = Nothing
         End If
         If Me.m_unix IsNot Nothing Then
-            m_unix.pdf4net_symbol00006(document)
+            m_unix.SourceDocument = document
             m_unix.pdf4net_symbol00003(stream, objectCount)
-            DirectCast(m_unix, PDFImportedObject).pdf4net_symbol00006(CType(Nothing, PDFDocument))
+            DirectCast(m_unix, PDFImportedObject).SourceDocument = Nothing
         End If
 
         MyBase.pdf4net_symbol00003(stream, objectCount)
@@ -115,19 +115,19 @@ Inherits PDFImportedObject
     Friend Overrides Function pdf4net_symbol00005(ByVal sessionID As System.Guid) As Integer
         MyBase.pdf4net_symbol00005(sessionID)
         Dim c As Integer = 0
-        If m_windows IsNot Nothing AndAlso Not m_windows.dua(sessionID) Then
+        If m_windows IsNot Nothing AndAlso Not m_windows.isObjectSavedToStream(sessionID) Then
             c += 1
             c += m_windows.pdf4net_symbol00005(sessionID)
         End If
-        If m_dos IsNot Nothing AndAlso Not m_dos.dua(sessionID) Then
+        If m_dos IsNot Nothing AndAlso Not m_dos.isObjectSavedToStream(sessionID) Then
             c += 1
             c += m_dos.pdf4net_symbol00005(sessionID)
         End If
-        If m_mac IsNot Nothing AndAlso Not m_mac.dua(sessionID) Then
+        If m_mac IsNot Nothing AndAlso Not m_mac.isObjectSavedToStream(sessionID) Then
             c += 1
             c += m_mac.pdf4net_symbol00005(sessionID)
         End If
-        If m_unix IsNot Nothing AndAlso Not m_unix.dua(sessionID) Then
+        If m_unix IsNot Nothing AndAlso Not m_unix.isObjectSavedToStream(sessionID) Then
             c += 1
             c += m_unix.pdf4net_symbol00005(sessionID)
         End If

@@ -92,9 +92,9 @@ Namespace pdf4net_symbol00010
 			' bytes, while /DL and /Params /Size count _fileData, so the two differ whenever the
 			' conversion changes the size.
 			If _dataIsEncrypted Then
-				fileDataStr = Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(_fileData, _document.SecurityManager, CInt(objectID))
+				fileDataStr = GARSALIX.Components.PDF4NET.Util.PDFUtil.EncryptBytes(_fileData, _document.SecurityManager, CInt(objectID))
 			Else
-				fileDataStr = Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(_document.SecurityManager, CInt(objectID), 0, _fileData)
+				fileDataStr = GARSALIX.Components.PDF4NET.Util.PDFUtil.EncryptBytes(_document.SecurityManager, CInt(objectID), 0, _fileData)
 			End If
 
 			sb.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf, objectID)
@@ -107,8 +107,8 @@ Namespace pdf4net_symbol00010
 			' When the conversion yields Nothing, zero lengths are declared and the stream body
 			' stays empty.
 			If Not fileDataStr Is Nothing Then
-				Dim cDateStr As String = Global.pdf4net_symbol00004.pdf4net_symbol000061.pdf4net_symbol00001(_creationDate)
-				Dim mDateStr As String = Global.pdf4net_symbol00004.pdf4net_symbol000061.pdf4net_symbol00001(_modifyDate)
+				Dim cDateStr As String = PdfCore.PdfUtils.FormatPdfDate(_creationDate)
+				Dim mDateStr As String = PdfCore.PdfUtils.FormatPdfDate(_modifyDate)
 				Dim cDateEnc As String = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwd(_document.SecurityManager, CInt(objectID), 0, Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(cDateStr))
 				Dim mDateEnc As String = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwd(_document.SecurityManager, CInt(objectID), 0, Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(mDateStr))
 
@@ -150,9 +150,9 @@ Namespace pdf4net_symbol00010
 			Dim fileDataStr() As Byte = Nothing
 
 			If _dataIsEncrypted Then
-				fileDataStr = Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(_fileData, doc.SecurityManager, CInt(objectID))
+				fileDataStr = GARSALIX.Components.PDF4NET.Util.PDFUtil.EncryptBytes(_fileData, doc.SecurityManager, CInt(objectID))
 			Else
-				fileDataStr = Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(doc.SecurityManager, CInt(objectID), 0, _fileData)
+				fileDataStr = GARSALIX.Components.PDF4NET.Util.PDFUtil.EncryptBytes(doc.SecurityManager, CInt(objectID), 0, _fileData)
 			End If
 
 			sb.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf, objectID)
@@ -162,8 +162,8 @@ Namespace pdf4net_symbol00010
 			End If
 
 			If Not fileDataStr Is Nothing Then
-				Dim cDateStr As String = Global.pdf4net_symbol00004.pdf4net_symbol000061.pdf4net_symbol00001(_creationDate)
-				Dim mDateStr As String = Global.pdf4net_symbol00004.pdf4net_symbol000061.pdf4net_symbol00001(_modifyDate)
+				Dim cDateStr As String = PdfCore.PdfUtils.FormatPdfDate(_creationDate)
+				Dim mDateStr As String = PdfCore.PdfUtils.FormatPdfDate(_modifyDate)
 				Dim cDateEnc As String = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwd(doc.SecurityManager, CInt(objectID), 0, Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(cDateStr))
 				Dim mDateEnc As String = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwd(doc.SecurityManager, CInt(objectID), 0, Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(mDateStr))
 

@@ -186,7 +186,7 @@ Namespace GARSALIX.Components.PDF4NET
 
 			Dim sb As StringBuilder = New StringBuilder()
 
-			Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(_fileData, _document.SecurityManager, CInt(objectID))
+			GARSALIX.Components.PDF4NET.Util.PDFUtil.EncryptBytes(_fileData, _document.SecurityManager, CInt(objectID))
 			sb.AppendFormat("", objectID)
 			Dim sFn As String = ""
 
@@ -240,7 +240,7 @@ Namespace GARSALIX.Components.PDF4NET
 
 			Dim sb As StringBuilder = New StringBuilder()
 
-			Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(_fileData, doc.SecurityManager, CInt(objectID))
+			GARSALIX.Components.PDF4NET.Util.PDFUtil.EncryptBytes(_fileData, doc.SecurityManager, CInt(objectID))
 			Dim sFn As String = ""
 
 			Try

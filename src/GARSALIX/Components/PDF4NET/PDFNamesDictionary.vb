@@ -708,9 +708,9 @@ Namespace GARSALIX.Components.PDF4NET
 			Dim metadataContent As New StringBuilder(1024)
 
 			' pdf:CreationDate and xap:CreateDate both use this one value, so they always match.
-			Dim creationDate As String = Global.pdf4net_symbol00004.pdf4net_symbol000061.pdf4net_symbol00001(DateTime.Now)
+			Dim creationDate As String = PdfCore.PdfUtils.FormatPdfDate(DateTime.Now)
 			' MetadataDate is set one second after the current time.
-			Dim modificationDate As String = Global.pdf4net_symbol00004.pdf4net_symbol000061.pdf4net_symbol00001(Date.Now.AddSeconds(1))
+			Dim modificationDate As String = PdfCore.PdfUtils.FormatPdfDate(Date.Now.AddSeconds(1))
 
 			Dim metadataWriter As New Xml.XmlTextWriter(stream, New Text.UTF8Encoding())
 

@@ -315,7 +315,7 @@ Namespace GARSALIX.Components.PDF4NET
                 Dim rotate As Integer = 0
                 Dim importedPage As PDFFile.PDFImportedPage = TryCast(m_DestinationPage, PDFFile.PDFImportedPage)
                 If importedPage IsNot Nothing Then
-                    rotate = importedPage.Rotation
+                    rotate = importedPage.RotationDegree
                 End If
                 Dim top_dest As Single = -32768
                 ' On a page rotated by 90 or 270 degrees the visible height is the page width. For

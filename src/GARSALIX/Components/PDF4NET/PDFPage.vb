@@ -493,7 +493,7 @@ Namespace GARSALIX.Components.PDF4NET
             m_Annotations.Clear()
             m_Annotations.ParentPage = Nothing
             m_Annotations = Nothing
-            m_Fields.ParentPage = Nothing
+            m_Fields.OwnerPage = Nothing
             m_Fields.ReleaseResources()
             m_Fields = Nothing
             blocksData.Clear()

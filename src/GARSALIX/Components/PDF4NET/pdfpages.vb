@@ -324,7 +324,7 @@ Namespace GARSALIX.Components.PDF4NET
                 ' Only pages with a non-empty SeparationID are visited here. pdf4net_symbol00007
                 ' visits every page whose object is set.
                 If ((page.PageSeparationInfo IsNot Nothing) AndAlso (page.PageSeparationInfo.SeparationID.Length > 0)) Then
-                    page.PageSeparationInfo.pdf4net_symbol00006(m_document)
+                    page.PageSeparationInfo.SourceDocument = m_document
                     page.PageSeparationInfo.pdf4net_symbol00003(outputStream, objectId)
                 End If
 
@@ -567,9 +567,9 @@ Namespace GARSALIX.Components.PDF4NET
             For co As Integer = 0 To (m_pagesArray.Count - 1)
                 Dim clouserObject2 As PDFPage = CType(m_pagesArray(co), PDFPage)
                 If (clouserObject2.PageSeparationInfo IsNot Nothing) Then
-                    clouserObject2.PageSeparationInfo.pdf4net_symbol00006(m_document)
+                    clouserObject2.PageSeparationInfo.SourceDocument = m_document
                     clouserObject2.PageSeparationInfo.pdf4net_symbol00003(outputStream, objectId)
-                    CType(clouserObject2.PageSeparationInfo, PDFImportedObject).pdf4net_symbol00006(CType(Nothing, PDFDocument))
+                    CType(clouserObject2.PageSeparationInfo, PDFImportedObject).SourceDocument = Nothing
                 End If
             Next
         End Sub
@@ -621,9 +621,9 @@ Namespace GARSALIX.Components.PDF4NET
                         Dim j As Integer = 0
                         Do While j < page2.UnderCanvas.ImportedLayers.Count
                             Dim annot As PDFImportedContentLayer = CType(page2.UnderCanvas.ImportedLayers.Item(j), PDFImportedContentLayer)
-                            annot.Layer.pdf4net_symbol00006(m_document)
+                            annot.Layer.SourceDocument = m_document
                             annot.Layer.pdf4net_symbol00003(outputStream, objectId)
-                            CType(annot.Layer, PDFImportedObject).pdf4net_symbol00006(CType(Nothing, PDFDocument))
+                            CType(annot.Layer, PDFImportedObject).SourceDocument = Nothing
                             j = j + 1
                         Loop
                     End If
@@ -635,9 +635,9 @@ Namespace GARSALIX.Components.PDF4NET
                 If page.Canvas.ImportedLayers.Count > 0 Then
                     For j As Integer = 0 To page.Canvas.ImportedLayers.Count - 1
                         Dim annot As PDFImportedContentLayer = CType(page.Canvas.ImportedLayers.Item(j), PDFImportedContentLayer)
-                        annot.Layer.pdf4net_symbol00006(m_document)
+                        annot.Layer.SourceDocument = m_document
                         annot.Layer.pdf4net_symbol00003(outputStream, objectId)
-                        CType(annot.Layer, PDFImportedObject).pdf4net_symbol00006(CType(Nothing, PDFDocument))
+                        CType(annot.Layer, PDFImportedObject).SourceDocument = Nothing
 
                     Next
                 End If
@@ -649,9 +649,9 @@ Namespace GARSALIX.Components.PDF4NET
                     If page.Template.Canvas.ImportedLayers.Count > 0 Then
                         For j As Integer = 0 To page.Template.Canvas.ImportedLayers.Count - 1
                             Dim annot As PDFImportedContentLayer = CType(page.Template.Canvas.ImportedLayers.Item(j), PDFImportedContentLayer)
-                            annot.Layer.pdf4net_symbol00006(m_document)
+                            annot.Layer.SourceDocument = m_document
                             annot.Layer.pdf4net_symbol00003(outputStream, objectId)
-                            CType(annot.Layer, PDFImportedObject).pdf4net_symbol00006(CType(Nothing, PDFDocument))
+                            CType(annot.Layer, PDFImportedObject).SourceDocument = Nothing
                         Next
                     End If
                 End If
@@ -672,9 +672,9 @@ Namespace GARSALIX.Components.PDF4NET
                     Dim underPage As PDFImportedPage = CType(page, PDFImportedPage)
 
                     If underPage.PageSeparationInfo IsNot Nothing Then
-                        underPage.PageSeparationInfo.pdf4net_symbol00006(m_document)
+                        underPage.PageSeparationInfo.SourceDocument = m_document
                         underPage.PageSeparationInfo.pdf4net_symbol00003(outputStream, objectId)
-                        CType(underPage.PageSeparationInfo, PDFImportedObject).pdf4net_symbol00006(CType(Nothing, PDFDocument))
+                        CType(underPage.PageSeparationInfo, PDFImportedObject).SourceDocument = Nothing
                     End If
                 End If
 
@@ -686,9 +686,9 @@ Namespace GARSALIX.Components.PDF4NET
                     Dim co As Integer = 0
                     Do While co < page.RawAnnotationsList.Count
                         Dim page3 As PDFImportedObject = CType(page.RawAnnotationsList.Item(co), PDFImportedObject)
-                        page3.pdf4net_symbol00006(m_document)
+                        page3.SourceDocument = m_document
                         page3.pdf4net_symbol00003(outputStream, objectId)
-                        page3.pdf4net_symbol00006(CType(Nothing, PDFDocument))
+                        page3.SourceDocument = Nothing
 
                         co = (co + 1)
                     Loop
@@ -769,7 +769,7 @@ Namespace GARSALIX.Components.PDF4NET
                                 Dim pageRotation As Integer = 0
                                 Dim pageImport As PDFImportedPage = TryCast(page, PDFImportedPage)
                                 If pageImport IsNot Nothing Then
-                                    pageRotation = pageImport.pdf4net_symbol00004()
+                                    pageRotation = pageImport.RotationDegree
                                 End If
                                 If pageRotation = 0 OrElse pageRotation = 180 Then
                                     annot.pdf4net_symbol00001().Width = annot.Width
@@ -819,7 +819,7 @@ Namespace GARSALIX.Components.PDF4NET
                                 ' 26. Object 1234 lands 30 bytes past the position recorded by
                                 ' pdf4net_symbol00006().
                                 Dim offset As Integer = clouserObject3.ToString(System.Globalization.CultureInfo.InvariantCulture).Length + 26
-                                outputStream.Position = CLng((CType(better, PDFImportedObject).pdf4net_symbol00006() + offset))
+                                outputStream.Position = CLng((CType(better, PDFImportedObject).StreamOffset + offset))
                                 Dim ns As String = String.Format("{0} 0 R", CType(better.pdf4net_symbol00001(), PDFBaseObject).ObjectNumber)
                                 ' The reference is padded to at least 12 characters. "57 0 R" gets
                                 ' six trailing spaces. A reference longer than 12 characters is
@@ -836,7 +836,7 @@ Namespace GARSALIX.Components.PDF4NET
                                 ' Same scheme with a base of 47. Object 1234 lands 51 bytes past
                                 ' the recorded position.
                                 Dim offset As Integer = clouserObject6.ToString(System.Globalization.CultureInfo.InvariantCulture).Length + baseOffset
-                                outputStream.Position = CLng((CType(better, PDFImportedObject).pdf4net_symbol00006() + offset))
+                                outputStream.Position = CLng((CType(better, PDFImportedObject).StreamOffset + offset))
                                 Dim ns As String = String.Format("{0} 0 R", CType(better.f, PDFBaseObject).ObjectNumber)
                                 ns = ns.PadRight(12, " "c)
                                 writeStringToStream(outputStream, ns)
@@ -916,7 +916,7 @@ Namespace GARSALIX.Components.PDF4NET
                     ' count plus 17. Object 845 gives 3 + 17 = 20 bytes past it.
                     Dim offset As Integer = clouserObject5.ToString(System.Globalization.CultureInfo.InvariantCulture).Length + 17
 
-                    outputStream.Position = CLng((CType(clouserObject3.PageSeparationInfo, PDFImportedObject).pdf4net_symbol00006() + offset))
+                    outputStream.Position = CLng((CType(clouserObject3.PageSeparationInfo, PDFImportedObject).StreamOffset + offset))
                     writeStringToStream(outputStream, arr)
                 End If
 

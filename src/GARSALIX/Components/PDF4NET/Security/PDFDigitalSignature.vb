@@ -155,28 +155,28 @@ Namespace GARSALIX.Components.PDF4NET.Security
             If signLocation <> "" Then
                 ' The object number and generation 0 passed here must match the object header
                 ' written above.
-                sLocation = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwe(document.SecurityManager, CInt(objectID), 0, Global.pdf4net_symbol00004.pdf4net_symbol000061.ehi(signLocation))
+                sLocation = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwe(document.SecurityManager, CInt(objectID), 0, Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(signLocation))
                 BuilderObject.AppendFormat("/Location {0}" & vbLf, sLocation)
             End If
             Dim sReason As String
 
             If signReason <> "" Then
-                sReason = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwe(document.SecurityManager, CInt(objectID), 0, Global.pdf4net_symbol00004.pdf4net_symbol000061.ehi(signReason))
+                sReason = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwe(document.SecurityManager, CInt(objectID), 0, Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(signReason))
                 BuilderObject.AppendFormat("/Reason {0}" & vbLf, sReason)
             End If
             Dim sName As String
             If signName <> "" Then
-                sName = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwe(document.SecurityManager, CInt(objectID), 0, Global.pdf4net_symbol00004.pdf4net_symbol000061.ehi(signName))
+                sName = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwe(document.SecurityManager, CInt(objectID), 0, Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(signName))
                 BuilderObject.AppendFormat("/Name {0}" & vbLf, sName)
             End If
 
             Dim sContactInfo As String
             If signContactInfo <> "" Then
-                sContactInfo = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwe(document.SecurityManager, CInt(objectID), 0, Global.pdf4net_symbol00004.pdf4net_symbol000061.ehi(signContactInfo))
+                sContactInfo = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwe(document.SecurityManager, CInt(objectID), 0, Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(signContactInfo))
                 BuilderObject.AppendFormat("/ContactInfo {0}" & vbLf, sContactInfo)
             End If
-            Dim sDate As String = Global.pdf4net_symbol00004.pdf4net_symbol000061.pdf4net_symbol00001(signDate)
-            sDate = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwe(document.SecurityManager, CInt(objectID), 0, Global.pdf4net_symbol00004.pdf4net_symbol000061.ehi(sDate))
+            Dim sDate As String = PdfCore.PdfUtils.FormatPdfDate(signDate)
+            sDate = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwe(document.SecurityManager, CInt(objectID), 0, Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(sDate))
             BuilderObject.AppendFormat("/M {0}" & vbLf, sDate)
 
             ' The placeholder length depends only on signatureSize, so the offsets stay valid when
@@ -223,29 +223,29 @@ Namespace GARSALIX.Components.PDF4NET.Security
             Dim sLocation As String
 
             If signLocation <> "" Then
-                sLocation = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwe(doc.SecurityManager, CInt(objectID), 0, Global.pdf4net_symbol00004.pdf4net_symbol000061.ehi(signLocation))
+                sLocation = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwe(doc.SecurityManager, CInt(objectID), 0, Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(signLocation))
                 BuilderObject.AppendFormat("/Location {0}" & vbLf, sLocation)
             End If
             Dim sReason As String
 
             If signReason <> "" Then
-                sReason = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwe(doc.SecurityManager, CInt(objectID), 0, Global.pdf4net_symbol00004.pdf4net_symbol000061.ehi(signReason))
+                sReason = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwe(doc.SecurityManager, CInt(objectID), 0, Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(signReason))
                 BuilderObject.AppendFormat("/Reason {0}" & vbLf, sReason)
             End If
             Dim sName As String
             If signName <> "" Then
-                sName = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwe(doc.SecurityManager, CInt(objectID), 0, Global.pdf4net_symbol00004.pdf4net_symbol000061.ehi(signName))
+                sName = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwe(doc.SecurityManager, CInt(objectID), 0, Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(signName))
                 BuilderObject.AppendFormat("/Name {0}" & vbLf, sName)
             End If
 
             Dim sContactInfo As String
             If signContactInfo <> "" Then
-                sContactInfo = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwe(doc.SecurityManager, CInt(objectID), 0, Global.pdf4net_symbol00004.pdf4net_symbol000061.ehi(signContactInfo))
+                sContactInfo = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwe(doc.SecurityManager, CInt(objectID), 0, Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(signContactInfo))
                 BuilderObject.AppendFormat("/ContactInfo {0}" & vbLf, sContactInfo)
             End If
-            Dim sDate As String = Global.pdf4net_symbol00004.pdf4net_symbol000061.pdf4net_symbol00001(signDate)
+            Dim sDate As String = PdfCore.PdfUtils.FormatPdfDate(signDate)
 
-            sDate = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwe(doc.SecurityManager, CInt(objectID), 0, Global.pdf4net_symbol00004.pdf4net_symbol000061.ehi(sDate))
+            sDate = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwe(doc.SecurityManager, CInt(objectID), 0, Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(sDate))
             BuilderObject.AppendFormat("/M {0}" & vbLf, sDate)
 
             Dim pdfSign As String = Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(New Byte(signatureSize - 1) {}, False)

@@ -847,7 +847,7 @@ Friend Class PDFUtil
             Mx2 = impPage.cropBox.URX
             my2 = impPage.cropBox.URY
 
-            pg_or = impPage.PageOrientation
+            pg_or = impPage.Orientation
 
             ' On a page turned 90 or 270 degrees the crop box's width and height swap, so ph and
             ' pw describe the page as displayed.
@@ -939,7 +939,7 @@ Friend Class PDFUtil
             Mx2 = impPage.cropBox.URX
             My2 = impPage.cropBox.URY
 
-            _pageOrientation = impPage.PageOrientation
+            _pageOrientation = impPage.Orientation
 
             If _pageOrientation = 0 OrElse _pageOrientation = 180 Then
                 ph = My2 - my
@@ -1026,7 +1026,7 @@ Friend Class PDFUtil
             mx2 = impPage.cropBox.URX
             my2 = impPage.cropBox.URY
 
-            pg_or = impPage.PageOrientation
+            pg_or = impPage.Orientation
 
             If pg_or = 0 OrElse pg_or = 180 Then
                 ph = my2 - my
