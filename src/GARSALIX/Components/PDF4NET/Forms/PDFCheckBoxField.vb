@@ -355,7 +355,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                     ' This builds the font and fill-colour operators. Each channel is scaled to
                     ' 0..1, e.g. R = 128 becomes 0.502. The invariant culture keeps a dot as the
                     ' decimal separator.
-                    fontBuilder.AppendFormat(CultureInfo.InvariantCulture, "/{0} {1:0.###} Tf", font.GetObjectIdentifier(), font.Size)
+                    fontBuilder.AppendFormat(CultureInfo.InvariantCulture, "/{0} {1:0.###} Tf", font.pdfFont.Name, font.Size)
                     fontBuilder.AppendFormat(CultureInfo.InvariantCulture, " {0:0.###} {1:0.###} {2:0.###} rg", (foreColor.R / 255), (foreColor.G / 255), (foreColor.B / 255))
 
 

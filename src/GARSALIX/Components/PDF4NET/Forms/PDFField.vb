@@ -391,7 +391,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                 w = wa.Appearance.Width
                 h = wa.Appearance.Height
 
-                fn = wa.Appearance.Font.FontObject.BaseFont
+                fn = wa.Appearance.Font.pdfFont.BaseFont
                 fs = wa.Appearance.Font.Size
             End If
 
@@ -702,7 +702,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         ''' </summary>
         Protected Shared Function GetContentAppearanceString(ByVal appearance As PDFFieldAppearance, ByVal defaultAppearance As String) As String
             If Not appearance.SizeUpdated OrElse appearance.Font Is Nothing OrElse appearance.Font.Size <= 0 Then Return defaultAppearance
-            Dim name As String = "/" & appearance.Font.FontObject.Name & " "
+            Dim name As String = "/" & appearance.Font.pdfFont.Name & " "
             Return defaultAppearance.Replace(name & "0 Tf", name & appearance.Font.Size.ToString("0.###", Globalization.CultureInfo.InvariantCulture) & " Tf")
         End Function
 
@@ -785,7 +785,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             Dim sb As StringBuilder = New StringBuilder()
             ' Needs _document to be set, because the colour operator depends on the document
             ' colour space.
-            sb.AppendFormat("/{0} {1:0.###} Tf", appearance.Font.FontObject.Name, fs)
+            sb.AppendFormat("/{0} {1:0.###} Tf", appearance.Font.pdfFont.Name, fs)
 
             If _document.ColorSpace = ColorSpace.RGB Then
                 ' RGB components are scaled from 0–255 to 0–1 and written with at most three
@@ -1097,7 +1097,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             ' construct appearance content
             Dim fs As Single = If(widget.Appearance.SizeUpdated, 0, widget.Appearance.Font.Size)
             Dim sb As StringBuilder = New StringBuilder()
-            sb.AppendFormat("/{0} {1:0.###} Tf", font.FontObject.Name, fs)
+            sb.AppendFormat("/{0} {1:0.###} Tf", font.pdfFont.Name, fs)
 
             Dim foreColor As PDFColor = widget.Appearance.ForeColor
             If foreColor Is Nothing Then foreColor = New PDFColor(0, 0, 0)
@@ -1287,7 +1287,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                     objBuilder.AppendFormat("/DA {0}" & vbLf, PdfUtils.EncryptString(Me._document.SecurityManager, CInt(Me.objectID), 0, fieldNameBuff))
 
                     ' /DR
-                    Dim appFont As AppearanceFont = TryCast(Me._document.AppearanceFonts(font.FontObject.Name), AppearanceFont)
+                    Dim appFont As AppearanceFont = TryCast(Me._document.AppearanceFonts(font.pdfFont.Name), AppearanceFont)
 
                     If Not appFont Is Nothing Then
                         objBuilder.AppendFormat("/DR <</Font <</{0} {1} 0 R>> >>" & vbLf, appFont.FontReference, appFont.ObjectNumber)
@@ -1490,8 +1490,8 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                     objBuilder.AppendFormat("/DA {0}" & vbLf, PdfUtils.EncryptString(doc.SecurityManager, CInt(Me.objectID), 0, fieldNameBuff))
 
                     ' /DR
-                    Dim fontObjectID As Long = If(font.GetType() Is GetType(PDFFont), font.ObjectNumber, font.FontObject.ObjectNumber)
-                    objBuilder.AppendFormat("/DR <</Font <</{0} {1} 0 R>> >>" & vbLf, font.FontObject.Name, fontObjectID)
+                    Dim fontObjectID As Long = If(font.GetType() Is GetType(PDFFont), font.ObjectNumber, font.pdfFont.ObjectNumber)
+                    objBuilder.AppendFormat("/DR <</Font <</{0} {1} 0 R>> >>" & vbLf, font.pdfFont.Name, fontObjectID)
                 End If
 
                 ' /AA actions (only if there is at least one action)

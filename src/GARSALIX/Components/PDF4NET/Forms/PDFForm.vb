@@ -708,11 +708,11 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 				If Not widget Is Nothing Then
 					Dim font As PDFFont = widget.Appearance.Font
 					' The reference is the font's own ObjectID for a plain PDFFont, and the
-					' FontObject's ObjectID for any subclass.
-					Dim fontObjectID As Long = If(font.[GetType]() Is GetType(PDFFont), font.ObjectID, font.FontObject.ObjectID)
-					If sb.ToString.IndexOf("/" & font.FontObject.Name) = -1 Then
-						sb.AppendFormat("/{0} {1} 0 R" & vbLf, font.FontObject.Name, fontObjectID)
-						defaultFont = font.FontObject.Name
+					' pdfFont's ObjectID for any subclass.
+					Dim fontObjectID As Long = If(font.[GetType]() Is GetType(PDFFont), font.ObjectID, font.pdfFont.ObjectID)
+					If sb.ToString.IndexOf("/" & font.pdfFont.Name) = -1 Then
+						sb.AppendFormat("/{0} {1} 0 R" & vbLf, font.pdfFont.Name, fontObjectID)
+						defaultFont = font.pdfFont.Name
 					End If
 				Else
 					Dim field As PDFField = DirectCast(arrayOfKids(i), PDFField)

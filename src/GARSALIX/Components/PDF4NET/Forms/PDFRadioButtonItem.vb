@@ -532,7 +532,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                 top = _items(i).CheckedNormalAppearance.Top
                 width = _items(i).CheckedNormalAppearance.Width
                 height = _items(i).CheckedNormalAppearance.Height
-                fontName = _items(i).CheckedNormalAppearance.Font.FontObject.BaseFont
+                fontName = _items(i).CheckedNormalAppearance.Font.pdfFont.BaseFont
                 fontSize = _items(i).CheckedNormalAppearance.Font.Size
                 fieldInfo(i) = New PDFFieldInfo(left, top, width, height, fontName, fontSize)
             Next i
@@ -620,7 +620,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                         ' Builds the "Tf" font-selection and "rg" fill-color operators. PDF
                         ' expects color components from 0 to 1, so 255 becomes 1 and 128 becomes
                         ' about 0.502.
-                        appearanceCode.AppendFormat("/{0} {1:0.###} Tf", font.FontObject.Name, font.Size)
+                        appearanceCode.AppendFormat("/{0} {1:0.###} Tf", font.pdfFont.Name, font.Size)
                         appearanceCode.AppendFormat(" {0:0.###} {1:0.###} {2:0.###} rg", backColor.R / 255.0F, backColor.G / 255.0F, backColor.B / 255.0F)
 
                         PDFField.BeginFieldText(appearance.Canvas, newSize.Height)
