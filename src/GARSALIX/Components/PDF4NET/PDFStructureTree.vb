@@ -9,12 +9,6 @@ Namespace GARSALIX.Components.PDF4NET
 
         Private m_Kids As New ArrayList
 
-        Friend ReadOnly Property Kids() As ArrayList
-            Get
-                Return m_Kids
-            End Get
-        End Property
-
         Friend ReadOnly Property IsEmpty() As Boolean
             Get
                 Return m_Kids.Count = 0
