@@ -113,12 +113,6 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
             End Set
         End Property
 
-        Friend ReadOnly Property FontObject() As PDFFontResource
-            Get
-                Return Me.pdfFont
-            End Get
-        End Property
-
         Friend Function GetResource() As PDFFontResource
             Return Me.pdfFont
         End Function
@@ -181,10 +175,6 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 Return Me.FontDefinition.FontID
             End Get
         End Property
-
-        Friend Function GetObjectIdentifier() As String
-            Return Me.pdfFont.Name
-        End Function
 
         Friend ReadOnly Property FontDescriptor() As Global.pdf4net_symbol00005.pdf4net_symbol000041
             Get
