@@ -49,16 +49,8 @@ Namespace pdf4net_symbol00001
         ''' whitespace, '#' and bytes outside 33..126 are written as #XX.
         ''' </summary>
         Public Shared Function dwh(ByVal text As String) As String
-            Dim sb As New StringBuilder("/")
-            If text Is Nothing Then Return sb.ToString()
-            For Each b As Byte In Encoding.UTF8.GetBytes(text)
-                If b < 33 OrElse b > 126 OrElse b = Asc("#"c) OrElse "()<>[]{}/%".IndexOf(ChrW(b)) >= 0 Then
-                    sb.AppendFormat("#{0:X2}", b)
-                Else
-                    sb.Append(ChrW(b))
-                End If
-            Next
-            Return sb.ToString()
+            If text Is Nothing Then Return "/"
+            Return "/" & GARSALIX.Components.PDF4NET.PdfUtils.PdfStringUtil.ConvertName(text)
         End Function
 
 #End Region
@@ -121,33 +113,6 @@ Namespace pdf4net_symbol00001
             Next
             sb.Append(">"c)
             Return sb.ToString()
-        End Function
-
-#End Region
-
-#Region "Stream data"
-
-        ''' <summary>
-        ''' Encrypts the bytes for the object, or returns them as they are when the document has
-        ''' no security manager.
-        ''' </summary>
-        Public Shared Function pdf4net_symbol00001(ByVal securityManager As PDFSecurityManager, ByVal objNum As Integer, ByVal genNum As Integer, ByVal data As Byte()) As Byte()
-            Return PDFUtil.EncryptBytes(securityManager, objNum, genNum, data)
-        End Function
-
-        Public Shared Function EncryptStream(ByVal securityManager As PDFSecurityManager, ByVal objNum As Integer, ByVal genNum As Integer, ByVal data As Byte()) As Byte()
-            Return PDFUtil.EncryptBytes(securityManager, objNum, genNum, data)
-        End Function
-
-        ''' <summary>
-        ''' Flate-compresses the bytes, then encrypts them for the object.
-        ''' </summary>
-        Public Shared Function pdf4net_symbol00001(ByVal data As Byte(), ByVal securityManager As PDFSecurityManager, ByVal objNum As Integer) As Byte()
-            Return PDFUtil.EncryptBytes(data, securityManager, objNum)
-        End Function
-
-        Public Shared Function EncryptStream(ByVal data As Byte(), ByVal securityManager As PDFSecurityManager, ByVal objNum As Integer) As Byte()
-            Return PDFUtil.EncryptBytes(data, securityManager, objNum)
         End Function
 
 #End Region

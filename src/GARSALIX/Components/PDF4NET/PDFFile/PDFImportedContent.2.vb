@@ -1,20 +1,9 @@
 Namespace GARSALIX.Components.PDF4NET.PDFFile
 
     ''' <summary>
-    ''' The resources of imported content under the names the canvas, its layers and the page
-    ''' read them by.
+    ''' The resources of imported content as the page reads them.
     ''' </summary>
     Partial Public Class PDFImportedContent
-
-        Friend Function pdf4net_symbol00001() As PDFPageResources
-            Return Me.Resources
-        End Function
-
-        Friend ReadOnly Property ImportedPageResource() As PDFPageResources
-            Get
-                Return Me.Resources
-            End Get
-        End Property
 
         ''' <summary>
         ''' The resources as the page numbers and writes them: every copied resource object is in

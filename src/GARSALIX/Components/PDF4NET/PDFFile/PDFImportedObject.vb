@@ -195,9 +195,8 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 
 #Region " Names the import classes use "
 
-		' The import classes of the library call the four save steps under these names too: the
-		' numbering, the write, the cross-reference entry and the count. Each name leads to the
-		' same step, so an override of any of them is reached through MyBase.
+		' The stream-order passes call the write, its cross-reference entry and the count under
+		' these names, and the import classes override them; each leads to the step above.
 
 		Friend Overridable Sub pdf4net_symbol00003(ByVal stream As System.IO.Stream, ByRef objectID As Int32)
 			Me.saveToStream(stream, objectID)
@@ -209,24 +208,6 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 
 		Friend Overridable Function pdf4net_symbol00005(ByVal sessionID As Guid) As Int32
 			Return Me.countObjects(sessionID)
-		End Function
-
-		Friend Function dua(ByVal sessionID As Guid) As Boolean
-			Return Me.isObjectSavedToStream(sessionID)
-		End Function
-
-		''' <summary>
-		''' Sets the document the object is written for; Nothing once the write is done.
-		''' </summary>
-		Friend Sub pdf4net_symbol00006(ByVal value As PDFDocument)
-			Me.document = value
-		End Sub
-
-		''' <summary>
-		''' Where the object was written in the stream-order write.
-		''' </summary>
-		Friend Function pdf4net_symbol00006() As Long
-			Return Me.StreamOffset
 		End Function
 
 #End Region

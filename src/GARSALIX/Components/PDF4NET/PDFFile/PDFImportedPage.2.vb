@@ -1,8 +1,8 @@
 Namespace GARSALIX.Components.PDF4NET.PDFFile
 
     ''' <summary>
-    ''' The members the canvas, the annotations and the page collection read on an imported page,
-    ''' and those the file sets when it imports the page.
+    ''' The members the canvas reads on an imported page, and those the file sets when it imports
+    ''' the page.
     ''' </summary>
     Partial Public Class PDFImportedPage
 
@@ -25,31 +25,6 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
             Set(ByVal value As ArrayList)
                 m_pageContents = value
             End Set
-        End Property
-
-        ''' <summary>
-        ''' The /Rotate of the source page in degrees: 0, 90, 180 or 270.
-        ''' </summary>
-        Friend ReadOnly Property Rotate() As Integer
-            Get
-                Return RotationDegree
-            End Get
-        End Property
-
-        Friend ReadOnly Property Rotation() As Integer
-            Get
-                Return RotationDegree
-            End Get
-        End Property
-
-        Friend Function pdf4net_symbol00004() As Integer
-            Return RotationDegree
-        End Function
-
-        Friend ReadOnly Property PageOrientation() As PageOrientation
-            Get
-                Return orientation
-            End Get
         End Property
 
         ''' <summary>
