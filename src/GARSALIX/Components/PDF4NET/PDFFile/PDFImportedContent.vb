@@ -216,7 +216,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 		End Function
 
 		''' <summary>
-		''' The resources get the document only for the duration of PreparePDF and are detached
+		''' The resources get the document only for the duration of the write and are detached
 		''' afterwards.
 		''' </summary>
 		Friend Overrides Sub pdf4net_symbol00003(ByVal outStream As System.IO.Stream, ByRef offset As Integer)
