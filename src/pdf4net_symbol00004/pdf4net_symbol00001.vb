@@ -217,8 +217,8 @@ Namespace pdf4net_symbol00004
                 ' object that holds them. These two strings sit in the descendant CIDFontType2
                 ' object, so they use mDescendantObjectID with generation 0, not this font's own
                 ' ID.
-                Dim ordering As String = Global.pdf4net_symbol00001.pdf4net_symbol00009.EncryptString(parentDocument.SecurityManager, Me.mDescendantObjectID, 0, System.Text.Encoding.ASCII.GetBytes("Identity"))
-                Dim registry As String = Global.pdf4net_symbol00001.pdf4net_symbol00009.EncryptString(parentDocument.SecurityManager, Me.mDescendantObjectID, 0, System.Text.Encoding.ASCII.GetBytes("Adobe"))
+                Dim ordering As String = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwd(parentDocument.SecurityManager, Me.mDescendantObjectID, 0, System.Text.Encoding.ASCII.GetBytes("Identity"))
+                Dim registry As String = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwd(parentDocument.SecurityManager, Me.mDescendantObjectID, 0, System.Text.Encoding.ASCII.GetBytes("Adobe"))
                 Dim sb As New System.Text.StringBuilder(128)
                 sb.AppendFormat("{0} 0 obj" & ControlChars.Lf & "<<" & ControlChars.Lf & _
                                 "/Type /Font" & ControlChars.Lf & _
@@ -340,8 +340,8 @@ Namespace pdf4net_symbol00004
                 If mFontType = "Type0" Then
                     ' These strings are encrypted with the descendant's object number, not this
                     ' font's, because they are written inside the descendant object.
-                    Dim ordering As String = Global.pdf4net_symbol00001.pdf4net_symbol00009.EncryptString(doc.SecurityManager, Me.mDescendantObjectID, 0, System.Text.Encoding.ASCII.GetBytes("Identity"))
-                    Dim registry As String = Global.pdf4net_symbol00001.pdf4net_symbol00009.EncryptString(doc.SecurityManager, Me.mDescendantObjectID, 0, System.Text.Encoding.ASCII.GetBytes("Adobe"))
+                    Dim ordering As String = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwd(doc.SecurityManager, Me.mDescendantObjectID, 0, System.Text.Encoding.ASCII.GetBytes("Identity"))
+                    Dim registry As String = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwd(doc.SecurityManager, Me.mDescendantObjectID, 0, System.Text.Encoding.ASCII.GetBytes("Adobe"))
                     Dim sb As New System.Text.StringBuilder(128)
                     sb.AppendFormat("{0} 0 obj" & ControlChars.Lf & "<<" & ControlChars.Lf & _
                                         "/Type /Font" & ControlChars.Lf & _
