@@ -129,15 +129,6 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             End Set
         End Property
 
-        Friend Property ParentPage() As PDFPage
-            Get
-                Return Me.page
-            End Get
-            Set(ByVal value As PDFPage)
-                Me.page = value
-            End Set
-        End Property
-
         ''' <summary>
         ''' The top-level fields the collection's fields hang from: the document's when the
         ''' collection belongs to a document or to a page of one, else the page's own.
