@@ -86,10 +86,6 @@ Namespace pdf4net_symbol00001
             Return sb.ToString()
         End Function
 
-        Public Shared Function EncryptString(ByVal securityManager As PDFSecurityManager, ByVal objNum As Integer, ByVal genNum As Integer, ByVal data As Byte()) As String
-            Return dwd(securityManager, objNum, genNum, data)
-        End Function
-
         ''' <summary>
         ''' The hex string &lt;...&gt; of the bytes, encrypted for the object first.
         ''' </summary>
