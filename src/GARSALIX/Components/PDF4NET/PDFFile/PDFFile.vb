@@ -70,12 +70,6 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
             m_objectStreams.Clear()
         End Sub
 
-        Public ReadOnly Property FileName() As String
-            Get
-                Return m_fileName
-            End Get
-        End Property
-
         Public ReadOnly Property PagesCount() As Integer
             Get
                 Return m_pages.Count
