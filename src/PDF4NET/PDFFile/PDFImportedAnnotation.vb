@@ -276,20 +276,6 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 		End Property
 
 		''' <summary>
-		''' The copied objects the annotation's /Popup and /Parent refer to, as the page
-		''' collection's writer reads them; Nothing when absent.
-		''' </summary>
-		Friend Overloads Function pdf4net_symbol00001() As PDFBaseObject
-			Return GetChild("/Popup")
-		End Function
-
-		Friend ReadOnly Property f() As PDFBaseObject
-			Get
-				Return GetChild("/Parent")
-			End Get
-		End Property
-
-		''' <summary>
 		''' The page the annotation is on (/P), by its number in the source file.
 		''' </summary>
 		Friend ReadOnly Property P() As PDFImportedDictionaryType

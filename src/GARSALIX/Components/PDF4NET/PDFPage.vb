@@ -521,7 +521,7 @@ Namespace GARSALIX.Components.PDF4NET
             Dim pageFields As PDFFields = Me.Fields
             Dim i As Integer
             For i = 0 To pageFields.Count - 1
-                If pageFields(i).HitTest(bounds) Then
+                If pageFields(i).HasSimilarWidgetAnnotation(bounds) Then
                     Return pageFields(i)
                 End If
             Next
@@ -576,7 +576,7 @@ Namespace GARSALIX.Components.PDF4NET
             For i = 0 To objects.Count - 1
                 If TypeOf (objects(i)) Is PDFField Then
                     Dim field As PDFField = CType(objects(i), PDFField)
-                    field.SetPage(Me)
+                    field.OwnerPage = Me
                     Me.CollectWidgets(field.Kids, widgets)
                 End If
                 If TypeOf (objects(i)) Is PDFWidgetAnnotation Then
@@ -666,12 +666,12 @@ Namespace GARSALIX.Components.PDF4NET
             Dim i As Integer
             For i = 0 To m_Annotations.Count - 1
                 Dim markupAnnot As PDFBaseMarkupAnnotation = TryCast(m_Annotations(i), PDFBaseMarkupAnnotation)
-                If Not markupAnnot Is Nothing AndAlso markupAnnot.ParentAnnotationID <> -1 Then
+                If Not markupAnnot Is Nothing AndAlso markupAnnot.ReplyToSourceObjectID <> -1 Then
                     Dim j As Integer
                     For j = 0 To m_Annotations.Count - 1
                         Dim markupAnnot2 As PDFBaseMarkupAnnotation = TryCast(m_Annotations(j), PDFBaseMarkupAnnotation)
-                        If Not markupAnnot2 Is Nothing AndAlso markupAnnot2.IDNumber = markupAnnot.ParentAnnotationID Then
-                            markupAnnot.SetParentAnnotation(markupAnnot2)
+                        If Not markupAnnot2 Is Nothing AndAlso markupAnnot2.SourceObjectID = markupAnnot.ReplyToSourceObjectID Then
+                            markupAnnot.InReplyToAnnotation = markupAnnot2
                             Exit For
                         End If
                     Next

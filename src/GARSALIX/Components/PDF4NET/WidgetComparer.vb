@@ -15,9 +15,9 @@ Namespace GARSALIX.Components.PDF4NET
 			Dim widgetB As PDFWidgetAnnotation = DirectCast(y, PDFWidgetAnnotation)
 			Dim indexA As Integer = -1
 			Dim indexB As Integer = -1
-			If widgetA.Parent.Document IsNot Nothing AndAlso widgetB.Parent.Document IsNot Nothing Then
-				indexA = widgetA.Parent.Document.Pages.IndexOf(widgetA.Parent)
-				indexB = widgetB.Parent.Document.Pages.IndexOf(widgetB.Parent)
+			If widgetA.ParentPage.Document IsNot Nothing AndAlso widgetB.ParentPage.Document IsNot Nothing Then
+				indexA = widgetA.ParentPage.Document.Pages.IndexOf(widgetA.ParentPage)
+				indexB = widgetB.ParentPage.Document.Pages.IndexOf(widgetB.ParentPage)
 			End If
 
 			If indexA <> indexB Then

@@ -257,7 +257,7 @@ Namespace GARSALIX.Components.PDF4NET
 
             For i As Integer = 0 To m_pagesArray.Count - 1
                 Dim page As PDFPage = CType(m_pagesArray(i), PDFPage)
-                Dim annots() As PDFAnnotation = CType(page.Annotations.pdf4net_symbol00001().ToArray(GetType(PDFAnnotation)), PDFAnnotation())
+                Dim annots() As PDFAnnotation = CType(page.Annotations.AnnotationList.ToArray(GetType(PDFAnnotation)), PDFAnnotation())
                 ' Sorting an array copy leaves page.Annotations in its stored order. Every
                 ' annotation pass sorts with the same comparer, so all passes visit the
                 ' annotations in the same order.
@@ -284,7 +284,7 @@ Namespace GARSALIX.Components.PDF4NET
             Dim i As Integer = 0
             Do While i < m_pagesArray.Count
                 Dim page As PDFPage = CType(m_pagesArray(i), PDFPage)
-                Dim annots() As PDFAnnotation = CType(page.Annotations.pdf4net_symbol00001().ToArray(GetType(PDFAnnotation)), PDFAnnotation())
+                Dim annots() As PDFAnnotation = CType(page.Annotations.AnnotationList.ToArray(GetType(PDFAnnotation)), PDFAnnotation())
                 Array.Sort(annots, New PdfMarkup.PdfMarkupComparer)
                 Dim j As Integer = 0
                 Do While j < annots.Length
@@ -302,7 +302,7 @@ Namespace GARSALIX.Components.PDF4NET
             Dim i As Integer = 0
             Do While i < m_pagesArray.Count
                 Dim page As PDFPage = CType(m_pagesArray(i), PDFPage)
-                Dim annots() As PDFAnnotation = CType(page.Annotations.pdf4net_symbol00001().ToArray(GetType(PDFAnnotation)), PDFAnnotation())
+                Dim annots() As PDFAnnotation = CType(page.Annotations.AnnotationList.ToArray(GetType(PDFAnnotation)), PDFAnnotation())
                 Array.Sort(annots, New PdfMarkup.PdfMarkupComparer)
                 Dim j As Integer = 0
                 Do While j < annots.Length
@@ -717,20 +717,20 @@ Namespace GARSALIX.Components.PDF4NET
                         If annot.Font IsNot Nothing Then
                             ' An appearance object still held in the document's list is detached
                             ' from the document and removed from that list first.
-                            If annot.pdf4net_symbol00001() IsNot Nothing AndAlso page.Document.pdfFormObjects.IndexOf(annot.pdf4net_symbol00001().XObject) <> -1 Then
-                                annot.pdf4net_symbol00001().XObject.pdf4net_symbol00001(CType(Nothing, PDFDocument))
-                                page.Document.pdfFormObjects.Remove(annot.pdf4net_symbol00001().XObject)
+                            If annot.FormXObject IsNot Nothing AndAlso page.Document.pdfFormObjects.IndexOf(annot.FormXObject.XObject) <> -1 Then
+                                annot.FormXObject.XObject.pdf4net_symbol00001(CType(Nothing, PDFDocument))
+                                page.Document.pdfFormObjects.Remove(annot.FormXObject.XObject)
                             End If
                             ' A new appearance is built when there is none, or when its canvas has
                             ' no content object. Otherwise the existing one is only resized.
-                            If annot.pdf4net_symbol00001() Is Nothing OrElse annot.pdf4net_symbol00001().Canvas.IsEmpty Then
+                            If annot.FormXObject Is Nothing OrElse annot.FormXObject.Canvas.IsEmpty Then
                                 ' Text falls back to the border color when no TextColor is set.
                                 Dim color As PDFColor = If(annot.TextColor IsNot Nothing, annot.TextColor, annot.BorderColor)
                                 Dim brush As Brush = New Brush(color)
-                                annot.pdf4net_symbol00001(New PDFFormXObject())
-                                annot.pdf4net_symbol00001().IsSharedObject = False
-                                annot.pdf4net_symbol00001().Width = annot.Width
-                                annot.pdf4net_symbol00001().Height = annot.Height
+                                annot.FormXObject = New PDFFormXObject()
+                                annot.FormXObject.IsSharedObject = False
+                                annot.FormXObject.Width = annot.Width
+                                annot.FormXObject.Height = annot.Height
                                 ' The inner margin is 30% of the font size plus the border width.
                                 ' Font 10 with a 1-point border gives 3 + 1 = 4, so the text box
                                 ' sits at (4, 4) and measures Width - 8 by Height - 8.
@@ -742,7 +742,7 @@ Namespace GARSALIX.Components.PDF4NET
                                 ' painted on top of the background.
                                 If annot.FillColor IsNot Nothing Then
                                     Dim background As Brush = New Brush(annot.FillColor)
-                                    annot.pdf4net_symbol00001().Canvas.DrawRectangle2(background, 0.0F, 0.0F, annot.Width, annot.Height)
+                                    annot.FormXObject.Canvas.DrawRectangle2(background, 0.0F, 0.0F, annot.Width, annot.Height)
                                 End If
                                 ' A border is drawn only when its color is set, a Border exists
                                 ' and its width is above zero. The dash settings apply only to the
@@ -760,9 +760,9 @@ Namespace GARSALIX.Components.PDF4NET
                                     ' rectangle is inset by half the pen width. A 2-point border
                                     ' is drawn at (1, 1) with size Width - 2 by Height - 2 and
                                     ' stays inside the form.
-                                    annot.pdf4net_symbol00001().Canvas.DrawRectangle2(pen, width / 2.0F, width / 2.0F, annot.Width - width, annot.Height - width)
+                                    annot.FormXObject.Canvas.DrawRectangle2(pen, width / 2.0F, width / 2.0F, annot.Width - width, annot.Height - width)
                                 End If
-                                annot.pdf4net_symbol00001().Canvas.DrawTextBox(annot.Contents, annot.Font, CType(Nothing, PDFPen), brush, margin, margin, annot.Width - 2.0F * margin, annot.Height - 2.0F * margin)
+                                annot.FormXObject.Canvas.DrawTextBox(annot.Contents, annot.Font, CType(Nothing, PDFPen), brush, margin, margin, annot.Width - 2.0F * margin, annot.Height - 2.0F * margin)
                             Else 'resize form xobject
                                 ' Only imported pages supply a rotation; every other page counts
                                 ' as 0.
@@ -772,8 +772,8 @@ Namespace GARSALIX.Components.PDF4NET
                                     pageRotation = pageImport.RotationDegree
                                 End If
                                 If pageRotation = 0 OrElse pageRotation = 180 Then
-                                    annot.pdf4net_symbol00001().Width = annot.Width
-                                    annot.pdf4net_symbol00001().Height = annot.Height
+                                    annot.FormXObject.Width = annot.Width
+                                    annot.FormXObject.Height = annot.Height
                                 End If
                                 ' For a quarter-turn rotation the form takes the annotation's
                                 ' height as its width and the reverse. A 200 x 50 note on a page
@@ -781,14 +781,14 @@ Namespace GARSALIX.Components.PDF4NET
                                 ' 90, 180, 270 and -90 leave the size unchanged.
                                 Select Case pageRotation
                                     Case 90, 270, -90
-                                        annot.pdf4net_symbol00001().Width = annot.Height
-                                        annot.pdf4net_symbol00001().Height = annot.Width
+                                        annot.FormXObject.Width = annot.Height
+                                        annot.FormXObject.Height = annot.Width
                                 End Select
                             End If
                             ' The form is drawn onto the page canvas at the origin at scale 1,
                             ' both for new appearances and resized ones. Every run of this method
                             ' draws it again.
-                            page.Canvas.DrawFormXObject(annot.pdf4net_symbol00001(), 0.0F, 0.0F, 1.0F, 1.0F)
+                            page.Canvas.DrawFormXObject(annot.FormXObject, 0.0F, 0.0F, 1.0F, 1.0F)
                         End If
                     End If
 
@@ -813,23 +813,23 @@ Namespace GARSALIX.Components.PDF4NET
                     For j As Integer = 0 To page.RawAnnotationsList.Count - 1
                         If TypeOf page.RawAnnotationsList(j) Is PDFImportedAnnotation Then
                             Dim better As PDFImportedAnnotation = CType(page.RawAnnotationsList.Item(j), PDFImportedAnnotation)
-                            If better.pdf4net_symbol00001() IsNot Nothing Then
+                            If better.GetChild("/Popup") IsNot Nothing Then
                                 Dim clouserObject3 As Long = CType(better, PDFBaseObject).ObjectNumber
                                 ' The offset is the digit count of this object's own number plus
                                 ' 26. Object 1234 lands 30 bytes past the position recorded by
                                 ' pdf4net_symbol00006().
                                 Dim offset As Integer = clouserObject3.ToString(System.Globalization.CultureInfo.InvariantCulture).Length + 26
                                 outputStream.Position = CLng((CType(better, PDFImportedObject).StreamOffset + offset))
-                                Dim ns As String = String.Format("{0} 0 R", CType(better.pdf4net_symbol00001(), PDFBaseObject).ObjectNumber)
+                                Dim ns As String = String.Format("{0} 0 R", CType(better.GetChild("/Popup"), PDFBaseObject).ObjectNumber)
                                 ' The reference is padded to at least 12 characters. "57 0 R" gets
                                 ' six trailing spaces. A reference longer than 12 characters is
                                 ' written in full.
                                 ns = ns.PadRight(12, " "c)
                                 writeStringToStream(outputStream, ns)
                             End If
-                            If better.f IsNot Nothing Then
+                            If better.GetChild("/Parent") IsNot Nothing Then
                                 Dim baseOffset As Integer = 47
-                                If better.f Is Nothing Then
+                                If better.GetChild("/Parent") Is Nothing Then
                                     baseOffset -= 16
                                 End If
                                 Dim clouserObject6 As Long = CType(better, PDFBaseObject).ObjectNumber
@@ -837,7 +837,7 @@ Namespace GARSALIX.Components.PDF4NET
                                 ' the recorded position.
                                 Dim offset As Integer = clouserObject6.ToString(System.Globalization.CultureInfo.InvariantCulture).Length + baseOffset
                                 outputStream.Position = CLng((CType(better, PDFImportedObject).StreamOffset + offset))
-                                Dim ns As String = String.Format("{0} 0 R", CType(better.f, PDFBaseObject).ObjectNumber)
+                                Dim ns As String = String.Format("{0} 0 R", CType(better.GetChild("/Parent"), PDFBaseObject).ObjectNumber)
                                 ns = ns.PadRight(12, " "c)
                                 writeStringToStream(outputStream, ns)
                             End If

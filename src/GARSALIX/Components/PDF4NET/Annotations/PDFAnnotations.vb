@@ -63,12 +63,6 @@ Public NotInheritable Class PDFAnnotations
 		End Get
 	End Property
 
-	''' <summary>
-	''' The annotations as a list, for the page collection's writer.
-	''' </summary>
-	Friend Overloads Function pdf4net_symbol00001() As ArrayList
-		Return arrayAnnots
-	End Function
 
 
 #End Region

@@ -75,31 +75,6 @@ Public MustInherit Class PDFBaseMarkupAnnotation
 	End Property
 
 	''' <summary>
-	''' The object number the annotation had in its source document; -1 for a new one.
-	''' </summary>
-	Friend ReadOnly Property IDNumber() As Integer
-		Get
-			Return srcObjectID
-		End Get
-	End Property
-
-	''' <summary>
-	''' The source object number of the annotation this one replies to (/IRT); -1 for none.
-	''' </summary>
-	Friend ReadOnly Property ParentAnnotationID() As Integer
-		Get
-			Return replyToSrcObjectID
-		End Get
-	End Property
-
-	''' <summary>
-	''' Links the reply to the annotation it answers, once both are on the page.
-	''' </summary>
-	Friend Sub SetParentAnnotation(ByVal parent As PDFBaseMarkupAnnotation)
-		inReplyTo = parent
-	End Sub
-
-	''' <summary>
 	''' The number of the page object (/P) in the source file an imported annotation was on, and
 	''' that reference as written ("12 0 R").
 	''' </summary>

@@ -635,16 +635,6 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             Return line.ToString()
         End Function
 
-        ''' <summary>
-        ''' The appearance form, as the page collection's writer reads and sets it.
-        ''' </summary>
-        Friend Shadows Function pdf4net_symbol00001() As GARSALIX.Components.PDF4NET.Graphics.Shapes.PDFFormXObject
-            Return m_formXObject
-        End Function
-
-        Friend Shadows Sub pdf4net_symbol00001(ByVal form As GARSALIX.Components.PDF4NET.Graphics.Shapes.PDFFormXObject)
-            m_formXObject = form
-        End Sub
 
 #End Region
 

@@ -1147,14 +1147,6 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         End Function
 
         ''' <summary>
-        ''' True when one of the field's widgets lies on the given bounds within the tolerances
-        ''' of HasSimilarWidgetAnnotation (the page's GetFieldAt asks this).
-        ''' </summary>
-        Friend Function HitTest(ByVal bounds As SD.RectangleF) As Boolean
-            Return HasSimilarWidgetAnnotation(bounds)
-        End Function
-
-        ''' <summary>
         ''' Order: kids, actions, signature, object container, base class, then this dictionary.
         ''' Each dependent object is written before the field that refers to it.
         ''' </summary>
@@ -1527,13 +1519,6 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         ''' once per save however many widgets the field has.
         ''' </summary>
         Private _preparedSessionID As Integer
-
-        ''' <summary>
-        ''' Binds the field to a page, so that widget counts and the active widget refer to it.
-        ''' </summary>
-        Friend Sub SetPage(ByVal page As PDFPage)
-            Me._ownerPage = page
-        End Sub
 
         ''' <summary>
         ''' Gets or sets the creation order of the field. Setting it gives every widget of the

@@ -885,16 +885,6 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         End Property
 
         ''' <summary>
-        ''' Gets the page the annotation is placed on. Calculation order sorts widgets by the index
-        ''' of this page in its document.
-        ''' </summary>
-        Friend ReadOnly Property Parent() As PDFPage
-            Get
-                Return Me.page
-            End Get
-        End Property
-
-        ''' <summary>
         ''' Gets the calculation order index of the field this annotation belongs to.
         ''' </summary>
         Friend ReadOnly Property CalcOrderIndex() As Integer
