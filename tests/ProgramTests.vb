@@ -76,6 +76,10 @@ Public Class ProgramTests
         Dim myFirstWidths As Single() = PageWidths(Path.Combine(myRoot, "eins.pdf"))
         Assert.Equal(595.0F, myFirstWidths(0))
         Assert.Equal({420.0F, 420.0F, 612.0F}, myFirstWidths.Skip(1).OrderBy(Function(w) w).ToArray())
+        ' The new archive keeps the information it was made with.
+        Dim myArchive As String = Text.Encoding.GetEncoding(28591).GetString(File.ReadAllBytes(Path.Combine(myRoot, "eins.pdf")))
+        Assert.Contains("/Title (pdfMerger)", myArchive)
+        Assert.Contains("/Author (contoso.example)", myArchive)
         Assert.Equal({842.0F, 842.0F, 612.0F}, PageWidths(Path.Combine(myRoot, "zwei.pdf")))
         Assert.Empty(Directory.GetFiles(myFirst))
         Assert.Equal({Path.Combine(mySecond, "c.pd0")}, Directory.GetFiles(mySecond))

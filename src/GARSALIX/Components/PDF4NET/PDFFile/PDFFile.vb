@@ -82,8 +82,8 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 
         ''' <summary>
         ''' Writes one PDF file with all pages of the input files, file after file and each in
-        ''' its own page order. The first file that cannot be read ends the merge with its
-        ''' exception, before anything is written.
+        ''' its own page order, and with the document information of the first file. The first
+        ''' file that cannot be read ends the merge with its exception, before anything is written.
         ''' </summary>
         Public Shared Sub MergeFiles(ByVal outputFile As String, ByVal inputFiles() As String)
             Dim files As New List(Of PDFFile)
@@ -92,6 +92,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
                 For Each inputFile As String In inputFiles
                     Dim source As PDFFile = PDFFile.FromFile(inputFile)
                     files.Add(source)
+                    If files.Count = 1 Then source.CopyInformation(document.DocumentInformation)
                     For i As Integer = 0 To source.PagesCount - 1
                         Dim page As PDFImportedPage = source.ExtractPage(i)
                         document.Pages.Add(page)
@@ -106,6 +107,22 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
                 Next
                 document.Dispose()
             End Try
+        End Sub
+
+        ''' <summary>
+        ''' Gives a document the Title, Subject, Author, Keywords and Creator of this file's /Info;
+        ''' an entry that is missing or no string leaves the document's as it is.
+        ''' </summary>
+        Private Sub CopyInformation(ByVal information As PDFDocumentInformation)
+            Dim info As PDFDictionary = GetDictionary(m_trailer("/Info"))
+            If info Is Nothing Then Exit Sub
+            For Each key As String In New String() {"Title", "Subject", "Author", "Keywords", "Creator"}
+                ' A string in the dictionary comes decoded after a "#", one in its own object as written.
+                Dim value As Byte() = ResolveValue(info("/" & key))
+                If PDFParser.GetTokenType(value) <> pdf4net_symbol00006.PdfTokenType.String Then Continue For
+                If value(0) <> Asc("#"c) Then value = PDFParser.ReadString(value)
+                CallByName(information, key, CallType.Set, Global.PdfCore.PdfUtils.DecodeText(Slice(value, 1, value.Length - 1)))
+            Next
         End Sub
 
 #End Region
