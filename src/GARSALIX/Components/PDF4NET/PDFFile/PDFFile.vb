@@ -117,11 +117,9 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
             Dim info As PDFDictionary = GetDictionary(m_trailer("/Info"))
             If info Is Nothing Then Exit Sub
             For Each key As String In New String() {"Title", "Subject", "Author", "Keywords", "Creator"}
-                ' A string in the dictionary comes decoded after a "#", one in its own object as written.
                 Dim value As Byte() = ResolveValue(info("/" & key))
                 If PDFParser.GetTokenType(value) <> pdf4net_symbol00006.PdfTokenType.String Then Continue For
-                If value(0) <> Asc("#"c) Then value = PDFParser.ReadString(value)
-                CallByName(information, key, CallType.Set, Global.PdfCore.PdfUtils.DecodeText(Slice(value, 1, value.Length - 1)))
+                CallByName(information, key, CallType.Set, Global.PdfCore.PdfUtils.DecodeText(Forms.PDFHelper.GetString(value)))
             Next
         End Sub
 
