@@ -33,19 +33,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 fontProperties = definition.FontDescriptor
             End If
 
-            Me.fontMetrics = New Fonts.PDFFontMetrics( _
-                fontProperties.FontName, _
-                fontProperties.Ascent, _
-                fontProperties.Descent, _
-                fontProperties.Leading, _
-                fontProperties.CapHeight, _
-                fontProperties.XHeight, _
-                fontProperties.StemV, _
-                fontProperties.StemH, _
-                fontProperties.AverageWidth, _
-                fontProperties.MaxWidth, _
-                fontProperties.FontBBox _
-            )
+            Me.fontMetrics = New Fonts.PDFFontMetrics(fontProperties)
         End Sub
 
         ''' <overloads>Initializes a new instance of the <see cref="PDFFont" /> class.</overloads>
@@ -75,21 +63,9 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 fontProperties = definition.FontDescriptor
             End If
 
-            ' The argument list is the same in every place metrics are built: the constructors,
-            ' Bold, Italic and RefreshMetrics. Some getters appear twice in it.
-            Me.fontMetrics = New Fonts.PDFFontMetrics( _
-                fontProperties.FontName, _
-                fontProperties.Ascent, _
-                fontProperties.Descent, _
-                fontProperties.Leading, _
-                fontProperties.CapHeight, _
-                fontProperties.XHeight, _
-                fontProperties.StemV, _
-                fontProperties.StemH, _
-                fontProperties.AverageWidth, _
-                fontProperties.MaxWidth, _
-                fontProperties.FontBBox _
-            )
+            ' Metrics are built from the descriptor the same way in every place: the constructors,
+            ' Bold, Italic and RefreshMetrics.
+            Me.fontMetrics = New Fonts.PDFFontMetrics(fontProperties)
         End Sub
 
         ''' <summary>
@@ -145,19 +121,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
             Me.definition = Me.CreateFontData(Me.FontIndex)
             Dim fontProperties As pdf4net_symbol00005.pdf4net_symbol000041 = Me.FontDefinition.FontDescriptor
 
-            Me.fontMetrics = New Fonts.PDFFontMetrics( _
-                fontProperties.FontName, _
-                fontProperties.Ascent, _
-                fontProperties.Descent, _
-                fontProperties.Leading, _
-                fontProperties.CapHeight, _
-                fontProperties.XHeight, _
-                fontProperties.StemV, _
-                fontProperties.StemH, _
-                fontProperties.AverageWidth, _
-                fontProperties.MaxWidth, _
-                fontProperties.FontBBox _
-            )
+            Me.fontMetrics = New Fonts.PDFFontMetrics(fontProperties)
         End Sub
 
         ''' <summary>
@@ -180,19 +144,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
             ' constructor.
             Me.definition = font.FontDefinition
             Dim fontProperties As pdf4net_symbol00005.pdf4net_symbol000041 = Me.FontDefinition.FontDescriptor
-            Me.fontMetrics = New Fonts.PDFFontMetrics( _
-                fontProperties.FontName, _
-                fontProperties.Ascent, _
-                fontProperties.Descent, _
-                fontProperties.Leading, _
-                fontProperties.CapHeight, _
-                fontProperties.XHeight, _
-                fontProperties.StemV, _
-                fontProperties.StemH, _
-                fontProperties.AverageWidth, _
-                fontProperties.MaxWidth, _
-                fontProperties.FontBBox _
-            )
+            Me.fontMetrics = New Fonts.PDFFontMetrics(fontProperties)
         End Sub
 
 
@@ -296,19 +248,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                     bold_Renamed = value
                     Me.definition = Me.CreateFontData(Me.FontIndex)
                     Dim fontProperties As pdf4net_symbol00005.pdf4net_symbol000041 = Me.definition.FontDescriptor
-                    Me.fontMetrics = New Fonts.PDFFontMetrics( _
-                        fontProperties.FontName, _
-                        fontProperties.Ascent, _
-                        fontProperties.Descent, _
-                        fontProperties.Leading, _
-                        fontProperties.CapHeight, _
-                        fontProperties.XHeight, _
-                        fontProperties.StemV, _
-                        fontProperties.StemH, _
-                        fontProperties.AverageWidth, _
-                        fontProperties.MaxWidth, _
-                        fontProperties.FontBBox _
-                    )
+                    Me.fontMetrics = New Fonts.PDFFontMetrics(fontProperties)
                 End If
             End Set
         End Property
@@ -329,19 +269,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                     italic_Renamed = value
                     Me.definition = Me.CreateFontData(Me.FontIndex)
                     Dim fontProperties As pdf4net_symbol00005.pdf4net_symbol000041 = Me.definition.FontDescriptor
-                    Me.fontMetrics = New Fonts.PDFFontMetrics( _
-                        fontProperties.FontName, _
-                        fontProperties.Ascent, _
-                        fontProperties.Descent, _
-                        fontProperties.Leading, _
-                        fontProperties.CapHeight, _
-                        fontProperties.XHeight, _
-                        fontProperties.StemV, _
-                        fontProperties.StemH, _
-                        fontProperties.AverageWidth, _
-                        fontProperties.MaxWidth, _
-                        fontProperties.FontBBox _
-                    )
+                    Me.fontMetrics = New Fonts.PDFFontMetrics(fontProperties)
                 End If
             End Set
         End Property
@@ -472,19 +400,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
         Friend Sub RefreshMetrics()
             Me.definition = Me.CreateFontData(Me.FontIndex)
             Dim sd As pdf4net_symbol00005.pdf4net_symbol000041 = Me.definition.FontDescriptor
-            Me.fontMetrics = New Fonts.PDFFontMetrics( _
-                sd.FontName, _
-                sd.Ascent, _
-                sd.Descent, _
-                sd.Leading, _
-                sd.CapHeight, _
-                sd.XHeight, _
-                sd.StemV, _
-                sd.StemH, _
-                sd.AverageWidth, _
-                sd.MaxWidth, _
-                sd.FontBBox _
-            )
+            Me.fontMetrics = New Fonts.PDFFontMetrics(sd)
         End Sub
 
         ''' <summary>
