@@ -215,6 +215,8 @@ Namespace TextInfo
             Me.adg = copy.Brush
 
             Me.adb = copy.FirstSpacing
+            Me.adc = copy.SecondSpacing
+            Me.adh = copy.ThirdOption
             Me.acz = copy.FirstOption
             Me.ada = copy.SecondOption
             Me.acy = copy.StringLiteral
