@@ -99,7 +99,7 @@ Public Class PDF3DAnimation
 		Dim sb As New StringBuilder
 		' The format 0.#### keeps at most four decimals: 1.5 writes 1.5, 0.33333 writes 0.3333,
 		' and 2 writes 2.
-		sb.AppendFormat("{0} 0 obj<</Type /3DAnimationStyle /Subtype /{1} /PC {2} /TM {3:0.####}>>" & vbLf & "endobj" & vbLf, objectID, animationType, _playCount, timeScale)
+		sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0} 0 obj<</Type /3DAnimationStyle /Subtype /{1} /PC {2} /TM {3:0.####}>>" & vbLf & "endobj" & vbLf, objectID, animationType, _playCount, timeScale)
 
 		writeStringToStream(fs, sb.ToString)
 	End Sub
@@ -110,7 +110,7 @@ Public Class PDF3DAnimation
 		MyBase.SaveObject(doc, pdfStream)
 
 		Dim sb As New StringBuilder
-		sb.AppendFormat("{0} 0 obj<</Type /3DAnimationStyle /Subtype /{1} /PC {2} /TM {3:0.####}>>" & vbLf & "endobj" & vbLf, objectID, animationType, _playCount, timeScale)
+		sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0} 0 obj<</Type /3DAnimationStyle /Subtype /{1} /PC {2} /TM {3:0.####}>>" & vbLf & "endobj" & vbLf, objectID, animationType, _playCount, timeScale)
 
 		Dim objsStartPos, objsEndPos As Long
 		objsStartPos = pdfStream.Position
