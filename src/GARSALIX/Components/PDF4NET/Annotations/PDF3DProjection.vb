@@ -1,4 +1,5 @@
 Imports System.Text
+Imports System.Globalization
 Imports GARSALIX.Components.PDF4NET
 Imports System.IO
 
@@ -145,32 +146,32 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             If (_FarClipDistance >= 0 AndAlso _clipStyle = PDF3DProjectionClipStyle.ExplicitNearFar) Then
                 ' The format "0.####" keeps up to four decimals, so 12.345678 is written as
                 ' 12.3457.
-                sb.AppendFormat("/F {0:0.####} ", _FarClipDistance)
+                sb.AppendFormat(CultureInfo.InvariantCulture, "/F {0:0.####} ", _FarClipDistance)
             End If
 
             ' Perspective writes /N whenever it is above zero, whatever the clip style.
             ' Orthographic writes /N only with ExplicitNearFar, and there zero is also written.
             If _Type = PDF3DProjectionType.Perspective AndAlso _NearClipDistance > 0 Then
-                sb.AppendFormat("/N {0:0.####} ", _NearClipDistance)
+                sb.AppendFormat(CultureInfo.InvariantCulture, "/N {0:0.####} ", _NearClipDistance)
             End If
             If _Type = PDF3DProjectionType.Orthographic AndAlso _clipStyle = PDF3DProjectionClipStyle.ExplicitNearFar AndAlso _NearClipDistance >= 0 Then
-                sb.AppendFormat("/N {0:0.####} ", _NearClipDistance)
+                sb.AppendFormat(CultureInfo.InvariantCulture, "/N {0:0.####} ", _NearClipDistance)
             End If
 
             ' FOV is written only for perspective, so an orthographic projection ignores
             ' FieldOfView.
             If _Type = PDF3DProjectionType.Perspective Then
-                sb.AppendFormat("/FOV {0:0.####} ", _FieldOfView)
+                sb.AppendFormat(CultureInfo.InvariantCulture, "/FOV {0:0.####} ", _FieldOfView)
             End If
 
             ' Zero or negative scaling writes neither key. Otherwise the key name follows the
             ' projection type: /PS for perspective, /OS for orthographic.
             If _Scaling > 0 Then
                 If _Type = PDF3DProjectionType.Perspective Then
-                    sb.AppendFormat("/PS {0:0.####} ", _Scaling)
+                    sb.AppendFormat(CultureInfo.InvariantCulture, "/PS {0:0.####} ", _Scaling)
                 End If
                 If _Type = PDF3DProjectionType.Orthographic Then
-                    sb.AppendFormat("/OS {0:0.####} ", _Scaling)
+                    sb.AppendFormat(CultureInfo.InvariantCulture, "/OS {0:0.####} ", _Scaling)
                 End If
             End If
 
@@ -201,26 +202,26 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             sb.AppendFormat("/CS /{0} ", If(_clipStyle = PDF3DProjectionClipStyle.AutomaticNearFar, "ANF", "XNF"))
 
             If _FarClipDistance >= 0 AndAlso _clipStyle = PDF3DProjectionClipStyle.ExplicitNearFar Then
-                sb.AppendFormat("/F {0:0.####} ", _FarClipDistance)
+                sb.AppendFormat(CultureInfo.InvariantCulture, "/F {0:0.####} ", _FarClipDistance)
             End If
 
             If _Type = PDF3DProjectionType.Perspective AndAlso _NearClipDistance > 0 Then
-                sb.AppendFormat("/N {0:0.####} ", _NearClipDistance)
+                sb.AppendFormat(CultureInfo.InvariantCulture, "/N {0:0.####} ", _NearClipDistance)
             End If
             If _Type = PDF3DProjectionType.Orthographic AndAlso _clipStyle = PDF3DProjectionClipStyle.ExplicitNearFar AndAlso _NearClipDistance >= 0 Then
-                sb.AppendFormat("/N {0:0.####} ", _NearClipDistance)
+                sb.AppendFormat(CultureInfo.InvariantCulture, "/N {0:0.####} ", _NearClipDistance)
             End If
 
             If _Type = PDF3DProjectionType.Perspective Then
-                sb.AppendFormat("/FOV {0:0.####} ", _FieldOfView)
+                sb.AppendFormat(CultureInfo.InvariantCulture, "/FOV {0:0.####} ", _FieldOfView)
             End If
 
             If _Scaling > 0 Then
                 If _Type = PDF3DProjectionType.Perspective Then
-                    sb.AppendFormat("/PS {0:0.####} ", _Scaling)
+                    sb.AppendFormat(CultureInfo.InvariantCulture, "/PS {0:0.####} ", _Scaling)
                 End If
                 If _Type = PDF3DProjectionType.Orthographic Then
-                    sb.AppendFormat("/OS {0:0.####} ", _Scaling)
+                    sb.AppendFormat(CultureInfo.InvariantCulture, "/OS {0:0.####} ", _Scaling)
                 End If
             End If
 
