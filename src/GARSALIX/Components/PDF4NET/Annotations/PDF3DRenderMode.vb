@@ -1,4 +1,5 @@
 Imports System.Text
+Imports System.Globalization
 Imports GARSALIX.Components.PDF4NET.Graphics
 Imports System.IO
 
@@ -118,18 +119,18 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             ' The enum member name is written as the /Subtype name, so renaming a member changes
             ' the output. /O uses three decimals, so an opacity of 37.5 gives 0.375. No space is
             ' needed before /AC because "/" starts a new name.
-            sb.AppendFormat("{0} 0 obj<</Type /3DRenderMode /Subtype /{1} /O {2:0.###} /CV {3:0.####}", objectID, _Style, _Opacity / 100, _CreaseValue)
+            sb.AppendFormat(CultureInfo.InvariantCulture, "{0} 0 obj<</Type /3DRenderMode /Subtype /{1} /O {2:0.###} /CV {3:0.####}", objectID, _Style, _Opacity / 100, _CreaseValue)
 
 
             ' Each channel is mapped from 0..255 to 0..1. For example, R = 128 gives 0.502 and R =
             ' 255 gives 1.
             If (_AuxiliaryColor IsNot Nothing) Then
-                sb.AppendFormat("/AC [/DeviceRGB {0:0.####} {1:0.####} {2:0.####}] ", _AuxiliaryColor.R / 255.0F, _AuxiliaryColor.G / 255.0F, _AuxiliaryColor.B / 255.0F)
+                sb.AppendFormat(CultureInfo.InvariantCulture, "/AC [/DeviceRGB {0:0.####} {1:0.####} {2:0.####}] ", _AuxiliaryColor.R / 255.0F, _AuxiliaryColor.G / 255.0F, _AuxiliaryColor.B / 255.0F)
             End If
 
             ' With no face color set, /FC is left out.
             If (_FaceColor IsNot Nothing) Then
-                sb.AppendFormat("/FC [/DeviceRGB {0:0.####} {1:0.####} {2:0.####}] ", _FaceColor.R / 255.0F, _FaceColor.G / 255.0F, _FaceColor.B / 255.0F)
+                sb.AppendFormat(CultureInfo.InvariantCulture, "/FC [/DeviceRGB {0:0.####} {1:0.####} {2:0.####}] ", _FaceColor.R / 255.0F, _FaceColor.G / 255.0F, _FaceColor.B / 255.0F)
             End If
 
             sb.Append(">>" & vbLf & "endobj" & vbLf)
@@ -144,15 +145,15 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             MyBase.SaveObject(doc, pdfStream)
 
             Dim sb As New StringBuilder()
-            sb.AppendFormat("{0} 0 obj<</Type /3DRenderMode /Subtype /{1} /O {2:0.###} /CV {3:0.####}", objectID, _Style, _Opacity / 100, _CreaseValue)
+            sb.AppendFormat(CultureInfo.InvariantCulture, "{0} 0 obj<</Type /3DRenderMode /Subtype /{1} /O {2:0.###} /CV {3:0.####}", objectID, _Style, _Opacity / 100, _CreaseValue)
 
 
             If (_AuxiliaryColor IsNot Nothing) Then
-                sb.AppendFormat("/AC [/DeviceRGB {0:0.####} {1:0.####} {2:0.####}] ", _AuxiliaryColor.R / 255.0F, _AuxiliaryColor.G / 255.0F, _AuxiliaryColor.B / 255.0F)
+                sb.AppendFormat(CultureInfo.InvariantCulture, "/AC [/DeviceRGB {0:0.####} {1:0.####} {2:0.####}] ", _AuxiliaryColor.R / 255.0F, _AuxiliaryColor.G / 255.0F, _AuxiliaryColor.B / 255.0F)
             End If
 
             If (_FaceColor IsNot Nothing) Then
-                sb.AppendFormat("/FC [/DeviceRGB {0:0.####} {1:0.####} {2:0.####}] ", _FaceColor.R / 255.0F, _FaceColor.G / 255.0F, _FaceColor.B / 255.0F)
+                sb.AppendFormat(CultureInfo.InvariantCulture, "/FC [/DeviceRGB {0:0.####} {1:0.####} {2:0.####}] ", _FaceColor.R / 255.0F, _FaceColor.G / 255.0F, _FaceColor.B / 255.0F)
             End If
 
             sb.Append(">>" & vbLf & "endobj" & vbLf)
