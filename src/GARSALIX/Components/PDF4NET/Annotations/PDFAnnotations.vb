@@ -141,6 +141,7 @@ Public NotInheritable Class PDFAnnotations
 
 	''' <exclude/>
 	Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+		Reset()
 		Return Me
 	End Function
 
