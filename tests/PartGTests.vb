@@ -167,4 +167,25 @@ Public Class PartGTests
         Assert.Contains("/Subtype /video#2Fmpeg", myClip)
     End Sub
 
+    <Fact>
+    Public Sub AMovieBorderColourIsWrittenAsItsColourWithDecimalPoints()
+        ' Saved under a culture whose decimal separator is a comma: PDF numbers keep the point.
+        Dim myCulture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Dim myFile As String = SaveOnePage(Sub(d, p)
+                                                   Dim myMovie As New PDFMovieAnnotation()
+                                                   myMovie.MovieFile = "clip.mpg"
+                                                   myMovie.MovieData = New Byte() {0, 0, 1, 186}
+                                                   myMovie.BorderColor = New GARSALIX.Components.PDF4NET.Graphics.PDFColor(128, 0, 0)
+                                                   p.Annotations.Add(myMovie)
+                                               End Sub)
+            Dim myScreen As String = GetPageAnnotations(myFile)(0)
+            Assert.Contains("/C [0.502 0 0]", myScreen)
+            Assert.DoesNotContain("/Border [", myScreen)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = myCulture
+        End Try
+    End Sub
+
 End Class

@@ -266,11 +266,11 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             ' The MK form is centred on the origin by its /Matrix, so this step scales it to the
             ' annotation size and moves its centre to the middle. Example: a 200x100 poster in a
             ' 400x300 annotation gives "2.000 0 0 3.000 200.000 150.000 cm".
-            Util.PDFUtil.WriteToStream(strm, String.Format("{0:0.000} 0 0 {1:0.000} {2:0.000} {3:0.000} cm" & vbLf, w / rect.Width, h / rect.Height, w / 2, h / 2), Encoding.ASCII)
+            Util.PDFUtil.WriteToStream(strm, String.Format(System.Globalization.CultureInfo.InvariantCulture, "{0:0.000} 0 0 {1:0.000} {2:0.000} {3:0.000} cm" & vbLf, w / rect.Width, h / rect.Height, w / 2, h / 2), Encoding.ASCII)
             Util.PDFUtil.WriteToStream(strm, "/FormPoster Do" & vbLf & "Q", Encoding.ASCII)
 
             Dim form As New PdfStreams.PDFStream
-            form.BBox = String.Format("[0 0 {0:0.000} {1:0.000}]", w, h)
+            form.BBox = String.Format(System.Globalization.CultureInfo.InvariantCulture, "[0 0 {0:0.000} {1:0.000}]", w, h)
             form.Subtype = "/Form"
             form.Filter = ""
             form.SetData(strm.ToArray)
@@ -300,13 +300,13 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             ' An image XObject fills the unit square, so scaling by the poster size draws it at
             ' its own size. The /Matrix below then shifts it by half that size; a 200x100 poster
             ' gives [1 0 0 1 -100.000 -50.000].
-            Util.PDFUtil.WriteToStream(strm, String.Format("{0:0.000} 0 0 {1:0.000} 0 0 cm" & vbLf, rect.Width, rect.Height), Encoding.ASCII)
+            Util.PDFUtil.WriteToStream(strm, String.Format(System.Globalization.CultureInfo.InvariantCulture, "{0:0.000} 0 0 {1:0.000} 0 0 cm" & vbLf, rect.Width, rect.Height), Encoding.ASCII)
             Util.PDFUtil.WriteToStream(strm, "/Poster Do" & vbLf & "Q", Encoding.ASCII)
 
             Dim form As New PdfStreams.PDFStream
-            form.BBox = String.Format("[0 0 {0:0.000} {1:0.000}]", rect.Width, rect.Height)
+            form.BBox = String.Format(System.Globalization.CultureInfo.InvariantCulture, "[0 0 {0:0.000} {1:0.000}]", rect.Width, rect.Height)
             form.Subtype = "/Form"
-            form.Matrix = String.Format("[1 0 0 1 {0:0.000} {1:0.000}]", -rect.Width / 2, -rect.Height / 2)
+            form.Matrix = String.Format(System.Globalization.CultureInfo.InvariantCulture, "[1 0 0 1 {0:0.000} {1:0.000}]", -rect.Width / 2, -rect.Height / 2)
             form.Filter = ""
             form.SetData(strm.ToArray)
 
@@ -329,10 +329,11 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             ' MovieData takes precedence, and the file is read only when no byte array was given.
             ' A file longer than Integer.MaxValue bytes makes CInt throw OverflowException.
             If _movieData Is Nothing Then
-                Dim fs As FileStream = New FileStream(_movieFile, FileMode.Open, FileAccess.Read, FileShare.Read)
-                ReDim data(CInt(fs.Length) - 1)
-                fs.Read(data, 0, data.Length)
-                fs.Close()
+                Using fs As FileStream = New FileStream(_movieFile, FileMode.Open, FileAccess.Read, FileShare.Read)
+                    ReDim data(CInt(fs.Length) - 1)
+                    fs.Read(data, 0, data.Length)
+                    fs.Close()
+                End Using
             Else
                 data = _movieData
             End If
@@ -403,9 +404,9 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             Dim r As PDFRect = Util.PDFUtil.MapRectangle(Me.Rectangle, page, Me.rotate)
 
             ' /F 4 is the Print flag. /CA takes the opacity as a percentage, so 50 becomes 0.5.
-            sb.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /Annot" & vbLf & "/Subtype /Screen" & vbLf & "/F 4" & vbLf & "/Rect [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" & vbLf & "/CA {5:0.###}" & vbLf, Me.objectID, r.LLX, r.LLY, r.URX, r.URY, opacity / 100)
+            sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /Annot" & vbLf & "/Subtype /Screen" & vbLf & "/F 4" & vbLf & "/Rect [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" & vbLf & "/CA {5:0.###}" & vbLf, Me.objectID, r.LLX, r.LLY, r.URX, r.URY, opacity / 100)
             If Not borderColor Is Nothing Then
-                sb.AppendFormat("/Border [{0:0.###} {1:0.###} {2:0.###}]" & vbLf, borderColor.R / 255, borderColor.G / 255, borderColor.B / 255)
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/C [{0:0.###} {1:0.###} {2:0.###}]" & vbLf, borderColor.R / 255, borderColor.G / 255, borderColor.B / 255)
             End If
             If Not (action Is Nothing) Then
                 sb.AppendFormat("/A {0} 0 R" & vbLf, action.ObjectNumber)
@@ -550,9 +551,9 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             Dim sb As New Text.StringBuilder()
             Dim r As PDFRect = Util.PDFUtil.MapRectangle(Me.Rectangle, Me.page, Me.rotate)
 
-            sb.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /Annot" & vbLf & "/Subtype /Screen" & vbLf & "/F 4" & vbLf & "/Rect [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" & vbLf & "/CA {5:0.###}" & vbLf, Me.objectID, r.LLX, r.LLY, r.URX, r.URY, Me.opacity / 100)
+            sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /Annot" & vbLf & "/Subtype /Screen" & vbLf & "/F 4" & vbLf & "/Rect [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" & vbLf & "/CA {5:0.###}" & vbLf, Me.objectID, r.LLX, r.LLY, r.URX, r.URY, Me.opacity / 100)
             If Not Me.borderColor Is Nothing Then
-                sb.AppendFormat("/Border [{0:0.###} {1:0.###} {2:0.###}]" & vbLf, borderColor.R / 255, borderColor.G / 255, borderColor.B / 255)
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/C [{0:0.###} {1:0.###} {2:0.###}]" & vbLf, borderColor.R / 255, borderColor.G / 255, borderColor.B / 255)
             End If
             If Not Me.action Is Nothing Then
                 sb.AppendFormat("/A {0} 0 R" & vbLf, Me.action.ObjectNumber)
