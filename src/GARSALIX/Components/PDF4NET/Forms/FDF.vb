@@ -126,8 +126,8 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 		Implements IEnumerable
 
 		''' <summary>
-		''' The collection is its own enumerator, so every enumeration of one instance shares this
-		''' single position.
+		''' Position used by the collection's own IEnumerator members. GetEnumerator returns a
+		''' separate enumerator, so each For Each keeps its own position.
 		''' </summary>
 		Private currentEnumeratorIndex As Int32 = -1
 		Private fieldList As ArrayList = New ArrayList()
@@ -195,7 +195,8 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 			currentEnumeratorIndex += 1
 
 			If currentEnumeratorIndex >= fieldList.Count Then
-				' Resetting at the end lets the next For Each start from the first field again.
+				' Resetting at the end lets the next enumeration through these members start from
+				' the first field again.
 				Reset()
 				Return False
 			End If
@@ -214,7 +215,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 		''' Returns an enumerator that iterates through the collection.
 		''' </summary>
 		Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-			Return CType(Me, IEnumerator)
+			Return fieldList.ToArray().GetEnumerator()
 		End Function
 
 		Friend Sub clear()
