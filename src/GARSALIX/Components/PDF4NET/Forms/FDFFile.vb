@@ -169,7 +169,9 @@ Public Class FDFFile
             MapObjects.Clear()
             MapObjects = Nothing
 
-            RootDict.Entries.Clear()
+            If RootDict IsNot Nothing Then
+                RootDict.Entries.Clear()
+            End If
             RootDict = Nothing
 
             PdfReader.Close()
