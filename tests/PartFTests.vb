@@ -146,6 +146,25 @@ Public Class PartFTests
     End Sub
 
     <Fact>
+    Public Sub FdfSetFlagsKeepTheFlagsTheyDoNotName()
+        Dim myDocument As New PDFDocument()
+        Dim myPage As New PDFPage()
+        myDocument.Pages.Add(myPage)
+        Dim myField As PDFTextBoxField = NewTextBox("name", "")
+        myField.ReadOnly = True
+        myPage.Fields.Add(myField)
+        ' /SetFf 2 turns on Required only; ReadOnly, which it does not name, stays on.
+        Dim myFdf As String = "%FDF-1.2" & vbLf &
+            "1 0 obj" & vbLf & "<< /FDF << /Fields [ << /T (name) /V (Jane) /SetFf 2 >> ] >> >>" & vbLf & "endobj" & vbLf &
+            "trailer" & vbLf & "<< /Root 1 0 R >>" & vbLf & "%%EOF" & vbLf
+        Using myStream As New MemoryStream(Text.Encoding.ASCII.GetBytes(myFdf))
+            myDocument.Form.ImportData(FDFFile.FromStream(myStream))
+        End Using
+        Assert.True(myDocument.Fields("name").Required)
+        Assert.True(myDocument.Fields("name").ReadOnly)
+    End Sub
+
+    <Fact>
     Public Sub ChoiceFieldsKeepTheirItemsAndSelection()
         Dim myFile As String = PartGTests.SaveOnePage(Sub(d, p)
                                                           Dim myList As New PDFListBoxField("fruit")

@@ -785,21 +785,21 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             Dim sb As StringBuilder = New StringBuilder()
             ' Needs _document to be set, because the colour operator depends on the document
             ' colour space.
-            sb.AppendFormat("/{0} {1:0.###} Tf", appearance.Font.pdfFont.Name, fs)
+            sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/{0} {1:0.###} Tf", appearance.Font.pdfFont.Name, fs)
 
             If _document.ColorSpace = ColorSpace.RGB Then
                 ' RGB components are scaled from 0–255 to 0–1 and written with at most three
                 ' decimals. For example, (255, 128, 0) becomes "1 0.502 0 rg".
-                sb.AppendFormat(" {0:0.###} {1:0.###} {2:0.###} rg", foreColor.R / 255.0F, foreColor.G / 255.0F, foreColor.B / 255.0F)
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, " {0:0.###} {1:0.###} {2:0.###} rg", foreColor.R / 255.0F, foreColor.G / 255.0F, foreColor.B / 255.0F)
             End If
 
             If _document.ColorSpace = ColorSpace.CMYK Then
-                sb.AppendFormat(" {0:0.###} {1:0.###} {2:0.###} {3:0.###} k", _
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, " {0:0.###} {1:0.###} {2:0.###} {3:0.###} k", _
                                 foreColor.C, foreColor.M, foreColor.Y, foreColor.K)
             End If
 
             If _document.ColorSpace = ColorSpace.Grayscale Then
-                sb.AppendFormat(" {0:0.###} g", foreColor.G)
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, " {0:0.###} g", foreColor.G / 255.0F)
             End If
 
             Return sb.ToString
@@ -902,15 +902,15 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             ' Set flags are applied first and clear flags after them, so when both are present the
             ' clear flags decide the result.
             If field.SetFieldFlags <> Long.MaxValue Then
-                Me._readOnly = ((field.SetFieldFlags And 1) = 1)
-                Me._required = ((field.SetFieldFlags And 2) = 2)
-                Me._noExport = ((field.SetFieldFlags And 4) = 4)
+                Me._readOnly = Me._readOnly OrElse ((field.SetFieldFlags And 1) = 1)
+                Me._required = Me._required OrElse ((field.SetFieldFlags And 2) = 2)
+                Me._noExport = Me._noExport OrElse ((field.SetFieldFlags And 4) = 4)
             End If
 
             If field.ClearFieldFlags <> Long.MaxValue Then
-                Me._readOnly = Not ((field.ClearFieldFlags And 1) = 1)
-                Me._required = Not ((field.ClearFieldFlags And 2) = 2)
-                Me._noExport = Not ((field.ClearFieldFlags And 4) = 4)
+                Me._readOnly = Me._readOnly AndAlso Not ((field.ClearFieldFlags And 1) = 1)
+                Me._required = Me._required AndAlso Not ((field.ClearFieldFlags And 2) = 2)
+                Me._noExport = Me._noExport AndAlso Not ((field.ClearFieldFlags And 4) = 4)
             End If
         End Sub
 
@@ -1097,22 +1097,22 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             ' construct appearance content
             Dim fs As Single = If(widget.Appearance.SizeUpdated, 0, widget.Appearance.Font.Size)
             Dim sb As StringBuilder = New StringBuilder()
-            sb.AppendFormat("/{0} {1:0.###} Tf", font.pdfFont.Name, fs)
+            sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/{0} {1:0.###} Tf", font.pdfFont.Name, fs)
 
             Dim foreColor As PDFColor = widget.Appearance.ForeColor
             If foreColor Is Nothing Then foreColor = New PDFColor(0, 0, 0)
 
             If _document.ColorSpace = ColorSpace.RGB Then
-                sb.AppendFormat(" {0:0.###} {1:0.###} {2:0.###} rg", foreColor.R / 255.0F, foreColor.G / 255.0F, foreColor.B / 255.0F)
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, " {0:0.###} {1:0.###} {2:0.###} rg", foreColor.R / 255.0F, foreColor.G / 255.0F, foreColor.B / 255.0F)
             End If
 
             If _document.ColorSpace = ColorSpace.CMYK Then
-                sb.AppendFormat(" {0:0.###} {1:0.###} {2:0.###} {3:0.###} k", _
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, " {0:0.###} {1:0.###} {2:0.###} {3:0.###} k", _
                                 foreColor.C, foreColor.M, foreColor.Y, foreColor.K)
             End If
 
             If _document.ColorSpace = ColorSpace.Grayscale Then
-                sb.AppendFormat(" {0:0.###} g", foreColor.G)
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, " {0:0.###} g", foreColor.G / 255.0F)
             End If
 
             Return sb.ToString
