@@ -50,7 +50,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
             ' throws.
             Dim myLocale As String
             'use the parent's locale if this element does not define one
-            If locale.Length > 0 Then
+            If Not String.IsNullOrEmpty(locale) Then
                 myLocale = locale
             Else
                 myLocale = CType(parent, XFABasicContainer).ElementLocale
