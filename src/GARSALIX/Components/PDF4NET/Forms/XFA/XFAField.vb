@@ -51,10 +51,11 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                 Return
             End If
 
-            ' Clearing stores Nothing and returns here. UpdateXmlNode and SynchronizeAcroFormField
-            ' run only when a DateTime value is stored.
+            ' Clearing stores Nothing, updates the XML node and the AcroForm field, and returns here.
             If (internalValue Is Nothing) Then
                 Me.internalValue = internalValue
+                Me.UpdateXmlNode()
+                SynchronizeAcroFormField()
                 Return
             End If
             If TypeOf (internalValue) Is DateTime Then
@@ -114,13 +115,13 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
         Protected Friend Overrides Function GetCanonicalValue() As String
             If Me.internalValue IsNot Nothing Then
                 If Me.valueType = XFAContentType.Date Then
-                    Return DateTimeValue.ToString("yyyy-MM-dd")
+                    Return DateTimeValue.ToString("yyyy-MM-dd", CultureInfo.InvariantCulture)
                 End If
                 If Me.valueType = XFAContentType.DateTime Then
-                    Return DateTimeValue.ToString("yyyy-MM-ddTHH:mm:ss")
+                    Return DateTimeValue.ToString("yyyy-MM-ddTHH:mm:ss", CultureInfo.InvariantCulture)
                 End If
                 If Me.valueType = XFAContentType.Time Then
-                    Return DateTimeValue.ToString("HH:mm:ss")
+                    Return DateTimeValue.ToString("HH:mm:ss", CultureInfo.InvariantCulture)
                 End If
             End If
             Return ""
@@ -259,9 +260,9 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
 #Region "Implementation of IEnumerable"
 
         ''' <summary>
-        ''' The collection is its own enumerator, so every enumeration shares one position.
-        ''' GetEnumerator does not reset it, and only a run to the end does. Nested loops or an
-        ''' early Exit For therefore affect the next enumeration.
+        ''' The collection also implements IEnumerator through these members. GetEnumerator returns
+        ''' a separate enumerator over a snapshot of the fields, so each For Each starts at the
+        ''' first element and nested loops or an early Exit For do not affect one another.
         ''' </summary>
         Public ReadOnly Property Current() As Object Implements IEnumerator.Current
             Get
@@ -286,7 +287,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
         End Sub
 
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return Me
+            Return list.ToArray().GetEnumerator()
         End Function
 
         ''' <summary>
