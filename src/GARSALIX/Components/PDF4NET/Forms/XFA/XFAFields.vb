@@ -647,6 +647,9 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
         ''' </value>
         Public Property Data() As String
             Get
+                If internalValue Is Nothing Then
+                    Return Nothing
+                End If
                 Return internalValue.ToString()
             End Get
             Set(ByVal value As String)
@@ -1057,9 +1060,9 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
             Set(ByVal value As String)
                 If value Is Nothing Then
                     'deselect the current selected item
-                    SetSelectedIndex(-1)
                     userTypedValidated = False
                     userTypedAcceptedValue = Nothing
+                    SetSelectedIndex(-1)
                     Return
                 End If
                 Dim found As Boolean = False
@@ -1069,21 +1072,21 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                 For index As Integer = 0 To _
                  listItems.Count - 1
                     If listItems(index).Value = value Then
-                        SetSelectedIndex(index)
-                        found = True
                         userTypedValidated = False
                         userTypedAcceptedValue = Nothing
+                        SetSelectedIndex(index)
+                        found = True
                         Exit For
                     End If
                 Next
                 If Not found Then
-                    SetSelectedIndex(-1)
                     ' Unmatched text clears the selection. It is kept as the value only when
                     ' unlisted values are allowed and the text is not empty.
                     If useArbitraryValue AndAlso value <> String.Empty Then
                         userTypedValidated = True
                         userTypedAcceptedValue = value
                     End If
+                    SetSelectedIndex(-1)
                 End If
             End Set
         End Property
