@@ -457,6 +457,9 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
 
         'Imports Dynamic Data Transfer Property
         Private Sub ImportTransferProperty(ByVal list As ArrayList, ByVal isDynamicData As Boolean)
+            If list Is Nothing Then
+                Exit Sub
+            End If
             Dim index As Integer = 0
             Dim k As Integer
             For k = 0 To list.Count - 1
@@ -644,6 +647,9 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
             Dim pdfFld As PDFField = fAcroForm.Fields(fld.FullPath)
             If pdfFld Is Nothing Then
                 Dim xE As XFAElement = CType(fld, XFAElement).Parent
+                If TypeOf (xE.Parent) Is XFAForm Then
+                    Exit Sub
+                End If
 
                 While Not TypeOf (xE.Parent.Parent) Is XFAForm
                     xE = xE.Parent
@@ -977,7 +983,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
             If Me.access = XFAContentAccess.ReadOnly OrElse Me.access = XFAContentAccess.Protected Then
                 Return
             End If
-            If TypeOf (internalValue) Is String OrElse TypeOf (internalValue) Is Byte() Then
+            If internalValue Is Nothing OrElse TypeOf (internalValue) Is String OrElse TypeOf (internalValue) Is Byte() Then
                 Me.internalValue = internalValue
                 SynchronizeAcroFormField()
             Else
