@@ -14,8 +14,8 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
         ''' </summary>
         Private radioButtonListField As XFARadioButtonListField
         ''' <summary>
-        ''' Shared enumeration cursor: the collection is its own enumerator, so nested loops over it
-        ''' interfere.
+        ''' Enumeration cursor used when the collection is driven directly as an enumerator; For Each
+        ''' gets an enumerator of its own.
         ''' </summary>
         Private index As Integer = -1
         Private items As New ArrayList()
@@ -64,7 +64,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
         ''' <returns>True when the move succeeds, false otherwise.</returns>
         Public Function MoveNext() As Boolean Implements System.Collections.IEnumerator.MoveNext
             index += 1
-            ' Reset at the end so a later For Each starts over.
+            ' Reset at the end so a later enumeration starts over.
             If index >= Me.items.Count Then
                 Me.Reset()
                 Return False
@@ -84,7 +84,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
         ''' </summary>
         ''' <returns>The enumerator that can iterate through the collection.</returns>
         Public Function GetEnumerator() As System.Collections.IEnumerator Implements System.Collections.IEnumerable.GetEnumerator
-            Return Me
+            Return Me.items.GetEnumerator()
         End Function
 
         Friend Sub Add(ByVal radioButton As XFARadioButtonField)
