@@ -9,7 +9,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
         Implements System.Collections.IEnumerator, System.Collections.IEnumerable
 
         ''' <summary>
-        ''' Shared enumeration cursor: the collection is its own enumerator.
+        ''' Enumeration cursor used when the collection itself is used as an enumerator.
         ''' </summary>
         Private index As Integer = -1
         Private list As New System.Collections.ArrayList()
@@ -73,7 +73,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
         ''' <returns>True when the move succeeds, false otherwise.</returns>
         Public Function MoveNext() As Boolean Implements System.Collections.IEnumerator.MoveNext
             index += 1
-            ' Reset at the end so a later For Each starts over.
+            ' Reset at the end so a later enumeration starts over.
             If index >= list.Count Then
                 Me.Reset()
                 Return False
@@ -93,7 +93,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
         ''' </summary>
         ''' <returns>The enumerator that can iterate through the collection.</returns>
         Public Function GetEnumerator() As System.Collections.IEnumerator Implements System.Collections.IEnumerable.GetEnumerator
-            Return Me
+            Return list.GetEnumerator()
         End Function
 
         Friend Sub Add(ByVal subform As XFASubform)
