@@ -7,8 +7,8 @@ Namespace GARSALIX.Components.PDF4NET.Forms
     Public NotInheritable Class XFDFFieldCollection
         Implements System.Collections.IEnumerator, System.Collections.IEnumerable
         ''' <summary>
-        ''' The collection is its own enumerator, and this single cursor is shared by every For
-        ''' Each. Nested or parallel loops over the same collection move each other's position.
+        ''' Position used when the collection itself is driven as an enumerator; GetEnumerator
+        ''' returns a separate enumerator, so each For Each keeps its own position.
         ''' </summary>
         Private index As Integer = -1
         Private list As New System.Collections.ArrayList()
@@ -76,7 +76,8 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         ''' <returns>True when the move succeeds, false otherwise.</returns>
         Public Function MoveNext() As Boolean Implements System.Collections.IEnumerator.MoveNext
             index += 1
-            ' Resetting at the end lets the next For Each start again from the first element.
+            ' Resetting at the end lets the next enumeration through these members start again
+            ' from the first element.
             If index >= list.Count Then
                 Me.Reset()
                 Return False
@@ -100,7 +101,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         ''' </summary>
         ''' <returns>The enumerator that can iterate through the collection.</returns>
         Public Function GetEnumerator() As System.Collections.IEnumerator Implements System.Collections.IEnumerable.GetEnumerator
-            Return Me
+            Return list.ToArray().GetEnumerator()
         End Function
 
 #End Region
