@@ -171,7 +171,7 @@ Namespace GARSALIX.Components.PDF4NET.Functions
             If m_domain IsNot Nothing Then
                 st.Append("/Domain [")
                 For i = 0 To m_domain.Length - 1
-                    st.AppendFormat("{0:0.###} ", m_domain(i))
+                    st.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###} ", m_domain(i))
                 Next i
                 st.Append("]" & ControlChars.Lf)
             End If
@@ -179,7 +179,7 @@ Namespace GARSALIX.Components.PDF4NET.Functions
             If m_range IsNot Nothing Then
                 st.Append("/Range [")
                 For j = 0 To m_range.Length - 1
-                    st.AppendFormat("{0:0.###} ", m_range(j))
+                    st.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###} ", m_range(j))
                 Next j
                 st.Append("]" & ControlChars.Lf)
             End If
@@ -201,7 +201,7 @@ Namespace GARSALIX.Components.PDF4NET.Functions
             If _encode IsNot Nothing Then
                 st.Append("/Encode [")
                 For encodeIndex = 0 To _encode.Length - 1
-                    st.AppendFormat("{0:0.###} ", _encode(encodeIndex))
+                    st.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###} ", _encode(encodeIndex))
                 Next encodeIndex
                 st.Append("]" & ControlChars.Lf)
             End If
@@ -209,7 +209,7 @@ Namespace GARSALIX.Components.PDF4NET.Functions
             If _decode IsNot Nothing Then
                 st.Append("/Decode [")
                 For decodeIndex = 0 To _decode.Length - 1
-                    st.AppendFormat("{0:0.###} ", _decode(decodeIndex))
+                    st.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###} ", _decode(decodeIndex))
                 Next decodeIndex
                 st.Append("]" & ControlChars.Lf)
             End If
@@ -265,7 +265,7 @@ Namespace GARSALIX.Components.PDF4NET.Functions
             If m_domain IsNot Nothing Then
                 builder.Append("/Domain [")
                 For i As Integer = 0 To m_domain.Length - 1
-                    builder.AppendFormat("{0:0.###} ", m_domain(i))
+                    builder.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###} ", m_domain(i))
                 Next i
                 builder.Append("]" & ControlChars.Lf)
             End If
@@ -273,7 +273,7 @@ Namespace GARSALIX.Components.PDF4NET.Functions
             If m_range IsNot Nothing Then
                 builder.Append("/Range [")
                 For i As Integer = 0 To m_range.Length - 1
-                    builder.AppendFormat("{0:0.###} ", m_range(i))
+                    builder.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###} ", m_range(i))
                 Next i
                 builder.Append("]" & ControlChars.Lf)
             End If
@@ -296,14 +296,14 @@ Namespace GARSALIX.Components.PDF4NET.Functions
             If _encode IsNot Nothing Then
                 builder.Append("/Encode [")
                 For i As Integer = 0 To _encode.Length - 1
-                    builder.AppendFormat("{0:0.###} ", _encode(i))
+                    builder.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###} ", _encode(i))
                 Next i
                 builder.Append("]" & ControlChars.Lf)
             End If
             If _decode IsNot Nothing Then
                 builder.Append("/Decode [")
                 For i As Integer = 0 To _decode.Length - 1
-                    builder.AppendFormat("{0:0.###} ", _decode(i))
+                    builder.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###} ", _decode(i))
                 Next i
                 builder.Append("]" & ControlChars.Lf)
             End If
@@ -355,11 +355,11 @@ Namespace GARSALIX.Components.PDF4NET.Functions
             If pdfStream.Dictionary("/Encode") IsNot Nothing Then
                 encode = (TryCast(pdfStream.Dictionary("/Encode"), PDFArray)).ToFloatArray()
             Else
-                ' Without /Encode, each input gets the pair [0, Size(k)], so Size [4 8] gives [0 4
-                ' 0 8].
+                ' Without /Encode, each input gets the pair [0, Size(k) - 1], so Size [4 8] gives [0 3
+                ' 0 7].
                 encode = New Single(size.Length * 2 - 1) {}
                 For k = 0 To size.Length - 1
-                    encode(2 * k + 1) = size(k)
+                    encode(2 * k + 1) = size(k) - 1
                 Next k
             End If
             Dim decode As Single() = Nothing
@@ -440,7 +440,7 @@ Namespace GARSALIX.Components.PDF4NET.Functions
                 r(iRange) = CSng(GetSampleValue(index))
 
                 ' (5)
-                r(iRange) = InterpolateLinear(r(iRange), 0.0F, CSng((1 << _bitsPerSample) - 1), _decode(2 * iRange), _decode(2 * iRange + 1))
+                r(iRange) = InterpolateLinear(r(iRange), 0.0F, CSng((1L << _bitsPerSample) - 1), _decode(2 * iRange), _decode(2 * iRange + 1))
                 ' (6)
                 result(iRange) = Math.Min(Math.Max(r(iRange), Range(2 * iRange)), Range(2 * iRange + 1))
             Next iRange
@@ -513,6 +513,7 @@ Namespace GARSALIX.Components.PDF4NET.Functions
             ' initialize (empty) dictionary having this fields
 
             Dim result As New PDFStream()
+            result.Dictionary.SetInt("/FunctionType", 0)
             If m_domain IsNot Nothing Then
                 result.Dictionary.SetValue("/Domain", m_domain)
             End If
