@@ -91,7 +91,7 @@ Namespace GARSALIX.Components.PDF4NET.Functions
             If m_domain IsNot Nothing Then
                 st.Append("/Domain [")
                 For i As Integer = 0 To m_domain.Length - 1
-                    st.AppendFormat("{0:0.###} ", m_domain(i))
+                    st.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###} ", m_domain(i))
                 Next i
                 st.Append("]" & ControlChars.Lf)
             End If
@@ -99,7 +99,7 @@ Namespace GARSALIX.Components.PDF4NET.Functions
             If m_range IsNot Nothing Then
                 st.Append("/Range [")
                 For j As Integer = 0 To m_range.Length - 1
-                    st.AppendFormat("{0:0.###} ", m_range(j))
+                    st.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###} ", m_range(j))
                 Next
                 st.Append("]" & ControlChars.Lf)
             End If
@@ -107,7 +107,7 @@ Namespace GARSALIX.Components.PDF4NET.Functions
             If m_c0 IsNot Nothing Then
                 st.Append("/C0 [")
                 For k As Integer = 0 To m_c0.Length - 1
-                    st.AppendFormat("{0:0.###} ", m_c0(k))
+                    st.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###} ", m_c0(k))
                 Next k
                 st.Append("]" & ControlChars.Lf)
             End If
@@ -115,13 +115,13 @@ Namespace GARSALIX.Components.PDF4NET.Functions
             If m_c1 IsNot Nothing Then
                 st.Append("/C1 [")
                 For l As Integer = 0 To m_c1.Length - 1
-                    st.AppendFormat("{0:0.###} ", m_c1(l))
+                    st.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###} ", m_c1(l))
                 Next l
                 st.Append("]" & ControlChars.Lf)
             End If
 
             If _exponent <> -1 Then
-                st.AppendFormat("/N {0:0.###}" & ControlChars.Lf, _exponent)
+                st.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/N {0:0.###}" & ControlChars.Lf, _exponent)
             End If
 
             st.Append(">>" & ControlChars.Lf & "endobj" & ControlChars.Lf)
@@ -156,7 +156,7 @@ Namespace GARSALIX.Components.PDF4NET.Functions
             If m_domain IsNot Nothing Then
                 builder.Append("/Domain [")
                 For i As Integer = 0 To m_domain.Length - 1
-                    builder.AppendFormat("{0:0.###} ", m_domain(i))
+                    builder.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###} ", m_domain(i))
                 Next i
                 builder.Append("]" & ControlChars.Lf)
             End If
@@ -164,7 +164,7 @@ Namespace GARSALIX.Components.PDF4NET.Functions
             If m_range IsNot Nothing Then
                 builder.Append("/Range [")
                 For i As Integer = 0 To m_range.Length - 1
-                    builder.AppendFormat("{0:0.###} ", m_range(i))
+                    builder.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###} ", m_range(i))
                 Next i
                 builder.Append("]" & ControlChars.Lf)
             End If
@@ -172,7 +172,7 @@ Namespace GARSALIX.Components.PDF4NET.Functions
             If m_c0 IsNot Nothing Then
                 builder.Append("/C0 [")
                 For i As Integer = 0 To m_c0.Length - 1
-                    builder.AppendFormat("{0:0.###} ", m_c0(i))
+                    builder.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###} ", m_c0(i))
                 Next i
                 builder.Append("]" & ControlChars.Lf)
             End If
@@ -180,13 +180,13 @@ Namespace GARSALIX.Components.PDF4NET.Functions
             If m_c1 IsNot Nothing Then
                 builder.Append("/C1 [")
                 For i As Integer = 0 To m_c1.Length - 1
-                    builder.AppendFormat("{0:0.###} ", m_c1(i))
+                    builder.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###} ", m_c1(i))
                 Next i
                 builder.Append("]" & ControlChars.Lf)
             End If
 
             If _exponent <> -1 Then
-                builder.AppendFormat("/N {0:0.###}" & ControlChars.Lf, _exponent)
+                builder.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/N {0:0.###}" & ControlChars.Lf, _exponent)
             End If
             builder.Append(">>" & ControlChars.Lf & "endobj" & ControlChars.Lf)
 
@@ -267,16 +267,17 @@ Namespace GARSALIX.Components.PDF4NET.Functions
         End Function
 
         ''' <summary>
-        ''' Uses only arr(0) and does not clamp it to Domain. C0 and C1 need at least Range.Length \
-        ''' 2 entries. Example: C0 [0], C1 [1], N 2 and x 0.5 give 0.25. A negative x with a
-        ''' fractional N gives NaN from Math.Pow.
+        ''' Uses only arr(0) and does not clamp it to Domain. There is one output per Range pair,
+        ''' or per C0 entry when Range is absent, and C1 needs as many entries. Example: C0 [0],
+        ''' C1 [1], N 2 and x 0.5 give 0.25. A negative x with a fractional N gives NaN from
+        ''' Math.Pow.
         ''' </summary>
         Friend Overrides Function CalculateOutputs(ByVal inputs As Single()) As Single()
             Return Evaluate(inputs)
         End Function
 
         Friend Overridable Function Evaluate(ByVal arr As Single()) As Single()
-            Dim rangeCount As Integer = Range.Length \ 2
+            Dim rangeCount As Integer = If(Range IsNot Nothing, Range.Length \ 2, m_c0.Length)
             Dim result As Single() = New Single(rangeCount - 1) {}
 
             For j As Integer = 0 To rangeCount - 1
@@ -291,6 +292,7 @@ Namespace GARSALIX.Components.PDF4NET.Functions
         ''' </summary>
         Friend Overridable Function toPDFObject() As PDFStream
             Dim result As New PDFStream()
+            result.Dictionary.SetInt("/FunctionType", 2)
             If m_domain IsNot Nothing Then
                 result.Dictionary.SetValue("/Domain", m_domain)
             End If
