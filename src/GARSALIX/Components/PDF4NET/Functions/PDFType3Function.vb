@@ -56,14 +56,14 @@ Namespace GARSALIX.Components.PDF4NET.Functions
 			If MyBase.domain IsNot Nothing Then
 				sb.Append("/Domain [")
 				For i = 0 To MyBase.domain.Length - 1
-					sb.AppendFormat("{0:0.###} ", MyBase.domain(i))
+					sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###} ", MyBase.domain(i))
 				Next
 				sb.Append("]" & ControlChars.Lf)
 			End If
 			If MyBase.range IsNot Nothing Then
 				sb.Append("/Range [")
 				For i = 0 To MyBase.range.Length - 1
-					sb.AppendFormat("{0:0.###} ", MyBase.range(i))
+					sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###} ", MyBase.range(i))
 				Next
 				sb.Append("]" & ControlChars.Lf)
 			End If
@@ -77,14 +77,14 @@ Namespace GARSALIX.Components.PDF4NET.Functions
 			If Me.encode_Renamed IsNot Nothing Then
 				sb.Append("/Encode [")
 				For i = 0 To Me.encode_Renamed.Length - 1
-					sb.AppendFormat("{0:0.###} ", Me.encode_Renamed(i))
+					sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###} ", Me.encode_Renamed(i))
 				Next
 				sb.Append("]" & ControlChars.Lf)
 			End If
 			If Me.bounds_Renamed IsNot Nothing Then
 				sb.Append("/Bounds [")
 				For i = 0 To Me.bounds_Renamed.Length - 1
-					sb.AppendFormat("{0:0.###} ", Me.bounds_Renamed(i))
+					sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###} ", Me.bounds_Renamed(i))
 				Next
 				sb.Append("]" & ControlChars.Lf)
 			End If
@@ -128,14 +128,14 @@ Namespace GARSALIX.Components.PDF4NET.Functions
 			If MyBase.domain IsNot Nothing Then
 				sb.Append("/Domain [")
 				For i As Integer = 0 To MyBase.domain.Length - 1
-					sb.AppendFormat("{0:0.###} ", MyBase.domain(i))
+					sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###} ", MyBase.domain(i))
 				Next i
 				sb.Append("]" & ControlChars.Lf)
 			End If
 			If MyBase.range IsNot Nothing Then
 				sb.Append("/Range [")
 				For i As Integer = 0 To MyBase.range.Length - 1
-					sb.AppendFormat("{0:0.###} ", MyBase.range(i))
+					sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###} ", MyBase.range(i))
 				Next i
 				sb.Append("]" & ControlChars.Lf)
 			End If
@@ -149,14 +149,14 @@ Namespace GARSALIX.Components.PDF4NET.Functions
 			If Me.encode_Renamed IsNot Nothing Then
 				sb.Append("/Encode [")
 				For i As Integer = 0 To Me.encode_Renamed.Length - 1
-					sb.AppendFormat("{0:0.###} ", Me.encode_Renamed(i))
+					sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###} ", Me.encode_Renamed(i))
 				Next i
 				sb.Append("]" & ControlChars.Lf)
 			End If
 			If Me.bounds_Renamed IsNot Nothing Then
 				sb.Append("/Bounds [")
 				For i As Integer = 0 To Me.bounds_Renamed.Length - 1
-					sb.AppendFormat("{0:0.###} ", Me.bounds_Renamed(i))
+					sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###} ", Me.bounds_Renamed(i))
 				Next i
 				sb.Append("]" & ControlChars.Lf)
 			End If
