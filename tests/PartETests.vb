@@ -91,6 +91,14 @@ Public Class PartETests
         Assert.Equal(Expected, DrawAndReadBars(New PDFCode128Barcode(Data))(0))
     End Sub
 
+    <Fact>
+    Public Sub Code128CEncodesFnc1AndPadsEachOddDigitRun()
+        ' FNC1 (ChrW(&HF0)) is its own symbol between the digit pairs; "345" becomes "0345". Check:
+        ' (105 + 102 + 12 * 2 + 102 * 3 + 3 * 4 + 45 * 5) Mod 103 = 53.
+        Dim myBars As String() = DrawAndReadBars(New PDFCode128CBarcode(ChrW(&HF0) & "12" & ChrW(&HF0) & "345"))
+        Assert.Equal("211232" & "411131" & "112232" & "411131" & "121223" & "113123" & "213131" & "2331112", myBars(0))
+    End Sub
+
     <Theory>
     <InlineData("AB123", 110)>
     <InlineData("AB123456", 121)>

@@ -181,14 +181,24 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
 				Dim checksumValue As Integer = barcodeSymbol.Value()
 
 				Dim checkSumData As [String] = Me.GetDataForChecksum()
-				' Odd lengths are padded the same way as in GetDataToEncode so that checksum pairs
+				' Odd digit runs are padded the same way as in GetDataToEncode so that checksum pairs
 				' line up with the drawn pairs. Without the padding, "123" would leave a single
 				' character at the end, and Substring would throw on that last pair.
-				If checkSumData.Length Mod 2 = 1 Then
-					checkSumData = "0" + checkSumData
-				End If
+				Dim runs As [String]() = checkSumData.Split(ChrW(&HF0))
+				For r As Integer = 0 To runs.Length - 1
+					If runs(r).Length Mod 2 = 1 Then runs(r) = "0" & runs(r)
+				Next
+				checkSumData = [String].Join(ChrW(&HF0), runs)
 
+				Dim position As Integer = 0
 				For i As Integer = 0 To checkSumData.Length - 1 Step 2
+					position += 1
+					If checkSumData(i) = ChrW(&HF0) Then
+						barcodeSymbol = CType(Me.barcodeSymbols(ChrW(&HF0)), PDFCodeSymbol)
+						checksumValue += barcodeSymbol.Value() * position
+						i -= 1
+						Continue For
+					End If
 					Dim num As [String] = checkSumData.Substring(i, 2)
 					' Integer.Parse throws FormatException on a pair that is not two digits, so
 					' the data must be digits only at this point.
@@ -197,7 +207,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
 					' A pair missing from the table adds nothing to the sum; every value from 0 to
 					' 99 has an entry above.
 					If barcodeSymbol IsNot Nothing Then
-						checksumValue += barcodeSymbol.Value() * (i \ 2 + 1)
+						checksumValue += barcodeSymbol.Value() * position
 					End If
 				Next
 
@@ -236,13 +246,21 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
 			Dim stringBuilder As New System.Text.StringBuilder()
 
 			Dim dataString As [String] = originalData
-			' Odd-length input gets a leading zero so it splits into whole pairs without changing
-			' the number. Example: "123" becomes "0123" and encodes as ChrW(1), ChrW(23).
-			If originalData.Length Mod 2 = 1 Then
-				dataString = "0" & dataString
-			End If
+			' Each run of digits between FNC1 characters with an odd length gets a leading zero so
+			' it splits into whole pairs without changing the number. Example: "123" becomes
+			' "0123" and encodes as ChrW(1), ChrW(23).
+			Dim runs As [String]() = originalData.Split(ChrW(&HF0))
+			For r As Integer = 0 To runs.Length - 1
+				If runs(r).Length Mod 2 = 1 Then runs(r) = "0" & runs(r)
+			Next
+			dataString = [String].Join(ChrW(&HF0), runs)
 
 			For i As Integer = 0 To dataString.Length - 1 Step 2
+				If dataString(i) = ChrW(&HF0) Then
+					stringBuilder.Append(dataString(i))
+					i -= 1
+					Continue For
+				End If
 				Dim num As [String] = dataString.Substring(i, 2)
 				' A pair that is not two digits makes Integer.Parse throw FormatException. Empty
 				' input yields an empty string.
