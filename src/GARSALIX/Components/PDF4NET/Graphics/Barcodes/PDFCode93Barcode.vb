@@ -79,7 +79,7 @@ Public Class PDFCode93Barcode
         barcodeSymbols("1"c) = New pdf4net_symbol000051.pdf4net_symbol00002("1"c, 1, New Byte() {1, 1, 1, 2, 1, 3})
         barcodeSymbols("2"c) = New pdf4net_symbol000051.pdf4net_symbol00002("2"c, 2, New Byte() {1, 1, 1, 3, 1, 2})
         barcodeSymbols("3"c) = New pdf4net_symbol000051.pdf4net_symbol00002("3"c, 3, New Byte() {1, 1, 1, 4, 1, 1})
-        barcodeSymbols("4"c) = New pdf4net_symbol000051.pdf4net_symbol00002("4"c, 4, New Byte() {1, 2, 1, 1, 1, 2})
+        barcodeSymbols("4"c) = New pdf4net_symbol000051.pdf4net_symbol00002("4"c, 4, New Byte() {1, 2, 1, 1, 1, 3})
         barcodeSymbols("5"c) = New pdf4net_symbol000051.pdf4net_symbol00002("5"c, 5, New Byte() {1, 2, 1, 2, 1, 2})
         barcodeSymbols("6"c) = New pdf4net_symbol000051.pdf4net_symbol00002("6"c, 6, New Byte() {1, 2, 1, 3, 1, 1})
         barcodeSymbols("7"c) = New pdf4net_symbol000051.pdf4net_symbol00002("7"c, 7, New Byte() {1, 1, 1, 1, 1, 4})
@@ -125,7 +125,7 @@ Public Class PDFCode93Barcode
         ' seven widths and ends the symbol on a bar. It is keyed by its own character so that it
         ' does not replace the start entry.
         barcodeSymbols("ÿ"c) = New pdf4net_symbol000051.pdf4net_symbol00002("ÿ"c, 0, New Byte() {1, 1, 1, 1, 4, 1, 1})
-        barcodeSymbols("û"c) = New pdf4net_symbol000051.pdf4net_symbol00002("û"c, 43, New Byte() {1, 2, 1, 2, 2, 0})
+        barcodeSymbols("û"c) = New pdf4net_symbol000051.pdf4net_symbol00002("û"c, 43, New Byte() {1, 2, 1, 2, 2, 1})
         barcodeSymbols("ü"c) = New pdf4net_symbol000051.pdf4net_symbol00002("ü"c, 44, New Byte() {3, 1, 2, 1, 1, 1})
         barcodeSymbols("ý"c) = New pdf4net_symbol000051.pdf4net_symbol00002("ý"c, 45, New Byte() {3, 1, 1, 1, 2, 1})
         barcodeSymbols("þ"c) = New pdf4net_symbol000051.pdf4net_symbol00002("þ"c, 46, New Byte() {1, 2, 2, 2, 1, 1})
