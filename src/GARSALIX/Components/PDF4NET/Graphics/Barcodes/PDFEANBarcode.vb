@@ -567,7 +567,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
                 canvas.DrawText(text, Me.font, Me.left + leftQuietZone * xDimension + firstDigitWidth + newWidth, barTop + fontSize / 2.0F, checkDigitWidth, actualHeight - fontSize, checkDigitWidth, textAlignment, Me.textColor, Nothing)
             End If
             ' draw the supplement
-            RenderSupplement(actualHeight - (topQuietZone + bottomQuietZone) * xDimension, fontSize)
+            RenderSupplement(actualHeight, fontSize)
         End Sub
 
         ' Renders the supplement symbols.
@@ -838,7 +838,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
                 If dataDisplayLocation = BarcodeTextLocation.Above OrElse dataDisplayLocation = BarcodeTextLocation.AboveEmbedded Then
                     ' With text above, the bars start below the text and the 1-point gap, measured
                     ' from top.
-                    barTop = top + fontSize + 1.0F
+                    barTop = top + Me.topQuietZone * Me.xDimension + fontSize + 1.0F
                 End If
             End If
 
