@@ -60,6 +60,8 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
                 Next
                 If sum Mod 11 = 0 Then
                     checkSum(0) = "0"c
+                ElseIf sum Mod 11 = 1 Then
+                    Return New Char() {"1"c, "0"c}
                 Else
                     checkSum(0) = ChrW(AscW("0"c) + (11 - sum Mod 11))
                 End If
