@@ -116,14 +116,14 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
         End Function
 
         ''' <summary>
-        ''' Parses only after base validation succeeds. Digit strings beyond the Integer range make
-        ''' Integer.Parse throw OverflowException.
+        ''' Parses only after base validation succeeds. Digit strings beyond the Integer range fail
+        ''' Integer.TryParse and are reported as invalid.
         ''' </summary>
         Protected Friend Overrides Function ValidateData(ByVal rawData As String) As Boolean
             Dim valid As Boolean = MyBase.ValidateData(rawData)
             If valid Then
-                Dim intValue As Integer = Integer.Parse(rawData)
-                valid = ((intValue >= PharmacodeMinValue) AndAlso (intValue <= PharmacodeMaxValue))
+                Dim intValue As Integer
+                valid = Integer.TryParse(rawData, intValue) AndAlso ((intValue >= PharmacodeMinValue) AndAlso (intValue <= PharmacodeMaxValue))
             End If
             Return valid
         End Function
