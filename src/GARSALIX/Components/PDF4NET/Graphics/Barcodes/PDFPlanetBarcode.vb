@@ -28,17 +28,17 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
             ' Required length of the data to encode
             Me.requiredLength = New Integer() {12, 14}
 
-            ' Each digit pattern has five entries with exactly two 2s.
-            barcodeSymbols("0"c) = New pdf4net_symbol00004.d("0"c, 0, New Byte() {2,2,1,1,1})
-            barcodeSymbols("1"c) = New pdf4net_symbol00004.d("1"c, 1, New Byte() {1,1,1,2,2})
-            barcodeSymbols("2"c) = New pdf4net_symbol00004.d("2"c, 2, New Byte() {1,1,2,1,2})
-            barcodeSymbols("3"c) = New pdf4net_symbol00004.d("3"c, 3, New Byte() {1,1,2,2,1})
-            barcodeSymbols("4"c) = New pdf4net_symbol00004.d("4"c, 4, New Byte() {1,2,1,1,2})
-            barcodeSymbols("5"c) = New pdf4net_symbol00004.d("5"c, 5, New Byte() {1,2,1,2,1})
-            barcodeSymbols("6"c) = New pdf4net_symbol00004.d("6"c, 6, New Byte() {1,2,2,1,1})
-            barcodeSymbols("7"c) = New pdf4net_symbol00004.d("7"c, 7, New Byte() {2,1,1,1,2})
-            barcodeSymbols("8"c) = New pdf4net_symbol00004.d("8"c, 8, New Byte() {2,1,1,2,1})
-            barcodeSymbols("9"c) = New pdf4net_symbol00004.d("9"c, 9, New Byte() {2,1,2,1,1})
+            ' Each digit pattern has five entries with exactly three 2s.
+            barcodeSymbols("0"c) = New pdf4net_symbol00004.d("0"c, 0, New Byte() {1,1,2,2,2})
+            barcodeSymbols("1"c) = New pdf4net_symbol00004.d("1"c, 1, New Byte() {2,2,2,1,1})
+            barcodeSymbols("2"c) = New pdf4net_symbol00004.d("2"c, 2, New Byte() {2,2,1,2,1})
+            barcodeSymbols("3"c) = New pdf4net_symbol00004.d("3"c, 3, New Byte() {2,2,1,1,2})
+            barcodeSymbols("4"c) = New pdf4net_symbol00004.d("4"c, 4, New Byte() {2,1,2,2,1})
+            barcodeSymbols("5"c) = New pdf4net_symbol00004.d("5"c, 5, New Byte() {2,1,2,1,2})
+            barcodeSymbols("6"c) = New pdf4net_symbol00004.d("6"c, 6, New Byte() {2,1,1,2,2})
+            barcodeSymbols("7"c) = New pdf4net_symbol00004.d("7"c, 7, New Byte() {1,2,2,2,1})
+            barcodeSymbols("8"c) = New pdf4net_symbol00004.d("8"c, 8, New Byte() {1,2,2,1,2})
+            barcodeSymbols("9"c) = New pdf4net_symbol00004.d("9"c, 9, New Byte() {1,2,1,2,2})
             ' The asterisk is outside allowedSymbols, so data cannot contain it.
             barcodeSymbols("*"c) = New pdf4net_symbol00004.d("*"c, 0, New Byte() {2})
         End Sub
