@@ -33,10 +33,10 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
 
         Protected Overrides Function GetBarcodeText() As String
             Dim fullText As String = GetDataForChecksum()
-            ' A "91" string (22 characters with the check digit) is grouped as 4-4-4-4-4-2. Any
-            ' other string must be the 29-digit form (30 characters), grouped as 3-5-4-4-4-4-4-2.
-            ' A shorter string makes Substring throw.
-            If fullText.StartsWith("91") Then
+            ' A "91" string or any string shorter than 30 characters (22 characters with the check
+            ' digit) is grouped as 4-4-4-4-4-2. Any other string must be the 29-digit form
+            ' (30 characters), grouped as 3-5-4-4-4-4-4-2.
+            If fullText.StartsWith("91") OrElse fullText.Length < 30 Then
                 Return fullText.Substring(0, 4) & " " & fullText.Substring(4, 4) & " " & fullText.Substring(8, 4) & " " & fullText.Substring(12, 4) & _
                 " " & fullText.Substring(16, 4) & " " & fullText.Substring(20)
             End If
