@@ -276,7 +276,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
 
             For Each o As DictionaryEntry In barcodeSymbols
                 Dim symb As BarcodeEncoding.UnidimensionalBarcodeSymbol = CType(o.Value, BarcodeEncoding.UnidimensionalBarcodeSymbol)
-                If symb.Value = checkValue Then
+                If symb.Value = checkValue AndAlso symb.Symbol <> startSymbol AndAlso symb.Symbol <> stopSymbol Then
                     Return symb.Symbol
                 End If
             Next
@@ -484,7 +484,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
             barcodeSymbols("A"c) = _
                 New BarcodeEncoding.UnidimensionalBarcodeSymbol("A"c, 0, New Byte() {1, 1, 2, 2, 1, 2, 1})
             barcodeSymbols("B"c) = _
-                New BarcodeEncoding.UnidimensionalBarcodeSymbol("B"c, 0, New Byte() {1, 1, 1, 2, 1, 2, 2})
+                New BarcodeEncoding.UnidimensionalBarcodeSymbol("B"c, 0, New Byte() {1, 2, 1, 2, 1, 1, 2})
 
         End Sub
 
