@@ -36,13 +36,13 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
 		Friend Overrides Function StrokeColorCommand() As String
 			' Writes at most six decimals and drops trailing zeros, so a gray of 0.25 becomes
 			' "0.25 SC".
-			Return String.Format("{0:0.######} SC", m_gray)
+			Return String.Format(System.Globalization.CultureInfo.InvariantCulture, "{0:0.######} SC", m_gray)
 		End Function
 
 		Friend Overrides Function FillColorCommand() As String
 			' Same operand as the stroking form; only the operator changes to lowercase "sc" for
 			' fill.
-			Return String.Format("{0:0.######} sc", m_gray)
+			Return String.Format(System.Globalization.CultureInfo.InvariantCulture, "{0:0.######} sc", m_gray)
 		End Function
 	End Class
 End Namespace
