@@ -111,6 +111,18 @@ Public Class PartDTests
     End Sub
 
     <Fact>
+    Public Sub ColorOperandsUseAPointInAnyCulture()
+        Dim myCulture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Dim myContent As String = StreamData(SavePage(Sub(myCanvas) myCanvas.DrawRectangle(New PDFBrush(New ColorSpaces.PDFCmykColor(0, 0.5, 1, 0)), 10, 10, 100, 100)))
+            Assert.Contains("0 0.5 1 0 sc", myContent)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = myCulture
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub CompressedContentInflatesToTheSameText()
         Dim myFile As String = SavePage(Sub(myCanvas) myCanvas.DrawText("abc", New PDFFont(FontFace.Courier, 10), Nothing, New PDFBrush(New PDFColor(CByte(0), CByte(0), CByte(0))), 20, 20), True)
         Assert.Contains("/FlateDecode", myFile)

@@ -121,7 +121,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
 		Public Overrides Function ToString() As String
 			' Writes four space-separated values with up to six decimals. For example, (0, 0.5, 1,
 			' 0) gives "0 0.5 1 0".
-			Return String.Format("{0:0.######} {1:0.######} {2:0.######} {3:0.######}", m_c, m_m, m_y, _
+			Return String.Format(System.Globalization.CultureInfo.InvariantCulture, "{0:0.######} {1:0.######} {2:0.######} {3:0.######}", m_c, m_m, m_y, _
 				m_k)
 		End Function
 
