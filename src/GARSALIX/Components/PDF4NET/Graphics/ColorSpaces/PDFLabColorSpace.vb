@@ -1,4 +1,5 @@
 Imports System
+Imports System.Globalization
 Imports System.IO
 Imports System.Text
 Imports GARSALIX.Components.PDF4NET.IO
@@ -113,19 +114,19 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
             value.AppendFormat("{0} 0 obj" & vbLf & "[/Lab <<" & vbLf, objectID)
             ' "0.######" writes at most six decimals and no trailing zeros, so 1.089 gives "1.089"
             ' and 1.0 gives "1".
-            value.AppendFormat("/WhitePoint [{0:0.######} {1:0.######} {2:0.######}]" & vbLf, _
+            value.AppendFormat(CultureInfo.InvariantCulture, "/WhitePoint [{0:0.######} {1:0.######} {2:0.######}]" & vbLf, _
                         _whitePoint(0), _whitePoint(1), _whitePoint(2))
 
             ' An optional key is written only when its array is set. This check must stay in step
             ' with the one in SaveObject.
             If _blackPoint IsNot Nothing Then
-                value.AppendFormat("/BlackPoint [{0:0.######} {1:0.######} {2:0.######}]" & _
+                value.AppendFormat(CultureInfo.InvariantCulture, "/BlackPoint [{0:0.######} {1:0.######} {2:0.######}]" & _
                         vbLf, _blackPoint(0), _blackPoint(1), _blackPoint(2))
             End If
 
 
             If _range IsNot Nothing Then
-                value.AppendFormat("/Range [{0:0.######} {1:0.######} {2:0.######} {3:0.######}]" & _
+                value.AppendFormat(CultureInfo.InvariantCulture, "/Range [{0:0.######} {1:0.######} {2:0.######} {3:0.######}]" & _
                         vbLf, _range(0), _range(1), _range(2), _range(3))
             End If
 
@@ -148,17 +149,17 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
 
             value.AppendFormat("{0} 0 obj" & vbLf, objectID)
             value.AppendFormat("[/Lab <<" & vbLf)
-            value.AppendFormat("/WhitePoint [{0:0.######} {1:0.######} {2:0.######}]" & vbLf, _
+            value.AppendFormat(CultureInfo.InvariantCulture, "/WhitePoint [{0:0.######} {1:0.######} {2:0.######}]" & vbLf, _
                             _whitePoint(0), _whitePoint(1), _whitePoint(2))
 
             If _blackPoint IsNot Nothing Then
-                value.AppendFormat("/BlackPoint [{0:0.######} {1:0.######} {2:0.######}]" & _
+                value.AppendFormat(CultureInfo.InvariantCulture, "/BlackPoint [{0:0.######} {1:0.######} {2:0.######}]" & _
                         vbLf, _blackPoint(0), _blackPoint(1), _blackPoint(2))
             End If
 
 
             If _range IsNot Nothing Then
-                value.AppendFormat("/Range [{0:0.######} {1:0.######} {2:0.######} {3:0.######}]" & _
+                value.AppendFormat(CultureInfo.InvariantCulture, "/Range [{0:0.######} {1:0.######} {2:0.######} {3:0.######}]" & _
                        vbLf, _range(0), _range(1), _range(2), _range(3))
             End If
 
