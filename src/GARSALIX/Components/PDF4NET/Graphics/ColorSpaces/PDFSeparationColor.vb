@@ -1,4 +1,5 @@
 Imports System.Runtime.InteropServices
+Imports System.Globalization
 Imports GARSALIX.Components.PDF4NET.IO
 Imports GARSALIX.Components.PDF4NET.PDFFile
 Imports GARSALIX.Components.PDF4NET.Graphics
@@ -56,11 +57,11 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
         Friend Overrides Function StrokeColorCommand() As String
             ' The tint is the only operand, written with at most six decimals. A tint of 0.5
             ' writes "0.5 SCN".
-            Return String.Format("{0:0.######} SCN", _tint)
+            Return String.Format(CultureInfo.InvariantCulture, "{0:0.######} SCN", _tint)
         End Function
 
         Friend Overrides Function FillColorCommand() As String
-            Return String.Format("{0:0.######} scn", _tint)
+            Return String.Format(CultureInfo.InvariantCulture, "{0:0.######} scn", _tint)
         End Function
     End Class
 
