@@ -59,7 +59,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
                 Return _colorant
             End Get
             Set(ByVal value As String)
-                If _colorant Is Nothing OrElse _colorant.Length = 0 Then
+                If value Is Nothing OrElse value.Length = 0 Then
                     Throw New ArgumentException("Colorant name cannot be null or empty", "Colorant")
                 End If
                 ' The name is passed through GetPDFName when it is written as "/name".
