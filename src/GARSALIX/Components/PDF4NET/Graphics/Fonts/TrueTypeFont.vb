@@ -214,7 +214,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
 
 			' Full box height. For URY 891 and LLY -216 this is 1107.
 			Me.maxCharHeight = (fontFile.DefaultBBox.URY - fontFile.DefaultBBox.LLY)
-			Me.maxDescent = fontFile.DefaultBBox.URY
+			Me.maxDescent = fontFile.DefaultBBox.LLY
 			defFontName = Me.EscapeName(defFontName)
 
 			' The space width at code 32 serves as both average and missing width, so the width
