@@ -219,9 +219,7 @@ Public Class PDFColor
 		Set(ByVal Value As Single)
 			If Value < 0 Then
 				_yellow = 0
-				Return
-			End If
-			If Value > 1 Then
+			ElseIf Value > 1 Then
 				_yellow = 1
 			Else
 				_yellow = Value
@@ -395,7 +393,7 @@ Public Class PDFColor
 		If TypeOf (obj) Is PDFColor Then
 			Dim col As PDFColor = CType(obj, PDFColor)
 			If _red = col.R AndAlso _green = col.G AndAlso _blue = col.B AndAlso _cyan = col.C AndAlso _magenta = col.M AndAlso _yellow = col.Y AndAlso _black = col.K AndAlso _
-				_gray = col.Gray Then
+				Me.Gray = col.Gray Then
 				Return True
 			Else
 				Return False
@@ -417,7 +415,7 @@ Public Class PDFColor
 	''' <returns>The string to be represented in content stream</returns>
 	Public Overrides Function ToString() As String
 		' Writes RGB as 0–1 fractions with up to six decimals; (255, 128, 0) gives "1 0.501961 0".
-		Return String.Format("{0:0.######} {1:0.######} {2:0.######}", _red / 255.0F, _green / 255.0F, _blue / 255.0F)
+		Return String.Format(System.Globalization.CultureInfo.InvariantCulture, "{0:0.######} {1:0.######} {2:0.######}", _red / 255.0F, _green / 255.0F, _blue / 255.0F)
 	End Function
 
 #End Region
