@@ -278,7 +278,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
             If Me.Pen IsNot Nothing Then
                 ' The width is also rewritten whenever the stroke colour space changed.
                 If Me.Pen.Width <> ownerCanvas.DefaultPen.Width OrElse strokeColorChanged Then
-                    content.AppendFormat("{0:0.####} w" & vbLf, Me.Pen.Width)
+                    content.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} w" & vbLf, Me.Pen.Width)
                     ownerCanvas.DefaultPen.Width = Me.Pen.Width
                 End If
 
@@ -303,7 +303,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 ' different arrays. The offset is printed with three decimals, for example Dash
                 ' gives "[3 1.5] 0.000 d".
                 If Me.Pen.DashStyle <> ownerCanvas.DefaultPen.DashStyle OrElse Me.Pen.DashStyle = DashStyle.Custom Then
-                    content.AppendFormat("[{0}] {1:0.000} d" & vbLf, Me.getDashPattern(Me.Pen.DashStyle), Me.Pen.DashOffset)
+                    content.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "[{0}] {1:0.000} d" & vbLf, Me.getDashPattern(Me.Pen.DashStyle), Me.Pen.DashOffset)
                     ownerCanvas.DefaultPen.DashStyle = Me.Pen.DashStyle
                 End If
             End If
@@ -328,7 +328,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                     End If
 
 
-                    If fillColorChanged OrElse Not Me.Brush.Color.Equals(c) Then
+                    If fillColorChanged OrElse (Me.Brush.Color IsNot Nothing AndAlso Not Me.Brush.Color.Equals(c)) Then
                         content.AppendFormat(scfill & vbLf)
                     End If
 
@@ -375,7 +375,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
 
             If dstyle = DashStyle.Custom Then
                 For i As Integer = 0 To Me.Pen.DashPattern.Length - 1
-                    dashPattern.AppendFormat("{0:0.000} ", Me.Pen.DashPattern(i))
+                    dashPattern.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.000} ", Me.Pen.DashPattern(i))
                 Next
             End If
 
