@@ -87,13 +87,12 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
 #Region "IEnumerable Members"
 
         ''' <summary>
-        ''' Returns this collection itself, so every For Each shares the single cursor in iterator.
-        ''' GetEnumerator does not rewind it. After one full pass iterator stays at Count or beyond,
-        ''' and the next pass yields nothing until Reset is called. Two enumerations of the same
-        ''' collection at once move the same cursor.
+        ''' Returns a new enumerator over the layer list, so every For Each starts from the first
+        ''' layer and has its own position. The cursor in iterator is used only when this
+        ''' collection is driven directly as an IEnumerator.
         ''' </summary>
         Public Function GetEnumerator() As System.Collections.IEnumerator Implements System.Collections.IEnumerable.GetEnumerator
-            Return Me
+            Return m_layers.GetEnumerator()
         End Function
 
 #End Region
