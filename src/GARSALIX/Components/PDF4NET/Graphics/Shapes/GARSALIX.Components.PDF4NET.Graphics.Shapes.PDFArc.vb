@@ -187,7 +187,10 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             ' the control-point distance on a unit circle. For a param of 90, bcp is about 0.5523.
             ' Abs keeps it positive; the sweep direction is handled by the branch below.
             Dim fraction As Single = param * Math.PI / 360.0
-            Dim bcp As Single = Math.Abs(4 / 3 * (1.0! - Math.Cos(fraction)) / Math.Sin(fraction))
+            Dim bcp As Single = 0
+            If fraction <> 0 Then
+                bcp = Math.Abs(4 / 3 * (1.0! - Math.Cos(fraction)) / Math.Sin(fraction))
+            End If
 
             Dim arcList As New ArrayList
             Dim i As Integer
@@ -256,14 +259,14 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             Height = Math.Abs(Height)
             Dim s As New System.Text.StringBuilder(128)
 
-            ' Angles are negated before the call. With the non-positive ry there, a positive angle
-            ' moves a point toward smaller y.
-            Dim arcList As ArrayList = PDFArcToPolygonAsBezier(Left, Top, Left + Width, Top + Height, -m_startAngle, -m_sweepAngle)
+            ' Angles are passed as they are. With the non-positive ry there, a positive angle
+            ' moves a point toward larger y, so the arc runs clockwise.
+            Dim arcList As ArrayList = PDFArcToPolygonAsBezier(Left, Top, Left + Width, Top + Height, m_startAngle, m_sweepAngle)
             If arcList.Count = 0 Then
                 Return
             End If
             Dim points As Single() = CType(arcList(0), Single())
-            s.AppendFormat("{0:0.####} {1:0.####} m" + ControlChars.Cr, ownerCanvas.LogicalUnit.ToPDFUnitX(points(0)), ownerCanvas.PageScaleFactor * ownerCanvas.LogicalUnit.ToPDFUnitY(points(1)))
+            s.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} m" + ControlChars.Cr, ownerCanvas.LogicalUnit.ToPDFUnitX(points(0)), ownerCanvas.PageScaleFactor * ownerCanvas.LogicalUnit.ToPDFUnitY(points(1)))
 
             Dim i As Integer
             ' Each segment becomes one c operator that uses the previous end point as its start.
@@ -271,7 +274,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 
                 points = CType(arcList(i), Single())
 
-                s.AppendFormat("{0:0.####} {1:0.####} {2:0.####} {3:0.####} {4:0.####} {5:0.####} c" + ControlChars.Lf, _
+                s.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} {2:0.####} {3:0.####} {4:0.####} {5:0.####} c" + ControlChars.Lf, _
                 ownerCanvas.LogicalUnit.ToPDFUnitX(points(2)), ownerCanvas.PageScaleFactor * ownerCanvas.LogicalUnit.ToPDFUnitY(points(3)), ownerCanvas.LogicalUnit.ToPDFUnitX(points(4)), ownerCanvas.PageScaleFactor * ownerCanvas.LogicalUnit.ToPDFUnitY(points(5)), ownerCanvas.LogicalUnit.ToPDFUnitX(points(6)), ownerCanvas.PageScaleFactor * ownerCanvas.LogicalUnit.ToPDFUnitY(points(7)))
 
             Next i

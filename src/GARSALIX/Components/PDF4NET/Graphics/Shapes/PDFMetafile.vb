@@ -670,6 +670,8 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             Return m_brush
         End Function
 
+        ' The angle grows counterclockwise, as GDI arcs run; the canvas's arc runs clockwise, so
+        ' the arc records pass these angles to DrawArc2 negated.
         Private Function ComputeAngle(ByVal xm As Single, ByVal ym As Single, ByVal x As Single, ByVal y As Single) As Single
             Dim cosa As Double = (x - xm) / System.Math.Sqrt(CDbl((x - xm) * (x - xm) + (y - ym) * (y - ym)))
             Dim rd As Single = CSng(System.Math.Acos(cosa))  ' Angle in radians.
@@ -915,7 +917,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 
             Dim dpen As PDFPen = GetPen()
 
-            PDFCanvas.DrawArc2(dpen, CSng(xr1), CSng(yr1), CSng(xr2 - xr1), x0, x1)
+            PDFCanvas.DrawArc2(dpen, CSng(xr1), CSng(yr1), CSng(xr2 - xr1), -x0, -x1)
 
             Bound(xr1, yr1)
             Bound(xr2, yr2)
@@ -1693,7 +1695,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
                     Dim first As Single() = CType(curves(0), Single())
                     PDFCanvas.DrawLine(dpen, m_currentPoint.X, m_currentPoint.Y, first(0), first(1))
                 End If
-                PDFCanvas.DrawArc2(dpen, CSng(left), CSng(top), CSng(arcWidth), startAngle, sweepAngle)
+                PDFCanvas.DrawArc2(dpen, CSng(left), CSng(top), CSng(arcWidth), -startAngle, -sweepAngle)
             End If
         End Sub
 
@@ -1725,7 +1727,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
                     Dim first As Single() = CType(curves(0), Single())
                     PDFCanvas.DrawLine(dpen, m_currentPoint.X, m_currentPoint.Y, first(0), first(1))
                 End If
-                PDFCanvas.DrawArc2(dpen, p0.X, p0.Y, p1.X - p0.X, x0, x1)
+                PDFCanvas.DrawArc2(dpen, p0.X, p0.Y, p1.X - p0.X, -x0, -x1)
             End If
             m_currentPoint.X = pe.X
             m_currentPoint.Y = pe.Y
@@ -1756,7 +1758,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             Bound(right, bottom)
             If m_path Is Nothing Then
                 Dim dpen As PDFPen = GetPen()
-                PDFCanvas.DrawArc2(dpen, p0.X, p0.Y, p1.X - p0.X, x0, x1)
+                PDFCanvas.DrawArc2(dpen, p0.X, p0.Y, p1.X - p0.X, -x0, -x1)
             End If
             m_currentPoint.X = pe.X
             m_currentPoint.Y = pe.Y
