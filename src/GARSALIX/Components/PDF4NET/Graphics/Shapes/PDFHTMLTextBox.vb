@@ -131,7 +131,7 @@ Public Class PDFHTMLTextBox
     ''' <summary>
     ''' Finds whichever comes first from startPos: an opening tag, returned with its attributes up
     ''' to "&gt;", or a closing tag, returned as the tagEnd prefix only. An opening tag ending in
-    ''' "/&gt;" yields Nothing, as does finding neither tag.
+    ''' "/&gt;" is passed over, and finding neither tag yields Nothing.
     ''' </summary>
     Private Function GetNextOccurence(text As String, startPos As Integer, tagStart As String, tagEnd As String) As HTMLTag
         Dim startI As Integer = -1
@@ -152,6 +152,8 @@ Public Class PDFHTMLTextBox
                 tgB = New HTMLTag()
                 tgB.TagText = text.Substring(startI, close - startI + 1)
                 tgB.Position = startI
+            Else
+                Return GetNextOccurence(text, close + 1, tagStart, tagEnd)
             End If
             Return tgB
         End If
@@ -161,6 +163,8 @@ Public Class PDFHTMLTextBox
                 tgB = New HTMLTag()
                 tgB.TagText = text.Substring(startI, close - startI + 1)
                 tgB.Position = startI
+            Else
+                Return GetNextOccurence(text, close + 1, tagStart, tagEnd)
             End If
             Return tgB
         End If
@@ -478,7 +482,7 @@ Public Class PDFHTMLTextBox
                             currentLength = 0
                             currentLength = 0
                             While currentLength < temptext.Length
-                                tempWidth = FontMetrics.GetStringWidth(Font, temptext.Substring(currentLength, 1))
+                                tempWidth = FontMetrics.GetStringWidth(currentTag.Font, temptext.Substring(currentLength, 1))
                                 If temp + tempWidth > availableWidth Then
                                     Exit While
                                 End If
@@ -663,6 +667,7 @@ Public Class PDFHTMLTextBox
                     spaceString = String.Format(CultureInfo.InvariantCulture, "{0:0.0000} Tw", wordSpace)
                 Else
                     spaceString = "0 Tw"
+                    wordSpace = 0
                 End If
             End If
 
@@ -1047,13 +1052,15 @@ Public Class PDFHTMLTextBox
                 ' Each part's text is found in Text in order, so markup between parts is skipped
                 ' over and counted in the result.
                 Dim t As Integer = str.IndexOf(part.TagText, l2)
+                Dim matchLength As Integer = part.TagText.Length
                 If t = -1 Then
                     ' Falls back to the escaped form when the part text does not appear in Text as
                     ' it is.
                     Dim s As String = PDFTextHelper.EscapeLiteral(part.TagText)
                     t = str.IndexOf(s, l2)
+                    matchLength = s.Length
                 End If
-                l2 = t + part.TagText.Length
+                If t <> -1 Then l2 = t + matchLength
             Next
         Next
 
