@@ -181,6 +181,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             MyBase.New(Nothing, Nothing, rect.Left, rect.Top, rect.Width, rect.Height)
             fileNameValue = ""
             orientationValue = orientation
+            _imageQuality = 93
             keepAspectRatioValue = KeepAspectRatio.KeepNone
             bitmapValue = Nothing
             streamValue = stream
@@ -270,6 +271,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             MyBase.New(Nothing, Nothing, rect.Left, rect.Top, rect.Width, rect.Height)
             fileNameValue = ""
             orientationValue = orientation
+            _imageQuality = 93
             keepAspectRatioValue = KeepAspectRatio.KeepNone
 
             compressionValue = ImageCompression.Deflate
@@ -714,10 +716,12 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
                 ElseIf Me.Stream IsNot Nothing Then
 
                     ' the file does not exist, we will use the stream
+                    Dim startPosition As Long = If(Me.Stream.CanSeek, Me.Stream.Position, 0)
                     Dim memBitmap As New Bitmap(Me.Stream)
                     ratio = memBitmap.Width / memBitmap.Height
                     memBitmap.Dispose()
                     memBitmap = Nothing
+                    If Me.Stream.CanSeek Then Me.Stream.Position = startPosition
 
                 ElseIf Not Me.bitmap Is Nothing Then
 
@@ -767,10 +771,12 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 
                 ElseIf Me.Stream IsNot Nothing Then
                     ' the file does not exist, we will use the stream
+                    Dim startPosition As Long = If(Me.Stream.CanSeek, Me.Stream.Position, 0)
                     Dim memBitmap As New Bitmap(Me.Stream)
                     ratio = memBitmap.Width / memBitmap.Height
                     memBitmap.Dispose()
                     memBitmap = Nothing
+                    If Me.Stream.CanSeek Then Me.Stream.Position = startPosition
 
                 ElseIf Not Me.bitmap Is Nothing Then
                     ' there are exceptions when using the
