@@ -144,7 +144,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             ' /Border [0 0 w] gives square corners and a border as wide as the pen. /C takes the
             ' pen color as its ToString writes it.
             If Not Me.m_borderPen Is Nothing Then
-                sb.AppendFormat("/Border [0 0 {0:0.####}]"  + ControlChars.Lf + "/C [{1}]"  + ControlChars.Lf, _
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/Border [0 0 {0:0.####}]"  + ControlChars.Lf + "/C [{1}]"  + ControlChars.Lf, _
                                 Me.m_borderPen.Width, _
                                 Me.m_borderPen.Color.ToString)
             Else
@@ -229,7 +229,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             '''Appends information of border to link.
             If Not Me.m_borderPen Is Nothing Then
                 ' The border rules here are the same as in RenderLinkObject.
-                sb.AppendFormat("/Border [0 0 {0:0.####}]"  + ControlChars.Lf + "/C [{1}]"  + ControlChars.Lf, _
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/Border [0 0 {0:0.####}]"  + ControlChars.Lf + "/C [{1}]"  + ControlChars.Lf, _
                                 Me.m_borderPen.Width, _
                                 Me.m_borderPen.Color.ToString)
             Else
@@ -361,7 +361,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             ' zoom. The top is page height minus TopDestination plus 3, which turns a distance
             ' from the top into a height from the bottom. A height of 792 and a TopDestination of
             ' 100 give 695 before ToPDFUnitY.
-            sb.AppendFormat("/S /GoTo /D [{0} 0 R /XYZ -4 {1:0.####} null]", _
+            sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/S /GoTo /D [{0} 0 R /XYZ -4 {1:0.####} null]", _
                             Me.DestinationPage.ObjectNumber, _
                             Me.DestinationPage.Canvas.Page.ToPDFUnitY((Me.DestinationPage.Canvas.Page.Height - Me.TopDestination + 3)))
             CreateLinkDictionary = sb.ToString
@@ -462,9 +462,9 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             ' /FileSpec dictionary, and the /D top is the owner page height plus 3.
             Dim sb As New StringBuilder(64)
             '''Create a /Launch action.
-            sb.AppendFormat("/S /Launch"  + ControlChars.Lf + "/D [0 /XYZ 0 {0} null]"  + ControlChars.Lf + _
+            sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/S /Launch"  + ControlChars.Lf + "/D [0 /XYZ 0 {0} null]"  + ControlChars.Lf + _
                             "/F <</Type /FileSpec"  + ControlChars.Lf + "/F {1}"  + ControlChars.Lf + ">>"  + ControlChars.Lf, _
-                            ownerCanvas.Page.Height + 3.0F, _
+                            ownerCanvas.Page.ToPDFUnitY(ownerCanvas.Page.Height + 3.0F), _
                             FSpec)
             CreateLinkDictionary = sb.ToString
         End Function
