@@ -535,6 +535,8 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
                         PlayPlusDrawString(flags, data)
                     Case EmfPlusRecordType.BeginContainer
                         PlayPlusBeginContainer(flags, data)
+                    Case EmfPlusRecordType.BeginContainerNoParams
+                        PDFCanvas.SaveState()
                     Case EmfPlusRecordType.EndContainer
                         PlayPlusEndContainer(flags, data)
                     Case EmfPlusRecordType.SetWorldTransform
@@ -811,7 +813,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
                     found = True
                 End If
 
-                If m_font IsNot Nothing Then
+                If found Then
                     m_font.Bold = Bold
                     m_font.Italic = Italic
                     m_font.Underline = Underline
@@ -1138,6 +1140,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
         Private Sub PlayWmfTextOut(ByVal Data As Byte())
             Dim index As Integer = 0
             Dim strn As Integer = BinaryData.ReadInt16(Data, index)
+            index += 2
             Dim output As Byte() = New Byte(strn - 1) {}
             Dim i As Integer = 0
             Do
@@ -1150,6 +1153,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             Loop While i < output.Length AndAlso index < Data.Length
             Dim text As String = System.Text.Encoding.GetEncoding("windows-1252").GetString(output, 0, i)
 
+            index = 2 + strn + (strn Mod 2)
             Dim y As Integer = BinaryData.ReadInt16(Data, index)
             index += 2
             Dim x As Integer = BinaryData.ReadInt16(Data, index)
@@ -1192,7 +1196,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 
             m_penwidth = If((type And 15) = 5, 0, BinaryData.ReadInt32(Data, 24))
 
-            If m_penwidth <= 0.0F Then
+            If m_penwidth <= 0.0F AndAlso (type And 15) <> 5 Then
                 m_penwidth = 0.1F
             End If
 
@@ -1226,7 +1230,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 
             m_penwidth = If(type = 5, 0, BinaryData.ReadInt32(Data, 8))
 
-            If m_penwidth <= 0.0F Then
+            If m_penwidth <= 0.0F AndAlso type <> 5 Then
                 m_penwidth = 0.1F
             End If
 
@@ -1322,11 +1326,11 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
         Private Sub PlayEmfSetPixelV(ByVal Data As Byte())
             Dim x As Integer = BinaryData.ReadInt32(Data, 0)
             Dim y As Integer = BinaryData.ReadInt32(Data, 4)
-            Me.DPtoLP(CSng(x), CSng(y))
+            Dim pt As PointF = Me.DPtoLP(CSng(x), CSng(y))
             Dim color As New PDFColor(Data(8), Data(9), Data(10))
             Dim pen As New PDFPen(color, 1.0F)
             pen.LineCap = LineCap.Square
-            PDFCanvas.DrawLine(pen, CSng(x), CSng(y), CSng(x), CSng(y))
+            PDFCanvas.DrawLine(pen, pt.X, pt.Y, pt.X, pt.Y)
         End Sub
 
         Private Sub PlayEmfMoveToEx(ByVal Data As Byte())
@@ -2329,9 +2333,9 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
                 dataOffset += 4
                 Dim nSrcHeight As Integer = BinaryData.ReadInt32(Data, dataOffset)
                 dataOffset += 4
-                BinaryData.ReadInt32(Data, dataOffset)
+                BinaryData.ReadInt16(Data, dataOffset)
                 dataOffset += 2
-                Dim BitCount As Integer = BinaryData.ReadInt32(Data, dataOffset)
+                Dim BitCount As Integer = BinaryData.ReadInt16(Data, dataOffset)
                 dataOffset += 2
                 BinaryData.ReadInt32(Data, dataOffset)
                 dataOffset += 4
@@ -2918,6 +2922,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
                         path.LineTo(points(k).X, points(k).Y)
                     End If
                     If types(k) = 129 Then
+                        path.LineTo(points(k).X, points(k).Y)
                         path.CloseSubpath()
                     End If
                 End If
@@ -2998,8 +3003,14 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
                         Return
                     End If
                     scan0 = Marshal.AllocHGlobal(Data.Length - index)
-                    Marshal.Copy(Data, index, scan0, Data.Length - index)
-                    bitmap = New System.Drawing.Bitmap(bmpWidth, bmpHeight, stride, pf, scan0)
+                    Try
+                        Marshal.Copy(Data, index, scan0, Data.Length - index)
+                        Dim raw As New System.Drawing.Bitmap(bmpWidth, bmpHeight, stride, pf, scan0)
+                        bitmap = New System.Drawing.Bitmap(raw)
+                        raw.Dispose()
+                    Finally
+                        Marshal.FreeHGlobal(scan0)
+                    End Try
                 End If
                 Dim img As New PDFImage(bitmap)
                 m_plusObjects(objectId.ToString(CultureInfo.InvariantCulture)) = img
@@ -3178,12 +3189,13 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             index += 4
             Dim srcH As Single = BitConverter.ToSingle(Data, index) * 72.0F / m_vertres
             index += 4
+            PDFCanvas.SaveState()
             PDFCanvas.TranslateTransform(destX - srcX, -(destY - srcY))
-            PDFCanvas.ScaleTransform(srcW / destW, srcH / destH)
+            PDFCanvas.ScaleTransform(destW / srcW, destH / srcH)
         End Sub
 
         Private Sub PlayPlusEndContainer(ByVal flags As Integer, ByVal Data As Byte())
-            PDFCanvas.ResetTransform()
+            PDFCanvas.RestoreState()
         End Sub
 
         Private Sub PlayPlusDrawLines(ByVal flags As Integer, ByVal Data As Byte())
