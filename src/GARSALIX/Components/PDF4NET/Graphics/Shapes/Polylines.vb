@@ -1,5 +1,6 @@
 Imports GARSALIX.Components.PDF4NET.Graphics.Fonts
 Imports GARSALIX.Components.PDF4NET.Graphics.Text
+Imports System.Globalization
 Imports System.Text
 
 Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
@@ -114,7 +115,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             ' canvas factor pdf4net_symbol00008 for x or pdf4net_symbol00009 for y. The format
             ' writes at most four decimals and drops trailing zeros, so 3.14159 becomes "3.1416"
             ' and 12.5 stays "12.5".
-            sb.AppendFormat("{0:0.####} {1:0.####} m" & vbLf, _
+            sb.AppendFormat(CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} m" & vbLf, _
              ownerCanvas.CurrentXAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitX(Me.pointsList(0).X), _
              ownerCanvas.CurrentYAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitY(Me.pointsList(0).Y))
 
@@ -127,7 +128,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             ' end point, and the previous end point is the start. With 7 points, i takes the
             ' values 1 and 4.
             For i As Integer = 1 To mod3Less1 - 1 Step 3
-                sb.AppendFormat("{0:0.####} {1:0.####} {2:0.####} {3:0.####} {4:0.####} {5:0.####} c" & _
+                sb.AppendFormat(CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} {2:0.####} {3:0.####} {4:0.####} {5:0.####} c" & _
                   vbLf, _
                   ownerCanvas.CurrentXAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitX(Me.pointsList(i).X), _
                    ownerCanvas.CurrentYAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitY(Me.pointsList(i).Y), _
@@ -299,13 +300,13 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             ' When we write this line, the current point becomes the first point of the object.
             ' Note that the current point is not part of the path until the next path construction operator is used to add 
             ' to the path. The current point is used when closing the path, see the h operator below.
-            sb.AppendFormat("{0:0.####} {1:0.####} m" + vbLf, _
+            sb.AppendFormat(CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} m" + vbLf, _
             ownerCanvas.CurrentXAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitX(Me.pointsList(0).X), _
             ownerCanvas.CurrentYAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitY(Me.pointsList(0).Y))
             ' One l operator is written per remaining point, in array order. The edge back to
             ' point 0 comes from h.
             For i As Integer = 1 To Me.pointsCount - 1
-                sb.AppendFormat("{0:0.####} {1:0.####} l" + vbLf, _
+                sb.AppendFormat(CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} l" + vbLf, _
                 ownerCanvas.CurrentXAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitX(Me.pointsList(i).X), _
                 ownerCanvas.CurrentYAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitY(Me.pointsList(i).Y))
             Next
@@ -465,18 +466,18 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             ' path, an inner polygon can cut a hole. With even-odd this always happens; with
             ' nonzero winding it happens only when its points run opposite to the outer polygon's.
             For i As Integer = 0 To points.Length - 1
-                sb.AppendFormat("{0:0.####} {1:0.####} m" + vbLf, _
+                sb.AppendFormat(CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} m" + vbLf, _
                  ownerCanvas.CurrentXAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitX(points(i)(0).X), _
                  ownerCanvas.CurrentYAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitY(points(i)(0).Y))
                 ' Every sub-array must hold at least one point, because points(i)(0) is read both
                 ' for the m and for the closing segment.
                 For j As Integer = 1 To points(i).Length - 1
-                    sb.AppendFormat("{0:0.####} {1:0.####} l" + vbLf, _
+                    sb.AppendFormat(CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} l" + vbLf, _
                      ownerCanvas.CurrentXAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitX(points(i)(j).X), _
                      ownerCanvas.CurrentYAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitY(points(i)(j).Y))
                 Next
                 'Draw the line from the first point to the last.
-                sb.AppendFormat("{0:0.####} {1:0.####} l" + vbLf, _
+                sb.AppendFormat(CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} l" + vbLf, _
                               ownerCanvas.CurrentXAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitX(points(i)(0).X), _
                               ownerCanvas.CurrentYAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitY(points(i)(0).Y))
             Next
