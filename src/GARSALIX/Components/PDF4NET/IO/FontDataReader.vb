@@ -82,10 +82,10 @@ Namespace GARSALIX.Components.PDF4NET.IO
 		Public Sub ReadFully(ByVal b As Byte(), ByVal off As Integer, ByVal len As Integer)
 			Dim n As Integer = 0
 			' Repeats until len bytes have arrived, because a single Read may return fewer. A
-			' negative count means the source ended early.
+			' negative count, or no bytes while some are still wanted, means the source ended early.
 			Do
 				Dim count As Integer = Me.Read(b, off + n, len - n)
-				If count < 0 Then
+				If count < 0 OrElse (count = 0 AndAlso n < len) Then
 					Throw New Exception("EOF")
 				End If
 				n += count
@@ -237,12 +237,12 @@ Namespace GARSALIX.Components.PDF4NET.IO
 		End Function
 
 		Public Function ReadFloat() As Single
-			' Converts the integer's value, not its bit pattern. Bytes 00 00 00 01 give 1.0.
-			Return CSng(Me.ReadInt())
+			' Reinterprets the integer's bit pattern as an IEEE single.
+			Return BitConverter.ToSingle(BitConverter.GetBytes(Me.ReadInt()), 0)
 		End Function
 
 		Public Function ReadDouble() As Double
-			Return CDbl(ReadLong())
+			Return BitConverter.Int64BitsToDouble(ReadLong())
 		End Function
 
 		Public Function ReadLine() As String
