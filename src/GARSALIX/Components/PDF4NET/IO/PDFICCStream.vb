@@ -136,7 +136,7 @@ Namespace GARSALIX.Components.PDF4NET.IO
             If _range IsNot Nothing AndAlso _range.Length > 0 Then
                 sb.Append("/Range [")
                 For i As Integer = 0 To _range.Length - 1
-                    sb.AppendFormat("{0:0.######} ", _range(i))
+                    sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.######} ", _range(i))
                 Next
                 sb.Append("]" & vbLf)
             End If
@@ -224,7 +224,7 @@ Namespace GARSALIX.Components.PDF4NET.IO
             If _range IsNot Nothing AndAlso _range.Length > 0 Then
                 sb.Append("/Range [")
                 For i = 0 To _range.Length - 1
-                    sb.AppendFormat("{0:0.######} ", _range(i))
+                    sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.######} ", _range(i))
                 Next
                 sb.Append("]" & vbLf)
             End If
