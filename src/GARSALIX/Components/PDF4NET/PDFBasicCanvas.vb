@@ -569,7 +569,9 @@ Namespace GARSALIX.Components.PDF4NET
                     End If
                     'Add the font in the collection of used fonts (and register it's name)
                     '(TTF fonts are added by key to the collection of used fonts because here we must use the same name for two different fonts if they have different encodings)
-                    Me.usedFonts.Add(cachedFont.UnderlyingFont.FontKey, cachedFont.UnderlyingFont)
+                    If Not Me.usedFonts.ContainsKey(cachedFont.UnderlyingFont.FontKey) Then
+                        Me.usedFonts.Add(cachedFont.UnderlyingFont.FontKey, cachedFont.UnderlyingFont)
+                    End If
                 Else
                     ' TrueType and PostScript fonts are matched by the identity of their
                     ' underlying font object and by equal FontSource, not by key. Two wrappers
@@ -624,7 +626,7 @@ Namespace GARSALIX.Components.PDF4NET
                 If rawMatrix.Length > 0 Then
                     Dim ar As Single()
                     ar = Numeric.ParseNumericArray(System.Text.Encoding.ASCII.GetBytes(Me.rawMatrix))
-                    WriteStringToStream(pdfStream, String.Format("{0:0.####} {1:0.####} {2:0.####} {3:0.####} {4:0.####} {5:0.####} cm" & vbLf, ar(0), ar(1), ar(2), ar(3), ar(4), ar(5)))
+                    WriteStringToStream(pdfStream, String.Format(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} {2:0.####} {3:0.####} {4:0.####} {5:0.####} cm" & vbLf, ar(0), ar(1), ar(2), ar(3), ar(4), ar(5)))
                 End If
 
                 ' The raw bytes are copied to the stream as they are, with no parsing.
@@ -642,7 +644,7 @@ Namespace GARSALIX.Components.PDF4NET
                 ' This moves the origin up by the form height, to the top edge. For a height of
                 ' 842 it writes "1 0 0 1 0 842.0000 cm". This fits the initial y-axis direction of
                 ' -1.
-                sb.AppendFormat("1 0 0 1 0 {0:0.0000} cm" & vbLf, Me.xObjectData.FormXObject.Height)
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "1 0 0 1 0 {0:0.0000} cm" & vbLf, Me.Height)
 
                 'Set the color space
                 If Me.ColorSpace = Global.GARSALIX.Components.PDF4NET.ColorSpace.RGB Then
@@ -825,7 +827,7 @@ Namespace GARSALIX.Components.PDF4NET
                 If rawMatrix.Length > 0 Then
                     Dim ar As Single()
                     ar = Numeric.ParseNumericArray(System.Text.Encoding.ASCII.GetBytes(Me.rawMatrix))
-                    WriteStringToStream(pdfStream, String.Format("{0:0.####} {1:0.####} {2:0.####} {3:0.####} {4:0.####} {5:0.####} cm" & vbLf, ar(0), ar(1), ar(2), ar(3), ar(4), ar(5)))
+                    WriteStringToStream(pdfStream, String.Format(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} {2:0.####} {3:0.####} {4:0.####} {5:0.####} cm" & vbLf, ar(0), ar(1), ar(2), ar(3), ar(4), ar(5)))
                 End If
 
                 pdfStream.Write(Me.rawContent, 0, Me.rawContent.Length)
@@ -839,7 +841,7 @@ Namespace GARSALIX.Components.PDF4NET
             If Not Me.isFieldWidget Then
                 sb.Append("q" & vbLf)
 
-                sb.AppendFormat("1 0 0 1 0 {0:0.0000} cm" & vbLf, Me.xObjectData.FormXObject.Height)
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "1 0 0 1 0 {0:0.0000} cm" & vbLf, Me.Height)
 
 
                 'Set the color space
