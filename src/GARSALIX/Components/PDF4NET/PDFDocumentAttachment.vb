@@ -148,10 +148,10 @@ Namespace GARSALIX.Components.PDF4NET
 
 			If rawData Is Nothing Then
 				' FileShare.Read lets other readers keep the file open while it is loaded.
-				Dim fs As FileStream = New FileStream(_fileName, System.IO.FileMode.Open, System.IO.FileAccess.Read, System.IO.FileShare.Read)
-				ReDim rawData(CType(fs.Length, Integer) - 1)
-				fs.Read(rawData, 0, rawData.Length)
-				fs.Close()
+				Using fs As FileStream = New FileStream(_fileName, System.IO.FileMode.Open, System.IO.FileAccess.Read, System.IO.FileShare.Read)
+					ReDim rawData(CType(fs.Length, Integer) - 1)
+					fs.Read(rawData, 0, rawData.Length)
+				End Using
 			End If
 
 			Return rawData
