@@ -85,6 +85,7 @@ Namespace GARSALIX.Components.PDF4NET
 		End Sub
 
 		Public Function GetEnumerator() As IEnumerator Implements System.Collections.IEnumerable.GetEnumerator
+			Reset()
 			Return Me
 		End Function
 
