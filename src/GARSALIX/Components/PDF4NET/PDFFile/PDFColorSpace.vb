@@ -138,8 +138,9 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
             ' Can't save an object that was saved earlier
             If Me.isObjectSaved AndAlso Me.lastSaveObjectStream Is objStream Then Return
 
-            ' Set before any dependency is saved, since the lookup table encryption and the header
-            ' inserted at the end both read this number.
+            ' Set before any dependency is saved; the /Indexed branch sets it again once its
+            ' dependencies are saved, since the lookup table encryption and the header inserted at
+            ' the end both read this number.
             Me.ObjectID = objID
 
             Dim strBuilder As New StringBuilder()
@@ -194,6 +195,13 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 
                 ' Yields, for example, "[/Indexed /DeviceRGB 255 " before the table.
                 strBuilder.AppendFormat("{0} ", Me.HiVal)
+                If Me.m_LookupTable IsNot Nothing Then
+                    Me.m_LookupTable.ParentDocument = Me.document
+                    Me.m_LookupTable.SaveObject(objStream, objID)
+                End If
+                ' Every dependency is saved by now, so objID holds the number this object is
+                ' written under.
+                Me.ObjectID = objID
                 If Me.m_LookupTableName IsNot Nothing Then
                     ' Encryption takes this object's number and generation 0, so ObjectID must
                     ' already hold its final value before this line runs.
@@ -204,8 +212,6 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
                 End If
                 ' If both an inline table and a stream are set, both are emitted.
                 If Me.m_LookupTable IsNot Nothing Then
-                    Me.m_LookupTable.ParentDocument = Me.document
-                    Me.m_LookupTable.SaveObject(objStream, objID)
                     strBuilder.AppendFormat("{0} 0 R", CType(Me.m_LookupTable, PDFBaseObject).ObjectID)
                 End If
             End If
@@ -626,7 +632,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
                             ' /CalGray Gamma is a single number stored through AddNumeric; the
                             ' /CalRGB branch reads Gamma as an array.
                             If ob IsNot Nothing Then
-                                Dim gamma As Single = Single.Parse(Encoding.ASCII.GetString(ob), System.Globalization.NumberStyles.Float)
+                                Dim gamma As Single = Single.Parse(Encoding.ASCII.GetString(ob), System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture)
                                 xobj.AddNumeric("/Gamma", gamma)
                             End If
                         End If
