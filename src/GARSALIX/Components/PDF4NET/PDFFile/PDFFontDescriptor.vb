@@ -312,37 +312,37 @@ Friend NotInheritable Class PDFFontDescriptor
         End If
         Dim sb As New StringBuilder(128)
 
-        sb.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /FontDescriptor" & vbLf & "/FontName /{1}" & vbLf & "/Flags {2}" & vbLf & "/FontBBox {3}" & vbLf & "/Ascent {4:0.####}" & vbLf & "/Descent {5:0.####}" & vbLf, objectID, fontName, flags, m_fontBBox, m_ascent, m_descent)
+        sb.AppendFormat(CultureInfo.InvariantCulture, "{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /FontDescriptor" & vbLf & "/FontName /{1}" & vbLf & "/Flags {2}" & vbLf & "/FontBBox {3}" & vbLf & "/Ascent {4:0.####}" & vbLf & "/Descent {5:0.####}" & vbLf, objectID, fontName, flags, m_fontBBox, m_ascent, m_descent)
         ' A metric equal to -1 is left out of the dictionary. This applies to every optional
         ' metric below.
         If italicAngle <> -1 Then
-            sb.AppendFormat("/ItalicAngle {0:0.####}" & vbLf, italicAngle)
+            sb.AppendFormat(CultureInfo.InvariantCulture, "/ItalicAngle {0:0.####}" & vbLf, italicAngle)
         End If
 
         If m_leading <> -1 Then
-            sb.AppendFormat("/Leading {0:0.####}" & vbLf, m_leading)
+            sb.AppendFormat(CultureInfo.InvariantCulture, "/Leading {0:0.####}" & vbLf, m_leading)
         End If
 
         If m_capHeight <> -1 Then
-            sb.AppendFormat("/CapHeight {0:0.####}" & vbLf, m_capHeight)
+            sb.AppendFormat(CultureInfo.InvariantCulture, "/CapHeight {0:0.####}" & vbLf, m_capHeight)
         End If
         If m_xHeight <> -1 Then
-            sb.AppendFormat("/XHeight {0:0.####}" & vbLf, m_xHeight)
+            sb.AppendFormat(CultureInfo.InvariantCulture, "/XHeight {0:0.####}" & vbLf, m_xHeight)
         End If
         If m_stemV <> -1 Then
-            sb.AppendFormat("/StemV {0:0.####}" & vbLf, m_stemV)
+            sb.AppendFormat(CultureInfo.InvariantCulture, "/StemV {0:0.####}" & vbLf, m_stemV)
         End If
         If m_stemH <> -1 Then
-            sb.AppendFormat("/StemH {0:0.####}" & vbLf, m_stemH)
+            sb.AppendFormat(CultureInfo.InvariantCulture, "/StemH {0:0.####}" & vbLf, m_stemH)
         End If
         If m_avgWidth <> -1 Then
-            sb.AppendFormat("/AvgWidth {0:0.####}" & vbLf, m_avgWidth)
+            sb.AppendFormat(CultureInfo.InvariantCulture, "/AvgWidth {0:0.####}" & vbLf, m_avgWidth)
         End If
         If m_maxWidth <> -1 Then
-            sb.AppendFormat("/MaxWidth {0:0.####}" & vbLf, m_maxWidth)
+            sb.AppendFormat(CultureInfo.InvariantCulture, "/MaxWidth {0:0.####}" & vbLf, m_maxWidth)
         End If
         If missingWidth <> -1 Then
-            sb.AppendFormat("/MissingWidth {0:0.####}" & vbLf, missingWidth)
+            sb.AppendFormat(CultureInfo.InvariantCulture, "/MissingWidth {0:0.####}" & vbLf, missingWidth)
         End If
 
         ' Encrypted with the descriptor's own object ID, so objectID must be set first. Owner must
@@ -358,7 +358,7 @@ Friend NotInheritable Class PDFFontDescriptor
 
         ' A zero or negative weight is never written.
         If m_fontWeight > 0 Then
-            sb.AppendFormat("/FontWeight {0:0.####}" & vbLf, m_fontWeight)
+            sb.AppendFormat(CultureInfo.InvariantCulture, "/FontWeight {0:0.####}" & vbLf, m_fontWeight)
         End If
 
         sb.AppendFormat("{0}{1}>>" & vbLf & "endobj" & vbLf, fontFile, newLine)
@@ -529,7 +529,11 @@ Friend NotInheritable Class PDFFontDescriptor
 
         Select Case m_fontFileType
             Case 1
-                fontFile = "/FontFile " & fontFileObjectID.ToString(CultureInfo.InvariantCulture) & " 0 R" & vbLf
+                If fontFileObject IsNot Nothing Then
+                    fontFile = "/FontFile " & fontFileObject.objectID.ToString(CultureInfo.InvariantCulture) & " 0 R" & vbLf
+                Else
+                    fontFile = "/FontFile " & fontFileObjectID.ToString(CultureInfo.InvariantCulture) & " 0 R" & vbLf
+                End If
             Case 2
                 If fontFileObject IsNot Nothing Then
                     fontFile = "/FontFile2 " & fontFileObject.objectID.ToString(CultureInfo.InvariantCulture) & " 0 R" & vbLf
@@ -548,33 +552,33 @@ Friend NotInheritable Class PDFFontDescriptor
             newLine = "/Style << " & m_cjkSuplemental.Style & " >>" & vbLf
         End If
         Dim sb As New StringBuilder(128)
-        sb.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /FontDescriptor" & vbLf & "/FontName /{1}" & vbLf & "/Flags {2}" & vbLf & "/FontBBox {3}" & vbLf & "/Ascent {4:0.####}" & vbLf & "/Descent {5:0.####}" & vbLf, objectID, fontName, flags, m_fontBBox, m_ascent, m_descent)
+        sb.AppendFormat(CultureInfo.InvariantCulture, "{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /FontDescriptor" & vbLf & "/FontName /{1}" & vbLf & "/Flags {2}" & vbLf & "/FontBBox {3}" & vbLf & "/Ascent {4:0.####}" & vbLf & "/Descent {5:0.####}" & vbLf, objectID, fontName, flags, m_fontBBox, m_ascent, m_descent)
         If italicAngle <> -1 Then
-            sb.AppendFormat("/ItalicAngle {0:0.####}" & vbLf, italicAngle)
+            sb.AppendFormat(CultureInfo.InvariantCulture, "/ItalicAngle {0:0.####}" & vbLf, italicAngle)
         End If
         If m_leading <> -1 Then
-            sb.AppendFormat("/Leading {0:0.####}" & vbLf, m_leading)
+            sb.AppendFormat(CultureInfo.InvariantCulture, "/Leading {0:0.####}" & vbLf, m_leading)
         End If
         If m_capHeight <> -1 Then
-            sb.AppendFormat("/CapHeight {0:0.####}" & vbLf, m_capHeight)
+            sb.AppendFormat(CultureInfo.InvariantCulture, "/CapHeight {0:0.####}" & vbLf, m_capHeight)
         End If
         If m_xHeight <> -1 Then
-            sb.AppendFormat("/XHeight {0:0.####}" & vbLf, m_xHeight)
+            sb.AppendFormat(CultureInfo.InvariantCulture, "/XHeight {0:0.####}" & vbLf, m_xHeight)
         End If
         If m_stemV <> -1 Then
-            sb.AppendFormat("/StemV {0:0.####}" & vbLf, m_stemV)
+            sb.AppendFormat(CultureInfo.InvariantCulture, "/StemV {0:0.####}" & vbLf, m_stemV)
         End If
         If m_stemH <> -1 Then
-            sb.AppendFormat("/StemH {0:0.####}" & vbLf, m_stemH)
+            sb.AppendFormat(CultureInfo.InvariantCulture, "/StemH {0:0.####}" & vbLf, m_stemH)
         End If
         If m_avgWidth <> -1 Then
-            sb.AppendFormat("/AvgWidth {0:0.####}" & vbLf, m_avgWidth)
+            sb.AppendFormat(CultureInfo.InvariantCulture, "/AvgWidth {0:0.####}" & vbLf, m_avgWidth)
         End If
         If m_maxWidth <> -1 Then
-            sb.AppendFormat("/MaxWidth {0:0.####}" & vbLf, m_maxWidth)
+            sb.AppendFormat(CultureInfo.InvariantCulture, "/MaxWidth {0:0.####}" & vbLf, m_maxWidth)
         End If
         If missingWidth <> -1 Then
-            sb.AppendFormat("/MissingWidth {0:0.####}" & vbLf, missingWidth)
+            sb.AppendFormat(CultureInfo.InvariantCulture, "/MissingWidth {0:0.####}" & vbLf, missingWidth)
         End If
 
         If codePage <> "" Then
@@ -587,7 +591,7 @@ Friend NotInheritable Class PDFFontDescriptor
         End If
 
         If m_fontWeight > 0 Then
-            sb.AppendFormat("/FontWeight {0:0.####}" & vbLf, m_fontWeight)
+            sb.AppendFormat(CultureInfo.InvariantCulture, "/FontWeight {0:0.####}" & vbLf, m_fontWeight)
         End If
 
         sb.AppendFormat("{0}{1}>>" & vbLf & "endobj" & vbLf, fontFile, newLine)
