@@ -527,6 +527,9 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 								emc = False
 							End If
 						Next
+						If emc AndAlso i + lenToIterate < buff.Length AndAlso Not (PDFParser.IsWhitespace(buff(i + lenToIterate)) OrElse PDFParser.IsDelimiter(buff(i + lenToIterate))) Then
+							emc = False
+						End If
 						If emc Then
 							i += lenToIterate
 						End If
@@ -548,6 +551,12 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 						ocMarker = System.Text.ASCIIEncoding.ASCII.GetBytes("/OC ")
 						memStream.Write(ocMarker, 0, ocMarker.Length)
 					End If
+				End If
+
+				' A nested BMC or BDC inside a matched group raises the nesting count so its own
+				' EMC does not close the group.
+				If groupSeen > 0 AndAlso i + 2 < buff.Length AndAlso buff(i) = 66 AndAlso (buff(i + 1) = 77 OrElse buff(i + 1) = 68) AndAlso buff(i + 2) = 67 Then
+					groupSeen += 1
 				End If
 
 				' The closing EMC of the outermost group drops q to 0, so its remaining bytes are
@@ -572,6 +581,9 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 						End While
 						If buff(i) = 69 AndAlso buff(i + 1) = 77 AndAlso buff(i + 2) = 67 Then
 							groupSeen -= 1
+							If groupSeen = 0 Then
+								q -= 1
+							End If
 							i += 3
 							While i < buff.Length AndAlso (PDFParser.IsWhitespace(buff(i)) OrElse buff(i) = 81)
 								memStream.WriteByte(buff(i))
