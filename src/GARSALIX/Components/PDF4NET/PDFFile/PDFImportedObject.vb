@@ -187,7 +187,8 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 
 		Protected Sub writeStringToStream(ByVal outputStream As Stream, ByVal stringData As String)
 
-			outputStream.Write(System.Text.Encoding.UTF8.GetBytes(stringData), 0, stringData.Length)
+			Dim bytes As Byte() = System.Text.Encoding.UTF8.GetBytes(stringData)
+			outputStream.Write(bytes, 0, bytes.Length)
 
 		End Sub
 
