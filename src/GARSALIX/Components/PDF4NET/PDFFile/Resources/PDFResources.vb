@@ -71,7 +71,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile.Resources
 		''' Used to create the enumerator
 		''' </summary>
 		Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-			Return Me
+			Return cs_Colorspaces.GetEnumerator()
 		End Function
 
 		''' <summary>
