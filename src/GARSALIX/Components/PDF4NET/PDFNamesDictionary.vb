@@ -274,6 +274,7 @@ Namespace GARSALIX.Components.PDF4NET
 		''' share currentIndex and disturb each other.
 		''' </summary>
 		Public Function GetEnumerator() As System.Collections.IEnumerator Implements System.Collections.IEnumerable.GetEnumerator
+			Me.Reset()
 			Return Me
 		End Function
 
@@ -638,8 +639,8 @@ Namespace GARSALIX.Components.PDF4NET
 		End Property
 
 		''' <summary>
-		''' Reaching the end does not reset the index. A second For Each on the same instance yields
-		''' nothing until Reset is called.
+		''' Reaching the end does not reset the index; GetEnumerator does, so each For Each starts at
+		''' the first schema.
 		''' </summary>
 		Public Function MoveNext() As Boolean Implements System.Collections.IEnumerator.MoveNext
 			current_index += 1
@@ -662,6 +663,7 @@ Namespace GARSALIX.Components.PDF4NET
 		''' Returning Me means concurrent enumerations share current_index.
 		''' </summary>
 		Public Function GetEnumerator() As System.Collections.IEnumerator Implements System.Collections.IEnumerable.GetEnumerator
+			Me.Reset()
 			Return Me
 		End Function
 
@@ -722,7 +724,7 @@ Namespace GARSALIX.Components.PDF4NET
 			metadataWriter.WriteElementString("pdf:Title", pdfDoc.DocumentInformation.Title)
 			metadataWriter.WriteElementString("pdf:Author", pdfDoc.DocumentInformation.Author)
 			metadataWriter.WriteElementString("pdf:Subject", pdfDoc.DocumentInformation.Subject)
-			metadataWriter.WriteElementString("pdf:Creator", pdfDoc.DocumentInformation.Keywords)
+			metadataWriter.WriteElementString("pdf:Creator", pdfDoc.DocumentInformation.Creator)
 			metadataWriter.WriteElementString("pdf:Producer", pdfDoc.DocumentInformation.Producer)
 			metadataWriter.WriteElementString("pdf:CreationDate", creationDate)
 
