@@ -334,7 +334,7 @@ Namespace GARSALIX.Components.PDF4NET
 
 		Protected Sub writeStringToStream(outputStream As Stream, stringData As String)
 			Dim data As Byte() = UTF8Encoding.UTF8.GetBytes(stringData)
-			outputStream.Write(data, 0, stringData.Length)
+			outputStream.Write(data, 0, data.Length)
 		End Sub
 
 		Protected Function encodeString(str As String) As String
