@@ -330,7 +330,7 @@ Namespace GARSALIX.Components.PDF4NET
                 If m_TopDestination <= 0 Then
                     sb1.AppendFormat("/Dest [{0} 0 R /Fit]", CStr(m_DestinationPage.ObjectNumber), top_dest)
                 Else
-                    sb1.AppendFormat("/Dest [{0} 0 R /XYZ 0 {1:0.000} 0]", CStr(m_DestinationPage.ObjectNumber), top_dest)
+                    sb1.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/Dest [{0} 0 R /XYZ 0 {1:0.000} 0]", CStr(m_DestinationPage.ObjectNumber), top_dest)
                 End If
             ElseIf m_Action IsNot Nothing Then
                 sb1.AppendFormat("/A {0} 0 R", CStr(CType(m_Action, PDFBaseObject).ObjectNumber))
@@ -350,7 +350,7 @@ Namespace GARSALIX.Components.PDF4NET
 
             ' /Count holds the number of direct children, negated when the bookmark is closed. For
             ' example, three children give /Count 3 when open and /Count -3 when closed.
-            sb.AppendFormat("{0} 0 obj" + vbLf + _
+            sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0} 0 obj" + vbLf + _
                             "<<" + vbLf + _
                             "/Title {1}" + vbLf + _
                             "{2}{3}{4}{5}" + _
@@ -447,6 +447,7 @@ Namespace GARSALIX.Components.PDF4NET
         End Sub
 
         Public Function GetEnumerator() As System.Collections.IEnumerator Implements System.Collections.IEnumerable.GetEnumerator
+            Reset()
             Return Me
         End Function
 
