@@ -728,7 +728,7 @@ Namespace GARSALIX.Components.PDF4NET
             ' decimals. Example: 595.5 is written as 595.500. Template content is listed first,
             ' and PDF paints later content streams over earlier ones, so the template sits beneath
             ' the page's drawing.
-            content.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /Page" & vbLf & "/Parent {1} 0 R" & _
+            content.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /Page" & vbLf & "/Parent {1} 0 R" & _
                 vbLf & "/Resources {2} 0 R" & vbLf & "/MediaBox [0 0 {3:0.000} {4:0.000}]" & vbLf & "/CropBox [0 0 {3:0.000} {4:0.000}]" & vbLf & _
                 "/Contents [{5}]" & vbLf & "{6}", Me.ObjectNumber, rootOutlineID, objID, m_LogicalUnit.ToPDFUnitX(Width), m_LogicalUnit.ToPDFUnitY(Height), templateString & m_Canvas.GetContentReferences() & m_Canvas.Layers.GetContentReferences(), transitionString)
 
@@ -1307,6 +1307,7 @@ Namespace GARSALIX.Components.PDF4NET
             For i = 0 To m_Canvas.FormContents.Count - 1
                 Dim formContent As PDFFormContent = CType(m_Canvas.FormContents(i), PDFFormContent)
                 Dim importedContent As PDFImportedContent = formContent.ImportedContent
+                If importedContent.SharedResources Is Nothing Then Continue For
                 If Not importedContent.SharedResources.Images Is Nothing Then
                     Dim c As Integer
                     For c = 0 To importedContent.SharedResources.Images.Count - 1
@@ -1667,7 +1668,7 @@ Namespace GARSALIX.Components.PDF4NET
                 transitionString = m_Transition.ToString
             End If
             Dim templateString As String = Me.GetContentStreamReferences()
-            content.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /Page" & vbLf & "/Parent {1} 0 R" & _
+            content.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /Page" & vbLf & "/Parent {1} 0 R" & _
                 vbLf & "/Resources {2} 0 R" & vbLf & "/MediaBox [0 0 {3:0.####} {4:0.####}]" & vbLf & "/CropBox [0 0 {3:0.####} {4:0.####}]" & vbLf & _
                 "/Contents [{5}]" & vbLf & "{6}", MyBase.objectID, doc.PageTree.ObjectNumber, Me.resourceDictionaryID, m_LogicalUnit.ToPDFUnitX(Width), m_LogicalUnit.ToPDFUnitY(Height), templateString, transitionString)
 
