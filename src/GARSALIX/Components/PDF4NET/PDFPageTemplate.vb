@@ -36,8 +36,11 @@ Public Class PDFPageTemplate
         ' The source file is closed as soon as the page content is extracted; the template keeps
         ' only the extracted content.
         Dim importedDocument As PDFFile.PDFFile = PDFFile.PDFFile.FromFile(fileName)
-        Me.importedContent = importedDocument.ExtractPageContent(pageNumber)
-        importedDocument.Close()
+        Try
+            Me.importedContent = importedDocument.ExtractPageContent(pageNumber)
+        Finally
+            importedDocument.Close()
+        End Try
         MyBase.Canvas.DrawImportedContent(Me.importedContent, left, top, width, height)
     End Sub
 
