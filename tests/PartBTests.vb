@@ -145,6 +145,23 @@ Public Class PartBTests
     End Sub
 
     <Fact>
+    Public Sub NumbersAreWrittenWithAPointUnderACommaCulture()
+        Dim myCulture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Dim myFile As String = SaveNewDocument(Sub(d)
+                                                       d.Pages(0).Width = 595.5F
+                                                       d.Pages(0).Transition = New PDFPageTransition()
+                                                       d.Pages(0).Transition.PageDuration = 1.5F
+                                                   End Sub)
+            Assert.Contains("/MediaBox [0 0 595.5 842]", myFile)
+            Assert.Contains("/Dur 1.5000", myFile)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = myCulture
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub SavingIntoAMissingFolderFails()
         Dim myDocument As New PDFDocument()
         myDocument.Pages.Add(New PDFPage())

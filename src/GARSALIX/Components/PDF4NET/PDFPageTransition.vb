@@ -148,7 +148,7 @@ Public NotInheritable Class PDFPageTransition
                 strRtn &= "/Di " & str & vbCr
             End If
             ' Durations are written with four decimals. For example, 1 becomes 1.0000.
-            strTransition.AppendFormat("/Dur {0:0.0000}" & vbCr & "/Trans <<" & vbCr & "/Type /Trans" & vbCr & _
+            strTransition.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/Dur {0:0.0000}" & vbCr & "/Trans <<" & vbCr & "/Type /Trans" & vbCr & _
                                        "/D {1:0.0000}" & vbCr & "{2}", Me.PageDuration, Me.TransitionDuration, strRtn)
 
             ' NoEffect is written as the /R (replace) style.
