@@ -79,6 +79,7 @@ Friend Class PDFUtil
                 Case z
                     ' exactly 4x "!"
                     If (count <> 0) Then Throw New PDFParserException("z inside ASCII85 5bytes packet")
+                    WriteToStream(outstream, 0L, 4)
                     Exit Select
                 Case tilde
                     ' end of stream ~>
@@ -400,7 +401,7 @@ Friend Class PDFUtil
                                                 + (i + 1)))
                                 Dim value As Integer
 
-                                If (i > 0) AndAlso (hIdx > 0) Then
+                                If (i >= colors) OrElse (hIdx > 0) Then
                                     value = raw + ((left + up) \ 2)
                                 Else
                                     value = raw
