@@ -61,7 +61,7 @@ Namespace pdf4net.Actions
         ''' </summary>
         Public Property Fields As ArrayList
 
-        Public Property UndoRedoGroup As Integer
+        Public Property UndoRedoGroup As Integer = -1
 
         Public Property FieldsState As pdf4net.Forms.PDFFieldsState = Nothing
 
@@ -157,10 +157,12 @@ Namespace pdf4net.Actions
                 ' The name is built from the current list size, so while entries are only ever
                 ' appended each name is unique. With 12 destinations already listed, this one
                 ' becomes "WWW000012".
-                NextPage.Name = String.Format("WWW{0:000000}", document.NamesDictionary.Destinations.Count)
-                ' Each save appends another entry, and /D then carries the name rather than a
-                ' direct page reference.
-                document.NamesDictionary.Destinations.Add(NextPage)
+                If Not document.NamesDictionary.Destinations.Contains(NextPage) Then
+                    NextPage.Name = String.Format("WWW{0:000000}", document.NamesDictionary.Destinations.Count)
+                    ' The entry is appended once, and /D then carries the name rather than a
+                    ' direct page reference.
+                    document.NamesDictionary.Destinations.Add(NextPage)
+                End If
                 SpecialString = pdf4net.PDFStringObject.EncryptString(document.SecurityManager, objectID, 0, Encoding.ASCII.GetBytes(NextPage.Name))
                 ss.AppendFormat("/D {0}{1}", SpecialString, vbLf)
             End If
@@ -194,7 +196,7 @@ Namespace pdf4net.Actions
             If Sound IsNot Nothing Then
                 ss.AppendFormat("/Sound {0} 0 R{1}", Sound.ObjectNumber, vbLf)
             End If
-            If Volume <> -1 Then ss.AppendFormat("/Volume {0} 0 R{1}", Volume, vbLf)
+            If Volume <> -1 Then ss.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/Volume {0}{1}", Volume, vbLf)
             If Synchronous <> "" Then ss.AppendFormat("/Synchronous {0}{1}", Synchronous, vbLf)
             If Repeat <> "" Then ss.AppendFormat("/Repeat {0}{1}", Repeat, vbLf)
             If Mix <> "" Then ss.AppendFormat("/Mix {0}{1}", Mix, vbLf)
@@ -224,7 +226,7 @@ Namespace pdf4net.Actions
             ' Only -1 suppresses this key.
             If UndoRedoGroup <> -1 Then ss.AppendFormat("/OP {0}{1}", UndoRedoGroup, vbLf)
             If FieldsState IsNot Nothing Then
-                ss.AppendFormat("/AN {0} 0 R{1}", objectID + 1, vbLf)
+                If Annotation IsNot Nothing Then ss.AppendFormat("/AN {0} 0 R{1}", Annotation.ObjectNumber, vbLf)
                 ss.AppendFormat("/R {0} 0 R{1}", FieldsState.ObjectNumber, vbLf)
             End If
             ss.Append(">>" + vbLf + "endobj" + vbLf)
@@ -396,7 +398,7 @@ Namespace pdf4net.Actions
 
                 ' /D is written only when the target page is among this document's pages.
                 ' Otherwise the key is left out.
-                If NextPage.Page IsNot Nothing Then
+                If i < doc.Pages.Count Then
                     ss.AppendFormat("/D {0}{1}", NextPage.PageSpecification, vbLf)
                 End If
             End If
@@ -424,7 +426,7 @@ Namespace pdf4net.Actions
             If Sound IsNot Nothing Then
                 ss.AppendFormat("/Sound {0} 0 R{1}", Sound.ObjectNumber, vbLf)
             End If
-            If Volume <> -1 Then ss.AppendFormat("/Volume {0} 0 R{1}", Volume, vbLf)
+            If Volume <> -1 Then ss.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/Volume {0}{1}", Volume, vbLf)
             If Synchronous <> "" Then ss.AppendFormat("/Synchronous {0}{1}", Synchronous, vbLf)
             If Repeat <> "" Then ss.AppendFormat("/Repeat {0}{1}", Repeat, vbLf)
             If Mix <> "" Then ss.AppendFormat("/Mix {0}{1}", Mix, vbLf)
