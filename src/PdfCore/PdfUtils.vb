@@ -29,14 +29,14 @@ Namespace PdfCore
         ''' Little-endian, with the byte at offset as the low byte: 0x34, 0x12 give 0x1234 = 4660.
         ''' </summary>
         Public Shared Function ReadInt16(ByVal data As Byte(), ByVal offset As Integer) As Int32
-            Return CShort(data(offset) + data(offset + 1) * &H100)
+            Return (data(offset) + data(offset + 1) * &H100) << 16 >> 16
         End Function
 
         ''' <summary>
         ''' Little-endian, low byte first: 00 01 00 00 gives 256.
         ''' </summary>
         Public Shared Function ReadInt32(ByVal data As Byte(), ByVal offset As Integer) As Int32
-            Return data(offset) + data(offset + 1) * &H100 + data(offset + 2) * &H100 * &H100 + data(offset + 3) * &H100 * &H100 * &H100
+            Return CInt(data(offset)) Or (CInt(data(offset + 1)) << 8) Or (CInt(data(offset + 2)) << 16) Or (CInt(data(offset + 3)) << 24)
         End Function
 
         ''' <summary>
@@ -47,7 +47,7 @@ Namespace PdfCore
             If value = DateTime.MinValue Then
                 value = DateTime.Now
             End If
-            Dim result As String = "D:" & value.ToString("yyyyMMddHHmmss")
+            Dim result As String = "D:" & value.ToString("yyyyMMddHHmmss", CultureInfo.InvariantCulture)
             Dim utcOffset As TimeSpan = TimeZone.CurrentTimeZone.GetUtcOffset(value)
             ' A zero offset gets "+". Hours and Minutes are both negative for negative offsets,
             ' which is why their absolute values are taken below.
@@ -92,7 +92,7 @@ Namespace PdfCore
             Try
                 ' Exactly fourteen digits are required. Shorter input throws, the exception is
                 ' caught, and MinValue is returned.
-                result = Date.ParseExact(text, "yyyyMMddHHmmss", Nothing)
+                result = Date.ParseExact(text, "yyyyMMddHHmmss", CultureInfo.InvariantCulture)
                 If ignoreOffset = False Then
                     ' An offset shorter than four digits throws here, after result was set, so the
                     ' unadjusted time is returned.
@@ -216,13 +216,16 @@ Namespace PdfCore
                 Dim buffer As Byte() = New Byte(data.Length - 1) {}
                 Dim position As Integer = 1
                 Dim outIndex As Integer = 0
+                Dim depth As Integer = 0
                 While position < data.Length
                     If data(position) <> 92 Then
-                        ' The first unescaped ')' (41) ends the token, and bytes after it are
-                        ' ignored.
-                        If data(position) = 41 Then
+                        ' An unescaped ')' (41) that closes no earlier unescaped '(' ends the
+                        ' token, and bytes after it are ignored.
+                        If data(position) = 41 AndAlso depth = 0 Then
                             Exit While
                         Else
+                            If data(position) = 40 Then depth += 1
+                            If data(position) = 41 Then depth -= 1
                             buffer(outIndex) = data(position)
                         End If
                     Else
