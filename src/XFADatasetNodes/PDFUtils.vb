@@ -62,7 +62,7 @@ Namespace XFADatasetNodeCollections
     Friend Class XFADatasetNodeCollection
         Implements System.Collections.IEnumerator, System.Collections.IEnumerable
 
-        Private position As Integer
+        Private position As Integer = -1
 
         Private nodes As ArrayList
 
@@ -109,11 +109,11 @@ Namespace XFADatasetNodeCollections
         End Sub
 
         ''' <summary>
-        ''' Returns the collection itself, so all enumerations share one position. Nested or
-        ''' concurrent For Each loops over the same collection move each other's place.
+        ''' Returns a separate enumerator over a snapshot of the nodes, so each For Each keeps its
+        ''' own position.
         ''' </summary>
         Public Function GetEnumerator() As System.Collections.IEnumerator Implements System.Collections.IEnumerable.GetEnumerator
-            Return Me
+            Return nodes.ToArray().GetEnumerator()
         End Function
 
         Friend Sub Add(ByVal node As Global.XFADatasetNodes.XFADatasetNode)
