@@ -78,7 +78,7 @@ Namespace XFAUtilities
             ' time is still read. In "14:30:05.250" the fraction gives 250.
             If position <> -1 Then
                 Try
-                    millisecond = Integer.Parse(timeText.Substring(position + 1))
+                    millisecond = Integer.Parse((timeText.Substring(position + 1) & "00").Substring(0, 3))
                 Catch
                 End Try
                 timeText = timeText.Substring(0, position)
@@ -236,7 +236,9 @@ Namespace XFAUtilities
             ' Only the first "ui" child is used, and its first child's element name is returned.
             For i As Integer = 0 To node.ChildNodes.Count - 1
                 If node.ChildNodes(i).Name = "ui" Then
-                    uiType = node.ChildNodes(i).FirstChild.Name
+                    If node.ChildNodes(i).FirstChild IsNot Nothing Then
+                        uiType = node.ChildNodes(i).FirstChild.Name
+                    End If
                     Exit For
                 End If
             Next
