@@ -693,7 +693,7 @@ Namespace pdf4net_symbol00001
             Dim item As Global.pdf4net_symbol000051.pdf4net_symbol00010 = context.pdf4net_symbol00001()
             While item IsNot Nothing
                 If stateValue.Length = 0 Then
-                    stateValue = context.pdf4net_symbol000091()
+                    stateValue = item.pdf4net_symbol000091()
                 End If
 
                 item = item.pdf4net_symbol00001()
@@ -957,7 +957,7 @@ Namespace pdf4net_symbol00001
             Dim item As Global.pdf4net_symbol000051.pdf4net_symbol00010 = context.pdf4net_symbol00001()
             While item IsNot Nothing
                 If stateValue.Length = 0 Then
-                    stateValue = context.pdf4net_symbol000091()
+                    stateValue = item.pdf4net_symbol000091()
                 End If
 
                 item = item.pdf4net_symbol00001()
@@ -968,7 +968,7 @@ Namespace pdf4net_symbol00001
             If stateValue = "/Off" OrElse stateValue = "" Then
 
 
-                If context.pdf4net_symbol00001().pdf4net_symbol00002().Count > 0 Then
+                If context.pdf4net_symbol00001() IsNot Nothing AndAlso context.pdf4net_symbol00001().pdf4net_symbol00002().Count > 0 Then
                     Dim comp As Global.pdf4net_symbol00004.pdf4net_symbol00007 = CType(context.pdf4net_symbol00001().pdf4net_symbol00002()(0), Global.pdf4net_symbol00004.pdf4net_symbol00007)
                     If comp.pdf4net_symbol00002() <> "/Off" Then
                         radioButtonItem.Value = pdf4net_symbol00009.dwl(comp.pdf4net_symbol00002()).Substring(1)
