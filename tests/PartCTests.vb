@@ -228,4 +228,16 @@ Public Class PartCTests
         Assert.False(File.Exists(merged))
     End Sub
 
+    <Fact>
+    Public Sub AHexStringAtTheEndOfAnInnerDictionaryKeepsTheKeysAfterIt()
+        Dim source As String = TempFile("hex.pdf")
+        Dim merged As String = TempFile("merged.pdf")
+        File.WriteAllBytes(source, ClassicPdf(New String() {"hex end"}, "/MediaBox [0 0 612 792]", "/PieceInfo <</Note <41>>> /Rotate 90"))
+
+        PDFFile.PDFFile.MergeFiles(merged, New String() {source})
+
+        Dim written As String = Encoding.ASCII.GetString(File.ReadAllBytes(merged))
+        Assert.Matches("/Rotate 90", written)
+    End Sub
+
 End Class

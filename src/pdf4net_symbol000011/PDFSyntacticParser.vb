@@ -342,9 +342,14 @@ Friend Class PDFSyntacticParser
   End Function
 
   Public Shared Function ParseInteger(ByVal buff As Byte(), ByVal start As Integer, ByRef offset As Integer) As Integer
-    ' Fix truncates toward zero: '2.9' gives 2 and '-2.9' gives -2. Going through Single keeps
-    ' integers exact only up to 16777216.
-    Return CInt(Fix(ParseFloat(buff, start, offset)))
+    ' Fix truncates toward zero: '2.9' gives 2 and '-2.9' gives -2. The token is parsed as Double
+    ' so integers keep their exact value.
+    ParseFloat(buff, start, offset)
+    Dim s = start
+    While s < offset AndAlso IsWhitespace(buff(s))
+      s += 1
+    End While
+    Return CInt(Fix(Double.Parse(Encoding.ASCII.GetString(buff, s, offset - s), CultureInfo.InvariantCulture)))
   End Function
 
   Public Shared Function ParseFloat(ByVal buff As Byte()) As Single
@@ -470,8 +475,9 @@ Friend Class PDFSyntacticParser
       '' String defined with ( ), can contains character defined as ")" in case they are escaped.
 
       Dim escaped As Boolean = False
+      Dim depth As Integer = 0
       While offset < buff.Length AndAlso escaped = False
-        If buff(offset) = Asc(")"c) Then
+        If buff(offset) = Asc(")"c) OrElse buff(offset) = Asc("("c) Then
           Dim numEscapes As Integer = 0
           Dim backSlashIndex As Integer = offset - 1
 
@@ -480,9 +486,18 @@ Friend Class PDFSyntacticParser
             backSlashIndex -= 1
           End While
 
-          ' escaped turns True at a ')' preceded by an even number of backslashes, and that ends
-          ' the scan; a ')' after two backslashes ends the string, a ')' after one does not.
+          ' escaped turns True at a ')' preceded by an even number of backslashes that balances the
+          ' opening '(', and that ends the scan; a ')' after two backslashes ends the string, a ')'
+          ' after one does not. Unescaped inner parentheses are counted in depth.
           escaped = (numEscapes Mod 2 = 0)
+
+          If escaped AndAlso buff(offset) = Asc("("c) Then
+            depth += 1
+            escaped = False
+          ElseIf escaped AndAlso depth > 1 Then
+            depth -= 1
+            escaped = False
+          End If
         End If
 
         If escaped = False Then
@@ -814,13 +829,19 @@ Friend Class PDFSyntacticParser
     Dim textBrackets = False ''true if hit start of text definition in array, so we'll continue to look for end of text definition, without analyzing bracketsCount value
 
     Dim skipNext As Boolean = False
+    Dim hexBrackets As Boolean = False
 
     Do While offset < buff.Length
-      If buff(offset) = Asc("<"c) AndAlso buff(offset + 1) = Asc("<"c) AndAlso textBrackets = False Then
+      If buff(offset) = Asc("<"c) AndAlso buff(offset + 1) = Asc("<"c) AndAlso textBrackets = False AndAlso hexBrackets = False Then
         bracketsCount += 1
+        skipNext = True
+      ElseIf buff(offset) = Asc("<"c) AndAlso textBrackets = False AndAlso hexBrackets = False Then
+        hexBrackets = True
       End If
 
-      If buff(offset) = Asc(">") AndAlso buff(offset + 1) = Asc(">") AndAlso textBrackets = False Then
+      If buff(offset) = Asc(">"c) AndAlso hexBrackets = True Then
+        hexBrackets = False
+      ElseIf buff(offset) = Asc(">") AndAlso buff(offset + 1) = Asc(">") AndAlso textBrackets = False Then
         bracketsCount -= 1
 
         If bracketsCount = 0 Then
