@@ -262,10 +262,10 @@ Namespace pdf4net_symbol000011
                 s.AppendFormat("/BBox {0}" & Chr(10), Me._boundingBox)
             End If
             If Me._xStep <> -1.0F Then
-                s.AppendFormat("/XStep {0}" & Chr(10), Me._xStep)
+                s.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/XStep {0}" & Chr(10), Me._xStep)
             End If
             If Me._yStep <> -1.0F Then
-                s.AppendFormat("/YStep {0}" & Chr(10), Me._yStep)
+                s.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/YStep {0}" & Chr(10), Me._yStep)
             End If
             If Me._matrix <> "" Then
                 s.AppendFormat("/Matrix {0}" & Chr(10), Me._matrix)
@@ -438,10 +438,10 @@ Namespace pdf4net_symbol000011
                 sb.AppendFormat("/BBox {0}" & Chr(10), Me._boundingBox)
             End If
             If Me._xStep <> -1.0F Then
-                sb.AppendFormat("/XStep {0}" & Chr(10), Me._xStep)
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/XStep {0}" & Chr(10), Me._xStep)
             End If
             If Me._yStep <> -1.0F Then
-                sb.AppendFormat("/YStep {0}" & Chr(10), Me._yStep)
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/YStep {0}" & Chr(10), Me._yStep)
             End If
             If Me._matrix <> "" Then
                 sb.AppendFormat("/Matrix {0}" & Chr(10), Me._matrix)
