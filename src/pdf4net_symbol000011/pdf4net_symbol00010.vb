@@ -24,10 +24,10 @@ Friend Class pdf4net_symbol00010
         MyBase.New(type, colorSpaceObject)
         Me.cache = New Dictionary(Of Single, Global.pdf4net_symbol000021.pdf4net_symbol000031)()
         Dim colorArray As Global.pdf4net_symbol000051.pdf4net_symbol00005 = TryCast(colorSpaceObject, Global.pdf4net_symbol000051.pdf4net_symbol00005)
-        Me.colorantName = TryCast(colorArray.pdf4net_symbol00002()(1), Global.pdf4net_symbol000041.pdf4net_symbol000061).pdf4net_symbol00002()
+        If colorArray IsNot Nothing Then Me.colorantName = TryCast(colorArray.pdf4net_symbol00002()(1), Global.pdf4net_symbol000041.pdf4net_symbol000061).pdf4net_symbol00002()
         Me.alternateSpace = New Global.pdf4net_symbol000021.pdf4net_symbol00004("/DeviceCMYK")
 
-        If colorArray.pdf4net_symbol00002().Count > 2 Then
+        If colorArray IsNot Nothing AndAlso colorArray.pdf4net_symbol00002().Count > 2 Then
             Me.alternateSpace = Global.pdf4net_symbol000061.ac.pdf4net_symbol00004("", colorArray.pdf4net_symbol00002()(2))
 
             If colorArray.pdf4net_symbol00002().Count > 3 Then
