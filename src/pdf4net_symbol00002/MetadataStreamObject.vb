@@ -72,7 +72,7 @@ Friend Class MetadataStreamObject
         ' metadata encryption.
         Dim securityManager As GARSALIX.Components.PDF4NET.Security.PDFSecurityManager = If(
         (doc.SecurityManager Is Nothing OrElse Not doc.SecurityManager.EncryptMetadata),
-        Nothing, Document.SecurityManager)
+        Nothing, doc.SecurityManager)
         Dim data As Byte() =
             GARSALIX.Components.PDF4NET.Util.PDFUtil.EncryptBytes(
             securityManager,
