@@ -117,7 +117,7 @@ Friend Class pdf4net_symbol00004
 
         ' _r is a Single compared exactly with -1. Any other value, including -0.5, is written.
         If _r <> -1 Then
-            sb.AppendFormat("/R {0}" & ControlChars.Lf, _r)
+            sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/R {0}" & ControlChars.Lf, _r)
         End If
 
         sb.Append(">>" & ControlChars.Lf & "endobj" & ControlChars.Lf)
@@ -161,7 +161,7 @@ Friend Class pdf4net_symbol00004
         End If
 
         If _r <> -1 Then
-            sb.AppendFormat("/R {0}" & ControlChars.Lf, _r)
+            sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/R {0}" & ControlChars.Lf, _r)
         End If
 
         sb.Append(">>" & ControlChars.Lf & "endobj" & ControlChars.Lf)
