@@ -267,7 +267,7 @@ Namespace pdf4net_symbol00002
                 End If
                 If filter = "/LZWDecode" Then
                     data = Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00005(data)
-                    If decodeParms IsNot Nothing AndAlso decodeParms.pdf4net_symbol00002().Count > filterIndex Then
+                    If decodeParms IsNot Nothing AndAlso decodeParms.pdf4net_symbol00002().Count > filterIndex AndAlso Not TypeOf decodeParms.pdf4net_symbol00002()(filterIndex) Is Global.pdf4net_symbol00007.pdf4net_symbol000021 Then
                         Dim lzwParms As Global.pdf4net_symbol00001.pdf4net_symbol00002 = TryCast(decodeParms.pdf4net_symbol00002()(filterIndex), Global.pdf4net_symbol00001.pdf4net_symbol00002)
                         If lzwParms Is Nothing Then
                             lzwParms = TryCast(decodeParms.pdf4net_symbol00002()(filterIndex), Global.pdf4net_symbol000051.pdf4net_symbol00008).pdf4net_symbol00004()
@@ -283,13 +283,13 @@ Namespace pdf4net_symbol00002
 
             If result Is Nothing Then
                 Dim pixels As Byte() = DecodePixels(data, width, height, bitsPerComponent, invert)
-                If maskMin IsNot Nothing AndAlso maskMax IsNot Nothing Then
+                If pixels IsNot Nothing AndAlso maskMin IsNot Nothing AndAlso maskMax IsNot Nothing Then
                     ApplyColorKeyMask(pixels, maskMin, maskMax)
                 End If
-                If softMask IsNot Nothing Then
+                If pixels IsNot Nothing AndAlso softMask IsNot Nothing Then
                     ApplySoftMask(pixels, width, height, softMask)
                 End If
-                If stencilMask IsNot Nothing Then
+                If pixels IsNot Nothing AndAlso stencilMask IsNot Nothing Then
                     ApplyStencilMask(pixels, width, height, stencilMask)
                 End If
                 result = New Bitmap(width, height, PixelFormat.Format32bppArgb)
@@ -631,7 +631,7 @@ Namespace pdf4net_symbol00002
                                     pixels(row * rowSize + 4 * (col + part) + 2) = lookup(grayOffset)
                                 End If
                             End If
-                            pixels(row * rowSize + 4 * (col + part) + 3) = 255
+                            pixels(row * rowSize + 4 * (col + part) + 3) = CByte(If(index >= maskLow AndAlso index <= maskHigh, 0, 255))
                         Next
                     Next
                 Next
@@ -672,7 +672,7 @@ Namespace pdf4net_symbol00002
                                 End If
                             End If
 
-                            pixels(row * rowSize + 4 * (col + part) + 3) = 255
+                            pixels(row * rowSize + 4 * (col + part) + 3) = CByte(If(index >= maskLow AndAlso index <= maskHigh, 0, 255))
                         Next
                     Next
                 Next
@@ -747,10 +747,10 @@ Namespace pdf4net_symbol00002
 
             If decodeParms IsNot Nothing Then
                 Dim predictor As Integer = decodeParms.aof("/Predictor", 1)
-                Dim columns As Integer = decodeParms.aof("/Columns", width)
+                Dim columns As Integer = decodeParms.aof("/Columns", maskWidth)
                 Dim colors As Integer = decodeParms.aof("/Colors", 1)
                 Dim bitsPerComponent As Integer = decodeParms.aof("/BitsPerComponent", 8)
-                maskData = Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(maskData, predictor, bitsPerComponent, height, columns, colors)
+                maskData = Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(maskData, predictor, bitsPerComponent, maskHeight, columns, colors)
             End If
             If mask.pdf4net_symbol00004().aof("/BitsPerComponent", 8) = 1 Then
                 maskData = pdf4net_symbol00001(maskData, maskWidth, maskHeight)
@@ -805,20 +805,21 @@ Namespace pdf4net_symbol00002
 
                 If decodeParms IsNot Nothing Then
                     Dim predictor As Integer = decodeParms.aof("/Predictor", 1)
-                    Dim columns As Integer = decodeParms.aof("/Columns", width)
+                    Dim columns As Integer = decodeParms.aof("/Columns", maskWidth)
                     Dim colors As Integer = decodeParms.aof("/Colors", 1)
                     Dim bitsPerComponent As Integer = decodeParms.aof("/BitsPerComponent", 8)
-                    maskData = Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(maskData, predictor, bitsPerComponent, height, columns, colors)
+                    maskData = Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(maskData, predictor, bitsPerComponent, maskHeight, columns, colors)
                 End If
                 stride = maskData.Length \ maskHeight
             End If
 
             For row As Integer = 0 To height - 1
                 For col As Integer = 0 To width - 1
-                    Dim byteIndex As Integer = col \ 8
-                    Dim index As Integer = row * stride + byteIndex
+                    Dim maskCol As Integer = col * maskWidth \ width
+                    Dim byteIndex As Integer = maskCol \ 8
+                    Dim index As Integer = (row * maskHeight \ height) * stride + byteIndex
                     Dim packed As Integer = maskData(index)
-                    Dim bitIndex As Integer = col - byteIndex * 8
+                    Dim bitIndex As Integer = maskCol - byteIndex * 8
                     Dim bit As Integer = (packed >> (7 - bitIndex)) And &H1
                     Dim alpha As Byte = CByte(If(bit = 1, 0, 255))
                     If invert Then
