@@ -162,7 +162,7 @@ Friend Class Md5Hash
             ' j + 63 < length guarantees a full 64 bytes are available from j.
             While j + 63 < (endIndex - startIndex)
 
-                Me.Transform(input, j)
+                Me.Transform(input, startIndex + j)
 
                 j += 64
             End While
@@ -175,7 +175,7 @@ Friend Class Md5Hash
         End If
 
         ' The tail stays in buffer for the next call or for HashFinal.
-        CopyBytes(buffer, index, input, j, (endIndex - startIndex) - j)
+        CopyBytes(buffer, index, input, startIndex + j, (endIndex - startIndex) - j)
 
     End Sub
 
@@ -435,7 +435,7 @@ Friend Class Md5Hash
     Public Function ComputeHash(ByVal data() As Byte, ByVal offset As Integer, ByVal count As Integer) As Byte()
 
         Me.Initialize()
-        Me.HashCore(data, offset, count)
+        Me.HashCore(data, offset, offset + count)
 
         hashValue = Me.HashFinal()
 
