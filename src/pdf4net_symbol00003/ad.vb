@@ -19,6 +19,7 @@ Friend Class ad
     Public Sub New(ByVal type As String, ByVal colorSpaceObject As Global.pdf4net_symbol00008.pdf4net_symbol000011)
         MyBase.New(type, colorSpaceObject)
         Dim colorArray As Global.pdf4net_symbol000051.pdf4net_symbol00005 = TryCast(colorSpaceObject, Global.pdf4net_symbol000051.pdf4net_symbol00005)
+        If colorArray Is Nothing Then Return
         Dim baseSpace As Global.pdf4net_symbol000061.ac = Global.pdf4net_symbol000061.ac.pdf4net_symbol00004("", colorArray.pdf4net_symbol00002()(1))
         Me.baseSpaceName = baseSpace.pdf4net_symbol00001()
         Me.maxIndex = CInt(TryCast(colorArray.pdf4net_symbol00002()(2), Global.pdf4net_symbol00002.pdf4net_symbol00007).pdf4net_symbol00002())
