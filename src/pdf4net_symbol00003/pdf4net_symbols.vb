@@ -345,9 +345,9 @@ Namespace pdf4net_symbol00009
             sb.AppendFormat("{0} 0 obj" & vbLf & "<</Type /Sound" & vbLf, objectID)
             If (_samplingRate <> -1.0F) Then
                 ' The rate is written with three decimals, so 22050 becomes "/R 22050.000".
-                ' AppendFormat is given no culture here, so the decimal separator follows the
-                ' thread's current culture.
-                sb.AppendFormat("/R {0:0.000}" & vbLf, _samplingRate)
+                ' AppendFormat is given the invariant culture here, so the decimal separator is
+                ' always a period.
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/R {0:0.000}" & vbLf, _samplingRate)
             End If
             If (_channels <> -1) Then
                 sb.AppendFormat("/C {0}" & vbLf, _channels)
@@ -404,7 +404,7 @@ Namespace pdf4net_symbol00009
             ' Write stream dictionary
             sb.AppendFormat("{0} 0 obj" & vbLf & "<</Type /Sound" & vbLf, objectID)
             If (_samplingRate <> -1.0F) Then
-                sb.AppendFormat("/R {0:0.000}" & vbLf, _samplingRate)
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/R {0:0.000}" & vbLf, _samplingRate)
             End If
             If (_channels <> -1) Then
                 sb.AppendFormat("/C {0}" & vbLf, _channels)
@@ -531,6 +531,9 @@ Namespace pdf4net_symbol00008
             If (_filter <> "") Then
                 sb.AppendFormat("/Filter {0}" & vbLf, _filter)
             End If
+            If (_decodeParms <> "") Then
+                sb.AppendFormat("/DecodeParms {0}" & vbLf, _decodeParms)
+            End If
             ' /Type is omitted when it is empty and also when it is exactly "CloseLayer". Any
             ' other text is written as-is.
             If (_type <> "" AndAlso _type <> "CloseLayer") Then
@@ -573,6 +576,9 @@ Namespace pdf4net_symbol00008
             sb.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf, objectID)
             If (_filter <> "") Then
                 sb.AppendFormat("/Filter {0}" & vbLf, _filter)
+            End If
+            If (_decodeParms <> "") Then
+                sb.AppendFormat("/DecodeParms {0}" & vbLf, _decodeParms)
             End If
             If (_type <> "" AndAlso _type <> "CloseLayer") Then
                 sb.AppendFormat("/Type {0}" & vbLf, _type)
@@ -1188,8 +1194,8 @@ Namespace pdf4net_symbol00005
             If (_value <> 0.0F) Then
                 ' Only a non-zero value is written, with three decimals. For example, 2.5 gives
                 ' "/V 2.500", while 0.0004 passes the check and is written as "/V 0.000". The
-                ' decimal separator follows the current culture.
-                sb.AppendFormat("/V {0:0.000}" & vbLf, _value)
+                ' decimal separator is always a period.
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/V {0:0.000}" & vbLf, _value)
             End If
             ' Close Timespan dictionary
             sb.Append(">>" & vbLf & "endobj" & vbLf)
@@ -1218,7 +1224,7 @@ Namespace pdf4net_symbol00005
             End If
             ' Write V field
             If (_value <> 0.0F) Then
-                sb.AppendFormat("/V {0:0.000}" & vbLf, _value)
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/V {0:0.000}" & vbLf, _value)
             End If
             ' Close Timespan dictionary
             sb.Append(">>" & vbLf & "endobj" & vbLf)
