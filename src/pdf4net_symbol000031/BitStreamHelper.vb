@@ -43,7 +43,13 @@ Friend Class BitStreamHelper
                 bcount = bcount - srcMask
                 If bcount = 0 Then
                     If bpos = 8 Then
-                        buff = stream.ReadByte()
+                        Dim lastByte As Integer = stream.BaseStream.ReadByte()
+                        If lastByte >= 0 Then
+                            buff = CByte(lastByte)
+                        Else
+                            bpos = 0
+                            ret = False
+                        End If
                     End If
                     Exit While
                 End If
