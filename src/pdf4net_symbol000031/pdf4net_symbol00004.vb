@@ -24,7 +24,7 @@ Friend Class pdf4net_symbol00004
         Dim colorArray As Global.pdf4net_symbol000051.pdf4net_symbol00005 = TryCast(colorSpaceObject, Global.pdf4net_symbol000051.pdf4net_symbol00005)
         Me.outputSpaceName = "/DeviceRGB"
 
-        If colorArray.pdf4net_symbol00002().Count > 1 Then
+        If Not (colorArray Is Nothing) AndAlso colorArray.pdf4net_symbol00002().Count > 1 Then
             Dim parameters As Global.pdf4net_symbol00001.pdf4net_symbol00002 = TryCast(colorArray.pdf4net_symbol00002()(1), Global.pdf4net_symbol00001.pdf4net_symbol00002)
 
             If parameters Is Nothing Then
