@@ -131,7 +131,7 @@ Friend Class pdf4net_symbol00009
             Dim hfont As IntPtr = _font.ToHfont()
             Global.pdf4net_symbol000041.pdf4net_symbol00001.pdf4net_symbol00002(dc, hfont)
             Dim length As UInteger = Global.pdf4net_symbol000041.pdf4net_symbol00001.pdf4net_symbol00002(dc, 0UI, 0UI, Nothing, 0UI)
-            Dim b As Byte() = New Byte(CInt(length)) {}
+            Dim b As Byte() = New Byte(CInt(length) - 1) {}
             Global.pdf4net_symbol000041.pdf4net_symbol00001.pdf4net_symbol00002(dc, 0UI, 0UI, b, length)
             Global.pdf4net_symbol000041.pdf4net_symbol00001.pdf4net_symbol00004(hfont)
             Global.pdf4net_symbol000041.pdf4net_symbol00001.pdf4net_symbol00003(dc)
@@ -179,6 +179,7 @@ Friend Class pdf4net_symbol00009
             Global.pdf4net_symbol000041.pdf4net_symbol00001.pdf4net_symbol00002(_hdc, hfont)
         End If
 
+        Try
         Dim signature As Integer = 65536
         If br IsNot Nothing Then
             signature = pdf4net_symbol00001(br.ReadBytes(4))
@@ -249,6 +250,12 @@ Friend Class pdf4net_symbol00009
             Case Else
                 Throw New Exception("The '" & _fileName & "' file is not a valid TTF/OTF font.")
         End Select
+        Catch
+            If (br IsNot Nothing) AndAlso (_stream Is Nothing) Then
+                br.Close()
+            End If
+            Throw
+        End Try
 
     End Function
 
@@ -449,7 +456,7 @@ Friend Class pdf4net_symbol00009
             br.BaseStream.Seek(postTable.pdf4net_symbol00001 + 4, SeekOrigin.Begin)
             Dim intpart As Short = (dxv(br.ReadBytes(2)))
             Dim fraction As Integer = (dxw(br.ReadBytes(2)))
-            ItalicAngle = CType(intpart + fraction / 16384.0F, Single)
+            ItalicAngle = CType(intpart + fraction / 65536.0F, Single)
             br.BaseStream.Seek(4, SeekOrigin.Current)
             isFixedPitch = (pdf4net_symbol00001(br.ReadBytes(4)) <> 0)
         Else
@@ -462,7 +469,7 @@ Friend Class pdf4net_symbol00009
 
             Dim intpart As Short = dxv(SubArray(raw, 4, 2))
             Dim fraction As Integer = (dxw(SubArray(raw, 6, 2)))
-            ItalicAngle = CType(intpart + fraction / 16384.0F, Single)
+            ItalicAngle = CType(intpart + fraction / 65536.0F, Single)
             isFixedPitch = pdf4net_symbol00001(SubArray(raw, 12, 4)) <> 0
 
         End If
@@ -924,7 +931,12 @@ Friend Class pdf4net_symbol00009
             If _symbolic OrElse isUnicode Then
                 characterToCode = dyc(AscW(s.Chars(z)))
             Else
-                characterToCode = dyc(AscW(_winAnsiChars(AscW(s.Chars(z)))))
+                Dim code As Integer = AscW(s.Chars(z))
+                If code >= _winAnsiChars.Length Then
+                    Dim message As String = String.Format("The text uses Unicode characters, but the font was not declared Unicode." & vbCrLf & "Font: {0} / Char code: {1} / Char: {2}", _fontName, code, ChrW(code))
+                    Throw New Exception(message)
+                End If
+                characterToCode = dyc(AscW(_winAnsiChars(code)))
             End If
 
             If characterToCode IsNot Nothing Then
