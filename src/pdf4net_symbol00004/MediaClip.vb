@@ -1,6 +1,7 @@
 Imports GARSALIX.Components.PDF4NET.PDFFile
 Imports System.Text
 Imports System.IO
+Imports System.Globalization
 Imports GARSALIX.Components.PDF4NET
 
 Namespace pdf4net_symbol00004
@@ -117,7 +118,7 @@ Namespace pdf4net_symbol00004
             If _RC <> -1 Then
                 ' RepeatCount is written with exactly three decimal places. It is compared to the
                 ' sentinel by exact equality, so any value other than -1 is written.
-                sb.AppendFormat("/RC {0:0.000}" & vbLf, _RC)
+                sb.AppendFormat(CultureInfo.InvariantCulture, "/RC {0:0.000}" & vbLf, _RC)
             End If
             sb.Append(">>" & vbLf & "endobj" & vbLf)
             MyBase.writeStringToStream(outputStream, sb.ToString())
@@ -208,7 +209,7 @@ Namespace pdf4net_symbol00004
                 sb.AppendFormat("/A {0}" & vbLf, _A)
             End If
             If _RC <> -1 Then
-                sb.AppendFormat("/RC {0:0.000}" & vbLf, _RC)
+                sb.AppendFormat(CultureInfo.InvariantCulture, "/RC {0:0.000}" & vbLf, _RC)
             End If
             sb.Append(">>" & vbLf & "endobj" & vbLf)
             ' The written length is taken from the stream position before and after the write. For
