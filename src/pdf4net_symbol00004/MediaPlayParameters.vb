@@ -130,11 +130,11 @@ Namespace pdf4net_symbol00004
             End If
             If rateValue <> -1 Then
                 ' Written with three decimals, so a rate of 1.5 becomes 1.500.
-                sb.AppendFormat("/Rate {0:0.000}" & vbLf, rateValue)
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/Rate {0:0.000}" & vbLf, rateValue)
             End If
             If volumeValue <> -1 Then
                 ' Also written with three decimals, so 0.25 becomes 0.250.
-                sb.AppendFormat("/Volume {0:0.000}" & vbLf, volumeValue)
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/Volume {0:0.000}" & vbLf, volumeValue)
             End If
             If showControlsValue <> "" Then
                 sb.AppendFormat("/ShowControls {0}" & vbLf, showControlsValue)
@@ -172,10 +172,10 @@ Namespace pdf4net_symbol00004
                 sb.AppendFormat("/Duration {0}" & vbLf, durationValue)
             End If
             If rateValue <> -1 Then
-                sb.AppendFormat("/Rate {0:0.000}" & vbLf, rateValue)
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/Rate {0:0.000}" & vbLf, rateValue)
             End If
             If volumeValue <> -1 Then
-                sb.AppendFormat("/Volume {0:0.000}" & vbLf, volumeValue)
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/Volume {0:0.000}" & vbLf, volumeValue)
             End If
             If showControlsValue <> "" Then
                 sb.AppendFormat("/ShowControls {0}" & vbLf, showControlsValue)
