@@ -292,12 +292,21 @@ Namespace pdf4net_symbol00004
 #Region "internal methods"
 
 		''' <summary>
-		''' Children take numbers from the shared ByRef counter before MyBase, in this order: filter
-		''' parameter objects, SMask, Mask, Resources, Group. Nothing entries in the filter list are
-		''' skipped, but an entry of another type makes DirectCast throw InvalidCastException.
+		''' Children take numbers from the shared ByRef counter before MyBase, in this order: a
+		''' non-device colour space, filter parameter objects, SMask, Mask, Resources, Group. Nothing
+		''' entries in the filter list are skipped, but an entry of another type makes DirectCast
+		''' throw InvalidCastException.
 		''' </summary>
 		Friend Overrides Sub pdf4net_symbol00001(ByRef pdfObjectID As Integer)
 			' assign id for children objects
+			If obj_ColorSpaceInfoField IsNot Nothing Then
+				Select Case (obj_ColorSpaceInfoField.pdf4net_symbol00001())
+					Case "/DeviceGray", "/DeviceRGB", "/DeviceCMYK"
+					Case Else
+						DirectCast(obj_ColorSpaceInfoField, PDFImportedObject).pdf4net_symbol00001(pdfObjectID)
+				End Select
+			End If
+
 			If arr_FilterField IsNot Nothing AndAlso arr_FilterField.Count > 0 Then
 				Dim i As Integer
 				For i = 0 To arr_FilterField.Count - 1
