@@ -5,6 +5,7 @@ Imports GARSALIX.Components.PDF4NET.PDFFile
 Imports GARSALIX.Components.PDF4NET.Functions
 
 Imports System.Text
+Imports System.Globalization
 Imports pdf4net_symbol000041
 Imports pdf4net_symbol00007
 
@@ -564,7 +565,7 @@ Friend Class pdf4net_symbol000031
         ' Reals use the format 0.000, which rounds to three decimals. For example, a line width of
         ' 0.5 is written as "/LW 0.500" and 1.23456 as "/LW 1.235".
         If mLW <> -1 Then
-            tobjString.AppendFormat("/LW {0:0.000}" & ControlChars.Lf, mLW)
+            tobjString.AppendFormat(CultureInfo.InvariantCulture, "/LW {0:0.000}" & ControlChars.Lf, mLW)
         End If
 
         ' Integers are written with no format, so a cap style of 2 gives "/LC 2".
@@ -577,7 +578,7 @@ Friend Class pdf4net_symbol000031
         End If
 
         If mML <> -1 Then
-            tobjString.AppendFormat("/ML {0:0.000}" & ControlChars.Lf, mML)
+            tobjString.AppendFormat(CultureInfo.InvariantCulture, "/ML {0:0.000}" & ControlChars.Lf, mML)
         End If
 
         If mD <> "" Then
@@ -695,11 +696,11 @@ Friend Class pdf4net_symbol000031
         End If
 
         If mFL <> -1 Then
-            tobjString.AppendFormat("/FL {0:0.000}" & ControlChars.Lf, mFL)
+            tobjString.AppendFormat(CultureInfo.InvariantCulture, "/FL {0:0.000}" & ControlChars.Lf, mFL)
         End If
 
         If mSM <> -1 Then
-            tobjString.AppendFormat("/SM {0:0.000}" & ControlChars.Lf, mSM)
+            tobjString.AppendFormat(CultureInfo.InvariantCulture, "/SM {0:0.000}" & ControlChars.Lf, mSM)
         End If
 
         If mSA <> "" Then
@@ -721,11 +722,11 @@ Friend Class pdf4net_symbol000031
         ' /CA is the stroking alpha and /ca the non-stroking one. PDF names are case-sensitive, so
         ' the two keys must stay distinct.
         If mCA <> -1 Then
-            tobjString.AppendFormat("/CA {0:0.000}" & ControlChars.Lf, mCA)
+            tobjString.AppendFormat(CultureInfo.InvariantCulture, "/CA {0:0.000}" & ControlChars.Lf, mCA)
         End If
 
         If mca1 <> -1 Then
-            tobjString.AppendFormat("/ca {0:0.000}" & ControlChars.Lf, mca1)
+            tobjString.AppendFormat(CultureInfo.InvariantCulture, "/ca {0:0.000}" & ControlChars.Lf, mca1)
         End If
 
         If mAIS <> "" Then
@@ -842,12 +843,38 @@ Friend Class pdf4net_symbol000031
             End If
         End If
 
+        'transfer function array
+        If mTRArray IsNot Nothing Then
+            Dim tcount As Integer = 0
+            While tcount < mTRArray.Count
+                Dim tfunction As PDFFunction = TryCast(mTRArray(tcount), PDFFunction)
+                If tfunction IsNot Nothing AndAlso Not tfunction.dsc(recursivePDFObjId) Then
+                    pdfObjCount += 1
+                    pdfObjCount += tfunction.CountPDFObjects(recursivePDFObjId)
+                End If
+                tcount += 1
+            End While
+        End If
+
         'transfer function 2
         If mTR2Function IsNot Nothing Then
             If Not mTR2Function.dsc(recursivePDFObjId) Then
                 pdfObjCount += 1
                 pdfObjCount += mTR2Function.CountPDFObjects(recursivePDFObjId)
             End If
+        End If
+
+        'transfer function 2 array
+        If mTR2Array IsNot Nothing Then
+            Dim tcount As Integer = 0
+            While tcount < mTR2Array.Count
+                Dim tfunction As PDFFunction = TryCast(mTR2Array(tcount), PDFFunction)
+                If tfunction IsNot Nothing AndAlso Not tfunction.dsc(recursivePDFObjId) Then
+                    pdfObjCount += 1
+                    pdfObjCount += tfunction.CountPDFObjects(recursivePDFObjId)
+                End If
+                tcount += 1
+            End While
         End If
 
         'halftone
@@ -1105,7 +1132,7 @@ Friend Class pdf4net_symbol000031
         tobjString.Append("/Type /ExtGState" & ControlChars.Lf)
 
         If mLW <> -1 Then
-            tobjString.AppendFormat("/LW {0:0.000}" & ControlChars.Lf, mLW)
+            tobjString.AppendFormat(CultureInfo.InvariantCulture, "/LW {0:0.000}" & ControlChars.Lf, mLW)
         End If
 
         If mLC <> -1 Then
@@ -1117,7 +1144,7 @@ Friend Class pdf4net_symbol000031
         End If
 
         If mML <> -1 Then
-            tobjString.AppendFormat("/ML {0:0.000}" & ControlChars.Lf, mML)
+            tobjString.AppendFormat(CultureInfo.InvariantCulture, "/ML {0:0.000}" & ControlChars.Lf, mML)
         End If
 
         If mD <> "" Then
@@ -1228,11 +1255,11 @@ Friend Class pdf4net_symbol000031
         End If
 
         If mFL <> -1 Then
-            tobjString.AppendFormat("/FL {0:0.000}" & ControlChars.Lf, mFL)
+            tobjString.AppendFormat(CultureInfo.InvariantCulture, "/FL {0:0.000}" & ControlChars.Lf, mFL)
         End If
 
         If mSM <> -1 Then
-            tobjString.AppendFormat("/SM {0:0.000}" & ControlChars.Lf, mSM)
+            tobjString.AppendFormat(CultureInfo.InvariantCulture, "/SM {0:0.000}" & ControlChars.Lf, mSM)
         End If
 
         If mSA <> "" Then
@@ -1252,11 +1279,11 @@ Friend Class pdf4net_symbol000031
         End If
 
         If mCA <> -1 Then
-            tobjString.AppendFormat("/CA {0:0.000}" & ControlChars.Lf, mCA)
+            tobjString.AppendFormat(CultureInfo.InvariantCulture, "/CA {0:0.000}" & ControlChars.Lf, mCA)
         End If
 
         If mca1 <> -1 Then
-            tobjString.AppendFormat("/ca {0:0.000}" & ControlChars.Lf, mca1)
+            tobjString.AppendFormat(CultureInfo.InvariantCulture, "/ca {0:0.000}" & ControlChars.Lf, mca1)
         End If
 
         If mAIS <> "" Then
