@@ -39,7 +39,7 @@ Namespace pdf4net_symbol000041
             ' default device rgb
             alternateSpace = "/DeviceRGB"
 
-            If arrColorspace.pdf4net_symbol00002().Count > 2 Then
+            If Not arrColorspace Is Nothing AndAlso arrColorspace.pdf4net_symbol00002().Count > 1 Then
 
                 Dim colorSpaceDict As Global.pdf4net_symbol00001.pdf4net_symbol00002 = TryCast(arrColorspace.pdf4net_symbol00002()(1), Global.pdf4net_symbol00001.pdf4net_symbol00002)
                 If colorSpaceDict Is Nothing Then
@@ -114,11 +114,11 @@ Namespace pdf4net_symbol000041
                 '
                 ' Conversion from XYZ to RGB http://www.easyrgb.com/Eindex.php?X=MATH
 
-                Dim xx As Double = Me.matrix(0) * values(0) + Me.matrix(3) * values(1) + Me.matrix(6) * values(2)
-                ' Each input scales one column of the matrix. With the identity matrix and values
+                Dim xx As Double = Me.matrix(0) * (values(0) ^ Me.gamma(0)) + Me.matrix(3) * (values(1) ^ Me.gamma(1)) + Me.matrix(6) * (values(2) ^ Me.gamma(2))
+                ' Each input scales one column of the matrix. With the identity matrix, unit gammas and values
                 ' (0.9505, 1.0, 1.089), the sums come out unchanged.
-                Dim yy As Double = Me.matrix(1) * values(0) + Me.matrix(4) * values(1) + Me.matrix(7) * values(2)
-                Dim zz As Double = Me.matrix(2) * values(0) + Me.matrix(5) * values(1) + Me.matrix(8) * values(2)
+                Dim yy As Double = Me.matrix(1) * (values(0) ^ Me.gamma(0)) + Me.matrix(4) * (values(1) ^ Me.gamma(1)) + Me.matrix(7) * (values(2) ^ Me.gamma(2))
+                Dim zz As Double = Me.matrix(2) * (values(0) ^ Me.gamma(0)) + Me.matrix(5) * (values(1) ^ Me.gamma(1)) + Me.matrix(8) * (values(2) ^ Me.gamma(2))
 
                 Dim colors(2) As Double
                 ' Linear sRGB conversion for D65 XYZ. For the D65 white above, red comes to about
