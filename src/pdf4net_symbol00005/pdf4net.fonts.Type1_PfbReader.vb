@@ -31,14 +31,15 @@ Namespace pdf4net_symbol00005
 
 			Dim fileLen As Integer = CInt(fs.Length)
 			Dim lenght As Integer = 0
-			' Each segment header is 6 bytes, so 18 is the three headers. Example: a 40,018-byte
-			' file leaves 40,000 bytes of segment data.
-			Dim stream As New MemoryStream(fileLen - 18)
 
 			lengths = New Integer(2) {}
 			Dim types As Byte() = New Byte() {1, 2, 1}
 
 			Try
+				' Each segment header is 6 bytes, so 18 is the three headers. Example: a 40,018-byte
+				' file leaves 40,000 bytes of segment data.
+				Dim stream As New MemoryStream(fileLen - 18)
+
 				For i As Integer = 0 To 2
 					If br.ReadByte() <> &H80 Then
 						Throw New Exception("Section " & i & " identifier is invalid in file '" & fname & "'")
