@@ -421,7 +421,7 @@ Friend Class pdf4net_symbol00010
 
         If Me.AppearanceState <> "" Then sb.AppendFormat("/AS {0}" & vbLf, Me.AppearanceState)
         If Me.AnnotationColor <> "" Then sb.AppendFormat("/C {0}" & vbLf, Me.AnnotationColor)
-        If Me.Opacity <> -1.0F Then sb.AppendFormat("/CA {0:0.000}" & vbLf, Me.Opacity)
+        If Me.Opacity <> -1.0F Then sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/CA {0:0.000}" & vbLf, Me.Opacity)
         If Me.Popup IsNot Nothing Then sb.AppendFormat("/Popup {0} 0 R" & vbLf, Me.Popup.pdf4net_symbol00001())
         If Me.FieldAction IsNot Nothing Then sb.AppendFormat("/A {0} 0 R" & vbLf, Me.FieldAction.pdf4net_symbol00001())
         If Me.AdditionalActions IsNot Nothing Then sb.AppendFormat("/AA {0} 0 R" & vbLf, Me.AdditionalActions.pdf4net_symbol00001())
