@@ -193,6 +193,7 @@ Namespace pdf4net_symbol000051
                     sId = sId.Replace("<", "")
                     sId = sId.Replace(">", "")
                     sId = sId.Replace("/", "")
+                    sId = sId.Replace("\", "")
 
 
                     ' The third entry with that name gives "xfa\<stamp>.xfa.2.a_bc.xml".
@@ -438,7 +439,6 @@ Namespace pdf4net_symbol000051
             Dim objectCount As Integer = 0
 
             If Not Me._fields Is Nothing Then
-                objectCount += Me._fields.Count
                 Dim i As Integer = 0
                 While i < Me._fields.Count
                     Dim pdfTI As pdf4net_symbol00010 = CType(Me._fields(i), pdf4net_symbol00010)
