@@ -1,6 +1,7 @@
 Imports GARSALIX.Components.PDF4NET
 Imports GARSALIX.Components.PDF4NET.PDFFile
 Imports System.Text
+Imports System.Globalization
 
 Namespace pdf4net_symbol000051
 ''' <summary>
@@ -320,48 +321,48 @@ Friend Class pdf4net_symbol000011
 
         If Me._italicAngle <> -1 Then
             ' Metrics use three fixed decimals. For example, -12.5 is written as -12.500.
-            sb.AppendFormat("/ItalicAngle {0:0.000}" & ControlChars.Lf, Me._italicAngle)
+            sb.AppendFormat(CultureInfo.InvariantCulture, "/ItalicAngle {0:0.000}" & ControlChars.Lf, Me._italicAngle)
         End If
 
         If Me._ascent <> -1 Then
-            sb.AppendFormat("/Ascent {0:0.000}" & ControlChars.Lf, Me._ascent)
+            sb.AppendFormat(CultureInfo.InvariantCulture, "/Ascent {0:0.000}" & ControlChars.Lf, Me._ascent)
         End If
 
         If Me._descent <> -9999.0F Then
-            sb.AppendFormat("/Descent {0:0.000}" & ControlChars.Lf, Me._descent)
+            sb.AppendFormat(CultureInfo.InvariantCulture, "/Descent {0:0.000}" & ControlChars.Lf, Me._descent)
         End If
 
         If Me._leading <> -1 Then
-            sb.AppendFormat("/Leading {0:0.000}" & ControlChars.Lf, Me._leading)
+            sb.AppendFormat(CultureInfo.InvariantCulture, "/Leading {0:0.000}" & ControlChars.Lf, Me._leading)
         End If
 
 
         If Me._capHeight <> -1 Then
-            sb.AppendFormat("/CapHeight {0:0.000}" & ControlChars.Lf, Me._capHeight)
+            sb.AppendFormat(CultureInfo.InvariantCulture, "/CapHeight {0:0.000}" & ControlChars.Lf, Me._capHeight)
         End If
 
         If Me._xHeight <> -1 Then
-            sb.AppendFormat("/XHeight {0:0.000}" & ControlChars.Lf, Me._xHeight)
+            sb.AppendFormat(CultureInfo.InvariantCulture, "/XHeight {0:0.000}" & ControlChars.Lf, Me._xHeight)
         End If
 
         If Me._stemV <> -1 Then
-            sb.AppendFormat("/StemV {0:0.000}" & ControlChars.Lf, Me._stemV)
+            sb.AppendFormat(CultureInfo.InvariantCulture, "/StemV {0:0.000}" & ControlChars.Lf, Me._stemV)
         End If
 
         If Me._stemH <> -1 Then
-            sb.AppendFormat("/StemH {0:0.000}" & ControlChars.Lf, Me._stemH)
+            sb.AppendFormat(CultureInfo.InvariantCulture, "/StemH {0:0.000}" & ControlChars.Lf, Me._stemH)
         End If
 
         If Me._avgWidth <> -1 Then
-            sb.AppendFormat("/AvgWidth {0:0.000}" & ControlChars.Lf, Me._avgWidth)
+            sb.AppendFormat(CultureInfo.InvariantCulture, "/AvgWidth {0:0.000}" & ControlChars.Lf, Me._avgWidth)
         End If
 
         If Me._maxWidth <> -1 Then
-            sb.AppendFormat("/MaxWidth {0:0.000}" & ControlChars.Lf, Me._maxWidth)
+            sb.AppendFormat(CultureInfo.InvariantCulture, "/MaxWidth {0:0.000}" & ControlChars.Lf, Me._maxWidth)
         End If
 
         If Me._missingWidth <> -1 Then
-            sb.AppendFormat("/MissingWidth {0:0.000}" & ControlChars.Lf, Me._missingWidth)
+            sb.AppendFormat(CultureInfo.InvariantCulture, "/MissingWidth {0:0.000}" & ControlChars.Lf, Me._missingWidth)
         End If
 
         ' The font-file key is chosen in this order. A non-empty bap() gives /FontFile3. Otherwise
@@ -401,7 +402,7 @@ Friend Class pdf4net_symbol000011
         If Me._fontWeight > 0 Then
             ' Up to four decimals with trailing zeros dropped. For example, 400 is written as 400
             ' and 350.5 as 350.5.
-            sb.AppendFormat("/FontWeight {0:0.####}" & ControlChars.Lf, Me._fontWeight)
+            sb.AppendFormat(CultureInfo.InvariantCulture, "/FontWeight {0:0.####}" & ControlChars.Lf, Me._fontWeight)
         End If
 
         If Not Me._fontStyle Is Nothing Then
@@ -546,48 +547,48 @@ Friend Class pdf4net_symbol000011
         End If
 
         If Me._italicAngle <> -1 Then
-            sb.AppendFormat("/ItalicAngle {0:0.000}" & ControlChars.Lf, Me._italicAngle)
+            sb.AppendFormat(CultureInfo.InvariantCulture, "/ItalicAngle {0:0.000}" & ControlChars.Lf, Me._italicAngle)
         End If
 
         If Me._ascent <> -1 Then
-            sb.AppendFormat("/Ascent {0:0.000}" & ControlChars.Lf, Me._ascent)
+            sb.AppendFormat(CultureInfo.InvariantCulture, "/Ascent {0:0.000}" & ControlChars.Lf, Me._ascent)
         End If
 
         If Me._descent <> -9999.0F Then
-            sb.AppendFormat("/Descent {0:0.000}" & ControlChars.Lf, Me._descent)
+            sb.AppendFormat(CultureInfo.InvariantCulture, "/Descent {0:0.000}" & ControlChars.Lf, Me._descent)
         End If
 
         If Me._leading <> -1 Then
-            sb.AppendFormat("/Leading {0:0.000}" & ControlChars.Lf, Me._leading)
+            sb.AppendFormat(CultureInfo.InvariantCulture, "/Leading {0:0.000}" & ControlChars.Lf, Me._leading)
         End If
 
 
         If Me._capHeight <> -1 Then
-            sb.AppendFormat("/CapHeight {0:0.000}" & ControlChars.Lf, Me._capHeight)
+            sb.AppendFormat(CultureInfo.InvariantCulture, "/CapHeight {0:0.000}" & ControlChars.Lf, Me._capHeight)
         End If
 
         If Me._xHeight <> -1 Then
-            sb.AppendFormat("/XHeight {0:0.000}" & ControlChars.Lf, Me._xHeight)
+            sb.AppendFormat(CultureInfo.InvariantCulture, "/XHeight {0:0.000}" & ControlChars.Lf, Me._xHeight)
         End If
 
         If Me._stemV <> -1 Then
-            sb.AppendFormat("/StemV {0:0.000}" & ControlChars.Lf, Me._stemV)
+            sb.AppendFormat(CultureInfo.InvariantCulture, "/StemV {0:0.000}" & ControlChars.Lf, Me._stemV)
         End If
 
         If Me._stemH <> -1 Then
-            sb.AppendFormat("/StemH {0:0.000}" & ControlChars.Lf, Me._stemH)
+            sb.AppendFormat(CultureInfo.InvariantCulture, "/StemH {0:0.000}" & ControlChars.Lf, Me._stemH)
         End If
 
         If Me._avgWidth <> -1 Then
-            sb.AppendFormat("/AvgWidth {0:0.000}" & ControlChars.Lf, Me._avgWidth)
+            sb.AppendFormat(CultureInfo.InvariantCulture, "/AvgWidth {0:0.000}" & ControlChars.Lf, Me._avgWidth)
         End If
 
         If Me._maxWidth <> -1 Then
-            sb.AppendFormat("/MaxWidth {0:0.000}" & ControlChars.Lf, Me._maxWidth)
+            sb.AppendFormat(CultureInfo.InvariantCulture, "/MaxWidth {0:0.000}" & ControlChars.Lf, Me._maxWidth)
         End If
 
         If Me._missingWidth <> -1 Then
-            sb.AppendFormat("/MissingWidth {0:0.000}" & ControlChars.Lf, Me._missingWidth)
+            sb.AppendFormat(CultureInfo.InvariantCulture, "/MissingWidth {0:0.000}" & ControlChars.Lf, Me._missingWidth)
         End If
 
         If Not Me._fontFile Is Nothing Then
@@ -621,7 +622,7 @@ Friend Class pdf4net_symbol000011
         End If
 
         If Me._fontWeight > 0 Then
-            sb.AppendFormat("/FontWeight {0:0.####}" & ControlChars.Lf, Me._fontWeight)
+            sb.AppendFormat(CultureInfo.InvariantCulture, "/FontWeight {0:0.####}" & ControlChars.Lf, Me._fontWeight)
         End If
 
         If Not Me._fontStyle Is Nothing Then
