@@ -226,7 +226,7 @@ Friend Class pdf4net_symbol00007
       sb.AppendFormat("/Creator {0}" & ControlChars.Lf, encodedCreator)
     End If
 
-    If (Me.baseStateText <> "") Then sb.AppendFormat("/Name {0}" & ControlChars.Lf, Me.baseStateText)
+    If (Me.baseStateText <> "") Then sb.AppendFormat("/BaseState {0}" & ControlChars.Lf, Me.baseStateText)
 
     'on
     If Not (Me.onList Is Nothing) AndAlso (Me.onList.Count > 0) Then
@@ -536,7 +536,7 @@ Friend Class pdf4net_symbol00007
       sb.AppendFormat("/Creator {0}" & ControlChars.Lf, encodedCreator)
     End If
 
-    If (Me.baseStateText <> "") Then sb.AppendFormat("/Name {0}" & ControlChars.Lf, Me.baseStateText)
+    If (Me.baseStateText <> "") Then sb.AppendFormat("/BaseState {0}" & ControlChars.Lf, Me.baseStateText)
 
     'on
     If Not (Me.onList Is Nothing) AndAlso (Me.onList.Count > 0) Then
