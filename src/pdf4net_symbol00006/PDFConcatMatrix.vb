@@ -40,7 +40,7 @@ Namespace pdf4net_symbol00006
 			End If
 			' Each value gets up to ten decimals with trailing zeros dropped: 1.5F is written as
 			' 1.5 and 2F as 2.
-			stringBuilder.AppendFormat("{0:0.##########} {1:0.##########} {2:0.##########} {3:0.##########} {4:0.##########} {5:0.##########} cm" & vbLf, Me.m11, Me.m12, Me.m21, Me.m22, Me.dx, Me.dy)
+			stringBuilder.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.##########} {1:0.##########} {2:0.##########} {3:0.##########} {4:0.##########} {5:0.##########} cm" & vbLf, Me.m11, Me.m12, Me.m21, Me.m22, Me.dx, Me.dy)
 			writeStringToStream(ntentsEndOffset, stringBuilder.ToString)
 		End Sub
 	End Class
