@@ -221,6 +221,9 @@ Namespace pdf4net_symbol00007
 					ocg.SaveObject(doc, pdfStream)
 				Next
 			End If
+			If Me.defaultConfig IsNot Nothing Then
+				Me.defaultConfig.SaveObject(doc, pdfStream)
+			End If
 			If Me.configList IsNot Nothing Then
 				For loopVar As Integer = 0 To Me.configList.Count - 1
 					Dim cfgDict As Global.pdf4net_symbol000051.pdf4net_symbol00007 = TryCast(Me.configList(loopVar), Global.pdf4net_symbol000051.pdf4net_symbol00007)
