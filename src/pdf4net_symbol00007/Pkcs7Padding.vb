@@ -20,7 +20,7 @@ Friend Class Pkcs7Padding
     Public Function PadCount(ByVal block As Byte()) As Integer
         Dim len As Integer = (block((block.Length) - 1) And &HFF)
 
-        If len > block.Length Then Throw New ArgumentException("pad block corrupted")
+        If len > block.Length OrElse len < 1 Then Throw New ArgumentException("pad block corrupted")
 
         For i As Integer = 1 To len
             If block((block.Length) - i) <> len Then Throw New ArgumentException("pad block corrupted")
