@@ -300,6 +300,11 @@ Namespace pdf4net_symbol00007
             count += _permissions.pdf4net_symbol00005(sessionId)
          End If
 
+         If _players IsNot Nothing AndAlso Not _players.dua(sessionId) Then
+            count += 1
+            count += _players.pdf4net_symbol00005(sessionId)
+         End If
+
          If _mustHonor IsNot Nothing AndAlso Not _mustHonor.dua(sessionId) Then
             count += 1
             count += _mustHonor.pdf4net_symbol00005(sessionId)
@@ -336,6 +341,10 @@ Namespace pdf4net_symbol00007
 
          If _permissions IsNot Nothing Then
             _permissions.AssignObjectToFirstPage(firstPageID)
+         End If
+
+         If _players IsNot Nothing Then
+            _players.AssignObjectToFirstPage(firstPageID)
          End If
 
          If _mustHonor IsNot Nothing Then
