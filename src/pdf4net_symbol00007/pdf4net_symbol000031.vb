@@ -11,7 +11,7 @@ Namespace pdf4net_symbol00007
         Private blackPoint As Single()
 
         ' A-component gamma value
-        Private gamma As Single
+        Private gamma As Single = 1.0F
 
         Private alternateSpace As String
 
@@ -28,7 +28,7 @@ Namespace pdf4net_symbol00007
 
             ' Parameters come from element 1 of the colour space array, which may be a dictionary
             ' or a stream whose dictionary is used.
-            If arrColorspace.pdf4net_symbol00002().Count > 2 Then
+            If Not arrColorspace Is Nothing AndAlso arrColorspace.pdf4net_symbol00002().Count > 1 Then
 
                 Dim colorSpaceDict As Global.pdf4net_symbol00001.pdf4net_symbol00002 = TryCast(arrColorspace.pdf4net_symbol00002()(1), Global.pdf4net_symbol00001.pdf4net_symbol00002)
                 If colorSpaceDict Is Nothing Then
@@ -83,14 +83,14 @@ Namespace pdf4net_symbol00007
             If Not values Is Nothing AndAlso values.Length = 1 Then
 
                 ' Conversion from XYZ to RGB http://www.easyrgb.com/Eindex.php?X=MATH
-                Dim xx As Double = Me.whitePoint(0) * values(0)
+                Dim xx As Double = Me.whitePoint(0) * (values(0) ^ Me.gamma)
                 ' With A = 0 all three XYZ values are 0, and the result is black.
-                Dim yy As Double = Me.whitePoint(1) * values(0)
-                Dim zz As Double = Me.whitePoint(2) * values(0)
+                Dim yy As Double = Me.whitePoint(1) * (values(0) ^ Me.gamma)
+                Dim zz As Double = Me.whitePoint(2) * (values(0) ^ Me.gamma)
 
                 Dim colors(2) As Double
                 colors(0) = (xx * 3.241 - yy * 1.5374 - zz * 0.4986)
-                colors(1) = (-xx * 0.9692 + yy * 1.876 - zz * 0.0416)
+                colors(1) = (-xx * 0.9692 + yy * 1.876 + zz * 0.0416)
                 colors(2) = (xx * 0.0556 - yy * 0.204 + zz * 1.057)
 
                 For i As Integer = 0 To 2
