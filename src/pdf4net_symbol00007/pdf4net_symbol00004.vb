@@ -16,12 +16,16 @@ Namespace pdf4net_symbol00007
             Dim arrColorspace As Global.pdf4net_symbol000051.pdf4net_symbol00005 = TryCast(colorSpaceObject, Global.pdf4net_symbol000051.pdf4net_symbol00005)
             ' Element 1 must be the ICC stream; only its dictionary is read, never the profile
             ' data.
-            Dim iccStreamObject As Global.pdf4net_symbol000051.pdf4net_symbol00008 = TryCast(arrColorspace.pdf4net_symbol00002()(1), Global.pdf4net_symbol000051.pdf4net_symbol00008)
+            Dim numberOfComponents As Integer = 3
+            Me.alternateSpace = ""
+            If arrColorspace IsNot Nothing Then
+                Dim iccStreamObject As Global.pdf4net_symbol000051.pdf4net_symbol00008 = TryCast(arrColorspace.pdf4net_symbol00002()(1), Global.pdf4net_symbol000051.pdf4net_symbol00008)
 
-            ' /N and /Alternate decide how values are read; without an alternate name, the
-            ' component count picks the space.
-            Dim numberOfComponents As Integer = iccStreamObject.pdf4net_symbol00004().aof("/N", 3)
-            Me.alternateSpace = iccStreamObject.pdf4net_symbol00004().aof("/Alternate", "")
+                ' /N and /Alternate decide how values are read; without an alternate name, the
+                ' component count picks the space.
+                numberOfComponents = iccStreamObject.pdf4net_symbol00004().aof("/N", 3)
+                Me.alternateSpace = iccStreamObject.pdf4net_symbol00004().aof("/Alternate", "")
+            End If
 
             If Me.alternateSpace.Length = 0 Then
 
