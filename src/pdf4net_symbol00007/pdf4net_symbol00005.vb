@@ -142,7 +142,9 @@ Friend Class pdf4net_symbol00005
         End If
 
         If bitmap Is Nothing Then
+            Dim start As Long = stream.Position
             Me.egv(stream)
+            stream.Position = start
             bitmap = New Bitmap(stream)
             Dim palette As Imaging.ColorPalette = bitmap.Palette
             Dim bits As Imaging.BitmapData = bitmap.LockBits(New Rectangle(0, 0, Me.imageWidth, Me.imageHeight), Imaging.ImageLockMode.ReadOnly, Imaging.PixelFormat.Format1bppIndexed)
