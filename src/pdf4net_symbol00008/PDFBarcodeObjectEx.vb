@@ -1,6 +1,7 @@
 Imports System
 Imports System.Text
 Imports System.IO
+Imports System.Globalization
 Imports GARSALIX.Components.PDF4NET.PDFFile
 
 Namespace pdf4net_symbol00008
@@ -194,8 +195,8 @@ Namespace pdf4net_symbol00008
 			End If
 			' "0.#####" keeps at most five decimals and drops trailing zeros: 72.5 gives "72.5",
 			' 100 gives "100", 0.1234567 gives "0.12346". An unset value is written as -1.
-			pdfContent.AppendFormat("/Width {0:0.#####}" & vbLf, Me.widthValue)
-			pdfContent.AppendFormat("/Height {0:0.#####}" & vbLf, Me.heightValue)
+			pdfContent.AppendFormat(CultureInfo.InvariantCulture, "/Width {0:0.#####}" & vbLf, Me.widthValue)
+			pdfContent.AppendFormat(CultureInfo.InvariantCulture, "/Height {0:0.#####}" & vbLf, Me.heightValue)
 			pdfContent.AppendFormat("/XSymWidth {0}" & vbLf, Me.xSymWidthValue)
 			' The comparison is exact and case-sensitive and includes the slash. These four
 			' entries appear only for that symbology.
