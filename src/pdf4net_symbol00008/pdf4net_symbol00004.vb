@@ -28,6 +28,10 @@ Namespace pdf4net_symbol00008
             Me.colorCache = New Dictionary(Of Single, Global.pdf4net_symbol000021.pdf4net_symbol000031)()
 
             Dim arrColorspace As Global.pdf4net_symbol000051.pdf4net_symbol00005 = TryCast(colorSpaceObject, Global.pdf4net_symbol000051.pdf4net_symbol00005)
+            If arrColorspace Is Nothing Then
+                Me.alternateSpace = "/DeviceCMYK"
+                Return
+            End If
             Me.colorants = TryCast(arrColorspace.pdf4net_symbol00002()(1), Global.pdf4net_symbol000051.pdf4net_symbol00005)
 
             ' default device cmyk
