@@ -106,7 +106,7 @@ Namespace pdf4net_symbol00001
 		End Sub
 
 		''' <summary>
-		''' Encodes a data array with data between 0 and 255; values from 127 up are preceded by the upper shift codeword.
+		''' Encodes a data array with data between 0 and 255; values above 127 are preceded by the upper shift codeword.
 		''' </summary>
 		Public Function Encode(ByVal data() As Byte) As Byte()
 			If data Is Nothing Then
@@ -116,10 +116,10 @@ Namespace pdf4net_symbol00001
 
 			Dim b As Integer
 			For b = 0 To data.Length - 1
-				' A byte below 127 becomes one codeword equal to its value plus 1. Any other byte
+				' A byte up to 127 becomes one codeword equal to its value plus 1. Any other byte
 				' becomes the upper shift 235 followed by its value minus 127. Example: 'A' (65)
 				' gives 66, and 200 gives 235, 73.
-				If data(b) < 127 Then
+				If data(b) <= 127 Then
 					ms.WriteByte(CByte(data(b) + 1))
 				Else
 					ms.WriteByte(235)
