@@ -456,6 +456,9 @@ Friend Class PDFImportedShading
         If Not String.Equals(Me.AntiAlias, "") Then
             sb.AppendFormat("/AntiAlias {0}" + ControlChars.Lf, Me.AntiAlias)
         End If
+        If Not String.Equals(Me.DecodeParms, "") Then
+            sb.AppendFormat("/DecodeParms {0}" + ControlChars.Lf, Me.DecodeParms)
+        End If
         ' A list with no entries writes no /Function key.
         If Not Me.Functions Is Nothing AndAlso Me.Functions.Count > 0 Then
             sb.Append("/Function [")
@@ -765,6 +768,9 @@ Friend Class PDFImportedShading
         End If
         If Not String.Equals(Me.AntiAlias, "") Then
             sb.AppendFormat("/AntiAlias {0}" + ControlChars.Lf, Me.AntiAlias)
+        End If
+        If Not String.Equals(Me.DecodeParms, "") Then
+            sb.AppendFormat("/DecodeParms {0}" + ControlChars.Lf, Me.DecodeParms)
         End If
         ' The function list is written whenever it has entries, independent of ShadingType.
         If Not Me.Functions Is Nothing AndAlso Me.Functions.Count > 0 Then
