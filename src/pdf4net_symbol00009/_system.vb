@@ -120,8 +120,8 @@ Friend Class PDFExtGState
         g.AppendFormat("{0} 0 obj" & Chr(10) & "<<" & Chr(10) & "/Type /ExtGState" & Chr(10), objectID)
         ' Alphas are written with up to four decimals, so 0.5 gives "/CA 0.5" and 0.33333 gives
         ' "/CA 0.3333".
-        If mStrokeAlpha <> -1 Then g.AppendFormat("/CA {0:0.####}" & Chr(10), mStrokeAlpha)
-        If mFillAlpha <> -1 Then g.AppendFormat("/ca {0:0.####}" & Chr(10), mFillAlpha)
+        If mStrokeAlpha <> -1 Then g.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/CA {0:0.####}" & Chr(10), mStrokeAlpha)
+        If mFillAlpha <> -1 Then g.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/ca {0:0.####}" & Chr(10), mFillAlpha)
         ' The enum member name becomes the PDF name, so member names must match PDF blend mode
         ' names. Normal is left out.
         If mBlendMode <> GARSALIX.Components.PDF4NET.Graphics.Shapes.BlendMode.Normal Then g.AppendFormat("/BM /{0}" & Chr(10), mBlendMode.ToString())
@@ -152,8 +152,8 @@ Friend Class PDFExtGState
         MyBase.SaveObject(doc, pdfStream)
         Dim ah As New System.Text.StringBuilder()
         ah.AppendFormat("{0} 0 obj" & Chr(10) & "<<" & Chr(10) & "/Type /ExtGState" & Chr(10), objectID)
-        If mStrokeAlpha <> -1 Then ah.AppendFormat("/CA {0:0.####}" & Chr(10), mStrokeAlpha)
-        If mFillAlpha <> -1 Then ah.AppendFormat("/ca {0:0.####}" & Chr(10), mFillAlpha)
+        If mStrokeAlpha <> -1 Then ah.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/CA {0:0.####}" & Chr(10), mStrokeAlpha)
+        If mFillAlpha <> -1 Then ah.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/ca {0:0.####}" & Chr(10), mFillAlpha)
         If mBlendMode <> GARSALIX.Components.PDF4NET.Graphics.Shapes.BlendMode.Normal Then ah.AppendFormat("/BM /{0}" & Chr(10), mBlendMode.ToString())
         If (mStrokeOverprint <> -1) Or (mFillOverprint <> -1) Then
             ah.Append("/OPM 1" & Chr(10))
