@@ -1,5 +1,6 @@
 Imports System.Text
 Imports System.IO
+Imports System.Globalization
 Imports GARSALIX.Components.PDF4NET
 Imports GARSALIX.Components.PDF4NET.PDFFile
 
@@ -671,8 +672,8 @@ Friend Class PDFImportedAnnotation
         If mszCurrentAppearance <> "" Then sb.AppendFormat("/AS {0}" & vbLf, mszCurrentAppearance)
         If mszColor <> "" Then sb.AppendFormat("/C {0}" & vbLf, mszColor)
         ' -1 is the unset marker. The format "0.####" keeps at most four decimals, so 0.5 prints
-        ' as 0.5 and 0.123456 as 0.1235, using the current culture's decimal separator.
-        If mfAlpha <> -1.0F Then sb.AppendFormat("/CA {0:0.####}" & vbLf, mfAlpha)
+        ' as 0.5 and 0.123456 as 0.1235, always with a period as the decimal separator.
+        If mfAlpha <> -1.0F Then sb.AppendFormat(CultureInfo.InvariantCulture, "/CA {0:0.####}" & vbLf, mfAlpha)
         ' Rotation uses 0, not -1, as the value that leaves the key out.
         If mnRotation <> 0 Then sb.AppendFormat("/Rotate {0}" & vbLf, mnRotation)
         If mszTitle <> "" Then
@@ -947,7 +948,7 @@ Friend Class PDFImportedAnnotation
         If pdfAppearance IsNot Nothing Then sb.AppendFormat("/AP {0} 0 R" & vbLf, pdfAppearance.pdf4net_symbol00001())
         If mszCurrentAppearance <> "" Then sb.AppendFormat("/AS {0}" & vbLf, mszCurrentAppearance)
         If mszColor <> "" Then sb.AppendFormat("/C {0}" & vbLf, mszColor)
-        If mfAlpha <> -1.0F Then sb.AppendFormat("/CA {0:0.####}" & vbLf, mfAlpha)
+        If mfAlpha <> -1.0F Then sb.AppendFormat(CultureInfo.InvariantCulture, "/CA {0:0.####}" & vbLf, mfAlpha)
         If mnRotation <> 0 Then sb.AppendFormat("/Rotate {0}" & vbLf, mnRotation)
         If mszTitle <> "" Then
             encoded = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwd(doc.SecurityManager, CInt(objectID), 0, Encoding.ASCII.GetBytes(mszTitle))
