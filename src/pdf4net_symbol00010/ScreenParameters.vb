@@ -97,7 +97,7 @@ Namespace pdf4net_symbol00010
             End If
             If opacityValue <> -1 Then
                 ' Written with three decimals, so 0.5 becomes 0.500.
-                sb.AppendFormat("/O {0:0.000}" & vbLf, opacityValue)
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/O {0:0.000}" & vbLf, opacityValue)
             End If
             If monitorValue <> -1 Then
                 sb.AppendFormat("/M {0}" & vbLf, monitorValue)
@@ -175,7 +175,7 @@ Namespace pdf4net_symbol00010
                 sb.AppendFormat("/B {0}" & vbLf, backgroundColorValue)
             End If
             If opacityValue <> -1 Then
-                sb.AppendFormat("/O {0:0.000}" & vbLf, opacityValue)
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/O {0:0.000}" & vbLf, opacityValue)
             End If
             If monitorValue <> -1 Then
                 sb.AppendFormat("/M {0}" & vbLf, monitorValue)
