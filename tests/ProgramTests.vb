@@ -90,6 +90,22 @@ Public Class ProgramTests
     End Sub
 
     <Fact>
+    Public Sub ConsoleProgramKeepsAnEarlierRenamedSourceAndLeavesAnArchiveInTheSourceFolderOut()
+        Dim mySource As String = Path.Combine(Path.GetTempPath(), "pdfMergerKeep_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(mySource)
+        WriteDocument(Path.Combine(mySource, "a.pdf"), PageSize.Letter)
+        File.WriteAllText(Path.Combine(mySource, "a.pd0"), "alt")
+        WriteDocument(Path.Combine(mySource, "archiv.pdf"), PageSize.A3)
+
+        Dim myOutput As String = ""
+        RunConsoleProgram(mySource & ";" & mySource & "/archiv.pdf;10;0" & vbCrLf, myOutput)
+
+        Assert.Equal({842.0F, 612.0F}, PageWidths(Path.Combine(mySource, "archiv.pdf")))
+        Assert.Equal("alt", File.ReadAllText(Path.Combine(mySource, "a.pd0")))
+        Assert.Equal(2, Directory.GetFiles(mySource, "a*.pd0").Length)
+    End Sub
+
+    <Fact>
     Public Sub FormsProgramListsTheEntriesAndFillsTheFieldsOfTheSelectedOne()
         Dim mySource As String = Path.Combine(Path.GetTempPath(), "pdfMerger2_" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(mySource)

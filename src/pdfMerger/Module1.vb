@@ -32,6 +32,7 @@ Module Module1
         For Each myWatchFolder As WatchFolder In myFoldersList.Values
 
             Dim myFiles() As String = Directory.GetFiles(myWatchFolder.SourceFolderPath, "*.pdf")
+            myFiles = Array.FindAll(myFiles, Function(myFile As String) Not String.Equals(myFile, myWatchFolder.DestFileName, StringComparison.OrdinalIgnoreCase))
 
             If myFiles.Length > 0 Then
                 If MergeFiles(myFiles, myWatchFolder) Then
@@ -81,7 +82,9 @@ Module Module1
                     Else
                         ' Renaming to .pd0 keeps the file out of the "*.pdf" search on the next
                         ' run.
-                        File.Move(mySourceFile, mySourceFile.Replace(".pdf", ".pd0"))
+                        Dim myKeptFile As String = Path.ChangeExtension(mySourceFile, ".pd0")
+                        If File.Exists(myKeptFile) Then myKeptFile = Path.ChangeExtension(mySourceFile, Nothing) & "_" & DateTime.Now.Ticks & ".pd0"
+                        File.Move(mySourceFile, myKeptFile)
                     End If
                 Next
 
@@ -114,8 +117,11 @@ Module Module1
             .Pages.Add(myPage)
             myPage.Size = GARSALIX.Components.PDF4NET.PageSize.A4
 
-            Call .SaveToFile(FileName)
-            Call .Dispose()
+            Try
+                Call .SaveToFile(FileName)
+            Finally
+                Call .Dispose()
+            End Try
 
         End With
 
@@ -141,7 +147,7 @@ Module Module1
                                 .DestFileName = myLineSplit(1).Trim
                                 If myLineSplit.Length >= 3 Then .DestFileMaxSize = CInt(Val(myLineSplit(2)))
                                 ' Sources are deleted only when the fourth field equals 1.
-                                If myLineSplit.Length >= 4 Then .SourceFileDelete = CBool(Val(CDbl(myLineSplit(3)) = 1))
+                                If myLineSplit.Length >= 4 Then .SourceFileDelete = CBool(Val(myLineSplit(3)) = 1)
                                 ' Entries whose source folder or destination folder does not exist
                                 ' are dropped without a log entry.
                                 If (Directory.Exists(.SourceFolderPath) And Directory.Exists(Path.GetDirectoryName(.DestFileName))) Then
