@@ -146,4 +146,20 @@ Public Class ProgramTests
         Assert.Empty(Directory.GetFiles(mySource))
     End Sub
 
+    <Fact>
+    Public Sub FormsProgramMergesWithTheDeleteOptionAsTheUserLeftIt()
+        Dim mySource As String = Path.Combine(Path.GetTempPath(), "pdfMerger2_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(mySource)
+        WriteDocument(Path.Combine(mySource, "neu.pdf"), PageSize.Legal)
+        File.WriteAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "pdfMergerFoldersList.cfg"),
+                          mySource & "|" & mySource & "_Archiv.pdf|10|True|Behalten|" & vbCrLf)
+        Using myForm As New pdfMerger2.Form1()
+            myForm.Show()
+            CType(myForm.Controls.Find("lbFolders", True)(0), ListBox).SelectedIndex = 0
+            CType(myForm.Controls.Find("CheckBox2", True)(0), CheckBox).Checked = False
+            CType(myForm.Controls.Find("btnProcessStart", True)(0), Button).PerformClick()
+        End Using
+        Assert.Equal({Path.Combine(mySource, "neu.pd0")}, Directory.GetFiles(mySource))
+    End Sub
+
 End Class

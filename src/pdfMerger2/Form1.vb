@@ -205,6 +205,7 @@ Public Class Form1
         ' it again through validation.
         btnProcessStart.Enabled = False
         Me.Cursor = Cursors.WaitCursor
+        ConfigurationSaveItem(lbFolders.SelectedIndex)
         ProcessMergeItem(lbFolders.SelectedIndex)
         Me.Cursor = Cursors.Default
     End Sub
@@ -259,6 +260,8 @@ Public Class Form1
             .SourceFolderPath = SourceFolderPath
 
             If Not myFoldersList.ContainsKey(SourceFolderPath) Then
+                ' Copying drops slots freed by removals, so the new entry enumerates last.
+                myFoldersList = New Dictionary(Of String, WatchFolder)(myFoldersList)
                 myFoldersList.Add(SourceFolderPath, myWatchFolder)
                 lbFolders.Items.Add(.Name)
             Else
@@ -291,7 +294,7 @@ Public Class Form1
                     If .DestFileName.Length > 0 Then
                         ' An archive stored inside the source folder is itself matched by "*.pdf",
                         ' so it is left out of the count.
-                        Dim myIgnoreDestFile As Boolean = ((.SourceFolderPath = System.IO.Path.GetDirectoryName(.DestFileName)) And myFiles.Length > 1)
+                        Dim myIgnoreDestFile As Boolean = ((.SourceFolderPath = System.IO.Path.GetDirectoryName(.DestFileName)) And System.IO.File.Exists(.DestFileName))
                         If myIgnoreDestFile Then
                             myCount = myCount - 1
                         End If
@@ -418,10 +421,11 @@ Public Class Form1
                 End With
             Next
         End If
-        ' A failed write is ignored, and the in-memory list keeps the changes.
+        ' A failed write is reported, and the in-memory list keeps the changes.
         Try
             IO.File.WriteAllText(myFoldersListFile, myFileLines)
         Catch ex As Exception
+            MsgBox("Die Ordnerliste konnte nicht gespeichert werden: " & ex.Message)
         End Try
 
 
@@ -461,6 +465,7 @@ Public Class Form1
         Dim myWatchFolder As WatchFolder = myFWF.Value
         If Not (myWatchFolder Is Nothing) Then
             Dim myFiles() As String = System.IO.Directory.GetFiles(myWatchFolder.SourceFolderPath, "*.pdf")
+            myFiles = Array.FindAll(myFiles, Function(myFile As String) Not String.Equals(myFile, myWatchFolder.DestFileName, StringComparison.OrdinalIgnoreCase))
             If myFiles.Length > 0 Then
                 If MergeFiles(myFiles, myWatchFolder) = True Then
                     WriteLog("Merging " & myWatchFolder.DestFileName & " (" & myFiles.Length & ") done...")
@@ -522,7 +527,11 @@ Public Class Form1
                     Else
                         ' Renaming to .pd0 keeps the file, but the "*.pdf" search no longer
                         ' matches it, so it is not merged again.
-                        System.IO.File.Move(myEndedSourceFile, System.IO.Path.ChangeExtension(myEndedSourceFile, ".pd0"))
+                        Dim myKeptFile As String = System.IO.Path.ChangeExtension(myEndedSourceFile, ".pd0")
+                        If System.IO.File.Exists(myKeptFile) Then
+                            myKeptFile = System.IO.Path.ChangeExtension(myEndedSourceFile, Nothing) & "_" & System.DateTime.Now.Ticks & ".pd0"
+                        End If
+                        System.IO.File.Move(myEndedSourceFile, myKeptFile)
                     End If
                 Next
                 ' The old archive is replaced only after all source files have been handled.
@@ -567,10 +576,12 @@ Public Class Form1
         page.Size = PageSize.A4
 
         ' save the pdf document to a file
-        document.SaveToFile(FileName)
-
-        ' release the resources
-        document.Dispose()
+        Try
+            document.SaveToFile(FileName)
+        Finally
+            ' release the resources
+            document.Dispose()
+        End Try
         page = Nothing
         document = Nothing
 
