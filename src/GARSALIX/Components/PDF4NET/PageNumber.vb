@@ -201,6 +201,7 @@ Public NotInheritable Class PageNumberingRangeCollection
     ''' therefore moves the outer one.
     ''' </summary>
     Public Function GetEnumerator() As System.Collections.IEnumerator Implements System.Collections.IEnumerable.GetEnumerator
+        Reset()
         Return Me
     End Function
 #End Region

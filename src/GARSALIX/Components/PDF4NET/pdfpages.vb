@@ -109,6 +109,7 @@ Namespace GARSALIX.Components.PDF4NET
         ''' The collection is its own enumerator, so every For Each over it shares one position.
         ''' </summary>
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
+            Reset()
             Return Me
         End Function
 
