@@ -240,4 +240,20 @@ Public Class PartCTests
         Assert.Matches("/Rotate 90", written)
     End Sub
 
+    <Fact>
+    Public Sub AFractionalPageBoxIsWrittenWithAPointUnderACommaCulture()
+        Dim source As String = TempFile("box.pdf")
+        Dim merged As String = TempFile("merged.pdf")
+        File.WriteAllBytes(source, ClassicPdf(New String() {"box"}, "/MediaBox [0 0 595.5 841.9]", ""))
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            PDFFile.PDFFile.MergeFiles(merged, New String() {source})
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = culture
+        End Try
+
+        Assert.Equal(595.5F, PDFFile.PDFFile.FromFile(merged).ExtractPageContent(1).Width)
+    End Sub
+
 End Class

@@ -90,18 +90,18 @@ Namespace PDFImport
                 ' The page's source rotation is undone before the frame transform is applied.
                 If importedPage.RotationDegree = 90 Then
                     sb.Append("0 1 -1 0 0 0 cm" & vbLf)
-                    sb.AppendFormat("1 0 0 1 0 {0:0.####} cm" & vbLf, -ownerCanvas.LogicalUnit.ToPDFUnitY(ownerCanvas.Page.Height))
+                    sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "1 0 0 1 0 {0:0.####} cm" & vbLf, -ownerCanvas.LogicalUnit.ToPDFUnitY(ownerCanvas.Page.Height))
                 End If
                 If importedPage.RotationDegree = -90 OrElse importedPage.RotationDegree = 270 Then
-                    sb.AppendFormat("1 0 0 1 0 {0:0.####} cm" & vbLf, ownerCanvas.Page.LogicalUnit.ToPDFUnitY(importedPage.Width))
+                    sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "1 0 0 1 0 {0:0.####} cm" & vbLf, ownerCanvas.Page.LogicalUnit.ToPDFUnitY(importedPage.Width))
                     sb.Append("0 -1 1 0 0 0 cm" & vbCr)
                 End If
             End If
-            sb.AppendFormat("1 0 0 1 {0:0.####} {1:0.####} cm" & vbLf, translateX, translateY)
+            sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "1 0 0 1 {0:0.####} {1:0.####} cm" & vbLf, translateX, translateY)
             ' Rotates by Angle degrees about the translated point.
-            sb.AppendFormat("{0:0.####} {1:0.####} {2:0.####} {3:0.####} 0 0 cm" & vbLf, cosAngle, sinAngle, -sinAngle, cosAngle)
+            sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} {2:0.####} {3:0.####} 0 0 cm" & vbLf, cosAngle, sinAngle, -sinAngle, cosAngle)
             ' Clips to the frame in rotated coordinates. "n" ends the path without painting it.
-            sb.AppendFormat("0 0 {0:0.####} {1:0.####} re" & vbLf & "h W n" & vbLf, Width, Height)
+            sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "0 0 {0:0.####} {1:0.####} re" & vbLf & "h W n" & vbLf, Width, Height)
             ' Maps the clip box onto the frame. For example, a 300-wide frame over a 600-wide clip
             ' gives scale 0.5. A zero ClipWidth or ClipHeight gives an infinite scale, not an
             ' exception.
@@ -127,14 +127,14 @@ Namespace PDFImport
                 scaleY = swap
                 offsetX = -(m_importedContent.ClipTop + m_importedContent.MediaBox.LLX) * scaleX
                 offsetY = -(m_importedContent.ClipLeft + m_importedContent.MediaBox.LLY) * scaleY
-                sb.AppendFormat("1 0 0 1 0 {0:0.####} cm" & vbLf, m_importedContent.ClipHeight * scaleX)
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "1 0 0 1 0 {0:0.####} cm" & vbLf, m_importedContent.ClipHeight * scaleX)
                 sb.Append("0 -1 1 0 0 0 cm" & vbLf)
             End If
             If m_importedContent.Rotate = 180 OrElse m_importedContent.Rotate = -180 Then
                 offsetX = -(m_importedContent.ClipLeft + m_importedContent.MediaBox.LLX) * scaleX
                 bottom = m_importedContent.Height - m_importedContent.ClipHeight - m_importedContent.ClipTop
                 offsetY = -(bottom + m_importedContent.MediaBox.LLY) * scaleY
-                sb.AppendFormat("1 0 0 1 {0:0.####} {1:0.####} cm" & vbLf, m_importedContent.ClipWidth * scaleX, m_importedContent.ClipHeight * scaleY)
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "1 0 0 1 {0:0.####} {1:0.####} cm" & vbLf, m_importedContent.ClipWidth * scaleX, m_importedContent.ClipHeight * scaleY)
                 sb.Append("-1 0 0 -1 0 0 cm" & vbLf)
             End If
             If m_importedContent.Rotate = 270 OrElse m_importedContent.Rotate = -90 Then
@@ -143,14 +143,14 @@ Namespace PDFImport
                 scaleY = swap
                 offsetX = -(m_importedContent.ClipTop + m_importedContent.MediaBox.LLX) * scaleX
                 offsetY = -(m_importedContent.ClipLeft + m_importedContent.MediaBox.LLY) * scaleY
-                sb.AppendFormat("1 0 0 1 {0:0.####} 0 cm" & vbLf, m_importedContent.ClipWidth * scaleY)
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "1 0 0 1 {0:0.####} 0 cm" & vbLf, m_importedContent.ClipWidth * scaleY)
                 sb.Append("0 1 -1 0 0 0 cm" & vbLf)
             End If
             ' Content is scaled first, then offset, which is why the offsets were already
             ' multiplied by the scale. For example, ClipLeft 50 with scale 0.5 gives offsetX -25,
             ' moving the clip's left edge to frame x 0.
-            sb.AppendFormat("1 0 0 1 {0:0.####} {1:0.####} cm" & vbLf, offsetX, offsetY)
-            sb.AppendFormat("{0:0.####} 0 0 {1:0.####} 0 0 cm" & vbLf, scaleX, scaleY)
+            sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "1 0 0 1 {0:0.####} {1:0.####} cm" & vbLf, offsetX, offsetY)
+            sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} 0 0 {1:0.####} 0 0 cm" & vbLf, scaleX, scaleY)
             WriteObjectToStream(outputStream, sb)
         End Sub
 
@@ -162,19 +162,19 @@ Namespace PDFImport
             If TypeOf ownerCanvas.Page Is PDFImportedPage Then
                 Dim importedPage As PDFImportedPage = DirectCast(ownerCanvas.Page, PDFImportedPage)
                 If importedPage.RotationDegree = 0 Then
-                    sb.AppendFormat("1 0 0 1 0 {0:0.####} cm" & vbLf, importedPage.MediaBox.LLY + ownerCanvas.Page.LogicalUnit.ToPDFUnitY(importedPage.Height))
+                    sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "1 0 0 1 0 {0:0.####} cm" & vbLf, importedPage.MediaBox.LLY + ownerCanvas.Page.LogicalUnit.ToPDFUnitY(importedPage.Height))
                 End If
                 If importedPage.RotationDegree = 90 Then
                     sb.Append("0 1 -1 0 0 0 cm" & vbLf)
                 End If
                 If importedPage.RotationDegree = -90 OrElse importedPage.RotationDegree = 270 Then
-                    sb.AppendFormat("1 0 0 1 {0:0.####} {1:0.####} cm" & vbLf, ownerCanvas.Page.LogicalUnit.ToPDFUnitY(importedPage.Height), ownerCanvas.Page.LogicalUnit.ToPDFUnitY(importedPage.Width))
+                    sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "1 0 0 1 {0:0.####} {1:0.####} cm" & vbLf, ownerCanvas.Page.LogicalUnit.ToPDFUnitY(importedPage.Height), ownerCanvas.Page.LogicalUnit.ToPDFUnitY(importedPage.Width))
                     sb.Append("0 -1 1 0 0 0 cm" & vbCr)
                 End If
             Else
                 ' On other pages, the new state's origin is moved up by the page height in PDF
                 ' units.
-                sb.AppendFormat("1 0 0 1 0 {0:0.0000} cm" & vbLf, ownerCanvas.Page.LogicalUnit.ToPDFUnitY(ownerCanvas.Page.Height))
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "1 0 0 1 0 {0:0.0000} cm" & vbLf, ownerCanvas.Page.LogicalUnit.ToPDFUnitY(ownerCanvas.Page.Height))
             End If
             WriteObjectToStream(outputStream, sb)
         End Sub

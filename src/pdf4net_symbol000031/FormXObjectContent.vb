@@ -192,13 +192,13 @@ Friend Class FormXObjectContent
                 ' alongside a turn changes axis so that this holds. Here, with BBox [0 0 200 100],
                 ' X mirroring gives (x, 100 - y), and both flags give (200 - x, 100 - y).
                 If ((Me.contentMirroring And PDFFile.ContentMirroring.XAxisMirroring) = PDFFile.ContentMirroring.XAxisMirroring) AndAlso ((Me.contentMirroring And PDFFile.ContentMirroring.YAxisMirroring) = PDFFile.ContentMirroring.YAxisMirroring) Then
-                    writeStringToStream(ms, String.Format("1 0 0 1 {0:0.####} {1:0.####} cm" & vbLf, Math.Abs(importedContent.BBox.URX + importedContent.BBox.LLX), Math.Abs(importedContent.BBox.URY + importedContent.BBox.LLY)))
+                    writeStringToStream(ms, String.Format(System.Globalization.CultureInfo.InvariantCulture, "1 0 0 1 {0:0.####} {1:0.####} cm" & vbLf, Math.Abs(importedContent.BBox.URX + importedContent.BBox.LLX), Math.Abs(importedContent.BBox.URY + importedContent.BBox.LLY)))
                     writeStringToStream(ms, "-1 0 0 -1 0 0 cm" & vbLf)
                 ElseIf (Me.contentMirroring And PDFFile.ContentMirroring.XAxisMirroring) = PDFFile.ContentMirroring.XAxisMirroring Then
-                    writeStringToStream(ms, String.Format("1 0 0 1 0 {0:0.####} cm" & vbLf, Math.Abs(importedContent.BBox.URY + importedContent.BBox.LLY)))
+                    writeStringToStream(ms, String.Format(System.Globalization.CultureInfo.InvariantCulture, "1 0 0 1 0 {0:0.####} cm" & vbLf, Math.Abs(importedContent.BBox.URY + importedContent.BBox.LLY)))
                     writeStringToStream(ms, "1 0 0 -1 0 0 cm" & vbLf)
                 ElseIf (Me.contentMirroring And PDFFile.ContentMirroring.YAxisMirroring) = PDFFile.ContentMirroring.YAxisMirroring Then
-                    writeStringToStream(ms, String.Format("1 0 0 1 {0:0.####} 0 cm" & vbLf, Math.Abs(importedContent.BBox.URX + importedContent.BBox.LLX)))
+                    writeStringToStream(ms, String.Format(System.Globalization.CultureInfo.InvariantCulture, "1 0 0 1 {0:0.####} 0 cm" & vbLf, Math.Abs(importedContent.BBox.URX + importedContent.BBox.LLX)))
                     writeStringToStream(ms, "-1 0 0 1 0 0 cm" & vbLf)
                 End If
 
@@ -213,14 +213,14 @@ Friend Class FormXObjectContent
                 ' Negating Rotate makes 270 and -90 both give cos 0 and sin 1, so the matrix is 0
                 ' 1 -1 0, which sends (x, y) to (-y, x). The "0.####" format prints the tiny
                 ' floating-point residue of cos as zero.
-                writeStringToStream(ms, String.Format("{0:0.####} {1:0.####} {2:0.####} {3:0.####} 0 0 cm" & vbLf, cos, sin, -sin, cos))
+                writeStringToStream(ms, String.Format(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} {2:0.####} {3:0.####} 0 0 cm" & vbLf, cos, sin, -sin, cos))
 
 
                 If Me.contentMirroring = PDFFile.ContentMirroring.NoMirroring Then
                     ' This shift is applied before the turn and moves y down by URY+LLY. With BBox
                     ' [0 0 200 100], a point (x, y) ends at (100 - y, x), so the content fills
                     ' 0..100 by 0..200 instead of landing at negative x.
-                    writeStringToStream(ms, String.Format("1 0 0 1 {0:0.####} {1:0.####} cm" & vbLf, 0, -Math.Abs(importedContent.BBox.URY + importedContent.BBox.LLY)))
+                    writeStringToStream(ms, String.Format(System.Globalization.CultureInfo.InvariantCulture, "1 0 0 1 {0:0.####} {1:0.####} cm" & vbLf, 0, -Math.Abs(importedContent.BBox.URY + importedContent.BBox.LLY)))
                 End If
 
                 ' Flips and shifts written after the rotation act on the content before it is
@@ -228,9 +228,9 @@ Friend Class FormXObjectContent
                 ' effect. Both flips here map (x, y) to (y, URX+LLX - x).
                 If ((Me.contentMirroring And PDFFile.ContentMirroring.XAxisMirroring) = PDFFile.ContentMirroring.XAxisMirroring) AndAlso ((Me.contentMirroring And PDFFile.ContentMirroring.YAxisMirroring) = PDFFile.ContentMirroring.YAxisMirroring) Then
                     writeStringToStream(ms, "-1 0 0 -1 0 0 cm" & vbLf)
-                    writeStringToStream(ms, String.Format("1 0 0 1 {0:0.####} 0 cm" & vbLf, -Math.Abs(importedContent.BBox.URX + importedContent.BBox.LLX)))
+                    writeStringToStream(ms, String.Format(System.Globalization.CultureInfo.InvariantCulture, "1 0 0 1 {0:0.####} 0 cm" & vbLf, -Math.Abs(importedContent.BBox.URX + importedContent.BBox.LLX)))
                 ElseIf (Me.contentMirroring And PDFFile.ContentMirroring.XAxisMirroring) = PDFFile.ContentMirroring.XAxisMirroring Then
-                    writeStringToStream(ms, String.Format("1 0 0 1 {0:0.####} {1:0.####} cm" & vbLf, Math.Abs(importedContent.BBox.URX + importedContent.BBox.LLX), -Math.Abs(importedContent.BBox.URY + importedContent.BBox.LLY)))
+                    writeStringToStream(ms, String.Format(System.Globalization.CultureInfo.InvariantCulture, "1 0 0 1 {0:0.####} {1:0.####} cm" & vbLf, Math.Abs(importedContent.BBox.URX + importedContent.BBox.LLX), -Math.Abs(importedContent.BBox.URY + importedContent.BBox.LLY)))
                     writeStringToStream(ms, "-1 0 0 1 0 0 cm" & vbLf)
                 ElseIf (Me.contentMirroring And PDFFile.ContentMirroring.YAxisMirroring) = PDFFile.ContentMirroring.YAxisMirroring Then
                     ' No shift is needed here: a vertical flip followed by this turn maps (x, y)
@@ -246,23 +246,23 @@ Friend Class FormXObjectContent
 
                 ' For 90 and -270 the matrix becomes 0 -1 1 0, sending (x, y) to (y, -x). The
                 ' shifts below lift the negated coordinate back.
-                writeStringToStream(ms, String.Format("{0:0.####} {1:0.####} {2:0.####} {3:0.####} 0 0 cm" & vbLf, cos, sin, -sin, cos))
+                writeStringToStream(ms, String.Format(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} {2:0.####} {3:0.####} 0 0 cm" & vbLf, cos, sin, -sin, cos))
 
                 If Me.contentMirroring = PDFFile.ContentMirroring.NoMirroring Then
                     ' With BBox [0 0 200 100], (x, y) ends at (y, 200 - x), which is 0..100 wide
                     ' and 0..200 high.
-                    writeStringToStream(ms, String.Format("1 0 0 1 {0:0.####} {1:0.####} cm" & vbLf, -(importedContent.BBox.URX + importedContent.BBox.LLX), 0))
+                    writeStringToStream(ms, String.Format(System.Globalization.CultureInfo.InvariantCulture, "1 0 0 1 {0:0.####} {1:0.####} cm" & vbLf, -(importedContent.BBox.URX + importedContent.BBox.LLX), 0))
                 End If
 
                 If ((Me.contentMirroring And PDFFile.ContentMirroring.XAxisMirroring) = PDFFile.ContentMirroring.XAxisMirroring) AndAlso ((Me.contentMirroring And PDFFile.ContentMirroring.YAxisMirroring) = PDFFile.ContentMirroring.YAxisMirroring) Then
                     writeStringToStream(ms, "-1 0 0 -1 0 0 cm" & vbLf)
-                    writeStringToStream(ms, String.Format("1 0 0 1 0 {0:0.####} cm" & vbLf, -Math.Abs(importedContent.BBox.URY + importedContent.BBox.LLY)))
+                    writeStringToStream(ms, String.Format(System.Globalization.CultureInfo.InvariantCulture, "1 0 0 1 0 {0:0.####} cm" & vbLf, -Math.Abs(importedContent.BBox.URY + importedContent.BBox.LLY)))
                 ElseIf (Me.contentMirroring And PDFFile.ContentMirroring.XAxisMirroring) = PDFFile.ContentMirroring.XAxisMirroring Then
                     ' A horizontal flip before this turn gives (x, y) to (y, x), so no shift is
                     ' needed.
                     writeStringToStream(ms, "-1 0 0 1 0 0 cm" & vbLf)
                 ElseIf (Me.contentMirroring And PDFFile.ContentMirroring.YAxisMirroring) = PDFFile.ContentMirroring.YAxisMirroring Then
-                    writeStringToStream(ms, String.Format("1 0 0 1 {0:0.####} {1:0.####} cm" & vbLf, -Math.Abs(importedContent.BBox.URX + importedContent.BBox.LLX), Math.Abs(importedContent.BBox.URY + importedContent.BBox.LLY)))
+                    writeStringToStream(ms, String.Format(System.Globalization.CultureInfo.InvariantCulture, "1 0 0 1 {0:0.####} {1:0.####} cm" & vbLf, -Math.Abs(importedContent.BBox.URX + importedContent.BBox.LLX), Math.Abs(importedContent.BBox.URY + importedContent.BBox.LLY)))
                     writeStringToStream(ms, "1 0 0 -1 0 0 cm" & vbLf)
                 End If
 
@@ -274,12 +274,12 @@ Friend Class FormXObjectContent
                 Dim sin As Double = Math.Sin(importedContent.Rotate * Math.PI / 180)
                 Dim cos As Double = Math.Cos(importedContent.Rotate * Math.PI / 180)
 
-                writeStringToStream(ms, String.Format("{0:0.####} {1:0.####} {2:0.####} {3:0.####} 0 0 cm" & vbLf, cos, sin, -sin, cos))
+                writeStringToStream(ms, String.Format(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} {2:0.####} {3:0.####} 0 0 cm" & vbLf, cos, sin, -sin, cos))
 
                 If Me.contentMirroring = PDFFile.ContentMirroring.NoMirroring Then
                     ' The box is first moved by -(URX+LLX, URY+LLY), so [0 0 200 100] maps onto
                     ' itself as (200 - x, 100 - y).
-                    writeStringToStream(ms, String.Format("1 0 0 1 {0:0.####} {1:0.####} cm" & vbLf, -(importedContent.BBox.URX + importedContent.BBox.LLX), -(importedContent.BBox.URY + importedContent.BBox.LLY)))
+                    writeStringToStream(ms, String.Format(System.Globalization.CultureInfo.InvariantCulture, "1 0 0 1 {0:0.####} {1:0.####} cm" & vbLf, -(importedContent.BBox.URX + importedContent.BBox.LLX), -(importedContent.BBox.URY + importedContent.BBox.LLY)))
                 End If
 
                 If ((Me.contentMirroring And PDFFile.ContentMirroring.XAxisMirroring) = PDFFile.ContentMirroring.XAxisMirroring) AndAlso ((Me.contentMirroring And PDFFile.ContentMirroring.YAxisMirroring) = PDFFile.ContentMirroring.YAxisMirroring) Then
@@ -287,10 +287,10 @@ Friend Class FormXObjectContent
                     ' needed.
                     writeStringToStream(ms, "-1 0 0 -1 0 0 cm" & vbLf)
                 ElseIf (Me.contentMirroring And PDFFile.ContentMirroring.XAxisMirroring) = PDFFile.ContentMirroring.XAxisMirroring Then
-                    writeStringToStream(ms, String.Format("1 0 0 1 {0:0.####} 0 cm" & vbLf, -Math.Abs(importedContent.BBox.URX + importedContent.BBox.LLX)))
+                    writeStringToStream(ms, String.Format(System.Globalization.CultureInfo.InvariantCulture, "1 0 0 1 {0:0.####} 0 cm" & vbLf, -Math.Abs(importedContent.BBox.URX + importedContent.BBox.LLX)))
                     writeStringToStream(ms, "1 0 0 -1 0 0 cm" & vbLf)
                 ElseIf (Me.contentMirroring And PDFFile.ContentMirroring.YAxisMirroring) = PDFFile.ContentMirroring.YAxisMirroring Then
-                    writeStringToStream(ms, String.Format("1 0 0 1 0 {0:0.####} cm" & vbLf, -Math.Abs(importedContent.BBox.URY + importedContent.BBox.LLY)))
+                    writeStringToStream(ms, String.Format(System.Globalization.CultureInfo.InvariantCulture, "1 0 0 1 0 {0:0.####} cm" & vbLf, -Math.Abs(importedContent.BBox.URY + importedContent.BBox.LLY)))
                     writeStringToStream(ms, "-1 0 0 1 0 0 cm" & vbLf)
                 End If
 
@@ -345,7 +345,7 @@ Friend Class FormXObjectContent
         Me.resourcesID = objectId
         ' /Name is built from the object number, not from XObjectName. /Length is the byte count
         ' of res as stored, after compression or encryption.
-        sb.AppendFormat("{0} 0 obj" & vbLf & "<</Type /XObject" & vbLf & "/Subtype /Form" & vbLf & "/Name /XObject{0}" & vbLf & "/BBox [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" & vbLf & "/Length {5}" & vbLf & "/FormType 1" & vbLf & "/Matrix {6}" & vbLf & "{7}/Resources {8} 0 R" & vbLf, Me.GetObjectID(), ImageLLX, ImageLLY, ImageLLX + ImageWidth, ImageLLY + ImageHeight, res.Length, matrix, filter, resourcesID)
+        sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0} 0 obj" & vbLf & "<</Type /XObject" & vbLf & "/Subtype /Form" & vbLf & "/Name /XObject{0}" & vbLf & "/BBox [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" & vbLf & "/Length {5}" & vbLf & "/FormType 1" & vbLf & "/Matrix {6}" & vbLf & "{7}/Resources {8} 0 R" & vbLf, Me.GetObjectID(), ImageLLX, ImageLLY, ImageLLX + ImageWidth, ImageLLY + ImageHeight, res.Length, matrix, filter, resourcesID)
         objectId += 1
 
         If Me.transparencyGroup IsNot Nothing Then
@@ -716,13 +716,13 @@ Friend Class FormXObjectContent
             ' made in the other, or the two save paths place the content differently.
             If importedContent.Rotate = 0 Then
                 If ((Me.contentMirroring And PDFFile.ContentMirroring.XAxisMirroring) = PDFFile.ContentMirroring.XAxisMirroring) AndAlso ((Me.contentMirroring And PDFFile.ContentMirroring.YAxisMirroring) = PDFFile.ContentMirroring.YAxisMirroring) Then
-                    writeStringToStream(ms, String.Format("1 0 0 1 {0:0.####} {1:0.####} cm" & vbLf, Math.Abs(importedContent.BBox.URX + importedContent.BBox.LLX), Math.Abs(importedContent.BBox.URY + importedContent.BBox.LLY)))
+                    writeStringToStream(ms, String.Format(System.Globalization.CultureInfo.InvariantCulture, "1 0 0 1 {0:0.####} {1:0.####} cm" & vbLf, Math.Abs(importedContent.BBox.URX + importedContent.BBox.LLX), Math.Abs(importedContent.BBox.URY + importedContent.BBox.LLY)))
                     writeStringToStream(ms, "-1 0 0 -1 0 0 cm" & vbLf)
                 ElseIf (Me.contentMirroring And PDFFile.ContentMirroring.XAxisMirroring) = PDFFile.ContentMirroring.XAxisMirroring Then
-                    writeStringToStream(ms, String.Format("1 0 0 1 0 {0:0.####} cm" & vbLf, Math.Abs(importedContent.BBox.URY + importedContent.BBox.LLY)))
+                    writeStringToStream(ms, String.Format(System.Globalization.CultureInfo.InvariantCulture, "1 0 0 1 0 {0:0.####} cm" & vbLf, Math.Abs(importedContent.BBox.URY + importedContent.BBox.LLY)))
                     writeStringToStream(ms, "1 0 0 -1 0 0 cm" & vbLf)
                 ElseIf (Me.contentMirroring And PDFFile.ContentMirroring.YAxisMirroring) = PDFFile.ContentMirroring.YAxisMirroring Then
-                    writeStringToStream(ms, String.Format("1 0 0 1 {0:0.####} 0 cm" & vbLf, Math.Abs(importedContent.BBox.URX + importedContent.BBox.LLX)))
+                    writeStringToStream(ms, String.Format(System.Globalization.CultureInfo.InvariantCulture, "1 0 0 1 {0:0.####} 0 cm" & vbLf, Math.Abs(importedContent.BBox.URX + importedContent.BBox.LLX)))
                     writeStringToStream(ms, "-1 0 0 1 0 0 cm" & vbLf)
                 End If
 
@@ -734,18 +734,18 @@ Friend Class FormXObjectContent
                 Dim sin As Double = Math.Sin(-importedContent.Rotate * Math.PI / 180)
                 Dim cos As Double = Math.Cos(-importedContent.Rotate * Math.PI / 180)
 
-                writeStringToStream(ms, String.Format("{0:0.####} {1:0.####} {2:0.####} {3:0.####} 0 0 cm" & vbLf, cos, sin, -sin, cos))
+                writeStringToStream(ms, String.Format(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} {2:0.####} {3:0.####} 0 0 cm" & vbLf, cos, sin, -sin, cos))
 
 
                 If Me.contentMirroring = PDFFile.ContentMirroring.NoMirroring Then
-                    writeStringToStream(ms, String.Format("1 0 0 1 {0:0.####} {1:0.####} cm" & vbLf, 0, -Math.Abs(importedContent.BBox.URY + importedContent.BBox.LLY)))
+                    writeStringToStream(ms, String.Format(System.Globalization.CultureInfo.InvariantCulture, "1 0 0 1 {0:0.####} {1:0.####} cm" & vbLf, 0, -Math.Abs(importedContent.BBox.URY + importedContent.BBox.LLY)))
                 End If
 
                 If ((Me.contentMirroring And PDFFile.ContentMirroring.XAxisMirroring) = PDFFile.ContentMirroring.XAxisMirroring) AndAlso ((Me.contentMirroring And PDFFile.ContentMirroring.YAxisMirroring) = PDFFile.ContentMirroring.YAxisMirroring) Then
                     writeStringToStream(ms, "-1 0 0 -1 0 0 cm" & vbLf)
-                    writeStringToStream(ms, String.Format("1 0 0 1 {0:0.####} 0 cm" & vbLf, -Math.Abs(importedContent.BBox.URX + importedContent.BBox.LLX)))
+                    writeStringToStream(ms, String.Format(System.Globalization.CultureInfo.InvariantCulture, "1 0 0 1 {0:0.####} 0 cm" & vbLf, -Math.Abs(importedContent.BBox.URX + importedContent.BBox.LLX)))
                 ElseIf (Me.contentMirroring And PDFFile.ContentMirroring.XAxisMirroring) = PDFFile.ContentMirroring.XAxisMirroring Then
-                    writeStringToStream(ms, String.Format("1 0 0 1 {0:0.####} {1:0.####} cm" & vbLf, Math.Abs(importedContent.BBox.URX + importedContent.BBox.LLX), -Math.Abs(importedContent.BBox.URY + importedContent.BBox.LLY)))
+                    writeStringToStream(ms, String.Format(System.Globalization.CultureInfo.InvariantCulture, "1 0 0 1 {0:0.####} {1:0.####} cm" & vbLf, Math.Abs(importedContent.BBox.URX + importedContent.BBox.LLX), -Math.Abs(importedContent.BBox.URY + importedContent.BBox.LLY)))
                     writeStringToStream(ms, "-1 0 0 1 0 0 cm" & vbLf)
                 ElseIf (Me.contentMirroring And PDFFile.ContentMirroring.YAxisMirroring) = PDFFile.ContentMirroring.YAxisMirroring Then
                     writeStringToStream(ms, "1 0 0 -1 0 0 cm" & vbLf)
@@ -757,19 +757,19 @@ Friend Class FormXObjectContent
                 Dim sin As Double = Math.Sin(-importedContent.Rotate * Math.PI / 180)
                 Dim cos As Double = Math.Cos(-importedContent.Rotate * Math.PI / 180)
 
-                writeStringToStream(ms, String.Format("{0:0.####} {1:0.####} {2:0.####} {3:0.####} 0 0 cm" & vbLf, cos, sin, -sin, cos))
+                writeStringToStream(ms, String.Format(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} {2:0.####} {3:0.####} 0 0 cm" & vbLf, cos, sin, -sin, cos))
 
                 If Me.contentMirroring = PDFFile.ContentMirroring.NoMirroring Then
-                    writeStringToStream(ms, String.Format("1 0 0 1 {0:0.####} {1:0.####} cm" & vbLf, -(importedContent.BBox.URX + importedContent.BBox.LLX), 0))
+                    writeStringToStream(ms, String.Format(System.Globalization.CultureInfo.InvariantCulture, "1 0 0 1 {0:0.####} {1:0.####} cm" & vbLf, -(importedContent.BBox.URX + importedContent.BBox.LLX), 0))
                 End If
 
                 If ((Me.contentMirroring And PDFFile.ContentMirroring.XAxisMirroring) = PDFFile.ContentMirroring.XAxisMirroring) AndAlso ((Me.contentMirroring And PDFFile.ContentMirroring.YAxisMirroring) = PDFFile.ContentMirroring.YAxisMirroring) Then
                     writeStringToStream(ms, "-1 0 0 -1 0 0 cm" & vbLf)
-                    writeStringToStream(ms, String.Format("1 0 0 1 0 {0:0.####} cm" & vbLf, -Math.Abs(importedContent.BBox.URY + importedContent.BBox.LLY)))
+                    writeStringToStream(ms, String.Format(System.Globalization.CultureInfo.InvariantCulture, "1 0 0 1 0 {0:0.####} cm" & vbLf, -Math.Abs(importedContent.BBox.URY + importedContent.BBox.LLY)))
                 ElseIf (Me.contentMirroring And PDFFile.ContentMirroring.XAxisMirroring) = PDFFile.ContentMirroring.XAxisMirroring Then
                     writeStringToStream(ms, "-1 0 0 1 0 0 cm" & vbLf)
                 ElseIf (Me.contentMirroring And PDFFile.ContentMirroring.YAxisMirroring) = PDFFile.ContentMirroring.YAxisMirroring Then
-                    writeStringToStream(ms, String.Format("1 0 0 1 {0:0.####} {1:0.####} cm" & vbLf, -Math.Abs(importedContent.BBox.URX + importedContent.BBox.LLX), Math.Abs(importedContent.BBox.URY + importedContent.BBox.LLY)))
+                    writeStringToStream(ms, String.Format(System.Globalization.CultureInfo.InvariantCulture, "1 0 0 1 {0:0.####} {1:0.####} cm" & vbLf, -Math.Abs(importedContent.BBox.URX + importedContent.BBox.LLX), Math.Abs(importedContent.BBox.URY + importedContent.BBox.LLY)))
                     writeStringToStream(ms, "1 0 0 -1 0 0 cm" & vbLf)
                 End If
 
@@ -779,19 +779,19 @@ Friend Class FormXObjectContent
                 Dim sin As Double = Math.Sin(importedContent.Rotate * Math.PI / 180)
                 Dim cos As Double = Math.Cos(importedContent.Rotate * Math.PI / 180)
 
-                writeStringToStream(ms, String.Format("{0:0.####} {1:0.####} {2:0.####} {3:0.####} 0 0 cm" & vbLf, cos, sin, -sin, cos))
+                writeStringToStream(ms, String.Format(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} {2:0.####} {3:0.####} 0 0 cm" & vbLf, cos, sin, -sin, cos))
 
                 If Me.contentMirroring = PDFFile.ContentMirroring.NoMirroring Then
-                    writeStringToStream(ms, String.Format("1 0 0 1 {0:0.####} {1:0.####} cm" & vbLf, -(importedContent.BBox.URX + importedContent.BBox.LLX), -(importedContent.BBox.URY + importedContent.BBox.LLY)))
+                    writeStringToStream(ms, String.Format(System.Globalization.CultureInfo.InvariantCulture, "1 0 0 1 {0:0.####} {1:0.####} cm" & vbLf, -(importedContent.BBox.URX + importedContent.BBox.LLX), -(importedContent.BBox.URY + importedContent.BBox.LLY)))
                 End If
 
                 If ((Me.contentMirroring And PDFFile.ContentMirroring.XAxisMirroring) = PDFFile.ContentMirroring.XAxisMirroring) AndAlso ((Me.contentMirroring And PDFFile.ContentMirroring.YAxisMirroring) = PDFFile.ContentMirroring.YAxisMirroring) Then
                     writeStringToStream(ms, "-1 0 0 -1 0 0 cm" & vbLf)
                 ElseIf (Me.contentMirroring And PDFFile.ContentMirroring.XAxisMirroring) = PDFFile.ContentMirroring.XAxisMirroring Then
-                    writeStringToStream(ms, String.Format("1 0 0 1 {0:0.####} 0 cm" & vbLf, -Math.Abs(importedContent.BBox.URX + importedContent.BBox.LLX)))
+                    writeStringToStream(ms, String.Format(System.Globalization.CultureInfo.InvariantCulture, "1 0 0 1 {0:0.####} 0 cm" & vbLf, -Math.Abs(importedContent.BBox.URX + importedContent.BBox.LLX)))
                     writeStringToStream(ms, "1 0 0 -1 0 0 cm" & vbLf)
                 ElseIf (Me.contentMirroring And PDFFile.ContentMirroring.YAxisMirroring) = PDFFile.ContentMirroring.YAxisMirroring Then
-                    writeStringToStream(ms, String.Format("1 0 0 1 0 {0:0.####} cm" & vbLf, -Math.Abs(importedContent.BBox.URY + importedContent.BBox.LLY)))
+                    writeStringToStream(ms, String.Format(System.Globalization.CultureInfo.InvariantCulture, "1 0 0 1 0 {0:0.####} cm" & vbLf, -Math.Abs(importedContent.BBox.URY + importedContent.BBox.LLY)))
                     writeStringToStream(ms, "-1 0 0 1 0 0 cm" & vbLf)
                 End If
 
@@ -836,7 +836,7 @@ Friend Class FormXObjectContent
             filter = "/Filter /FlateDecode" & vbLf
         End If
 
-        sb.AppendFormat("{0} 0 obj" & vbLf & "<</Type /XObject" & vbLf & "/Subtype /Form" & vbLf & "/Name /XObject{0}" & vbLf & "/BBox [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" & vbLf & "/Length {5}" & vbLf & "/FormType 1" & vbLf & "/Matrix {6}" & vbLf & "{7}/Resources {8} 0 R" & vbLf, Me.objectID, ImageLLX, ImageLLY, ImageLLX + ImageWidth, ImageLLY + ImageHeight, res.Length, matrix, filter, resourcesID)
+        sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0} 0 obj" & vbLf & "<</Type /XObject" & vbLf & "/Subtype /Form" & vbLf & "/Name /XObject{0}" & vbLf & "/BBox [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" & vbLf & "/Length {5}" & vbLf & "/FormType 1" & vbLf & "/Matrix {6}" & vbLf & "{7}/Resources {8} 0 R" & vbLf, Me.objectID, ImageLLX, ImageLLY, ImageLLX + ImageWidth, ImageLLY + ImageHeight, res.Length, matrix, filter, resourcesID)
 
         If Me.transparencyGroup IsNot Nothing Then
             sb.AppendFormat("/Group {0} 0 R" & vbLf, Me.transparencyGroup.GetObjectID())

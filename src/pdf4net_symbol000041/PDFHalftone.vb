@@ -260,10 +260,10 @@ Friend Class PDFHalftone
         If _frequency <> -1 Then
             ' "0.####" keeps at most four decimals and drops trailing zeros. For example, 60.125
             ' gives "60.125", 45 gives "45" and 0.00004 gives "0".
-            s.AppendFormat("/Frequency {0:0.####}" & ChrW(10), _frequency)
+            s.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/Frequency {0:0.####}" & ChrW(10), _frequency)
         End If
         If _angle <> -1 Then
-            s.AppendFormat("/Angle {0:0.####}" & ChrW(10), _angle)
+            s.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/Angle {0:0.####}" & ChrW(10), _angle)
         End If
         ' The name form and the reference form are checked separately. If both a spot function
         ' name and a spot function object are set, /SpotFunction is written twice. The same holds
@@ -428,10 +428,10 @@ Friend Class PDFHalftone
             s.AppendFormat("/HalftoneName {0}" & ChrW(10), u)
         End If
         If _frequency <> -1 Then
-            s.AppendFormat("/Frequency {0:0.####}" & ChrW(10), _frequency)
+            s.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/Frequency {0:0.####}" & ChrW(10), _frequency)
         End If
         If _angle <> -1 Then
-            s.AppendFormat("/Angle {0:0.####}" & ChrW(10), _angle)
+            s.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/Angle {0:0.####}" & ChrW(10), _angle)
         End If
         If _spotFunctionName <> "" Then
             s.AppendFormat("/SpotFunction {0}" & ChrW(10), _spotFunctionName)

@@ -62,7 +62,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
             If _width <> -1 Then
                 ' Always three decimals here, so 1.5 gives "1.500". SaveObject drops trailing
                 ' zeros and gives "1.5".
-                sb.AppendFormat("/W {0:0.000}" & vbLf, _width)
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/W {0:0.000}" & vbLf, _width)
             End If
             ' Style and DashPattern are written as-is, so they must already be valid PDF syntax.
             ' An empty string leaves the key out.
@@ -84,7 +84,7 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
             Dim sb As New StringBuilder()
             sb.AppendFormat("{0} 0 obj" & vbLf & "<</Type /Border" & vbLf, Me.objectID)
             If _width <> -1 Then
-                sb.AppendFormat("/W {0:0.####}" & vbLf, _width)
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/W {0:0.####}" & vbLf, _width)
             End If
             If Style <> "" Then
                 sb.AppendFormat("/S {0}" & vbLf, Style)

@@ -510,14 +510,14 @@ Public Class PDFImportedPage
     If Not m_mediaBoxCoords Is Nothing Then
       ' The "0.####" format writes at most four decimals and no trailing zeros. Example: 612
       ' becomes "612", and 595.27559 becomes "595.2756".
-      objStringBuffer.AppendFormat( _
+      objStringBuffer.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, _
           "/MediaBox [{0:0.####} {1:0.####} {2:0.####} {3:0.####}]" & vbLf, _
           m_mediaBoxCoords.LLX, m_mediaBoxCoords.LLY, _
           m_mediaBoxCoords.URX, m_mediaBoxCoords.URY)
     End If
 
     If Not m_cropBoxCoords Is Nothing Then
-      objStringBuffer.AppendFormat( _
+      objStringBuffer.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, _
           "/CropBox [{0:0.####} {1:0.####} {2:0.####} {3:0.####}]" & vbLf, _
           m_cropBoxCoords.LLX, m_cropBoxCoords.LLY, _
           m_cropBoxCoords.URX, m_cropBoxCoords.URY)
@@ -720,7 +720,7 @@ Public Class PDFImportedPage
 
 
         If (m_mediaBoxCoords IsNot Nothing) Then
-            objStringBuffer.AppendFormat( _
+            objStringBuffer.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, _
              "/MediaBox [{0:0.####} {1:0.####} {2:0.####} {3:0.####}]" & vbLf, _
              m_mediaBoxCoords.LLX, m_mediaBoxCoords.LLY, _
              m_mediaBoxCoords.URX, m_mediaBoxCoords.URY)
@@ -728,7 +728,7 @@ Public Class PDFImportedPage
         End If
 
     If Not Me.m_cropBoxCoords Is Nothing Then
-      objStringBuffer.AppendFormat( _
+      objStringBuffer.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, _
           "/CropBox [{0:0.####} {1:0.####} {2:0.####} {3:0.####}]" & vbLf, _
           m_cropBoxCoords.LLX, m_cropBoxCoords.LLY, _
           m_cropBoxCoords.URX, m_cropBoxCoords.URY)
