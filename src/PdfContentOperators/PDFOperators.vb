@@ -57,13 +57,13 @@ Namespace PdfContentOperators
                     Case colorSpace.RGB
                         ' RGB components are scaled from 0..255 to 0..1 and written with at most
                         ' three decimals. For example, 255,128,0 becomes "1 0.502 0".
-                        str.AppendFormat("{0:0.###} {1:0.###} {2:0.###}", c.R / 255.0F, c.G / 255.0F, c.B / 255.0F)
+                        str.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###} {1:0.###} {2:0.###}", c.R / 255.0F, c.G / 255.0F, c.B / 255.0F)
                         Exit Select
                     Case colorSpace.CMYK
-                        str.AppendFormat("{0:0.###} {1:0.###} {2:0.###} {3:0.###}", c.C, c.M, c.Y, c.K)
+                        str.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###} {1:0.###} {2:0.###} {3:0.###}", c.C, c.M, c.Y, c.K)
                         Exit Select
                     Case colorSpace.Grayscale
-                        str.AppendFormat("{0:0.###}", c.G)
+                        str.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###}", c.G)
                         Exit Select
                 End Select
                 str.Append(op)
@@ -85,13 +85,13 @@ Namespace PdfContentOperators
             Dim str As New StringBuilder
             Select Case colorSpace
                 Case colorSpace.RGB
-                    str.AppendFormat("[{0:0.###} {1:0.###} {2:0.###}]", c.R / 255.0F, c.G / 255.0F, c.B / 255.0F)
+                    str.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "[{0:0.###} {1:0.###} {2:0.###}]", c.R / 255.0F, c.G / 255.0F, c.B / 255.0F)
                     Exit Select
                 Case colorSpace.CMYK
-                    str.AppendFormat("[{0:0.###} {1:0.###} {2:0.###} {3:0.###}]", c.C, c.M, c.Y, c.K)
+                    str.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "[{0:0.###} {1:0.###} {2:0.###} {3:0.###}]", c.C, c.M, c.Y, c.K)
                     Exit Select
                 Case colorSpace.Grayscale
-                    str.AppendFormat("[{0:0.###}]", c.G)
+                    str.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "[{0:0.###}]", c.G)
                     Exit Select
             End Select
             Return str
@@ -99,7 +99,7 @@ Namespace PdfContentOperators
 
         Friend Shared Function SetLineWidth(ByVal lineWidth As Single) As StringBuilder
             Dim str As New StringBuilder
-            str.AppendFormat("{0:0.###} w", lineWidth)
+            str.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###} w", lineWidth)
             Return str
         End Function
 
@@ -114,7 +114,7 @@ Namespace PdfContentOperators
         Friend Shared Function RectangleOperator(ByVal x As Single, ByVal y As Single, _
             ByVal width As Single, ByVal height As Single) As StringBuilder
             Dim str As New StringBuilder
-            str.AppendFormat("{0:0.###} {1:0.###} {2:0.###} {3:0.###} re", x, y, width, height)
+            str.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###} {1:0.###} {2:0.###} {3:0.###} re", x, y, width, height)
             Return str
         End Function
 
@@ -129,24 +129,24 @@ Namespace PdfContentOperators
             ByVal arcWidth As Single, ByVal arcHeight As Single) As StringBuilder
 
             Dim str As New StringBuilder
-            str.AppendFormat("{0:0.####} {1:0.####} m {2:0.####} {3:0.####} l" & ControlChars.Lf, _
+            str.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} m {2:0.####} {3:0.####} l" & ControlChars.Lf, _
                              x + arcWidth / 2.0F, y, x + width - arcWidth / 2.0F, y)
 
-            str.AppendFormat("{0:0.####} {1:0.####} {2:0.####} {3:0.####} y" & ControlChars.Lf, (x + width), y, _
+            str.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} {2:0.####} {3:0.####} y" & ControlChars.Lf, (x + width), y, _
                              (x + width), y + arcHeight / 2.0F)
 
-            str.AppendFormat("{0:0.####} {1:0.####} l" & ControlChars.Lf, (x + width), (y + height - arcHeight / 2.0F))
+            str.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} l" & ControlChars.Lf, (x + width), (y + height - arcHeight / 2.0F))
 
-            str.AppendFormat("{0:0.####} {1:0.####} {2:0.####} {3:0.####} y" & ControlChars.Lf, (x + width), (y + height), _
+            str.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} {2:0.####} {3:0.####} y" & ControlChars.Lf, (x + width), (y + height), _
                              (x + width - arcWidth / 2.0F), (y + height))
 
-            str.AppendFormat("{0:0.####} {1:0.####} l" & ControlChars.Lf, (x + arcWidth / 2.0F), (y + height))
+            str.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} l" & ControlChars.Lf, (x + arcWidth / 2.0F), (y + height))
 
-            str.AppendFormat("{0:0.####} {1:0.####} {2:0.####} {3:0.####} y" & ControlChars.Lf, x, y + height, x, (y + height - arcHeight / 2.0F))
+            str.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} {2:0.####} {3:0.####} y" & ControlChars.Lf, x, y + height, x, (y + height - arcHeight / 2.0F))
 
-            str.AppendFormat("{0:0.####} {1:0.####} l" & ControlChars.Lf, x, (y + arcHeight / 2.0F))
+            str.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} l" & ControlChars.Lf, x, (y + arcHeight / 2.0F))
 
-            str.AppendFormat("{0:0.####} {1:0.####} {2:0.####} {3:0.####} y" & ControlChars.Lf, x, (y), x + arcWidth / 2.0F, y)
+            str.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} {2:0.####} {3:0.####} y" & ControlChars.Lf, x, (y), x + arcWidth / 2.0F, y)
 
             Return str
         End Function
@@ -154,14 +154,14 @@ Namespace PdfContentOperators
         Friend Shared Function LineToOperator(ByVal x As Single, ByVal y As Single) As StringBuilder
             Dim str As New StringBuilder
             ' Writes a move-to (m), not a line.
-            str.AppendFormat("{0:0.###} {1:0.###} m", x, y)
+            str.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###} {1:0.###} m", x, y)
             Return str
         End Function
 
         Friend Shared Function LineToOperator1(ByVal x As Single, ByVal y As Single) As StringBuilder
             Dim str As New StringBuilder
 
-            str.AppendFormat("{0:0.###} {1:0.###} l", x, y)
+            str.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###} {1:0.###} l", x, y)
 
             Return str
         End Function
@@ -171,7 +171,7 @@ Namespace PdfContentOperators
             Dim str As New StringBuilder
 
             ' A move-to followed by a line-to, which forms a complete segment.
-            str.AppendFormat("{0:0.###} {1:0.###} m {2:0.###} {3:0.###} l", x1, y1, x2, y2)
+            str.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###} {1:0.###} m {2:0.###} {3:0.###} l", x1, y1, x2, y2)
 
             Return str
         End Function
@@ -183,7 +183,7 @@ Namespace PdfContentOperators
 
             ' The c operator draws a cubic Bézier curve from the current point using two control
             ' points and an end point.
-            str.AppendFormat("{0:0.###} {1:0.###} {2:0.###} {3:0.###} {4:0.###} {5:0.###} c", x1, y1, x2, y2, x3, y3)
+            str.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###} {1:0.###} {2:0.###} {3:0.###} {4:0.###} {5:0.###} c", x1, y1, x2, y2, x3, y3)
 
             Return str
         End Function
@@ -200,17 +200,17 @@ Namespace PdfContentOperators
             Dim rx As Single = dx / 2.0F
             Dim ry As Single = dy / 2.0F
             ' The path runs as four quarter curves, counterclockwise from the rightmost point.
-            str.AppendFormat("{0:0.000} {1:0.000} m" & ControlChars.Lf, xs + rx, ys)
-            str.AppendFormat("{0:0.000} {1:0.000} {2:0.000} {3:0.000} {4:0.000} {5:0.000} c" & ControlChars.Lf, _
+            str.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.000} {1:0.000} m" & ControlChars.Lf, xs + rx, ys)
+            str.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.000} {1:0.000} {2:0.000} {3:0.000} {4:0.000} {5:0.000} c" & ControlChars.Lf, _
                             xs + rx, ys + ry * magic, xs + rx * magic, ys + ry, xs, ys + ry)
 
-            str.AppendFormat("{0:0.000} {1:0.000} {2:0.000} {3:0.000} {4:0.000} {5:0.000} c" & ControlChars.Lf, _
+            str.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.000} {1:0.000} {2:0.000} {3:0.000} {4:0.000} {5:0.000} c" & ControlChars.Lf, _
                             xs - rx * magic, ys + ry, xs - rx, ys + ry * magic, xs - rx, ys)
 
-            str.AppendFormat("{0:0.000} {1:0.000} {2:0.000} {3:0.000} {4:0.000} {5:0.000} c" & ControlChars.Lf, _
+            str.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.000} {1:0.000} {2:0.000} {3:0.000} {4:0.000} {5:0.000} c" & ControlChars.Lf, _
                             xs - rx, ys - ry * magic, xs - rx * magic, ys - ry, xs, ys - ry)
 
-            str.AppendFormat("{0:0.000} {1:0.000} {2:0.000} {3:0.000} {4:0.000} {5:0.000} c" & ControlChars.Lf, _
+            str.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.000} {1:0.000} {2:0.000} {3:0.000} {4:0.000} {5:0.000} c" & ControlChars.Lf, _
                             xs + rx * magic, ys - ry, xs + rx, ys - ry * magic, xs + rx, ys)
 
             Return str
@@ -231,12 +231,12 @@ Namespace PdfContentOperators
             ' Each element holds eight values: the start point followed by three curve points.
             ' Only the first start point is used as a move-to, because each curve continues from
             ' the previous end.
-            str.AppendFormat("{0:0.####} {1:0.####} m" & vbCr, pt(0), pt(1))
+            str.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} m" & vbCr, pt(0), pt(1))
 
             Dim i As Integer = 0
             While i < pa.Count
                 pt = DirectCast(pa(i), Single())
-                str.AppendFormat("{0:0.000} {1:0.000} {2:0.000} {3:0.000} {4:0.000} {5:0.000} c" & ControlChars.Lf, _
+                str.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.000} {1:0.000} {2:0.000} {3:0.000} {4:0.000} {5:0.000} c" & ControlChars.Lf, _
                                 pt(2), pt(3), pt(4), pt(5), pt(6), pt(7))
                 i += 1
             End While
@@ -255,14 +255,14 @@ Namespace PdfContentOperators
 
             ' The pie starts at the centre, draws a line to the start of the arc, and then follows
             ' the arc curves.
-            str.AppendFormat("{0:0.###} {1:0.###} m" & vbCr, left + width / 2.0F, top - height / 2.0F)
+            str.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###} {1:0.###} m" & vbCr, left + width / 2.0F, top - height / 2.0F)
             Dim pt As Single() = DirectCast(pa(0), Single())
-            str.AppendFormat("{0:0.###} {1:0.###} l" & vbCr, pt(0), pt(1))
+            str.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###} {1:0.###} l" & vbCr, pt(0), pt(1))
 
             Dim i As Integer = 0
             While i < pa.Count
                 pt = DirectCast(pa(i), Single())
-                str.AppendFormat("{0:0.###} {1:0.###} {2:0.###} {3:0.###} {4:0.###} {5:0.###} c" & ControlChars.Lf, _
+                str.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###} {1:0.###} {2:0.###} {3:0.###} {4:0.###} {5:0.###} c" & ControlChars.Lf, _
                                 pt(2), pt(3), pt(4), pt(5), pt(6), pt(7))
                 i += 1
             End While

@@ -176,13 +176,13 @@ Friend Class TilingPatternObject
         ' Both values must be set. They are the far corner of a box anchored at 0 0, so 10 and 20
         ' give "/BBox [0 0 10.000 20.000]".
         If Not (sngXPos = -1) AndAlso Not (sngYPos = -1) Then
-            sb.AppendFormat("/BBox [0 0 {0:0.000} {1:0.000}]" + vbLf, sngXPos, sngYPos)
+            sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/BBox [0 0 {0:0.000} {1:0.000}]" + vbLf, sngXPos, sngYPos)
         End If
         If Not (sngXStep = -1) Then
-            sb.AppendFormat("/XStep {0:0.000}" + vbLf, sngXStep)
+            sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/XStep {0:0.000}" + vbLf, sngXStep)
         End If
         If Not (sngYStep = -1) Then
-            sb.AppendFormat("/YStep {0:0.000}" + vbLf, sngYStep)
+            sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/YStep {0:0.000}" + vbLf, sngYStep)
         End If
 
         sb.Append("/Resources <</ProcSet [/PDF]>>" + vbLf)
@@ -242,13 +242,13 @@ Friend Class TilingPatternObject
             sb.AppendFormat("/TilingType {0}" + vbLf, Me.intTilingType)
         End If
         If ((Me.sngXPos <> -1) AndAlso (Me.sngYPos <> -1)) Then
-            sb.AppendFormat("/BBox [0 0 {0:0.000} {1:0.000}]" + vbLf, Me.sngXPos, Me.sngYPos)
+            sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/BBox [0 0 {0:0.000} {1:0.000}]" + vbLf, Me.sngXPos, Me.sngYPos)
         End If
         If Not (Me.sngXStep = -1) Then
-            sb.AppendFormat("/XStep {0:0.000}" + vbLf, Me.sngXStep)
+            sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/XStep {0:0.000}" + vbLf, Me.sngXStep)
         End If
         If Not (Me.sngYStep = -1) Then
-            sb.AppendFormat("/YStep {0:0.000}" + vbLf, Me.sngYStep)
+            sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/YStep {0:0.000}" + vbLf, Me.sngYStep)
         End If
         sb.Append("/Resources <</ProcSet [/PDF]>>" + vbLf)
         sb.Append(">>" + vbLf)

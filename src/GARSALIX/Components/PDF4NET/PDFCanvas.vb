@@ -521,24 +521,24 @@ Partial Public NotInheritable Class PDFCanvas
                 ' 180, -180 and 270 add no transform.
                 If ipage.RotationDegree = 0 Then
                     Dim posTop As Single = ipage.MediaBox.URY
-                    content.AppendFormat("1 0 0 1 0 {0:0.####} cm" & ControlChars.Lf, posTop)
+                    content.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "1 0 0 1 0 {0:0.####} cm" & ControlChars.Lf, posTop)
                 End If
                 If ipage.RotationDegree = 180 OrElse ipage.RotationDegree = -180 Then
                     content.Append("-1 0 0 -1 0 0 cm" & ControlChars.Lf)
                     ' With LLX 0 and URX 612, this shifts the origin by -612 after the half turn.
-                    content.AppendFormat("1 0 0 1 {0} 0 cm" & ControlChars.Lf, -(ipage.MediaBox.URX - ipage.MediaBox.LLX))
+                    content.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "1 0 0 1 {0} 0 cm" & ControlChars.Lf, -(ipage.MediaBox.URX - ipage.MediaBox.LLX))
                 End If
                 If ipage.RotationDegree = 90 Then
                     content.Append("0 1 -1 0 0 0 cm" & ControlChars.Lf)
                 End If
                 If ipage.RotationDegree = -90 OrElse ipage.RotationDegree = 270 Then
-                    content.AppendFormat("1 0 0 1 {0:0.####} {1:0.####} cm" & ControlChars.Lf, ipage.MediaBox.URX - ipage.MediaBox.LLX, ipage.MediaBox.URY - ipage.MediaBox.LLY)
+                    content.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "1 0 0 1 {0:0.####} {1:0.####} cm" & ControlChars.Lf, ipage.MediaBox.URX - ipage.MediaBox.LLX, ipage.MediaBox.URY - ipage.MediaBox.LLY)
                     content.Append("0 -1 1 0 0 0 cm" & ControlChars.Cr)
                 End If
             Else
                 ' Moves the origin to the page top for non-imported pages. A page 792 points high
                 ' writes "1 0 0 1 0 792.0000 cm".
-                content.AppendFormat("1 0 0 1 0 {0:0.0000} cm" & ControlChars.Lf, ownerPage.LogicalUnit.ToPDFUnitY(Page.Height))
+                content.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "1 0 0 1 0 {0:0.0000} cm" & ControlChars.Lf, ownerPage.LogicalUnit.ToPDFUnitY(Page.Height))
             End If
 
             Me.StrokeColorIndex = 1
@@ -745,24 +745,24 @@ Partial Public NotInheritable Class PDFCanvas
 
                 If iPage.RotationDegree = 0 Then
                     Dim posTop As Single = iPage.MediaBox.URY
-                    content.AppendFormat("1 0 0 1 0 {0:0.####} cm" & ControlChars.Lf, posTop)
+                    content.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "1 0 0 1 0 {0:0.####} cm" & ControlChars.Lf, posTop)
                 End If
                 If iPage.RotationDegree = 180 OrElse iPage.RotationDegree = -180 Then
                     content.Append("-1 0 0 -1 0 0 cm" & ControlChars.Lf)
-                    content.AppendFormat("1 0 0 1 {0:0.####} {1:0.####} cm" & ControlChars.Lf, -iPage.MediaBox.URX, -iPage.MediaBox.LLY)
+                    content.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "1 0 0 1 {0:0.####} {1:0.####} cm" & ControlChars.Lf, -iPage.MediaBox.URX, -iPage.MediaBox.LLY)
                 End If
                 If iPage.RotationDegree = 90 Then
                     content.Append("0 1 -1 0 0 0 cm" & ControlChars.Lf)
                     If iPage.MediaBox.LLX <> 0 OrElse iPage.MediaBox.LLY <> 0 Then
-                        content.AppendFormat("1 0 0 1 {0:0.####} {1:0.####} cm" & ControlChars.Lf, iPage.MediaBox.LLY, -iPage.MediaBox.LLX)
+                        content.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "1 0 0 1 {0:0.####} {1:0.####} cm" & ControlChars.Lf, iPage.MediaBox.LLY, -iPage.MediaBox.LLX)
                     End If
                 End If
                 If iPage.RotationDegree = -90 OrElse iPage.RotationDegree = 270 Then
-                    content.AppendFormat("1 0 0 1 {0:0.####} {1:0.####} cm" & ControlChars.Lf, iPage.MediaBox.URX, iPage.MediaBox.URY)
+                    content.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "1 0 0 1 {0:0.####} {1:0.####} cm" & ControlChars.Lf, iPage.MediaBox.URX, iPage.MediaBox.URY)
                     content.Append("0 -1 1 0 0 0 cm" & ControlChars.Cr)
                 End If
             Else
-                content.AppendFormat("1 0 0 1 0 {0:0.#####} cm" & ControlChars.Lf, ownerPage.LogicalUnit.ToPDFUnitY(Page.Height))
+                content.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "1 0 0 1 0 {0:0.#####} cm" & ControlChars.Lf, ownerPage.LogicalUnit.ToPDFUnitY(Page.Height))
             End If
 
             Me.StrokeColorIndex = 1

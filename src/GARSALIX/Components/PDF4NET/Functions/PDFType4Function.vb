@@ -32,14 +32,14 @@ Namespace GARSALIX.Components.PDF4NET.Functions
 			If MyBase.domain IsNot Nothing Then
 				sb.Append("/Domain [")
 				For i As Integer = 0 To MyBase.domain.Length - 1
-					sb.AppendFormat("{0:0.###} ", MyBase.domain(i))
+					sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###} ", MyBase.domain(i))
 				Next
 				sb.Append("]" & ControlChars.Lf)
 			End If
 			If MyBase.range IsNot Nothing Then
 				sb.Append("/Range [")
 				For i As Integer = 0 To MyBase.range.Length - 1
-					sb.AppendFormat("{0:0.###} ", MyBase.range(i))
+					sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###} ", MyBase.range(i))
 				Next
 				sb.Append("]" & ControlChars.Lf)
 			End If
@@ -75,14 +75,14 @@ Namespace GARSALIX.Components.PDF4NET.Functions
 			If MyBase.domain IsNot Nothing Then
 				sb.Append("/Domain [")
 				For i As Integer = 0 To MyBase.domain.Length - 1
-					sb.AppendFormat("{0:0.###} ", MyBase.domain(i))
+					sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###} ", MyBase.domain(i))
 				Next i
 				sb.Append("]" & ControlChars.Lf)
 			End If
 			If MyBase.range IsNot Nothing Then
 				sb.Append("/Range [")
 				For i As Integer = 0 To MyBase.range.Length - 1
-					sb.AppendFormat("{0:0.###} ", MyBase.range(i))
+					sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###} ", MyBase.range(i))
 				Next i
 				sb.Append("]" & ControlChars.Lf)
 			End If

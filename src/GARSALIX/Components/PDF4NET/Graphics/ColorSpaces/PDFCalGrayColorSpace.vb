@@ -103,16 +103,16 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
 			' Output shape: "N 0 obj", then "[/CalGray << ... >>]", then "endobj", with the
 			' entries one per line.
 			sb.AppendFormat("{0} 0 obj" & ControlChars.Lf & "[/CalGray <<" & ControlChars.Lf, objectID)
-			sb.AppendFormat("/WhitePoint [{0:0.######} {1:0.######} {2:0.######}]" & ControlChars.Lf, m_whitePoint(0), m_whitePoint(1), m_whitePoint(2))
+			sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/WhitePoint [{0:0.######} {1:0.######} {2:0.######}]" & ControlChars.Lf, m_whitePoint(0), m_whitePoint(1), m_whitePoint(2))
 
 			If m_blackPoint IsNot Nothing Then
-				sb.AppendFormat("/BlackPoint [{0:0.######} {1:0.######} {2:0.######}]" & ControlChars.Lf, m_blackPoint(0), m_blackPoint(1), m_blackPoint(2))
+				sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/BlackPoint [{0:0.######} {1:0.######} {2:0.######}]" & ControlChars.Lf, m_blackPoint(0), m_blackPoint(1), m_blackPoint(2))
 			End If
 
 			' This is an exact comparison, so any value other than 1.0 is written. 1.0000001 is
 			' still written, and with six decimals it prints as "1".
 			If m_gamma <> 1.0 Then
-				sb.AppendFormat("/Gamma {0:0.######}" & ControlChars.Lf, m_gamma)
+				sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/Gamma {0:0.######}" & ControlChars.Lf, m_gamma)
 			End If
 
 			sb.Append(">>]" & ControlChars.Lf & "endobj" & ControlChars.Lf)
@@ -130,14 +130,14 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
 
 			Dim sb = New StringBuilder()
 			sb.AppendFormat("{0} 0 obj" & ControlChars.Lf & "[/CalGray <<" & ControlChars.Lf, objectID)
-			sb.AppendFormat("/WhitePoint [{0:0.######} {1:0.######} {2:0.######}]" & ControlChars.Lf, m_whitePoint(0), m_whitePoint(1), m_whitePoint(2))
+			sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/WhitePoint [{0:0.######} {1:0.######} {2:0.######}]" & ControlChars.Lf, m_whitePoint(0), m_whitePoint(1), m_whitePoint(2))
 
 			If m_blackPoint IsNot Nothing Then
-				sb.AppendFormat("/BlackPoint [{0:0.######} {1:0.######} {2:0.######}]" & ControlChars.Lf, m_blackPoint(0), m_blackPoint(1), m_blackPoint(2))
+				sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/BlackPoint [{0:0.######} {1:0.######} {2:0.######}]" & ControlChars.Lf, m_blackPoint(0), m_blackPoint(1), m_blackPoint(2))
 			End If
 
 			If m_gamma <> 1.0 Then
-				sb.AppendFormat("/Gamma {0:0.######}" & ControlChars.Lf, m_gamma)
+				sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/Gamma {0:0.######}" & ControlChars.Lf, m_gamma)
 			End If
 
 			sb.Append(">>]" & ControlChars.Lf & "endobj" & ControlChars.Lf)

@@ -132,21 +132,21 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
 			' Output shape: "N 0 obj", then "[/CalRGB << ... >>]", then "endobj". Optional entries
 			' follow the white point in a fixed order.
 			sb.AppendFormat("{0} 0 obj" & ControlChars.Lf & "[/CalRGB <<" & ControlChars.Lf, objectID)
-			sb.AppendFormat("/WhitePoint [{0:0.######} {1:0.######} {2:0.######}]" & ControlChars.Lf, m_whitePoint(0), m_whitePoint(1), m_whitePoint(2))
+			sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/WhitePoint [{0:0.######} {1:0.######} {2:0.######}]" & ControlChars.Lf, m_whitePoint(0), m_whitePoint(1), m_whitePoint(2))
 
 			If m_blackPoint IsNot Nothing Then
-				sb.AppendFormat("/BlackPoint [{0:0.######} {1:0.######} {2:0.######}]" & ControlChars.Lf, m_blackPoint(0), m_blackPoint(1), m_blackPoint(2))
+				sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/BlackPoint [{0:0.######} {1:0.######} {2:0.######}]" & ControlChars.Lf, m_blackPoint(0), m_blackPoint(1), m_blackPoint(2))
 			End If
 
 			If m_gamma IsNot Nothing Then
 				' Example: a gamma of {2.2, 2.2, 2.2} writes "/Gamma [2.2 2.2 2.2]".
-				sb.AppendFormat("/Gamma [{0:0.######} {1:0.######} {2:0.######}]" & ControlChars.Lf, m_gamma(0), m_gamma(1), m_gamma(2))
+				sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/Gamma [{0:0.######} {1:0.######} {2:0.######}]" & ControlChars.Lf, m_gamma(0), m_gamma(1), m_gamma(2))
 			End If
 
 			If m_matrix IsNot Nothing Then
 				' The nine entries are written in array order. For example, {1,0,0,0,1,0,0,0,1}
 				' writes "/Matrix [1 0 0 0 1 0 0 0 1]".
-				sb.AppendFormat("/Matrix [{0:0.######} {1:0.######} {2:0.######} {3:0.######} {4:0.######} {5:0.######} {6:0.######} {7:0.######} {8:0.######}]" & ControlChars.Lf, m_matrix(0), m_matrix(1), m_matrix(2), m_matrix(3), m_matrix(4), m_matrix(5), m_matrix(6), m_matrix(7), _
+				sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/Matrix [{0:0.######} {1:0.######} {2:0.######} {3:0.######} {4:0.######} {5:0.######} {6:0.######} {7:0.######} {8:0.######}]" & ControlChars.Lf, m_matrix(0), m_matrix(1), m_matrix(2), m_matrix(3), m_matrix(4), m_matrix(5), m_matrix(6), m_matrix(7), _
 					m_matrix(8))
 			End If
 
@@ -165,18 +165,18 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
 
 			Dim sb = New StringBuilder()
 			sb.AppendFormat("{0} 0 obj" & ControlChars.Lf & "[/CalRGB <<" & ControlChars.Lf, objectID)
-			sb.AppendFormat("/WhitePoint [{0:0.######} {1:0.######} {2:0.######}]" & ControlChars.Lf, m_whitePoint(0), m_whitePoint(1), m_whitePoint(2))
+			sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/WhitePoint [{0:0.######} {1:0.######} {2:0.######}]" & ControlChars.Lf, m_whitePoint(0), m_whitePoint(1), m_whitePoint(2))
 
 			If m_blackPoint IsNot Nothing Then
-				sb.AppendFormat("/BlackPoint [{0:0.######} {1:0.######} {2:0.######}]" & ControlChars.Lf, m_blackPoint(0), m_blackPoint(1), m_blackPoint(2))
+				sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/BlackPoint [{0:0.######} {1:0.######} {2:0.######}]" & ControlChars.Lf, m_blackPoint(0), m_blackPoint(1), m_blackPoint(2))
 			End If
 
 			If m_gamma IsNot Nothing Then
-				sb.AppendFormat("/Gamma [{0:0.######} {1:0.######} {2:0.######}]" & ControlChars.Lf, m_gamma(0), m_gamma(1), m_gamma(2))
+				sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/Gamma [{0:0.######} {1:0.######} {2:0.######}]" & ControlChars.Lf, m_gamma(0), m_gamma(1), m_gamma(2))
 			End If
 
 			If m_matrix IsNot Nothing Then
-				sb.AppendFormat("/Matrix [{0:0.######} {1:0.######} {2:0.######} {3:0.######} {4:0.######} {5:0.######} {6:0.######} {7:0.######} {8:0.######}]" & ControlChars.Lf, m_matrix(0), m_matrix(1), m_matrix(2), m_matrix(3), m_matrix(4), m_matrix(5), m_matrix(6), m_matrix(7), _
+				sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/Matrix [{0:0.######} {1:0.######} {2:0.######} {3:0.######} {4:0.######} {5:0.######} {6:0.######} {7:0.######} {8:0.######}]" & ControlChars.Lf, m_matrix(0), m_matrix(1), m_matrix(2), m_matrix(3), m_matrix(4), m_matrix(5), m_matrix(6), m_matrix(7), _
 					m_matrix(8))
 			End If
 

@@ -66,7 +66,7 @@ Private blueComponent As Byte
 Public Overrides Function ToString() As String
     ' Each byte is scaled to a fraction from 0 to 1 with up to six decimals. For example, 255,
     ' 128, 0 prints as "1 0.501961 0".
-    Return String.Format("{0:0.######} {1:0.######} {2:0.######}", Me.redComponent / 255.0, Me.greenComponent / 255.0, Me.blueComponent / 255.0)
+    Return String.Format(System.Globalization.CultureInfo.InvariantCulture, "{0:0.######} {1:0.######} {2:0.######}", Me.redComponent / 255.0, Me.greenComponent / 255.0, Me.blueComponent / 255.0)
 End Function
 ''' <summary>
 ''' Determines whether two colors are equal

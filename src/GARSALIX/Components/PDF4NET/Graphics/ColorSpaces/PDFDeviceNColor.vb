@@ -54,7 +54,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
 			Dim sb = New StringBuilder()
 			' Each value is followed by a space, so {0.2, 1} gives "0.2 1 SCN".
 			For i = 0 To m_colorComponents.Length - 1
-				sb.AppendFormat("{0:0.######} ", m_colorComponents(i))
+				sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.######} ", m_colorComponents(i))
 			Next
 
 			sb.Append("SCN")
@@ -64,7 +64,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
 		Friend Overrides Function FillColorCommand() As String
 			Dim sb = New StringBuilder()
 			For i = 0 To m_colorComponents.Length - 1
-				sb.AppendFormat("{0:0.######} ", m_colorComponents(i))
+				sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.######} ", m_colorComponents(i))
 			Next
 
 			sb.Append("scn")

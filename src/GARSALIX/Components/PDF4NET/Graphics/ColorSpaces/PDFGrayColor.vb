@@ -54,7 +54,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
         Public Overloads Overrides Function ToString() As String
             ' Writes up to six decimals without trailing zeros. For example, 0.5 gives "0.5" and
             ' 1/3 gives "0.333333".
-            Return String.Format("{0:0.######}", _gray)
+            Return String.Format(System.Globalization.CultureInfo.InvariantCulture, "{0:0.######}", _gray)
         End Function
 
         Public Overrides Function Equals(ByVal obj As Object) As Boolean

@@ -56,7 +56,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
             ' Each component is written with up to six decimals and followed by a space, then the
             ' operator comes last. For example, {0.2, 0.4, 0.6} gives "0.2 0.4 0.6 SCN".
             For i As Integer = 0 To _colorComponents.Length - 1
-                sb.AppendFormat("{0:0.######} ", _colorComponents(i))
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.######} ", _colorComponents(i))
             Next
             sb.Append("SCN")
             Return sb.ToString
@@ -65,7 +65,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
         Friend Overrides Function FillColorCommand() As String
             Dim sb As New System.Text.StringBuilder
             For i As Integer = 0 To _colorComponents.Length - 1
-                sb.AppendFormat("{0:0.######} ", _colorComponents(i))
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.######} ", _colorComponents(i))
             Next
             sb.Append("scn")
             Return sb.ToString

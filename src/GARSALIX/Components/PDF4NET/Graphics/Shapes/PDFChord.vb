@@ -142,12 +142,12 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             ' start point is used, for the move.
             Dim _P As Single() = DirectCast(_Points(0), Single())
 
-            _Sb.AppendFormat("{0:0.0000} {1:0.0000} m" + vbLf, OwnerCanvas.LogicalUnit.ToPDFUnitX(_P(0)), OwnerCanvas.CurrentYAxisDirection * OwnerCanvas.LogicalUnit.ToPDFUnitY(_P(1)))
+            _Sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.0000} {1:0.0000} m" + vbLf, OwnerCanvas.LogicalUnit.ToPDFUnitX(_P(0)), OwnerCanvas.CurrentYAxisDirection * OwnerCanvas.LogicalUnit.ToPDFUnitY(_P(1)))
 
             For i As Integer = 0 To _Points.Count - 1
                 _P = DirectCast(_Points(i), Single())
 
-                _Sb.AppendFormat("{0:0.000} {1:0.000} {2:0.000} {3:0.000} {4:0.000}" + _
+                _Sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.000} {1:0.000} {2:0.000} {3:0.000} {4:0.000}" + _
                     " {5:0.000} c" + vbLf, OwnerCanvas.LogicalUnit.ToPDFUnitX(_P(2)), _
                     OwnerCanvas.CurrentYAxisDirection * OwnerCanvas.LogicalUnit.ToPDFUnitY(_P(3)), OwnerCanvas.LogicalUnit.ToPDFUnitX(_P(4)), _
                     OwnerCanvas.CurrentYAxisDirection * OwnerCanvas.LogicalUnit.ToPDFUnitY(_P(5)), OwnerCanvas.LogicalUnit.ToPDFUnitX(_P(6)), _

@@ -113,20 +113,20 @@ Public Class PDFClippingRegion
                 Dim _w As Single = OwnerCanvas.LogicalUnit.ToPDFUnitX(ellipse.Width / 2)
                 Dim _h As Single = OwnerCanvas.LogicalUnit.ToPDFUnitX(ellipse.Height / 2)
 
-                _Sb.AppendFormat("{0:0.000} {1:0.000} m" + vbLf, (_xCenter + _w), (OwnerCanvas.CurrentYAxisDirection * _yCenter))
-                _Sb.AppendFormat("{0:0.000} {1:0.000} {2:0.000} {3:0.000} {4:0.000} {5:0.000} c" + vbLf, _
+                _Sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.000} {1:0.000} m" + vbLf, (_xCenter + _w), (OwnerCanvas.CurrentYAxisDirection * _yCenter))
+                _Sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.000} {1:0.000} {2:0.000} {3:0.000} {4:0.000} {5:0.000} c" + vbLf, _
                     (_xCenter + _w), (OwnerCanvas.CurrentYAxisDirection * (_yCenter + _h * c)), _
                     (_xCenter + _w * c), (OwnerCanvas.CurrentYAxisDirection * (_yCenter + _h)), _xCenter, (OwnerCanvas.CurrentYAxisDirection * (_yCenter + _h)))
 
-                _Sb.AppendFormat("{0:0.000} {1:0.000} {2:0.000} {3:0.000} {4:0.000} {5:0.000} c" + vbLf, _
+                _Sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.000} {1:0.000} {2:0.000} {3:0.000} {4:0.000} {5:0.000} c" + vbLf, _
                     (_xCenter - _w * c), (OwnerCanvas.CurrentYAxisDirection * (_yCenter + _h)), _
                     (_xCenter - _w), (OwnerCanvas.CurrentYAxisDirection * (_yCenter + _h * c)), (_xCenter - _w), (OwnerCanvas.CurrentYAxisDirection * _yCenter))
 
-                _Sb.AppendFormat("{0:0.000} {1:0.000} {2:0.000} {3:0.000} {4:0.000} {5:0.000} c" + vbLf, _
+                _Sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.000} {1:0.000} {2:0.000} {3:0.000} {4:0.000} {5:0.000} c" + vbLf, _
                     (_xCenter - _w), (OwnerCanvas.CurrentYAxisDirection * (_yCenter - _h * c)), _
                     (_xCenter - _w * c), (OwnerCanvas.CurrentYAxisDirection * (_yCenter - _h)), _xCenter, (OwnerCanvas.CurrentYAxisDirection * (_yCenter - _h)))
 
-                _Sb.AppendFormat("{0:0.000} {1:0.000} {2:0.000} {3:0.000} {4:0.000} {5:0.000} c" + vbLf, _
+                _Sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.000} {1:0.000} {2:0.000} {3:0.000} {4:0.000} {5:0.000} c" + vbLf, _
                     (_xCenter + _w * c), (OwnerCanvas.CurrentYAxisDirection * (_yCenter - _h)), _
                     (_xCenter + _w), (OwnerCanvas.CurrentYAxisDirection * (_yCenter - _h * c)), (_xCenter + _w), (OwnerCanvas.CurrentYAxisDirection * _yCenter))
 
@@ -151,10 +151,10 @@ Public Class PDFClippingRegion
                 Dim cos_startAngle As Single = CSng(Math.Cos(startAngle * Math.PI / 180))
                 Dim _startPoint As New PDFPoint(r * cos_startAngle, r * sin_startAngle)
 
-                _Sb.AppendFormat("{0:0.0000} {1:0.0000} m" + vbLf, OwnerCanvas.CurrentXAxisDirection * OwnerCanvas.LogicalUnit.ToPDFUnitX(_center.X), OwnerCanvas.CurrentYAxisDirection * OwnerCanvas.LogicalUnit.ToPDFUnitY(_center.Y))
+                _Sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.0000} {1:0.0000} m" + vbLf, OwnerCanvas.CurrentXAxisDirection * OwnerCanvas.LogicalUnit.ToPDFUnitX(_center.X), OwnerCanvas.CurrentYAxisDirection * OwnerCanvas.LogicalUnit.ToPDFUnitY(_center.Y))
                 ' The outline runs from the center to the start point, so after h the closing line
                 ' back to the center forms the second straight edge.
-                _Sb.AppendFormat("{0:0.0000} {1:0.0000} l" + vbLf, OwnerCanvas.CurrentXAxisDirection * OwnerCanvas.LogicalUnit.ToPDFUnitX(_center.X + OwnerCanvas.CurrentXAxisDirection * _startPoint.X), _
+                _Sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.0000} {1:0.0000} l" + vbLf, OwnerCanvas.CurrentXAxisDirection * OwnerCanvas.LogicalUnit.ToPDFUnitX(_center.X + OwnerCanvas.CurrentXAxisDirection * _startPoint.X), _
                     OwnerCanvas.CurrentYAxisDirection * OwnerCanvas.LogicalUnit.ToPDFUnitY(_center.Y + OwnerCanvas.CurrentYAxisDirection * _startPoint.Y))
 
                 Dim _controlPoint As New PDFPoint(0, 0)
@@ -186,7 +186,7 @@ Public Class PDFClippingRegion
 
                     ' y takes one control point and the end point; the second control point is the
                     ' end point itself.
-                    _Sb.AppendFormat("{0:0.0000} {1:0.0000} {2:0.0000} {3:0.0000} y" + vbLf, _
+                    _Sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.0000} {1:0.0000} {2:0.0000} {3:0.0000} y" + vbLf, _
                         OwnerCanvas.CurrentXAxisDirection * OwnerCanvas.LogicalUnit.ToPDFUnitX(_center.X + OwnerCanvas.CurrentXAxisDirection * _controlPoint.X), _
                         OwnerCanvas.CurrentYAxisDirection * OwnerCanvas.LogicalUnit.ToPDFUnitY(_center.Y + OwnerCanvas.CurrentYAxisDirection * _controlPoint.Y), _
                         OwnerCanvas.CurrentXAxisDirection * OwnerCanvas.LogicalUnit.ToPDFUnitX(_center.X + OwnerCanvas.CurrentXAxisDirection * _endPoint.X), _
@@ -205,10 +205,10 @@ Public Class PDFClippingRegion
             If TypeOf _clipGraphic Is PDFPolygon Then
                 Dim polygon As PDFPolygon = DirectCast(_clipGraphic, PDFPolygon)
 
-                _Sb.AppendFormat("{0:0.0000} {1:0.0000} m" + vbLf, OwnerCanvas.CurrentXAxisDirection * OwnerCanvas.LogicalUnit.ToPDFUnitX(polygon(0).X), OwnerCanvas.CurrentYAxisDirection * OwnerCanvas.LogicalUnit.ToPDFUnitY(polygon(0).Y))
+                _Sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.0000} {1:0.0000} m" + vbLf, OwnerCanvas.CurrentXAxisDirection * OwnerCanvas.LogicalUnit.ToPDFUnitX(polygon(0).X), OwnerCanvas.CurrentYAxisDirection * OwnerCanvas.LogicalUnit.ToPDFUnitY(polygon(0).Y))
 
                 For i As Integer = 1 To polygon.PointsCount - 1
-                    _Sb.AppendFormat("{0:0.0000} {1:0.0000} l" + vbLf, _
+                    _Sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.0000} {1:0.0000} l" + vbLf, _
                         (OwnerCanvas.CurrentXAxisDirection * OwnerCanvas.LogicalUnit.ToPDFUnitX(polygon(i).X)), (OwnerCanvas.CurrentYAxisDirection * OwnerCanvas.LogicalUnit.ToPDFUnitY(polygon(i).Y)))
                 Next
 
@@ -234,7 +234,7 @@ Public Class PDFClippingRegion
                 Dim _x3 As Single = _x0 + _height * _sin
                 Dim _y3 As Single = _y0 - _height * _cos
 
-                _Sb.AppendFormat("{0:0.0000} {1:0.0000} m" + vbLf + "{2:0.0000} {3:0.0000} l" + vbLf + "{4:0.0000} {5:0.0000} l" + vbLf + "{6:0.0000} {7:0.0000} l" + vbLf + "h W n" + vbLf, _x0, _y0, _x1, _y1, _
+                _Sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.0000} {1:0.0000} m" + vbLf + "{2:0.0000} {3:0.0000} l" + vbLf + "{4:0.0000} {5:0.0000} l" + vbLf + "{6:0.0000} {7:0.0000} l" + vbLf + "h W n" + vbLf, _x0, _y0, _x1, _y1, _
                     _x2, _y2, _x3, _y3)
             End If
 
@@ -277,14 +277,14 @@ Public Class PDFClippingRegion
                 ' Four straight sides alternate with four y curves; each curve takes the sharp
                 ' corner as its control point and ends where the next side starts. These values
                 ' use 0.#### so trailing zeros are dropped.
-                _Sb.AppendFormat("{0:0.####} {1:0.####} m {2:0.####} {3:0.####} l" & vbLf, _x0, _y0, _x1, _y1)
-                _Sb.AppendFormat("{0:0.####} {1:0.####} {2:0.####} {3:0.####} y" & vbLf, _x02, _y02, _x2, _y2)
-                _Sb.AppendFormat("{0:0.####} {1:0.####} l" & vbLf, _x3, _y3)
-                _Sb.AppendFormat("{0:0.####} {1:0.####} {2:0.####} {3:0.####} y" & vbLf, _x002, _y002, _x0022d5, _y0022d5)
-                _Sb.AppendFormat("{0:0.####} {1:0.####} l" & vbLf, _x002d5, _y002d5)
-                _Sb.AppendFormat("{0:0.####} {1:0.####} {2:0.####} {3:0.####} y" & vbLf, _x001, _y001, _x0012d5, _y001d5)
-                _Sb.AppendFormat("{0:0.####} {1:0.####} l" & vbLf, _x001d5, _y0012d5)
-                _Sb.AppendFormat("{0:0.####} {1:0.####} {2:0.####} {3:0.####} y" & vbLf, _x00, _y00, _x0, _y0)
+                _Sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} m {2:0.####} {3:0.####} l" & vbLf, _x0, _y0, _x1, _y1)
+                _Sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} {2:0.####} {3:0.####} y" & vbLf, _x02, _y02, _x2, _y2)
+                _Sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} l" & vbLf, _x3, _y3)
+                _Sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} {2:0.####} {3:0.####} y" & vbLf, _x002, _y002, _x0022d5, _y0022d5)
+                _Sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} l" & vbLf, _x002d5, _y002d5)
+                _Sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} {2:0.####} {3:0.####} y" & vbLf, _x001, _y001, _x0012d5, _y001d5)
+                _Sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} l" & vbLf, _x001d5, _y0012d5)
+                _Sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} {2:0.####} {3:0.####} y" & vbLf, _x00, _y00, _x0, _y0)
                 _Sb.Append("h W n" & vbLf)
             End If
 

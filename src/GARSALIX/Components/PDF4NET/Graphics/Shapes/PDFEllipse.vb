@@ -82,11 +82,11 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 
             ' The path starts at the rightmost point and passes through y + ry, the left point and
             ' y - ry. Every emitted y is multiplied by ScaleY.
-            contentsBuilder.AppendFormat("{0:0.000} {1:0.000} m" & vbLf, x + rx, ownerCanvas.CurrentYAxisDirection * y)         'start point
-            contentsBuilder.AppendFormat("{0:0.000} {1:0.000} {2:0.000} {3:0.000} {4:0.000} {5:0.000} c" & vbLf, x + rx, ownerCanvas.CurrentYAxisDirection * (y + ry * k), x + rx * k, ownerCanvas.CurrentYAxisDirection * (y + ry), x, ownerCanvas.CurrentYAxisDirection * (y + ry))         '1st curve
-            contentsBuilder.AppendFormat("{0:0.000} {1:0.000} {2:0.000} {3:0.000} {4:0.000} {5:0.000} c" & vbLf, x - rx * k, ownerCanvas.CurrentYAxisDirection * (y + ry), x - rx, ownerCanvas.CurrentYAxisDirection * (y + ry * k), x - rx, ownerCanvas.CurrentYAxisDirection * y)        '2nd curve
-            contentsBuilder.AppendFormat("{0:0.000} {1:0.000} {2:0.000} {3:0.000} {4:0.000} {5:0.000} c" & vbLf, x - rx, ownerCanvas.CurrentYAxisDirection * (y - ry * k), x - rx * k, ownerCanvas.CurrentYAxisDirection * (y - ry), x, ownerCanvas.CurrentYAxisDirection * (y - ry))         '3rd curve
-            contentsBuilder.AppendFormat("{0:0.000} {1:0.000} {2:0.000} {3:0.000} {4:0.000} {5:0.000} c" & vbLf, x + rx * k, ownerCanvas.CurrentYAxisDirection * (y - ry), x + rx, ownerCanvas.CurrentYAxisDirection * (y - ry * k), x + rx, ownerCanvas.CurrentYAxisDirection * y)                 '4th curve
+            contentsBuilder.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.000} {1:0.000} m" & vbLf, x + rx, ownerCanvas.CurrentYAxisDirection * y)         'start point
+            contentsBuilder.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.000} {1:0.000} {2:0.000} {3:0.000} {4:0.000} {5:0.000} c" & vbLf, x + rx, ownerCanvas.CurrentYAxisDirection * (y + ry * k), x + rx * k, ownerCanvas.CurrentYAxisDirection * (y + ry), x, ownerCanvas.CurrentYAxisDirection * (y + ry))         '1st curve
+            contentsBuilder.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.000} {1:0.000} {2:0.000} {3:0.000} {4:0.000} {5:0.000} c" & vbLf, x - rx * k, ownerCanvas.CurrentYAxisDirection * (y + ry), x - rx, ownerCanvas.CurrentYAxisDirection * (y + ry * k), x - rx, ownerCanvas.CurrentYAxisDirection * y)        '2nd curve
+            contentsBuilder.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.000} {1:0.000} {2:0.000} {3:0.000} {4:0.000} {5:0.000} c" & vbLf, x - rx, ownerCanvas.CurrentYAxisDirection * (y - ry * k), x - rx * k, ownerCanvas.CurrentYAxisDirection * (y - ry), x, ownerCanvas.CurrentYAxisDirection * (y - ry))         '3rd curve
+            contentsBuilder.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.000} {1:0.000} {2:0.000} {3:0.000} {4:0.000} {5:0.000} c" & vbLf, x + rx * k, ownerCanvas.CurrentYAxisDirection * (y - ry), x + rx, ownerCanvas.CurrentYAxisDirection * (y - ry * k), x + rx, ownerCanvas.CurrentYAxisDirection * y)                 '4th curve
             ' The fourth curve ends at the start point, so the outline meets itself without a
             ' closepath operator.
             contentsBuilder.AppendFormat("{0}" & vbLf, pathPaint)

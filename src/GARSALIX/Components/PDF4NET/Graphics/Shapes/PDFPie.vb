@@ -117,15 +117,15 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             End If
 
             'draw pie
-            sb.AppendFormat("{0:0.0000} {1:0.0000} m" & vbLf, ownerCanvas.LogicalUnit.ToPDFUnitX(Left + Width / 2), ownerCanvas.CurrentYAxisDirection * (ownerCanvas.LogicalUnit.ToPDFUnitY((Top - ownerCanvas.CurrentYAxisDirection * Height / 2))))
+            sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.0000} {1:0.0000} m" & vbLf, ownerCanvas.LogicalUnit.ToPDFUnitX(Left + Width / 2), ownerCanvas.CurrentYAxisDirection * (ownerCanvas.LogicalUnit.ToPDFUnitY((Top - ownerCanvas.CurrentYAxisDirection * Height / 2))))
             ' Draws the first straight side from the center to the start of the first arc.
             Dim pointFloat As Single() = DirectCast(arcs(0), Single())
-            sb.AppendFormat("{0:0.0000} {1:0.0000} l" & vbLf, ownerCanvas.LogicalUnit.ToPDFUnitX(pointFloat(0)), ownerCanvas.CurrentYAxisDirection * (ownerCanvas.LogicalUnit.ToPDFUnitY(pointFloat(1))))
+            sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.0000} {1:0.0000} l" & vbLf, ownerCanvas.LogicalUnit.ToPDFUnitX(pointFloat(0)), ownerCanvas.CurrentYAxisDirection * (ownerCanvas.LogicalUnit.ToPDFUnitY(pointFloat(1))))
             ' Each arc holds eight values: start point in 0 and 1, then two control points and the
             ' end point in 2 to 7.
             For i As Integer = 0 To arcs.Count - 1
                 pointFloat = DirectCast(arcs(i), Single())
-                sb.AppendFormat("{0:0.000} {1:0.000} {2:0.000} {3:0.000} {4:0.000} {5:0.000} c" & vbLf, ownerCanvas.LogicalUnit.ToPDFUnitX(pointFloat(2)), ownerCanvas.CurrentYAxisDirection * (ownerCanvas.LogicalUnit.ToPDFUnitY(pointFloat(3))), ownerCanvas.LogicalUnit.ToPDFUnitX(pointFloat(4)), ownerCanvas.CurrentYAxisDirection * (ownerCanvas.LogicalUnit.ToPDFUnitY(pointFloat(5))), _
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.000} {1:0.000} {2:0.000} {3:0.000} {4:0.000} {5:0.000} c" & vbLf, ownerCanvas.LogicalUnit.ToPDFUnitX(pointFloat(2)), ownerCanvas.CurrentYAxisDirection * (ownerCanvas.LogicalUnit.ToPDFUnitY(pointFloat(3))), ownerCanvas.LogicalUnit.ToPDFUnitX(pointFloat(4)), ownerCanvas.CurrentYAxisDirection * (ownerCanvas.LogicalUnit.ToPDFUnitY(pointFloat(5))), _
                  ownerCanvas.LogicalUnit.ToPDFUnitX(pointFloat(6)), ownerCanvas.CurrentYAxisDirection * (ownerCanvas.LogicalUnit.ToPDFUnitY(pointFloat(7))))
             Next
             ' "h" draws the second straight side back to the center before painting. There is no

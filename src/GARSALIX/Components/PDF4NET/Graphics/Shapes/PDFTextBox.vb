@@ -717,7 +717,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 
 			' Multiplying by the axis directions turns canvas coordinates into PDF page
 			' coordinates for Tm.
-			textCommands.AppendFormat("{0:0.####} {1:0.####} {2:0.####} {3:0.####} {4:0.####} {5:0.####} Tm" & vbLf, matrixA, matrixB, matrixC, matrixD, ownerCanvas.CurrentXAxisDirection * translateX, ownerCanvas.CurrentYAxisDirection * translateY)
+			textCommands.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} {2:0.####} {3:0.####} {4:0.####} {5:0.####} Tm" & vbLf, matrixA, matrixB, matrixC, matrixD, ownerCanvas.CurrentXAxisDirection * translateX, ownerCanvas.CurrentYAxisDirection * translateY)
 
 			Dim lineIndex As Integer = 0
 			While lineIndex < numItems
@@ -745,7 +745,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 							If lineIndex > 0 Then
 								' A skipped line still emits its Td so the lines after it stay in
 								' position.
-								textCommands.AppendFormat("0 {0:0.####} Td" & vbLf, lineOffsetY)
+								textCommands.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "0 {0:0.####} Td" & vbLf, lineOffsetY)
 							End If
 							lineIndex += 1
 							Continue While
@@ -754,7 +754,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 					If (Align And TextAlign.Bottom) = TextAlign.Bottom AndAlso vertOffset - textBaseline < 0 Then
 						vertOffset += lineInterval
 						If lineIndex > 0 Then
-							textCommands.AppendFormat("0 {0:0.####} Td" & vbLf, lineOffsetY)
+							textCommands.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "0 {0:0.####} Td" & vbLf, lineOffsetY)
 						End If
 						lineIndex += 1
 						Continue While
@@ -856,10 +856,10 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 							wordSpacing = (ownerCanvas.LogicalUnit.ToPDFUnitX(Me.Width - firstLineIndent) - lineWidth) / wordsCount
 						End If
 
-						textCommands.AppendFormat("{0:0.####} Tw" & vbLf, wordSpacing)
+						textCommands.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} Tw" & vbLf, wordSpacing)
 					End If
 				End If
-				textCommands.AppendFormat("{0:0.####} {1:0.####} Td" & vbLf & "[<{2}>] TJ" & vbLf, lineOffsetX - horOffset, lineOffsetY, encodedString)
+				textCommands.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} Td" & vbLf & "[<{2}>] TJ" & vbLf, lineOffsetX - horOffset, lineOffsetY, encodedString)
 
 				lineOffsetX = horOffset
 				lineIndex += 1
@@ -978,7 +978,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 							top = translateY - ownerCanvas.CurrentYAxisDirection * scale * cosA
 							right = left + ownerCanvas.CurrentXAxisDirection * lineLength * cosA
 							bottom = top + ownerCanvas.CurrentYAxisDirection * lineLength * sinA
-							lineCommands.AppendFormat("{0:0.####} {1:0.####} m {2:0.####} {3:0.####} l S" & vbLf, ownerCanvas.CurrentXAxisDirection * left, ownerCanvas.CurrentYAxisDirection * top, ownerCanvas.CurrentXAxisDirection * right, ownerCanvas.CurrentYAxisDirection * bottom)
+							lineCommands.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} m {2:0.####} {3:0.####} l S" & vbLf, ownerCanvas.CurrentXAxisDirection * left, ownerCanvas.CurrentYAxisDirection * top, ownerCanvas.CurrentXAxisDirection * right, ownerCanvas.CurrentYAxisDirection * bottom)
 						End If
 
 						If Font.Strikethrough Then
@@ -989,7 +989,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 							top = translateY + ownerCanvas.CurrentYAxisDirection * scale * cosA
 							right = left + ownerCanvas.CurrentXAxisDirection * lineLength * cosA
 							bottom = top + ownerCanvas.CurrentYAxisDirection * lineLength * sinA
-							lineCommands.AppendFormat("{0:0.####} {1:0.####} m {2:0.####} {3:0.####} l S" & vbLf, ownerCanvas.CurrentXAxisDirection * left, ownerCanvas.CurrentYAxisDirection * top, ownerCanvas.CurrentXAxisDirection * right, ownerCanvas.CurrentYAxisDirection * bottom)
+							lineCommands.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} m {2:0.####} {3:0.####} l S" & vbLf, ownerCanvas.CurrentXAxisDirection * left, ownerCanvas.CurrentYAxisDirection * top, ownerCanvas.CurrentXAxisDirection * right, ownerCanvas.CurrentYAxisDirection * bottom)
 						End If
 
 						If Font.Overline Then
@@ -998,7 +998,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 							top = translateY + ownerCanvas.CurrentYAxisDirection * scale * cosA
 							right = left + ownerCanvas.CurrentXAxisDirection * lineLength * cosA
 							bottom = top + ownerCanvas.CurrentYAxisDirection * lineLength * sinA
-							lineCommands.AppendFormat("{0:0.####} {1:0.####} m {2:0.####} {3:0.####} l S" & vbLf, ownerCanvas.CurrentXAxisDirection * left, ownerCanvas.CurrentYAxisDirection * top, ownerCanvas.CurrentXAxisDirection * right, ownerCanvas.CurrentYAxisDirection * bottom)
+							lineCommands.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} m {2:0.####} {3:0.####} l S" & vbLf, ownerCanvas.CurrentXAxisDirection * left, ownerCanvas.CurrentYAxisDirection * top, ownerCanvas.CurrentXAxisDirection * right, ownerCanvas.CurrentYAxisDirection * bottom)
 						End If
 
 						writeStringToStream(stream, lineCommands.ToString())

@@ -254,7 +254,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 
                 ' When we write this line, the current graphic state is preserved.
                 ' Its value is pushed on a stack and can be restored later by using the Q operator. 
-                sb.AppendFormat("q" + vbLf + "{0:0.####} {1:0.####} {2:0.####} {3:0.####} {4:0.####} {5:0.####} cm" _
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "q" + vbLf + "{0:0.####} {1:0.####} {2:0.####} {3:0.####} {4:0.####} {5:0.####} cm" _
                   + vbLf, _
                    cos, sin, -sin, cos, _
                    ownerCanvas.CurrentXAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitX(Me.Left + ownerCanvas.CurrentXAxisDirection * Me.Height * sin), _
@@ -263,7 +263,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 
             ' Width and height are only unit-converted. The canvas factors apply to the corner
             ' alone.
-            sb.AppendFormat("{0:0.####} {1:0.####} {2:0.####} {3:0.####} re" + vbLf + _
+            sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} {2:0.####} {3:0.####} re" + vbLf + _
               "{4}" + vbLf, _
                ownerCanvas.CurrentXAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitX(newLeft), _
                ownerCanvas.CurrentYAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitY(newTop), _
@@ -436,26 +436,26 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 
                 ' When we write this line, the current graphic state is preserved.
                 ' Its value is pushed on a stack and can be restored later by using the Q operator. 
-                sb.AppendFormat("q" + vbLf + "{0:0.####} {1:0.####} {2:0.####} {3:0.####} {4:0.####} {5:0.####} cm" + vbLf, _
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "q" + vbLf + "{0:0.####} {1:0.####} {2:0.####} {3:0.####} {4:0.####} {5:0.####} cm" + vbLf, _
                                 cos, sin, -sin, cos, ownerCanvas.CurrentXAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitX(Me.Left), ownerCanvas.CurrentYAxisDirection * ownerCanvas.LogicalUnit.ToPDFUnitY(Me.Top))
             End If
 
             ' When we write this line, the current point becomes the first point of the rectangle.
             ' Note that the current point is not part of the path until the next path construction operator is used to add 
             ' to the path.
-            sb.AppendFormat("{0:0.####} {1:0.####} m {2:0.####} {3:0.####} l" + vbLf, gX + gEllipseWidth / 2, gY, gX + gWidth - gEllipseWidth / 2, gY)
+            sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} m {2:0.####} {3:0.####} l" + vbLf, gX + gEllipseWidth / 2, gY, gX + gWidth - gEllipseWidth / 2, gY)
             ' Each corner is a y curve. Its control point is the sharp corner, and it ends half
             ' the ellipse size along the next side. For example, width 100 and EllipseWidth 20
             ' give a straight edge from 10 to 90, then a curve controlled by the corner at 100.
-            sb.AppendFormat("{0:0.####} {1:0.####} {2:0.####} {3:0.####} y" + vbLf, gX + gWidth, gY, gX + gWidth, gY + gEllipseHeight / 2)
-            sb.AppendFormat("{0:0.####} {1:0.####} l" + vbLf, gX + gWidth, gY + gHeight - gEllipseHeight / 2)
-            sb.AppendFormat("{0:0.####} {1:0.####} {2:0.####} {3:0.####} y" + vbLf, gX + gWidth, gY + gHeight, gX + gWidth - gEllipseWidth / 2, gY + gHeight)
-            sb.AppendFormat("{0:0.####} {1:0.####} l" + vbLf, gX + gEllipseWidth / 2, gY + gHeight)
-            sb.AppendFormat("{0:0.####} {1:0.####} {2:0.####} {3:0.####} y" + vbLf, gX, gY + gHeight, gX, gY + gHeight - gEllipseHeight / 2)
-            sb.AppendFormat("{0:0.####} {1:0.####} l" + vbLf, gX, gY + gEllipseHeight / 2)
+            sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} {2:0.####} {3:0.####} y" + vbLf, gX + gWidth, gY, gX + gWidth, gY + gEllipseHeight / 2)
+            sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} l" + vbLf, gX + gWidth, gY + gHeight - gEllipseHeight / 2)
+            sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} {2:0.####} {3:0.####} y" + vbLf, gX + gWidth, gY + gHeight, gX + gWidth - gEllipseWidth / 2, gY + gHeight)
+            sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} l" + vbLf, gX + gEllipseWidth / 2, gY + gHeight)
+            sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} {2:0.####} {3:0.####} y" + vbLf, gX, gY + gHeight, gX, gY + gHeight - gEllipseHeight / 2)
+            sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} l" + vbLf, gX, gY + gEllipseHeight / 2)
             ' The last curve ends at gX + gEllipseWidth / 2, gY, which is the m point, so the
             ' outline closes geometrically without h.
-            sb.AppendFormat("{0:0.####} {1:0.####} {2:0.####} {3:0.####} y" + vbLf, gX, gY, gX + gEllipseWidth / 2, gY)
+            sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} {2:0.####} {3:0.####} y" + vbLf, gX, gY, gX + gEllipseWidth / 2, gY)
             ' A single paint operator is written, and fills always use the nonzero rule.
             sb.Append(paintOperation + vbLf)
 
