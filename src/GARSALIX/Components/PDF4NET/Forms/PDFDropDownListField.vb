@@ -286,16 +286,16 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                 Me._commitOnSelChange = (CType(fieldData.Kids.Item(0), FDFField).FieldFlags And (1 << 26)) = (1 << 26)
             Else
                 If fieldData.SetFieldFlags <> Long.MaxValue Then
-                    Me.edit = ((CType(fieldData.Kids.Item(0), FDFField).FieldFlags And (1 << 18)) = (1 << 18))
-                    Me._sort = ((CType(fieldData.Kids.Item(0), FDFField).FieldFlags And (1 << 19)) = (1 << 19))
-                    Me._checkSpelling = ((CType(fieldData.Kids.Item(0), FDFField).FieldFlags And (1 << 22)) <> (1 << 22))
-                    Me._commitOnSelChange = ((CType(fieldData.Kids.Item(0), FDFField).FieldFlags And (1 << 26)) = (1 << 26))
+                    Me.edit = Me.edit OrElse ((fieldData.SetFieldFlags And (1 << 18)) = (1 << 18))
+                    Me._sort = Me._sort OrElse ((fieldData.SetFieldFlags And (1 << 19)) = (1 << 19))
+                    Me._checkSpelling = Me._checkSpelling AndAlso ((fieldData.SetFieldFlags And (1 << 22)) <> (1 << 22))
+                    Me._commitOnSelChange = Me._commitOnSelChange OrElse ((fieldData.SetFieldFlags And (1 << 26)) = (1 << 26))
                 End If
                 If fieldData.ClearFieldFlags <> Long.MaxValue Then
-                    Me.edit = ((CType(fieldData.Kids.Item(0), FDFField).FieldFlags And (1 << 18)) <> (1 << 18))
-                    Me._sort = ((CType(fieldData.Kids.Item(0), FDFField).FieldFlags And (1 << 19)) <> (1 << 19))
-                    Me._checkSpelling = ((CType(fieldData.Kids.Item(0), FDFField).FieldFlags And (1 << 22)) = (1 << 22))
-                    Me._commitOnSelChange = ((CType(fieldData.Kids.Item(0), FDFField).FieldFlags And (1 << 26)) <> (1 << 26))
+                    Me.edit = Me.edit AndAlso ((fieldData.ClearFieldFlags And (1 << 18)) <> (1 << 18))
+                    Me._sort = Me._sort AndAlso ((fieldData.ClearFieldFlags And (1 << 19)) <> (1 << 19))
+                    Me._checkSpelling = Me._checkSpelling OrElse ((fieldData.ClearFieldFlags And (1 << 22)) = (1 << 22))
+                    Me._commitOnSelChange = Me._commitOnSelChange AndAlso ((fieldData.ClearFieldFlags And (1 << 26)) <> (1 << 26))
                 End If
             End If
 

@@ -826,18 +826,18 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                 _comb = ((fdf.FieldFlags And 16777216) = 16777216)
             Else
                 If fdf.SetFieldFlags <> Long.MaxValue Then
-                    _multiline = ((fdf.SetFieldFlags And 4096) = 4096)
-                    _password = ((fdf.SetFieldFlags And 8192) = 8192)
-                    _checkSpelling = Not ((fdf.SetFieldFlags And 4194304) = 4194304)
-                    _scrollLongText = Not ((fdf.SetFieldFlags And 8388608) = 8388608)
-                    _comb = ((fdf.FieldFlags And 16777216) = 16777216)
+                    _multiline = _multiline OrElse ((fdf.SetFieldFlags And 4096) = 4096)
+                    _password = _password OrElse ((fdf.SetFieldFlags And 8192) = 8192)
+                    _checkSpelling = _checkSpelling AndAlso Not ((fdf.SetFieldFlags And 4194304) = 4194304)
+                    _scrollLongText = _scrollLongText AndAlso Not ((fdf.SetFieldFlags And 8388608) = 8388608)
+                    _comb = _comb OrElse ((fdf.SetFieldFlags And 16777216) = 16777216)
                 End If
                 If fdf.ClearFieldFlags <> Long.MaxValue Then
-                    _multiline = ((fdf.FieldFlags And 4096) <> 4096)
-                    _password = ((fdf.FieldFlags And 8192) <> 8192)
-                    _checkSpelling = ((fdf.FieldFlags And 4194304) = 4194304)
-                    _scrollLongText = ((fdf.FieldFlags And 8388608) = 8388608)
-                    _comb = ((fdf.FieldFlags And 16777216) <> 16777216)
+                    _multiline = _multiline AndAlso ((fdf.ClearFieldFlags And 4096) <> 4096)
+                    _password = _password AndAlso ((fdf.ClearFieldFlags And 8192) <> 8192)
+                    _checkSpelling = _checkSpelling OrElse ((fdf.ClearFieldFlags And 4194304) = 4194304)
+                    _scrollLongText = _scrollLongText OrElse ((fdf.ClearFieldFlags And 8388608) = 8388608)
+                    _comb = _comb AndAlso ((fdf.ClearFieldFlags And 16777216) <> 16777216)
                 End If
             End If
 

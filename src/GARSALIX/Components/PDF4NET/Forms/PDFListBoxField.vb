@@ -289,13 +289,13 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 				m_commitOnSelChange = (fdfField.FieldFlags And 67108864) = 67108864
 			Else
 				If fdfField.SetFieldFlags <> Long.MaxValue Then
-					m_sort = (fdfField.FieldFlags And 524288) = 524288
-					m_commitOnSelChange = (fdfField.FieldFlags And 67108864) = 67108864
+					m_sort = m_sort OrElse (fdfField.SetFieldFlags And 524288) = 524288
+					m_commitOnSelChange = m_commitOnSelChange OrElse (fdfField.SetFieldFlags And 67108864) = 67108864
 				End If
 
 				If fdfField.ClearFieldFlags <> Long.MaxValue Then
-					m_sort = Not ((fdfField.FieldFlags And 524288) = 524288)
-					m_commitOnSelChange = Not ((fdfField.FieldFlags And 67108864) = 67108864)
+					m_sort = m_sort AndAlso Not ((fdfField.ClearFieldFlags And 524288) = 524288)
+					m_commitOnSelChange = m_commitOnSelChange AndAlso Not ((fdfField.ClearFieldFlags And 67108864) = 67108864)
 				End If
 			End If
 

@@ -154,9 +154,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 		''' </summary>
 		''' <returns>Return the current list item collection.</returns>
 		Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-			' The collection is its own enumerator, so every For Each shares the one cursor in
-			' indexCount. Nested loops over the same collection move each other's position.
-			Return Me
+			Return Me.m_items.ToArray().GetEnumerator()
 		End Function
 
 		''' <summary>

@@ -235,9 +235,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         ''' Returns an enumerator that iterates through a collection.
         ''' </summary>
         Public Function GetEnumerator() As System.Collections.IEnumerator Implements System.Collections.IEnumerable.GetEnumerator
-            ' The collection is its own enumerator and shares one position. Two enumerations
-            ' running at once, including a nested For Each, advance each other.
-            Return Me
+            Return itemList.ToArray().GetEnumerator()
         End Function
 
         ''' <summary>
@@ -620,8 +618,8 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                         ' Builds the "Tf" font-selection and "rg" fill-color operators. PDF
                         ' expects color components from 0 to 1, so 255 becomes 1 and 128 becomes
                         ' about 0.502.
-                        appearanceCode.AppendFormat("/{0} {1:0.###} Tf", font.pdfFont.Name, font.Size)
-                        appearanceCode.AppendFormat(" {0:0.###} {1:0.###} {2:0.###} rg", backColor.R / 255.0F, backColor.G / 255.0F, backColor.B / 255.0F)
+                        appearanceCode.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/{0} {1:0.###} Tf", font.pdfFont.Name, font.Size)
+                        appearanceCode.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, " {0:0.###} {1:0.###} {2:0.###} rg", backColor.R / 255.0F, backColor.G / 255.0F, backColor.B / 255.0F)
 
                         PDFField.BeginFieldText(appearance.Canvas, newSize.Height)
                         appearance.Canvas.DrawText(symbol, font, brush, alignment, appearance.Width, _
@@ -762,11 +760,11 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                 noToggleToOffFlag = (fdfField.FieldFlags And 16384) = 16384
             Else
                 If fdfField.SetFieldFlags <> Long.MaxValue Then
-                    noToggleToOffFlag = (fdfField.SetFieldFlags And 16384) = 16384
+                    noToggleToOffFlag = noToggleToOffFlag OrElse (fdfField.SetFieldFlags And 16384) = 16384
                 End If
                 ' ClrFf is evaluated after SetFf, so its result wins when both are present.
                 If fdfField.ClearFieldFlags <> Long.MaxValue Then
-                    noToggleToOffFlag = (fdfField.ClearFieldFlags And 16384) <> 16384
+                    noToggleToOffFlag = noToggleToOffFlag AndAlso (fdfField.ClearFieldFlags And 16384) <> 16384
                 End If
             End If
         End Sub

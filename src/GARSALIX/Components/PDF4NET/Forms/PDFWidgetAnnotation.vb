@@ -244,7 +244,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             ' The style is written as the first letter of its enum name. The dash array is always
             ' three times the width, for example width 2 gives /D [6 6]. A Nothing border leaves
             ' out /BS.
-            If border IsNot Nothing Then sb.AppendFormat("/BS <</Type /Border /W {0:0.###} /S /{1} /D [{2:0.###} {2:0.###}]>>" + ControlChars.Lf, border.Width, border.Style.ToString("g").Substring(0, 1), 3.0F * border.Width)
+            If border IsNot Nothing Then sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/BS <</Type /Border /W {0:0.###} /S /{1} /D [{2:0.###} {2:0.###}]>>" + ControlChars.Lf, border.Width, border.Style.ToString("g").Substring(0, 1), 3.0F * border.Width)
 
             ' /Q is left out when zero, which is the PDF default of left alignment.
             If align <> 0 Then sb.AppendFormat("/Q {0}" + ControlChars.Lf, CInt(align))
@@ -256,8 +256,8 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             If (border IsNot Nothing AndAlso border.Color IsNot Nothing) OrElse (backColor IsNot Nothing) Then
                 ' Colour bytes are scaled into the 0 to 1 range PDF uses for RGB, for example 255,
                 ' 128, 0 becomes [1 0.502 0].
-                If border IsNot Nothing AndAlso border.Color IsNot Nothing Then sb.AppendFormat("/BC [{0:0.###} {1:0.###} {2:0.###}] ", border.Color.R / 255.0F, border.Color.G / 255.0F, border.Color.B / 255.0F)
-                If backColor IsNot Nothing Then sb.AppendFormat("/BG [{0:0.###} {1:0.###} {2:0.###}]", backColor.R / 255.0F, backColor.G / 255.0F, backColor.B / 255.0F)
+                If border IsNot Nothing AndAlso border.Color IsNot Nothing Then sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/BC [{0:0.###} {1:0.###} {2:0.###}] ", border.Color.R / 255.0F, border.Color.G / 255.0F, border.Color.B / 255.0F)
+                If backColor IsNot Nothing Then sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/BG [{0:0.###} {1:0.###} {2:0.###}]", backColor.R / 255.0F, backColor.G / 255.0F, backColor.B / 255.0F)
             End If
             ' Only 0, 90, 180 or 270 can reach here because the setter drops other values. Zero is
             ' not written.
@@ -412,12 +412,12 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 
             sb.AppendFormat("/AP <</N {0} 0 R>>" + ControlChars.Lf, CType(Me.appearances(0), PDFFieldAppearance).Appearance.XObject.ObjectID)
 
-            If border IsNot Nothing Then sb.AppendFormat("/BS <</Type /Border /W {0:0.###} /S /{1} /D [{2:0.###} {2:0.###}]>>" + ControlChars.Lf, border.Width, border.Style.ToString("g").Substring(0, 1), 3.0F * border.Width)
+            If border IsNot Nothing Then sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/BS <</Type /Border /W {0:0.###} /S /{1} /D [{2:0.###} {2:0.###}]>>" + ControlChars.Lf, border.Width, border.Style.ToString("g").Substring(0, 1), 3.0F * border.Width)
 
             sb.Append("/MK <<")
             If (border IsNot Nothing AndAlso border.Color IsNot Nothing) OrElse (backColor IsNot Nothing) Then
-                If border IsNot Nothing AndAlso border.Color IsNot Nothing Then sb.AppendFormat("/BC [{0:0.###} {1:0.###} {2:0.###}] ", border.Color.R / 255.0F, border.Color.G / 255.0F, border.Color.B / 255.0F)
-                If backColor IsNot Nothing Then sb.AppendFormat("/BG [{0:0.###} {1:0.###} {2:0.###}]", backColor.R / 255.0F, backColor.G / 255.0F, backColor.B / 255.0F)
+                If border IsNot Nothing AndAlso border.Color IsNot Nothing Then sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/BC [{0:0.###} {1:0.###} {2:0.###}] ", border.Color.R / 255.0F, border.Color.G / 255.0F, border.Color.B / 255.0F)
+                If backColor IsNot Nothing Then sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/BG [{0:0.###} {1:0.###} {2:0.###}]", backColor.R / 255.0F, backColor.G / 255.0F, backColor.B / 255.0F)
             End If
 
             If rotation <> 0 Then sb.AppendFormat("/R {0} ", rotation)
@@ -604,7 +604,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                 sb.AppendFormat("/AS /{0}" + ControlChars.Lf, Util.PDFUtil.ToPDFString(value))
             End If
 
-            If border IsNot Nothing Then sb.AppendFormat("/BS <</Type /Border /W {0:0.###} /S /{1} /D [{2:0.###} {2:0.###}]>>" + ControlChars.Lf, border.Width, border.Style.ToString("g").Substring(0, 1), 3.0F * border.Width)
+            If border IsNot Nothing Then sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/BS <</Type /Border /W {0:0.###} /S /{1} /D [{2:0.###} {2:0.###}]>>" + ControlChars.Lf, border.Width, border.Style.ToString("g").Substring(0, 1), 3.0F * border.Width)
 
             If align <> 0 Then sb.AppendFormat("/Q {0}" + ControlChars.Lf, CInt(align))
 
@@ -612,8 +612,8 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             ' belong inside it.
             sb.Append("/MK <<")
             If (border IsNot Nothing AndAlso border.Color IsNot Nothing) OrElse (backColor IsNot Nothing) Then
-                If border IsNot Nothing AndAlso border.Color IsNot Nothing Then sb.AppendFormat("/BC [{0:0.###} {1:0.###} {2:0.###}] ", border.Color.R / 255.0F, border.Color.G / 255.0F, border.Color.B / 255.0F)
-                If backColor IsNot Nothing Then sb.AppendFormat("/BG [{0:0.###} {1:0.###} {2:0.###}]", backColor.R / 255.0F, backColor.G / 255.0F, backColor.B / 255.0F)
+                If border IsNot Nothing AndAlso border.Color IsNot Nothing Then sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/BC [{0:0.###} {1:0.###} {2:0.###}] ", border.Color.R / 255.0F, border.Color.G / 255.0F, border.Color.B / 255.0F)
+                If backColor IsNot Nothing Then sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/BG [{0:0.###} {1:0.###} {2:0.###}]", backColor.R / 255.0F, backColor.G / 255.0F, backColor.B / 255.0F)
             End If
             If rotation <> 0 Then sb.AppendFormat("/R {0} ", rotation)
 

@@ -11,8 +11,8 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
 #Region "Private Variables"
 
         ''' <summary>
-        ''' The collection is its own enumerator, so this position is shared: only one enumeration
-        ''' can run at a time, and one ended early must be followed by Reset before the next.
+        ''' Position used when the collection itself is driven as an enumerator; GetEnumerator
+        ''' returns a separate enumerator, so each For Each keeps its own position.
         ''' </summary>
         Private index As Integer = -1
 
@@ -103,7 +103,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
 
         End Sub
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return Me
+            Return Me.items.ToArray().GetEnumerator()
         End Function
 
 #End Region

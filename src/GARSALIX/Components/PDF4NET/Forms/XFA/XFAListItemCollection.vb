@@ -60,9 +60,8 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
 		''' </summary>
 		''' <returns>False if the next node does not exist; true otherwise.</returns>
 		Public Function MoveNext() As Boolean Implements IEnumerator.MoveNext
-			' The collection is its own enumerator, so only one enumeration can run at a time.
-			' Running past the end resets the index to -1 so the next For Each starts again from
-			' the first item.
+			' Running past the end resets the index to -1 so the next enumeration through these
+			' members starts again from the first item.
 			Me.currentIndex += 1
 
 			If Me.currentIndex >= Me.items.Count Then
@@ -86,7 +85,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
 		''' </summary>
 		''' <returns>The IEnumerator for this enumerable node set.</returns>
 		Function GetEnumerator() As System.Collections.IEnumerator Implements System.Collections.IEnumerable.GetEnumerator
-			Return Me
+			Return Me.items.ToArray().GetEnumerator()
 		End Function
 #End Region
 

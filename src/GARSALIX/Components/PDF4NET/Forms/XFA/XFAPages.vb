@@ -86,8 +86,8 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
 		Implements IEnumerator, IEnumerable
 
 		''' <summary>
-		''' The collection is its own enumerator. MoveNext resets after the end so a new For Each
-		''' starts from the first item, but two enumerations cannot overlap.
+		''' Position used when the collection itself is driven as an enumerator; GetEnumerator
+		''' returns a separate enumerator, so enumerations can overlap.
 		''' </summary>
 		Private currentIndex As Integer
 		Private pagesAreas As ArrayList
@@ -175,7 +175,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
 		''' </summary>
 		''' <returns>The IEnumerator for this enumerable node set.</returns>
 		Function GetEnumerator() As System.Collections.IEnumerator Implements System.Collections.IEnumerable.GetEnumerator
-			Return Me
+			Return Me.pagesAreas.ToArray().GetEnumerator()
 		End Function
 #End Region
 
@@ -376,8 +376,8 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
 		Implements IEnumerator, IEnumerable
 
 		''' <summary>
-		''' The collection is its own enumerator. MoveNext resets after the end so a new For Each
-		''' starts from the first item, but two enumerations cannot overlap.
+		''' Position used when the collection itself is driven as an enumerator; GetEnumerator
+		''' returns a separate enumerator, so enumerations can overlap.
 		''' </summary>
 		Private currentIndex As Integer
 		Private pageSetsInternal As ArrayList
@@ -464,7 +464,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
 		''' </summary>
 		''' <returns>The IEnumerator for this enumerable node set.</returns>
 		Function GetEnumerator() As System.Collections.IEnumerator Implements System.Collections.IEnumerable.GetEnumerator
-			Return Me
+			Return Me.pageSetsInternal.ToArray().GetEnumerator()
 		End Function
 #End Region
 
