@@ -40,14 +40,14 @@ Namespace PdfPopups
 
             ' /F is 8 Or 16 = 24, the NoZoom and NoRotate flags. On this path /Parent is this
             ' object's number plus one, so the parent must hold the next object number.
-            sb.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /Annot" & vbLf & "/Subtype /Popup" & vbLf & "/Rect [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" & vbLf & "/F {5}" & vbLf & "/Parent {6} 0 R" & vbLf, Me.objectID, r.LLX, r.LLY, r.URX, r.URY, 8 Or 16, Me.objectID + 1)
+            sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /Annot" & vbLf & "/Subtype /Popup" & vbLf & "/Rect [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" & vbLf & "/F {5}" & vbLf & "/Parent {6} 0 R" & vbLf, Me.objectID, r.LLX, r.LLY, r.URX, r.URY, 8 Or 16, Me.objectID + 1)
             If Not Me.annotationBorder Is Nothing Then
                 ' The style is the first letter of the BorderStyle name. The dash array uses three
                 ' times the width, so width 2 gives /D [6 6]. /W is left out when the width is
                 ' zero.
-                sb.AppendFormat("/BS <</Type /Border /S /{0} /D [{1:0.###} {1:0.###}]", annotationBorder.BorderStyle.ToString("g").Substring(0, 1), 3 * annotationBorder.Width)
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/BS <</Type /Border /S /{0} /D [{1:0.###} {1:0.###}]", annotationBorder.BorderStyle.ToString("g").Substring(0, 1), 3 * annotationBorder.Width)
                 If Me.annotationBorder.Width > 0 Then
-                    sb.AppendFormat("/W {0:0.###}", Me.annotationBorder.Width)
+                    sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/W {0:0.###}", Me.annotationBorder.Width)
                 End If
                 sb.Append(">>" & vbLf)
             End If
@@ -64,7 +64,7 @@ Namespace PdfPopups
             ' The popup colour comes from the parent's border colour, with each channel divided by
             ' 255; a channel of 255 becomes 1.000.
             If _parentAnnotation.BorderColor IsNot Nothing Then
-                sb.AppendFormat("/C [{0:0.000} {1:0.000} {2:0.000}]" & vbLf, Me._parentAnnotation.BorderColor.R / 255, Me._parentAnnotation.BorderColor.G / 255, Me._parentAnnotation.BorderColor.B / 255)
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/C [{0:0.000} {1:0.000} {2:0.000}]" & vbLf, Me._parentAnnotation.BorderColor.R / 255, Me._parentAnnotation.BorderColor.G / 255, Me._parentAnnotation.BorderColor.B / 255)
             End If
             sb.Append(">>" & vbLf & "endobj" & vbLf)
             WriteStringToStream(objectStream, sb.ToString)
@@ -79,11 +79,11 @@ Namespace PdfPopups
             Dim r As PDFRect = GARSALIX.Components.PDF4NET.Util.PDFUtil.MapRectangle(Me.Rectangle, Me.page, Me.rotate)
 
             ' Unlike WriteToStream, this path takes /Parent from the parent's own object ID.
-            sb.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /Annot" & vbLf & "/Subtype /Popup" & vbLf & "/Rect [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" & vbLf & "/F {5}" & vbLf & "/Parent {6} 0 R" & vbLf, Me.objectID, r.LLX, r.LLY, r.URX, r.URY, 8 Or 16, _parentAnnotation.ObjectNumber)
+            sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /Annot" & vbLf & "/Subtype /Popup" & vbLf & "/Rect [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" & vbLf & "/F {5}" & vbLf & "/Parent {6} 0 R" & vbLf, Me.objectID, r.LLX, r.LLY, r.URX, r.URY, 8 Or 16, _parentAnnotation.ObjectNumber)
             If Not Me.annotationBorder Is Nothing Then
-                sb.AppendFormat("/BS <</Type /Border /S /{0} /D [{1:0.###} {1:0.###}]", annotationBorder.BorderStyle.ToString("g").Substring(0, 1), 3 * annotationBorder.Width)
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/BS <</Type /Border /S /{0} /D [{1:0.###} {1:0.###}]", annotationBorder.BorderStyle.ToString("g").Substring(0, 1), 3 * annotationBorder.Width)
                 If Me.annotationBorder.Width > 0 Then
-                    sb.AppendFormat("/W {0:0.###}", Me.annotationBorder.Width)
+                    sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/W {0:0.###}", Me.annotationBorder.Width)
                 End If
                 sb.Append(">>" & vbLf)
             End If
@@ -98,7 +98,7 @@ Namespace PdfPopups
                 sb.AppendFormat("/P {0} 0 R" & vbLf, Me.page.ObjectNumber)
             End If
             If (Me._parentAnnotation.BorderColor IsNot Nothing) Then
-                sb.AppendFormat("/C [{0:0.####} {1:0.####} {2:0.####}]" & vbLf, Me._parentAnnotation.BorderColor.R / 255, Me._parentAnnotation.BorderColor.G / 255, Me._parentAnnotation.BorderColor.B / 255)
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/C [{0:0.####} {1:0.####} {2:0.####}]" & vbLf, Me._parentAnnotation.BorderColor.R / 255, Me._parentAnnotation.BorderColor.G / 255, Me._parentAnnotation.BorderColor.B / 255)
             End If
             sb.Append(">>" & vbLf & "endobj" & vbLf)
 

@@ -211,7 +211,7 @@ Namespace GARSALIX.Components.PDF4NET.Actions
                 m_magnificationMode = MagnificationMode.FitV Or _
                 m_magnificationMode = MagnificationMode.FitR Or _
                 m_magnificationMode = MagnificationMode.FitBV) Then
-                mySB.AppendFormat(" {0:0.####}", m_left)
+                mySB.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, " {0:0.####}", m_left)
 
             End If
 
@@ -228,11 +228,11 @@ Namespace GARSALIX.Components.PDF4NET.Actions
                         valT = m_page.Height - m_top
                     End If
 
-                    mySB.AppendFormat(" {0:0.####} {1:0.####} {2:0.####}", valB, m_right, valT)
+                    mySB.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, " {0:0.####} {1:0.####} {2:0.####}", valB, m_right, valT)
                 Else
                     ' Without a page there is no height to convert against, so bottom and top are
                     ' written as 0.
-                    mySB.AppendFormat(" 0 {0:0.####} 0", m_right)
+                    mySB.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, " 0 {0:0.####} 0", m_right)
                 End If
             End If
 
@@ -248,7 +248,7 @@ Namespace GARSALIX.Components.PDF4NET.Actions
                     If val >= 64000 Then
                         val = m_page.Height - m_top
                     End If
-                    mySB.AppendFormat(" {0:0.####}", val)
+                    mySB.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, " {0:0.####}", val)
                 Else
                     ' A fixed -32768 is written for top because no page height is available.
                     mySB.Append(" -32768")
@@ -262,7 +262,7 @@ Namespace GARSALIX.Components.PDF4NET.Actions
                     ' AbsoluteZoom below 64000 is written unchanged.
                     val = m_zoom / 100
                 End If
-                mySB.AppendFormat(" {0:0.####}", val)
+                mySB.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, " {0:0.####}", val)
             End If
             mySB.Append("]" & ControlChars.Lf)
 
@@ -310,7 +310,7 @@ Namespace GARSALIX.Components.PDF4NET.Actions
                 m_magnificationMode = MagnificationMode.FitV Or _
                 m_magnificationMode = MagnificationMode.FitR Or _
                 m_magnificationMode = MagnificationMode.FitBV) Then
-                sb.AppendFormat(" {0:0.####}", m_left)
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, " {0:0.####}", m_left)
 
             End If
 
@@ -324,9 +324,9 @@ Namespace GARSALIX.Components.PDF4NET.Actions
                     If valT >= 64000 Then
                         valT = m_page.Height - m_top
                     End If
-                    sb.AppendFormat(" {0:0.####} {1:0.####} {2:0.####}", valB, m_right, valT)
+                    sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, " {0:0.####} {1:0.####} {2:0.####}", valB, m_right, valT)
                 Else
-                    sb.AppendFormat(" 0 {0:0.####} 0 ", m_right)
+                    sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, " 0 {0:0.####} 0 ", m_right)
                 End If
             End If
 
@@ -341,7 +341,7 @@ Namespace GARSALIX.Components.PDF4NET.Actions
                     If val >= 64000 Then
                         val = m_page.Height - m_top
                     End If
-                    sb.AppendFormat(" {0:0.####}", val)
+                    sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, " {0:0.####}", val)
                 Else
                     sb.Append(" -32768")
                 End If
@@ -352,7 +352,7 @@ Namespace GARSALIX.Components.PDF4NET.Actions
                 If val >= 64000 Then
                     val = m_zoom / 100
                 End If
-                sb.AppendFormat(" {0:0.####}", val)
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, " {0:0.####}", val)
             End If
             sb.Append("]" & ControlChars.Lf)
             sb.Append(GetNextKey())

@@ -149,14 +149,14 @@ Namespace GARSALIX.Components.PDF4NET.Actions
                 m_magnificationMode = MagnificationMode.FitV Or _
                 m_magnificationMode = MagnificationMode.FitR Or _
                 m_magnificationMode = MagnificationMode.FitBV) Then
-                mySB.AppendFormat(" {0:0.000}", m_left)
+                mySB.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, " {0:0.000}", m_left)
 
             End If
 
             If (m_magnificationMode = MagnificationMode.FitR) Then
                 ' FitR values are written as given, with no page-height conversion as in the local
                 ' GoTo action.
-                mySB.AppendFormat(" {0:0.000} {1:0.000} {2:0.000}", m_bottom, m_right, m_top)
+                mySB.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, " {0:0.000} {1:0.000} {2:0.000}", m_bottom, m_right, m_top)
             End If
 
             If m_magnificationMode = MagnificationMode.XYZ Or _
@@ -168,13 +168,13 @@ Namespace GARSALIX.Components.PDF4NET.Actions
 
                 ' Not yet supported cases.
                 If m_top >= 0 Then
-                    mySB.AppendFormat(" {0:0.000}", m_top)
+                    mySB.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, " {0:0.000}", m_top)
                 End If
             End If
 
             If (m_magnificationMode = MagnificationMode.XYZ) Then
                 ' Zoom is a percentage, so 200 is written as 2.000.
-                mySB.AppendFormat(" {0:0.000}", m_zoom / 100)
+                mySB.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, " {0:0.000}", m_zoom / 100)
             End If
             mySB.Append("]" & ControlChars.Lf)
 
@@ -221,12 +221,12 @@ Namespace GARSALIX.Components.PDF4NET.Actions
                 m_magnificationMode = MagnificationMode.FitV Or _
                 m_magnificationMode = MagnificationMode.FitR Or _
                 m_magnificationMode = MagnificationMode.FitBV) Then
-                sb.AppendFormat(" {0:0.####}", m_left)
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, " {0:0.####}", m_left)
 
             End If
 
             If (m_magnificationMode = MagnificationMode.FitR) Then
-                sb.AppendFormat(" {0:0.####} {1:0.####} {2:0.####}", m_bottom, m_right, m_top)
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, " {0:0.####} {1:0.####} {2:0.####}", m_bottom, m_right, m_top)
             End If
 
             ' Top is written even when it still holds -1.
@@ -236,11 +236,11 @@ Namespace GARSALIX.Components.PDF4NET.Actions
                 ' Display the pages designated by page, with the vertical coordinate
                 ' top positioned at the top edge of the window and the contents of the page
                 ' magnified just enough to fit the entire width of the page within the window.
-                sb.AppendFormat(" {0:0.####}", m_top)
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, " {0:0.####}", m_top)
             End If
 
             If (m_magnificationMode = MagnificationMode.XYZ) Then
-                sb.AppendFormat(" {0:0.####}", m_zoom / 100)
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, " {0:0.####}", m_zoom / 100)
             End If
             sb.Append("]" & ControlChars.Lf)
             sb.Append(GetNextKey())

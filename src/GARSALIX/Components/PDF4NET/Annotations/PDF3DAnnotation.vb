@@ -92,17 +92,17 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 			' /CA holds the opacity percent as a fraction, e.g. 75 becomes 0.75. /Rect comes from
 			' the rectangle adjusted for the page and its rotation. /F is the flags value as an
 			' integer.
-			aOut.AppendFormat("{0} 0 obj" & ControlChars.Lf & "<<" & ControlChars.Lf & "/Type /Annot" & ControlChars.Lf & "/Subtype /3D" & ControlChars.Lf & "/F {5}" & ControlChars.Lf & "/Rect [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" & ControlChars.Lf & "/CA {6:0.###}" & ControlChars.Lf, objectID, r.LLX, r.LLY, r.URX, r.URY, CType(flags, Integer), opacity / 100.0F)
+			aOut.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0} 0 obj" & ControlChars.Lf & "<<" & ControlChars.Lf & "/Type /Annot" & ControlChars.Lf & "/Subtype /3D" & ControlChars.Lf & "/F {5}" & ControlChars.Lf & "/Rect [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" & ControlChars.Lf & "/CA {6:0.###}" & ControlChars.Lf, objectID, r.LLX, r.LLY, r.URX, r.URY, CType(flags, Integer), opacity / 100.0F)
 
 			If Not annotationBorder Is Nothing Then
 				' The style is the first letter of the enum member name as returned by
 				' ToString("g"), so each member name must begin with its PDF style letter. The
 				' dash array is written for every style as three times the width, e.g. width 2
 				' gives /D [6 6].
-				aOut.AppendFormat("/BS <</Type /Border /S /{0} /D [{1:0.###} {1:0.###}]", annotationBorder.BorderStyle.ToString("g").Substring(0, 1), 3.0F * annotationBorder.Width)
+				aOut.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/BS <</Type /Border /S /{0} /D [{1:0.###} {1:0.###}]", annotationBorder.BorderStyle.ToString("g").Substring(0, 1), 3.0F * annotationBorder.Width)
 				' A zero or negative width leaves /W out of the border dictionary.
 				If annotationBorder.Width > 0 Then
-					aOut.AppendFormat("/W {0:0.###}", annotationBorder.Width)
+					aOut.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/W {0:0.###}", annotationBorder.Width)
 				End If
 				aOut.Append(">>" & ControlChars.Lf)
 			End If
@@ -144,7 +144,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 			If Not borderColor Is Nothing Then
 				' Channels from 0 to 255 are scaled to 0 to 1 with four decimals, e.g. 128 becomes
 				' 0.502.
-				aOut.AppendFormat("/C [{0:0.####} {1:0.####} {2:0.####}]" & ControlChars.Lf, borderColor.R / 255.0F, borderColor.G / 255.0F, borderColor.B / 255.0F)
+				aOut.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/C [{0:0.####} {1:0.####} {2:0.####}]" & ControlChars.Lf, borderColor.R / 255.0F, borderColor.G / 255.0F, borderColor.B / 255.0F)
 			End If
 			If Not appearanceFXO Is Nothing Then
 				' Uses the object ID given to the appearance stream during assignment. That ID
@@ -264,12 +264,12 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 			Dim aOut As New System.Text.StringBuilder()
 
 			Dim rect As PDFRect = Util.PDFUtil.MapRectangle(MyBase.Rectangle, MyBase.page, MyBase.rotate)
-			aOut.AppendFormat("{0} 0 obj" & ControlChars.Lf & "<<" & ControlChars.Lf & "/Type /Annot" & ControlChars.Lf & "/Subtype /3D" & ControlChars.Lf & "/F {5}" & ControlChars.Lf & "/Rect [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" & ControlChars.Lf & "/CA {6:0.###}" & ControlChars.Lf, objectID, rect.LLX, rect.LLY, rect.URX, rect.URY, CType(flags, Integer), opacity / 100.0F)
+			aOut.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0} 0 obj" & ControlChars.Lf & "<<" & ControlChars.Lf & "/Type /Annot" & ControlChars.Lf & "/Subtype /3D" & ControlChars.Lf & "/F {5}" & ControlChars.Lf & "/Rect [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" & ControlChars.Lf & "/CA {6:0.###}" & ControlChars.Lf, objectID, rect.LLX, rect.LLY, rect.URX, rect.URY, CType(flags, Integer), opacity / 100.0F)
 
 			If Not annotationBorder Is Nothing Then
-				aOut.AppendFormat("/BS <</Type /Border /S /{0} /D [{1:0.###} {1:0.###}]", annotationBorder.BorderStyle.ToString("g").Substring(0, 1), 3.0F * annotationBorder.Width)
+				aOut.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/BS <</Type /Border /S /{0} /D [{1:0.###} {1:0.###}]", annotationBorder.BorderStyle.ToString("g").Substring(0, 1), 3.0F * annotationBorder.Width)
 				If annotationBorder.Width > 0 Then
-					aOut.AppendFormat("/W {0:0.###}", annotationBorder.Width)
+					aOut.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/W {0:0.###}", annotationBorder.Width)
 				End If
 				aOut.Append(">>" & ControlChars.Lf)
 			End If
@@ -301,7 +301,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 			aOut.AppendFormat("/M {0}" & ControlChars.Lf, PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, tmpBytes2))
 
 			If Not borderColor Is Nothing Then
-				aOut.AppendFormat("/C [{0:0.####} {1:0.####} {2:0.####}]" & ControlChars.Lf, borderColor.R / 255.0F, borderColor.G / 255.0F, borderColor.B / 255.0F)
+				aOut.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/C [{0:0.####} {1:0.####} {2:0.####}]" & ControlChars.Lf, borderColor.R / 255.0F, borderColor.G / 255.0F, borderColor.B / 255.0F)
 			End If
 			If Not appearanceFXO Is Nothing Then
 				aOut.AppendFormat("/AP <</N {0} 0 R>>" & ControlChars.Lf, appearanceFXO.XObject.ObjectID)
@@ -385,7 +385,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 			aOut.AppendFormat("{0} 0 obj<</Type /3DBG /Subtype /SC /CS /DeviceRGB ", objectID)
 
 			If Not bColor Is Nothing Then
-				aOut.AppendFormat("/C [{0:0.####} {1:0.####} {2:0.####}] ", bColor.R / 255.0F, bColor.G / 255.0F, bColor.B / 255.0F)
+				aOut.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/C [{0:0.####} {1:0.####} {2:0.####}] ", bColor.R / 255.0F, bColor.G / 255.0F, bColor.B / 255.0F)
 			End If
 			' /EA is always written. It is false unless ApplyToEntireAnnotation is set.
 			aOut.AppendFormat("/EA {0}", If(boolApplyToEntireAnnotation, "true", "false"))
@@ -411,7 +411,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 			aOut.AppendFormat("{0} 0 obj<</Type /3DBG /Subtype /SC /CS /DeviceRGB ", Me.objectID)
 
 			If Not Me.bColor Is Nothing Then
-				aOut.AppendFormat("/C [{0:0.####} {1:0.####} {2:0.####}] ", bColor.R / 255.0F, bColor.G / 255.0F, bColor.B / 255.0F)
+				aOut.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/C [{0:0.####} {1:0.####} {2:0.####}] ", bColor.R / 255.0F, bColor.G / 255.0F, bColor.B / 255.0F)
 			End If
 			aOut.AppendFormat("/EA {0}", If(Me.boolApplyToEntireAnnotation, "true", "false"))
 			aOut.Append(">>" & ControlChars.Lf & "endobj" & ControlChars.Lf)
@@ -538,10 +538,10 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 			Dim aOut As New System.Text.StringBuilder()
 
 			' /PO is the opacity as a fraction, e.g. the default 50 gives 0.5.
-			aOut.AppendFormat("{0} 0 obj<<" & ControlChars.Lf & "/Type /3DCrossSection" & ControlChars.Lf & "/PO {1:0.####}" & ControlChars.Lf, objectID, pdfOpacity / 100.0F)
+			aOut.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0} 0 obj<<" & ControlChars.Lf & "/Type /3DCrossSection" & ControlChars.Lf & "/PO {1:0.####}" & ControlChars.Lf, objectID, pdfOpacity / 100.0F)
 
 			If Not pdfCenter Is Nothing Then
-				aOut.AppendFormat("/C [{0:0.####} {1:0.####} {2:0.####}]" & ControlChars.Lf, pdfCenter(0), pdfCenter(1), pdfCenter(2))
+				aOut.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/C [{0:0.####} {1:0.####} {2:0.####}]" & ControlChars.Lf, pdfCenter(0), pdfCenter(1), pdfCenter(2))
 			End If
 
 			If Not pdfOrientation Is Nothing Then
@@ -550,25 +550,25 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 				If pdfOrientation(0) Is Nothing Then
 					aOut.Append("null ")
 				Else
-					aOut.AppendFormat("{0:0.####} ", pdfOrientation(0))
+					aOut.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} ", pdfOrientation(0))
 				End If
 
 				If pdfOrientation(1) Is Nothing Then
 					aOut.Append("null ")
 				Else
-					aOut.AppendFormat("{0:0.####} ", pdfOrientation(1))
+					aOut.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} ", pdfOrientation(1))
 				End If
 
 				If pdfOrientation(2) Is Nothing Then
 					aOut.Append("null ")
 				Else
-					aOut.AppendFormat("{0:0.####} ", pdfOrientation(2))
+					aOut.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} ", pdfOrientation(2))
 				End If
 				aOut.Append("]" & ControlChars.Lf)
 			End If
 
 			If Not pdfColor Is Nothing Then
-				aOut.AppendFormat("/PC [/DeviceRGB {0:0.####} {1:0.####} {2:0.####}]" & ControlChars.Lf, pdfColor.R / 255.0F, pdfColor.G / 255.0F, pdfColor.B / 255.0F)
+				aOut.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/PC [/DeviceRGB {0:0.####} {1:0.####} {2:0.####}]" & ControlChars.Lf, pdfColor.R / 255.0F, pdfColor.G / 255.0F, pdfColor.B / 255.0F)
 			End If
 
 
@@ -576,7 +576,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 			aOut.AppendFormat("/IV {0}" & ControlChars.Lf, If(boolIntersectionIsVisible, "true", "false"))
 
 			If Not pdfIntersectionColor Is Nothing Then
-				aOut.AppendFormat("/IC [/DeviceRGB {0:0.####} {1:0.####} {2:0.####}]" & ControlChars.Lf, pdfIntersectionColor.R / 255.0F, pdfIntersectionColor.G / 255.0F, pdfIntersectionColor.B / 255.0F)
+				aOut.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/IC [/DeviceRGB {0:0.####} {1:0.####} {2:0.####}]" & ControlChars.Lf, pdfIntersectionColor.R / 255.0F, pdfIntersectionColor.G / 255.0F, pdfIntersectionColor.B / 255.0F)
 			End If
 
 			aOut.Append(">>" & ControlChars.Lf & "endobj" & ControlChars.Lf)
@@ -598,10 +598,10 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 			'Output object data
 			Dim aOut As New System.Text.StringBuilder()
 
-			aOut.AppendFormat("{0} 0 obj<<" & ControlChars.Lf & "/Type /3DCrossSection" & ControlChars.Lf & "/PO {1:0.####}" & ControlChars.Lf, Me.objectID, Me.pdfOpacity / 100.0F)
+			aOut.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0} 0 obj<<" & ControlChars.Lf & "/Type /3DCrossSection" & ControlChars.Lf & "/PO {1:0.####}" & ControlChars.Lf, Me.objectID, Me.pdfOpacity / 100.0F)
 
 			If Not pdfCenter Is Nothing Then
-				aOut.AppendFormat("/C [{0:0.####} {1:0.####} {2:0.####}]" & ControlChars.Lf, pdfCenter(0), pdfCenter(1), pdfCenter(2))
+				aOut.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/C [{0:0.####} {1:0.####} {2:0.####}]" & ControlChars.Lf, pdfCenter(0), pdfCenter(1), pdfCenter(2))
 			End If
 
 			If Not pdfOrientation Is Nothing Then
@@ -609,32 +609,32 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 				If pdfOrientation(0) Is Nothing Then
 					aOut.Append("null ")
 				Else
-					aOut.AppendFormat("{0:0.####} ", pdfOrientation(0))
+					aOut.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} ", pdfOrientation(0))
 				End If
 
 				If pdfOrientation(1) Is Nothing Then
 					aOut.Append("null ")
 				Else
-					aOut.AppendFormat("{0:0.####} ", pdfOrientation(1))
+					aOut.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} ", pdfOrientation(1))
 				End If
 
 				If pdfOrientation(2) Is Nothing Then
 					aOut.Append("null ")
 				Else
-					aOut.AppendFormat("{0:0.####} ", pdfOrientation(2))
+					aOut.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.####} ", pdfOrientation(2))
 				End If
 				aOut.Append("]" & ControlChars.Lf)
 			End If
 
 			If Not pdfColor Is Nothing Then
-				aOut.AppendFormat("/PC [/DeviceRGB {0:0.####} {1:0.####} {2:0.####}]" & ControlChars.Lf, pdfColor.R / 255.0F, pdfColor.G / 255.0F, pdfColor.B / 255.0F)
+				aOut.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/PC [/DeviceRGB {0:0.####} {1:0.####} {2:0.####}]" & ControlChars.Lf, pdfColor.R / 255.0F, pdfColor.G / 255.0F, pdfColor.B / 255.0F)
 			End If
 
 
 			aOut.AppendFormat("/IV {0}" & ControlChars.Lf, If(boolIntersectionIsVisible, "true", "false"))
 
 			If Not pdfIntersectionColor Is Nothing Then
-				aOut.AppendFormat("/IC [/DeviceRGB {0:0.####} {1:0.####} {2:0.####}]" & ControlChars.Lf, pdfIntersectionColor.R / 255.0F, pdfIntersectionColor.G / 255.0F, pdfIntersectionColor.B / 255.0F)
+				aOut.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/IC [/DeviceRGB {0:0.####} {1:0.####} {2:0.####}]" & ControlChars.Lf, pdfIntersectionColor.R / 255.0F, pdfIntersectionColor.G / 255.0F, pdfIntersectionColor.B / 255.0F)
 			End If
 
 			aOut.Append(">>" & ControlChars.Lf & "endobj" & ControlChars.Lf)
@@ -866,11 +866,11 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 			Dim aOut As New System.Text.StringBuilder()
 
 			' /O is the opacity as a fraction, e.g. 25 becomes 0.25.
-			aOut.AppendFormat("{0} 0 obj<<" & ControlChars.Lf & "/Type /3DNode" & ControlChars.Lf & "/O {1:0.####}" & ControlChars.Lf, objectID, pdfOpacity / 100.0F)
+			aOut.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0} 0 obj<<" & ControlChars.Lf & "/Type /3DNode" & ControlChars.Lf & "/O {1:0.####}" & ControlChars.Lf, objectID, pdfOpacity / 100.0F)
 			aOut.AppendFormat("/V {0}" & ControlChars.Lf, If(boolVisible, "true", "false"))
 
 			If Not rMatrix Is Nothing Then
-				aOut.AppendFormat("/M [{0:0.####} {1:0.####} {2:0.####} {3:0.####} {4:0.####} {5:0.####} {6:0.####} {7:0.####} {8:0.####} {9:0.####} {10:0.####} {11:0.####}]" & ControlChars.Lf, rMatrix(0), rMatrix(1), rMatrix(2), rMatrix(3), rMatrix(4), rMatrix(5), rMatrix(6), rMatrix(7), rMatrix(8), rMatrix(9), rMatrix(10), rMatrix(11))
+				aOut.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/M [{0:0.####} {1:0.####} {2:0.####} {3:0.####} {4:0.####} {5:0.####} {6:0.####} {7:0.####} {8:0.####} {9:0.####} {10:0.####} {11:0.####}]" & ControlChars.Lf, rMatrix(0), rMatrix(1), rMatrix(2), rMatrix(3), rMatrix(4), rMatrix(5), rMatrix(6), rMatrix(7), rMatrix(8), rMatrix(9), rMatrix(10), rMatrix(11))
 			End If
 
 			' /N is omitted when the name is Nothing or empty. Otherwise it is written as a text
@@ -899,12 +899,12 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 			'Output object data
 			Dim aOut As New System.Text.StringBuilder()
 
-			aOut.AppendFormat("{0} 0 obj<<" & ControlChars.Lf & "/Type /3DNode" & ControlChars.Lf & "/O {1:0.####}" & ControlChars.Lf, objectID, pdfOpacity / 100.0F)
+			aOut.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0} 0 obj<<" & ControlChars.Lf & "/Type /3DNode" & ControlChars.Lf & "/O {1:0.####}" & ControlChars.Lf, objectID, pdfOpacity / 100.0F)
 
 			aOut.AppendFormat("/V {0}" & ControlChars.Lf, If(boolVisible, "true", "false"))
 
 			If Not rMatrix Is Nothing Then
-				aOut.AppendFormat("/M [{0:0.####} {1:0.####} {2:0.####} {3:0.####} {4:0.####} {5:0.####} {6:0.####} {7:0.####} {8:0.####} {9:0.####} {10:0.####} {11:0.####}]" & ControlChars.Lf, rMatrix(0), rMatrix(1), rMatrix(2), rMatrix(3), rMatrix(4), rMatrix(5), rMatrix(6), rMatrix(7), rMatrix(8), rMatrix(9), rMatrix(10), rMatrix(11))
+				aOut.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/M [{0:0.####} {1:0.####} {2:0.####} {3:0.####} {4:0.####} {5:0.####} {6:0.####} {7:0.####} {8:0.####} {9:0.####} {10:0.####} {11:0.####}]" & ControlChars.Lf, rMatrix(0), rMatrix(1), rMatrix(2), rMatrix(3), rMatrix(4), rMatrix(5), rMatrix(6), rMatrix(7), rMatrix(8), rMatrix(9), rMatrix(10), rMatrix(11))
 			End If
 
 			If Not nName Is Nothing AndAlso nName.Length > 0 Then

@@ -74,7 +74,7 @@ Public Class PDFCircleAnnotation
 
 		' /CA maps the 0 to 100 opacity to 0 to 1 with at most three decimals: opacity 75 writes
 		' /CA 0.75. The flags are written as their integer value.
-		objectData.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /Annot" & vbLf & "/Subtype /Circle" & vbLf & _
+		objectData.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /Annot" & vbLf & "/Subtype /Circle" & vbLf & _
 				"/Rect [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" & vbLf & "/F {5}" & vbLf & _
 			   "/CA {6:0.###}" & vbLf, objectID, rectangle.LLX, rectangle.LLY, rectangle.URX, rectangle.URY, CInt(flags), opacity / 100)
 
@@ -83,10 +83,10 @@ Public Class PDFCircleAnnotation
 			' Underline U), the same letters FromBorderStyleDictionary reads. The dash array is
 			' written for every style as two equal entries of three times the width: width 2 gives
 			' /D [6 6].
-			objectData.AppendFormat("/BS <</Type /Border /S /{0} /D [{1:0.###} {1:0.###}]", annotationBorder.BorderStyle.ToString("g").Substring(0, 1), 3 * annotationBorder.Width)
+			objectData.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/BS <</Type /Border /S /{0} /D [{1:0.###} {1:0.###}]", annotationBorder.BorderStyle.ToString("g").Substring(0, 1), 3 * annotationBorder.Width)
 			' A zero or negative width omits /W.
 			If annotationBorder.Width > 0 Then
-				objectData.AppendFormat("/W {0:0.###}", annotationBorder.Width)
+				objectData.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/W {0:0.###}", annotationBorder.Width)
 			End If
 			objectData.Append(">>" & vbLf)
 		End If
@@ -141,11 +141,11 @@ Public Class PDFCircleAnnotation
 		If InteriorColor IsNot Nothing Then
 			' Channels from 0 to 255 are scaled to 0 to 1: R 255, G 128, B 0 writes [1.000 0.502
 			' 0.000].
-			objectData.AppendFormat("/IC [{0:0.000} {1:0.000} {2:0.000}]" & vbLf, InteriorColor.R / 255, InteriorColor.G / 255, InteriorColor.B / 255)
+			objectData.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/IC [{0:0.000} {1:0.000} {2:0.000}]" & vbLf, InteriorColor.R / 255, InteriorColor.G / 255, InteriorColor.B / 255)
 		End If
 
 		If borderColor IsNot Nothing Then
-			objectData.AppendFormat("/C [{0:0.000} {1:0.000} {2:0.000}]" & vbLf, borderColor.R / 255, borderColor.G / 255, borderColor.B / 255)
+			objectData.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/C [{0:0.000} {1:0.000} {2:0.000}]" & vbLf, borderColor.R / 255, borderColor.G / 255, borderColor.B / 255)
 		End If
 
 		objectData.Append(">>" & vbLf & "endobj" & vbLf)
@@ -168,14 +168,14 @@ Public Class PDFCircleAnnotation
 
 		Dim rectangle As PDFRect = Util.PDFUtil.MapRectangle(Me.Rectangle, page, rotate)
 
-		objectData.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /Annot" & vbLf & "/Subtype /Circle" & vbLf & _
+		objectData.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /Annot" & vbLf & "/Subtype /Circle" & vbLf & _
 				"/Rect [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" & vbLf & "/F {5}" & vbLf & _
 			   "/CA {6:0.###}" & vbLf, objectID, rectangle.LLX, rectangle.LLY, rectangle.URX, rectangle.URY, CInt(flags), opacity / 100)
 
 		If annotationBorder IsNot Nothing Then
-			objectData.AppendFormat("/BS <</Type /Border /S /{0} /D [{1:0.###} {1:0.###}]", annotationBorder.BorderStyle.ToString("g").Substring(0, 1), 3 * annotationBorder.Width)
+			objectData.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/BS <</Type /Border /S /{0} /D [{1:0.###} {1:0.###}]", annotationBorder.BorderStyle.ToString("g").Substring(0, 1), 3 * annotationBorder.Width)
 			If annotationBorder.Width > 0 Then
-				objectData.AppendFormat("/W {0:0.###}", annotationBorder.Width)
+				objectData.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/W {0:0.###}", annotationBorder.Width)
 			End If
 			objectData.Append(">>" & vbLf)
 		End If
@@ -220,11 +220,11 @@ Public Class PDFCircleAnnotation
 		End If
 
 		If InteriorColor IsNot Nothing Then
-			objectData.AppendFormat("/IC [{0:0.000} {1:0.000} {2:0.000}]" & vbLf, InteriorColor.R / 255, InteriorColor.G / 255, InteriorColor.B / 255)
+			objectData.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/IC [{0:0.000} {1:0.000} {2:0.000}]" & vbLf, InteriorColor.R / 255, InteriorColor.G / 255, InteriorColor.B / 255)
 		End If
 
 		If borderColor IsNot Nothing Then
-			objectData.AppendFormat("/C [{0:0.000} {1:0.000} {2:0.000}]" & vbLf, borderColor.R / 255, borderColor.G / 255, borderColor.B / 255)
+			objectData.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/C [{0:0.000} {1:0.000} {2:0.000}]" & vbLf, borderColor.R / 255, borderColor.G / 255, borderColor.B / 255)
 		End If
 
 		objectData.Append(">>" & vbLf & "endobj" & vbLf)

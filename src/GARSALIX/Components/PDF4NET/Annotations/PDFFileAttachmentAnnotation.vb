@@ -230,7 +230,7 @@ Public Class PDFFileAttachmentAnnotation
 		' The arguments are not in text order: {5}, the flags, is written before the rectangle {1}
 		' to {4}. /Name uses the icon's enum member name as the PDF name, so renaming a member
 		' changes the output.
-		objectData.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /Annot" & vbLf & "/Subtype /FileAttachment" & vbLf & _
+		objectData.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /Annot" & vbLf & "/Subtype /FileAttachment" & vbLf & _
 		"/F {5}" & vbLf & "/Rect [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" & vbLf & _
 		"/Name /{6}" & vbLf & "/FS <</Type /Filespec /F {7} /EF <</F {8} 0 R>> >>" & vbLf & _
 		"/CA {9:0.###}" & vbLf, Me.objectID, rect.LLX, rect.LLY, rect.URX, rect.URY, CInt(flags), Me.pIcon.ToString(), nameString, pdfFileStream.ObjectNumber, opacity / 100)
@@ -269,7 +269,7 @@ Public Class PDFFileAttachmentAnnotation
 		objectData.AppendFormat("/M {0}" & vbLf, PdfUtils.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, modDateArray))
 
 		If borderColor IsNot Nothing Then
-			objectData.AppendFormat("/C [{0:0.000} {1:0.000} {2:0.000}]" & vbLf, borderColor.R / 255, borderColor.G / 255, borderColor.B / 255)
+			objectData.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/C [{0:0.000} {1:0.000} {2:0.000}]" & vbLf, borderColor.R / 255, borderColor.G / 255, borderColor.B / 255)
 		End If
 
 		objectData.Append(">>" & vbLf & "endobj" & vbLf)
@@ -326,7 +326,7 @@ Public Class PDFFileAttachmentAnnotation
 		Dim fileName As Byte() = If(PdfCore.PdfUtils.IsUnicode(fileTitle), System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & fileTitle), Util.PDFUtil.StringToAsciiBytes(fileTitle))
 		Dim fileNameString As String = PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, fileName)
 
-		objectData.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /Annot" & vbLf & "/Subtype /FileAttachment" & vbLf & _
+		objectData.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /Annot" & vbLf & "/Subtype /FileAttachment" & vbLf & _
 			"/F {5}" & vbLf & "/Rect [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" & vbLf & _
 			"/Name /{6}" & vbLf & "/FS <</Type /Filespec /F {7} /EF <</F {8} 0 R>> >>" & vbLf & _
 			"/CA {9:0.###}" & vbLf, Me.objectID, rect.LLX, rect.LLY, rect.URX, rect.URY, CInt(flags), Me.pIcon.ToString(), fileNameString, pdfFileStream.ObjectNumber, opacity / 100)
@@ -362,7 +362,7 @@ Public Class PDFFileAttachmentAnnotation
 		objectData.AppendFormat("/M {0}" & vbLf, PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, modDateArray))
 
 		If borderColor IsNot Nothing Then
-			objectData.AppendFormat("/C [{0:0.000} {1:0.000} {2:0.000}]" & vbLf, borderColor.R / 255, borderColor.G / 255, borderColor.B / 255)
+			objectData.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/C [{0:0.000} {1:0.000} {2:0.000}]" & vbLf, borderColor.R / 255, borderColor.G / 255, borderColor.B / 255)
 		End If
 
 		objectData.Append(">>" & vbLf & "endobj" & vbLf)

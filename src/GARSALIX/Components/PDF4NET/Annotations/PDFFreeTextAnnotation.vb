@@ -260,14 +260,14 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 
             ' The placeholders follow key order, not argument order: /F takes argument 5 and /CA
             ' takes argument 6, while /Rect takes 1–4. Opacity is a percent, so 75 gives /CA 0.75.
-            sb.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /Annot" & vbLf & "/Subtype /FreeText" & vbLf & "/F {5}" & vbLf & "/Rect [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" & vbLf & "/CA {6:0.###}" & vbLf, Me.objectID, rc.LLX, rc.LLY, rc.URX, rc.URY, CType(Me.flags, Integer), Me.Opacity / 100)
+            sb.AppendFormat(CultureInfo.InvariantCulture, "{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /Annot" & vbLf & "/Subtype /FreeText" & vbLf & "/F {5}" & vbLf & "/Rect [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" & vbLf & "/CA {6:0.###}" & vbLf, Me.objectID, rc.LLX, rc.LLY, rc.URX, rc.URY, CType(Me.flags, Integer), Me.Opacity / 100)
 
             If Not annotationBorder Is Nothing Then
                 ' The first letter of the style name is the PDF style code, e.g. Solid gives /S
                 ' /S.
                 sb.AppendFormat("/BS <</Type /Border /S /{0} ", annotationBorder.BorderStyle.ToString("g").Substring(0, 1))
                 If (annotationBorder.Width > 0) Then
-                    sb.AppendFormat("/W {0:0.###} ", annotationBorder.Width)
+                    sb.AppendFormat(CultureInfo.InvariantCulture, "/W {0:0.###} ", annotationBorder.Width)
                 End If
 
                 ' A dash array is written only for a dashed border that has a pattern. Values are
@@ -275,7 +275,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
                 If (annotationBorder.BorderStyle = BorderStyle.Dashed AndAlso Not (annotationBorder.DashPattern Is Nothing)) Then
                     sb.Append("/D [")
                     For i As Integer = 0 To annotationBorder.DashPattern.Length - 1
-                        sb.AppendFormat("{0:0.###} ", annotationBorder.DashPattern(i))
+                        sb.AppendFormat(CultureInfo.InvariantCulture, "{0:0.###} ", annotationBorder.DashPattern(i))
                     Next
                     sb.Append("]")
                 End If
@@ -348,7 +348,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
                 If (Not (Me.borderColor Is Nothing)) Then
                     ' The text colour comes from borderColor with up to four decimals: (255, 0, 0)
                     ' gives "1 0 0 rg ".
-                    Me.m_defaultAppearance = String.Format("{0:0.####} {1:0.####} {2:0.####} rg ", Me.borderColor.R / 255, Me.borderColor.G / 255, Me.borderColor.B / 255)
+                    Me.m_defaultAppearance = String.Format(CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} {2:0.####} rg ", Me.borderColor.R / 255, Me.borderColor.G / 255, Me.borderColor.B / 255)
                 End If
 
                 If Not m_formXObject Is Nothing Then
@@ -387,7 +387,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 
             If Not Me.m_fillColor Is Nothing Then
                 ' The fill colour goes from 0–255 to 0–1 with three decimals, so 128 gives 0.502.
-                sb.AppendFormat("/C [{0:0.000} {1:0.000} {2:0.000}]" & vbLf, Me.m_fillColor.R / 255, Me.m_fillColor.G / 255, Me.m_fillColor.B / 255)
+                sb.AppendFormat(CultureInfo.InvariantCulture, "/C [{0:0.000} {1:0.000} {2:0.000}]" & vbLf, Me.m_fillColor.R / 255, Me.m_fillColor.G / 255, Me.m_fillColor.B / 255)
             End If
 
             If Not m_richContent = "" Then
@@ -435,18 +435,18 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 
             Dim rc As PDFRect = PDFUtil.MapRectangle(Me.Rectangle, Me.Page, Me.rotate)
 
-            sb.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /Annot" & vbLf & "/Subtype /FreeText" & vbLf & "/F {5}" & vbLf & "/Rect [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" & vbLf & "/CA {6:0.###}" & vbLf, Me.objectID, rc.LLX, rc.LLY, rc.URX, rc.URY, CType(Me.flags, Integer), Me.Opacity / 100)
+            sb.AppendFormat(CultureInfo.InvariantCulture, "{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /Annot" & vbLf & "/Subtype /FreeText" & vbLf & "/F {5}" & vbLf & "/Rect [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" & vbLf & "/CA {6:0.###}" & vbLf, Me.objectID, rc.LLX, rc.LLY, rc.URX, rc.URY, CType(Me.flags, Integer), Me.Opacity / 100)
 
             If Not annotationBorder Is Nothing Then
                 sb.AppendFormat("/BS <</Type /Border /S /{0} ", annotationBorder.BorderStyle.ToString("g").Substring(0, 1))
                 If (annotationBorder.Width > 0) Then
-                    sb.AppendFormat("/W {0:0.###}", annotationBorder.Width)
+                    sb.AppendFormat(CultureInfo.InvariantCulture, "/W {0:0.###}", annotationBorder.Width)
                 End If
 
                 If (annotationBorder.BorderStyle = BorderStyle.Dashed AndAlso Not (annotationBorder.DashPattern Is Nothing)) Then
                     sb.Append("/D [")
                     For i As Integer = 0 To annotationBorder.DashPattern.Length - 1
-                        sb.AppendFormat("{0:0.###} ", annotationBorder.DashPattern(i))
+                        sb.AppendFormat(CultureInfo.InvariantCulture, "{0:0.###} ", annotationBorder.DashPattern(i))
                     Next
                     sb.Append("]")
                 End If
@@ -509,7 +509,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             Dim layerStyle As FormXObjectStyle
             If Me.m_defaultAppearance = "" OrElse Not Me.Font Is Nothing Then
                 If Not (Me.borderColor Is Nothing) Then
-                    Me.m_defaultAppearance = String.Format("{0:0.####} {1:0.####} {2:0.####} rg ", Me.borderColor.R / 255, Me.borderColor.G / 255, Me.borderColor.B / 255)
+                    Me.m_defaultAppearance = String.Format(CultureInfo.InvariantCulture, "{0:0.####} {1:0.####} {2:0.####} rg ", Me.borderColor.R / 255, Me.borderColor.G / 255, Me.borderColor.B / 255)
                 End If
                 If Not m_formXObject Is Nothing Then
                     enumerator = Me.FormXObject.Canvas.FontTable.GetEnumerator()
@@ -540,7 +540,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             sb.AppendFormat("/M {0}" & vbLf, PdfUtils.EncryptString(doc.SecurityManager, objectID, 0, byteM))
 
             If Not Me.m_fillColor Is Nothing Then
-                sb.AppendFormat("/C [{0:0.000} {1:0.000} {2:0.000}]" & vbLf, Me.m_fillColor.R / 255, Me.m_fillColor.G / 255, Me.m_fillColor.B / 255)
+                sb.AppendFormat(CultureInfo.InvariantCulture, "/C [{0:0.000} {1:0.000} {2:0.000}]" & vbLf, Me.m_fillColor.R / 255, Me.m_fillColor.G / 255, Me.m_fillColor.B / 255)
             End If
 
             ' m_richContent, m_defaultStyle and intent must not be Nothing here, since their

@@ -138,16 +138,16 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             ' /L joins the upper-left corner to the lower-right one, so the line always runs along
             ' that diagonal of the rectangle: [10 20 110 70] gives /L [10 70 110 20]. Opacity is a
             ' percent, so 50 becomes /CA 0.5.
-            sb.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /Annot" & vbLf & "/Subtype /Line" & vbLf & "/Rect [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" & vbLf & "/F {5}" & vbLf & "/L [{6:0.###} {7:0.###} {8:0.###} {9:0.###}]" & vbLf & "/LE [/{10} /{11}]" & vbLf & "/CA {12:0.###}" & vbLf, Me.objectID, rc.LLX, rc.LLY, rc.URX, rc.URY, CType(Me.flags, Integer), rc.LLX, rc.URY, rc.URX, rc.LLY, Me.m_beginLineStyle, Me.m_endLineStyle, Me.Opacity / 100)
+            sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /Annot" & vbLf & "/Subtype /Line" & vbLf & "/Rect [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" & vbLf & "/F {5}" & vbLf & "/L [{6:0.###} {7:0.###} {8:0.###} {9:0.###}]" & vbLf & "/LE [/{10} /{11}]" & vbLf & "/CA {12:0.###}" & vbLf, Me.objectID, rc.LLX, rc.LLY, rc.URX, rc.URY, CType(Me.flags, Integer), rc.LLX, rc.URY, rc.URX, rc.LLY, Me.m_beginLineStyle, Me.m_endLineStyle, Me.Opacity / 100)
 
             If Not annotationBorder Is Nothing Then
                 ' The first letter of the style name serves as the PDF style code, e.g. Dashed
                 ' gives /S /D. The dash array is always written, with dash and gap three times the
                 ' width: width 2 gives /D [6 6].
-                sb.AppendFormat("/BS <</Type /Border /S /{0} /D [{1:0.###} {1:0.###}]", annotationBorder.BorderStyle.ToString("g").Substring(0, 1), 3 * annotationBorder.Width)
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/BS <</Type /Border /S /{0} /D [{1:0.###} {1:0.###}]", annotationBorder.BorderStyle.ToString("g").Substring(0, 1), 3 * annotationBorder.Width)
                 ' With zero width /W is left out, and the PDF default width of 1 applies.
                 If (annotationBorder.Width > 0) Then
-                    sb.AppendFormat("/W {0:0.###}", annotationBorder.Width)
+                    sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/W {0:0.###}", annotationBorder.Width)
                 End If
                 sb.Append(">>" & vbLf)
             End If
@@ -214,11 +214,11 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             'PDF-927
             If Not Me.m_interiorColor Is Nothing Then
                 ' Components go from 0–255 to 0–1 with three decimals, so 128 gives 0.502.
-                sb.AppendFormat("/IC [{0:0.000} {1:0.000} {2:0.000}]" & vbLf, Me.m_interiorColor.R / 255, Me.m_interiorColor.G / 255, Me.m_interiorColor.B / 255)
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/IC [{0:0.000} {1:0.000} {2:0.000}]" & vbLf, Me.m_interiorColor.R / 255, Me.m_interiorColor.G / 255, Me.m_interiorColor.B / 255)
             End If
 
             If Not Me.borderColor Is Nothing Then
-                sb.AppendFormat("/C [{0:0.000} {1:0.000} {2:0.000}]" & vbLf, Me.borderColor.R / 255, Me.borderColor.G / 255, Me.borderColor.B / 255)
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/C [{0:0.000} {1:0.000} {2:0.000}]" & vbLf, Me.borderColor.R / 255, Me.borderColor.G / 255, Me.borderColor.B / 255)
             End If
 
             sb.Append(">>" & vbLf & "endobj" & vbLf)
@@ -251,12 +251,12 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 
             Dim rc As PDFRect = PDFUtil.MapRectangle(Me.Rectangle, Me.Page, Me.rotate)
 
-            sb.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /Annot" & vbLf & "/Subtype /Line" & vbLf & "/Rect [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" & vbLf & "/F {5}" & vbLf & "/L [{6:0.###} {7:0.###} {8:0.###} {9:0.###}]" & vbLf & "/LE [/{10} /{11}]" & vbLf & "/CA {12:0.###}" & vbLf, Me.objectID, rc.LLX, rc.LLY, rc.URX, rc.URY, CType(Me.flags, Integer), rc.LLX, rc.URY, rc.URX, rc.LLY, Me.m_beginLineStyle, Me.m_endLineStyle, Me.Opacity / 100)
+            sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /Annot" & vbLf & "/Subtype /Line" & vbLf & "/Rect [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" & vbLf & "/F {5}" & vbLf & "/L [{6:0.###} {7:0.###} {8:0.###} {9:0.###}]" & vbLf & "/LE [/{10} /{11}]" & vbLf & "/CA {12:0.###}" & vbLf, Me.objectID, rc.LLX, rc.LLY, rc.URX, rc.URY, CType(Me.flags, Integer), rc.LLX, rc.URY, rc.URX, rc.LLY, Me.m_beginLineStyle, Me.m_endLineStyle, Me.Opacity / 100)
 
             If Not annotationBorder Is Nothing Then
-                sb.AppendFormat("/BS <</Type /Border /S /{0} /D [{1:0.###} {1:0.###}]", annotationBorder.BorderStyle.ToString("g").Substring(0, 1), 3 * annotationBorder.Width)
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/BS <</Type /Border /S /{0} /D [{1:0.###} {1:0.###}]", annotationBorder.BorderStyle.ToString("g").Substring(0, 1), 3 * annotationBorder.Width)
                 If (annotationBorder.Width > 0) Then
-                    sb.AppendFormat("/W {0:0.###}", annotationBorder.Width)
+                    sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/W {0:0.###}", annotationBorder.Width)
                 End If
                 sb.Append(">>" & vbLf)
             End If
@@ -311,11 +311,11 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 
             'PDF-927
             If Not Me.m_interiorColor Is Nothing Then
-                sb.AppendFormat("/IC [{0:0.000} {1:0.000} {2:0.000}]" & vbLf, Me.m_interiorColor.R / 255, Me.m_interiorColor.G / 255, Me.m_interiorColor.B / 255)
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/IC [{0:0.000} {1:0.000} {2:0.000}]" & vbLf, Me.m_interiorColor.R / 255, Me.m_interiorColor.G / 255, Me.m_interiorColor.B / 255)
             End If
 
             If Not Me.borderColor Is Nothing Then
-                sb.AppendFormat("/C [{0:0.000} {1:0.000} {2:0.000}]" & vbLf, Me.borderColor.R / 255, Me.borderColor.G / 255, Me.borderColor.B / 255)
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/C [{0:0.000} {1:0.000} {2:0.000}]" & vbLf, Me.borderColor.R / 255, Me.borderColor.G / 255, Me.borderColor.B / 255)
             End If
 
             sb.Append(">>" & vbLf & "endobj" & vbLf)

@@ -107,7 +107,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 
             ' /CA is opacity divided by 100 using VB floating-point division, so an opacity of 50
             ' writes "/CA 0.5". Rect values are rounded to at most three decimals.
-            content.AppendFormat("{0} 0 obj" + constNewLine + "<<" + constNewLine + "/Type /Annot" + constNewLine + "/Subtype /Link" + constNewLine + _
+            content.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0} 0 obj" + constNewLine + "<<" + constNewLine + "/Type /Annot" + constNewLine + "/Subtype /Link" + constNewLine + _
             "/F {5}" + constNewLine + "/Rect [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" + constNewLine + "/CA {6:0.###}" + constNewLine, objectID, annotRect.LLX, annotRect.LLY, annotRect.URX, annotRect.URY, CInt(Me.flags), Me.opacity / 100)
 
             If Me.annotationBorder IsNot Nothing Then
@@ -116,7 +116,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
                 content.AppendFormat("/BS <</Type /Border /S /{0} ", Me.annotationBorder.BorderStyle.ToString("g").Substring(0, 1))
                 ' A negative width leaves out /W, and the viewer's default border width applies.
                 If Me.annotationBorder.Width >= 0 Then
-                    content.AppendFormat("/W {0:0.###} ", Me.annotationBorder.Width)
+                    content.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/W {0:0.###} ", Me.annotationBorder.Width)
                 End If
                 ' /D is written only for Dashed with a non-null pattern. An empty pattern writes
                 ' "/D []".
@@ -124,7 +124,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
                     If Me.annotationBorder.DashPattern IsNot Nothing Then
                         content.Append("/D [")
                         For i As Integer = 0 To Me.annotationBorder.DashPattern.Length - 1
-                            content.AppendFormat("{0:0.###} ", Me.annotationBorder.DashPattern(i))
+                            content.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###} ", Me.annotationBorder.DashPattern(i))
                         Next
                         content.Append("]")
                     End If
@@ -196,7 +196,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             If Me.borderColor IsNot Nothing Then
                 ' Colour channels are scaled to the 0 to 1 range, e.g. R=255, G=128, B=0 gives "/C
                 ' [1 0.502 0]".
-                content.AppendFormat("/C [{0:0.####} {1:0.####} {2:0.####}]" + constNewLine, Me.borderColor.R / 255, Me.borderColor.G / 255, Me.borderColor.B / 255)
+                content.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/C [{0:0.####} {1:0.####} {2:0.####}]" + constNewLine, Me.borderColor.R / 255, Me.borderColor.G / 255, Me.borderColor.B / 255)
             End If
 
             content.Append(">>" + constNewLine + "endobj" + constNewLine)
@@ -229,19 +229,19 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             Dim content As New StringBuilder
             Dim annotRect As PDFRect = PDFUtil.MapRectangle(Rectangle, page, rotate)
 
-            content.AppendFormat("{0} 0 obj" + constNewLine + "<<" + constNewLine + "/Type /Annot" + constNewLine + "/Subtype /Link" _
+            content.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0} 0 obj" + constNewLine + "<<" + constNewLine + "/Type /Annot" + constNewLine + "/Subtype /Link" _
             + constNewLine + "/F {5}" + constNewLine + "/Rect [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" + constNewLine + "/CA {6:0.###}" + constNewLine, objectID, annotRect.LLX, annotRect.LLY, annotRect.URX, annotRect.URY, CInt(Me.flags), Me.opacity / 100)
 
             If Me.annotationBorder IsNot Nothing Then
                 content.AppendFormat("/BS <</Type /Border /S /{0} ", Me.annotationBorder.BorderStyle.ToString("g").Substring(0, 1))
                 If Me.annotationBorder.Width >= 0 Then
-                    content.AppendFormat("/W {0:0.###} ", Me.annotationBorder.Width)
+                    content.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/W {0:0.###} ", Me.annotationBorder.Width)
                 End If
                 If Me.annotationBorder.BorderStyle = Annotations.BorderStyle.Dashed Then
                     If Me.annotationBorder.DashPattern IsNot Nothing Then
                         content.Append("/D [")
                         For i As Integer = 0 To Me.annotationBorder.DashPattern.Length - 1
-                            content.AppendFormat("{0:0.###} ", Me.annotationBorder.DashPattern(i))
+                            content.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###} ", Me.annotationBorder.DashPattern(i))
                         Next
                         content.Append("]")
                     End If
@@ -303,7 +303,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             content.AppendFormat("/M {0}" + constNewLine, PdfUtils.EncryptString(Me.page.Document.SecurityManager, Me.objectID, 0, byteM))
 
             If Me.borderColor IsNot Nothing Then
-                content.AppendFormat("/C [{0:0.####} {1:0.####} {2:0.####}]" + constNewLine, Me.borderColor.R / 255, Me.borderColor.G / 255, Me.borderColor.B / 255)
+                content.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/C [{0:0.####} {1:0.####} {2:0.####}]" + constNewLine, Me.borderColor.R / 255, Me.borderColor.G / 255, Me.borderColor.B / 255)
             End If
 
             content.Append(">>" + constNewLine + "endobj" + constNewLine)

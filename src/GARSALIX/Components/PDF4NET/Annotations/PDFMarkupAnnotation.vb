@@ -91,7 +91,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             Dim content As New StringBuilder
             Dim annotRect As PDFRect = PDFUtil.MapRectangle(Rectangle, page, rotate)
 
-            content.AppendFormat("{0} 0 obj" + constNewLine + "<<" + constNewLine + "/Type /Annot" + constNewLine + "/Subtype /{6}" + constNewLine + _
+            content.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0} 0 obj" + constNewLine + "<<" + constNewLine + "/Type /Annot" + constNewLine + "/Subtype /{6}" + constNewLine + _
             "/Rect [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" + constNewLine + "/F {5}" + constNewLine + _
             "/CA {7:0.###}" + constNewLine, objectID, annotRect.LLX, annotRect.LLY, annotRect.URX, annotRect.URY, CInt(Me.flags), msStyle, Me.opacity / 100)
 
@@ -106,7 +106,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
                     Dim point2 As System.Drawing.PointF = PDFUtil.MapPoint(New System.Drawing.PointF(aQuadPoints(k + 2), aQuadPoints(k + 3)), page)
                     Dim point3 As System.Drawing.PointF = PDFUtil.MapPoint(New System.Drawing.PointF(aQuadPoints(k + 4), aQuadPoints(k + 5)), page)
                     Dim point4 As System.Drawing.PointF = PDFUtil.MapPoint(New System.Drawing.PointF(aQuadPoints(k + 6), aQuadPoints(k + 7)), page)
-                    content.AppendFormat("{0:0.###} {1:0.###} {2:0.###} {3:0.###} {4:0.###} {5:0.###} {6:0.###} {7:0.###}", point1.X, point1.Y, _
+                    content.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###} {1:0.###} {2:0.###} {3:0.###} {4:0.###} {5:0.###} {6:0.###} {7:0.###}", point1.X, point1.Y, _
                     point2.X, point2.Y, point3.X, point3.Y, point4.X, point4.Y)
                     ' Groups are separated by LF with none after the last, so 16 values produce
                     ' two lines inside the brackets.
@@ -122,11 +122,11 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             If Me.annotationBorder IsNot Nothing Then
                 ' The dash array is three times the border width for both entries and is written
                 ' for every border style. A width of 2 writes "/D [6 6]".
-                content.AppendFormat("/BS <</Type /Border /S /{0} /D [{1:0.###} {1:0.###}]", Me.annotationBorder.BorderStyle.ToString("g").Substring(0, 1), 3 * Me.annotationBorder.Width)
+                content.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/BS <</Type /Border /S /{0} /D [{1:0.###} {1:0.###}]", Me.annotationBorder.BorderStyle.ToString("g").Substring(0, 1), 3 * Me.annotationBorder.Width)
                 ' Unlike the link annotation, a width of 0 leaves out /W here, while /D [0 0] is
                 ' still written.
                 If Me.annotationBorder.Width > 0 Then
-                    content.AppendFormat("/W {0:0.###}", Me.annotationBorder.Width)
+                    content.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/W {0:0.###}", Me.annotationBorder.Width)
                 End If
                 content.Append(">>" + constNewLine)
             End If
@@ -182,7 +182,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             If Me.borderColor IsNot Nothing Then
                 ' Colours here always carry three decimals, so 255 writes 1.000 and 128 writes
                 ' 0.502.
-                content.AppendFormat("/C [{0:0.000} {1:0.000} {2:0.000}]" + constNewLine, Me.borderColor.R / 255, Me.borderColor.G / 255, Me.borderColor.B / 255)
+                content.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/C [{0:0.000} {1:0.000} {2:0.000}]" + constNewLine, Me.borderColor.R / 255, Me.borderColor.G / 255, Me.borderColor.B / 255)
             End If
 
             content.Append(">>" + constNewLine + "endobj" + constNewLine)
@@ -213,7 +213,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 
             ' This must build the same dictionary as writeAnnotationToStream. Keep the two in
             ' step.
-            content.AppendFormat("{0} 0 obj" + constNewLine + "<<" + constNewLine + "/Type /Annot" + constNewLine + "/Subtype /{6}" + constNewLine + _
+            content.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0} 0 obj" + constNewLine + "<<" + constNewLine + "/Type /Annot" + constNewLine + "/Subtype /{6}" + constNewLine + _
             "/Rect [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" + constNewLine + "/F {5}" + constNewLine + _
             "/CA {7:0.###}" + constNewLine, objectID, annotRect.LLX, annotRect.LLY, annotRect.URX, annotRect.URY, CInt(Me.flags), msStyle, Me.opacity / 100)
 
@@ -225,7 +225,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
                     Dim point2 As System.Drawing.PointF = PDFUtil.MapPoint(New System.Drawing.PointF(aQuadPoints(k + 2), aQuadPoints(k + 3)), page)
                     Dim point3 As System.Drawing.PointF = PDFUtil.MapPoint(New System.Drawing.PointF(aQuadPoints(k + 4), aQuadPoints(k + 5)), page)
                     Dim point4 As System.Drawing.PointF = PDFUtil.MapPoint(New System.Drawing.PointF(aQuadPoints(k + 6), aQuadPoints(k + 7)), page)
-                    content.AppendFormat("{0:0.###} {1:0.###} {2:0.###} {3:0.###} {4:0.###} {5:0.###} {6:0.###} {7:0.###}", point1.X, point1.Y, _
+                    content.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###} {1:0.###} {2:0.###} {3:0.###} {4:0.###} {5:0.###} {6:0.###} {7:0.###}", point1.X, point1.Y, _
                     point2.X, point2.Y, point3.X, point3.Y, point4.X, point4.Y)
                     If k + 8 < Me.aQuadPoints.Length Then
                         content.Append(vbLf)
@@ -237,9 +237,9 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             End If
 
             If Me.annotationBorder IsNot Nothing Then
-                content.AppendFormat("/BS <</Type /Border /S /{0} /D [{1:0.###} {1:0.###}]", Me.annotationBorder.BorderStyle.ToString("g").Substring(0, 1), 3 * Me.annotationBorder.Width)
+                content.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/BS <</Type /Border /S /{0} /D [{1:0.###} {1:0.###}]", Me.annotationBorder.BorderStyle.ToString("g").Substring(0, 1), 3 * Me.annotationBorder.Width)
                 If Me.annotationBorder.Width > 0 Then
-                    content.AppendFormat("/W {0:0.###}", Me.annotationBorder.Width)
+                    content.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/W {0:0.###}", Me.annotationBorder.Width)
                 End If
                 content.Append(">>" + constNewLine)
             End If
@@ -286,7 +286,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             content.AppendFormat("/M {0}" + constNewLine, PdfUtils.EncryptString(doc.SecurityManager, Me.objectID, 0, byteM))
 
             If Me.borderColor IsNot Nothing Then
-                content.AppendFormat("/C [{0:0.000} {1:0.000} {2:0.000}]" + constNewLine, Me.borderColor.R / 255, Me.borderColor.G / 255, Me.borderColor.B / 255)
+                content.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/C [{0:0.000} {1:0.000} {2:0.000}]" + constNewLine, Me.borderColor.R / 255, Me.borderColor.G / 255, Me.borderColor.B / 255)
             End If
 
             content.Append(">>" + constNewLine + "endobj" + constNewLine)

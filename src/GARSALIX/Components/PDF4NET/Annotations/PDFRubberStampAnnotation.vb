@@ -76,7 +76,7 @@ Public Class PDFRubberStampAnnotation
         ' Coordinates get at most three decimals with trailing zeros dropped, so 100.12345 becomes
         ' 100.123 and 12.0 becomes 12. VB's / is floating division, so an opacity of 75 gives /CA
         ' 0.75. The icon is written as its enum member name, so Draft gives /Name /Draft.
-        sb.AppendFormat("{0} 0 obj" & (ChrW(10)) & "<<" & (ChrW(10)) & "/Type /Annot" & (ChrW(10)) & _
+        sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0} 0 obj" & (ChrW(10)) & "<<" & (ChrW(10)) & "/Type /Annot" & (ChrW(10)) & _
                         "/Subtype /Stamp" & (ChrW(10)) & _
                         "/F {5}" & (ChrW(10)) & _
                         "/Rect [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" & (ChrW(10)) & _
@@ -96,10 +96,10 @@ Public Class PDFRubberStampAnnotation
             ' The style is cut to the first letter of its enum name. Both dash entries are three
             ' times the border width, so width 2 gives /D [6 6]. The dash array is written
             ' whatever the style.
-            sb.AppendFormat("/BS <</Type /Border /S /{0} /D [{1:0.###} {1:0.###}]", annotationBorder.BorderStyle.ToString("g").Substring(0, 1), 3 * annotationBorder.Width)
+            sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/BS <</Type /Border /S /{0} /D [{1:0.###} {1:0.###}]", annotationBorder.BorderStyle.ToString("g").Substring(0, 1), 3 * annotationBorder.Width)
             ' A zero width leaves /W out of the border dictionary.
             If annotationBorder.Width > 0 Then
-                sb.AppendFormat("/W {0:0.###}", annotationBorder.Width)
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/W {0:0.###}", annotationBorder.Width)
             End If
             sb.Append(">>" & (ChrW(10)))
         End If
@@ -161,7 +161,7 @@ Public Class PDFRubberStampAnnotation
         If borderColor IsNot Nothing Then
             ' Channels are scaled from 0..255 to 0..1 with three fixed decimals: 255 gives 1.000
             ' and 128 gives 0.502.
-            sb.AppendFormat("/C [{0:0.000} {1:0.000} {2:0.000}]" & (ChrW(10)), borderColor.R / 255, borderColor.G / 255, borderColor.B / 255)
+            sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/C [{0:0.000} {1:0.000} {2:0.000}]" & (ChrW(10)), borderColor.R / 255, borderColor.G / 255, borderColor.B / 255)
         End If
         sb.Append(">>" & (ChrW(10)) & "endobj" & (ChrW(10)))
         WriteStringToStream(outputStream, sb.ToString())
@@ -181,7 +181,7 @@ Public Class PDFRubberStampAnnotation
         Dim sb As New StringBuilder
         Dim adjustedRect As PDFRect = Util.PDFUtil.MapRectangle(Rectangle, Page, rotate)
 
-        sb.AppendFormat("{0} 0 obj" & (ChrW(10)) & "<<" & (ChrW(10)) & "/Type /Annot" & (ChrW(10)) & _
+        sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0} 0 obj" & (ChrW(10)) & "<<" & (ChrW(10)) & "/Type /Annot" & (ChrW(10)) & _
                         "/Subtype /Stamp" & (ChrW(10)) & _
                         "/F {5}" & (ChrW(10)) & _
                         "/Rect [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" & (ChrW(10)) & _
@@ -196,9 +196,9 @@ Public Class PDFRubberStampAnnotation
         End If
 
         If annotationBorder IsNot Nothing Then
-            sb.AppendFormat("/BS <</Type /Border /S /{0} /D [{1:0.###} {1:0.###}]", annotationBorder.BorderStyle.ToString("g").Substring(0, 1), 3 * annotationBorder.Width)
+            sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/BS <</Type /Border /S /{0} /D [{1:0.###} {1:0.###}]", annotationBorder.BorderStyle.ToString("g").Substring(0, 1), 3 * annotationBorder.Width)
             If annotationBorder.Width > 0 Then
-                sb.AppendFormat("/W {0:0.###}", annotationBorder.Width)
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/W {0:0.###}", annotationBorder.Width)
             End If
             sb.Append(">>" & (ChrW(10)))
         End If
@@ -252,7 +252,7 @@ Public Class PDFRubberStampAnnotation
 
         'annotation border color
         If borderColor IsNot Nothing Then
-            sb.AppendFormat("/C [{0:0.000} {1:0.000} {2:0.000}]" & (ChrW(10)), borderColor.R / 255, borderColor.G / 255, borderColor.B / 255)
+            sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/C [{0:0.000} {1:0.000} {2:0.000}]" & (ChrW(10)), borderColor.R / 255, borderColor.G / 255, borderColor.B / 255)
         End If
         sb.Append(">>" & (ChrW(10)) & "endobj" & (ChrW(10)))
         ' Position is read on both sides of the write, so pdfStream must support Position.

@@ -69,7 +69,7 @@ Public Class PDFSquareAnnotation
 
         ' Coordinates get up to three decimals with trailing zeros dropped. VB's / is floating
         ' division, so an opacity of 40 gives /CA 0.4. A square has no /Name entry.
-        sb.AppendFormat("{0} 0 obj" & (ChrW(10)) & "<<" & (ChrW(10)) & "/Type /Annot" & (ChrW(10)) & _
+        sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0} 0 obj" & (ChrW(10)) & "<<" & (ChrW(10)) & "/Type /Annot" & (ChrW(10)) & _
                         "/Subtype /Square" & (ChrW(10)) & _
                         "/Rect [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" & (ChrW(10)) & _
                         "/F {5}" & (ChrW(10)) & _
@@ -80,10 +80,10 @@ Public Class PDFSquareAnnotation
         If annotationBorder IsNot Nothing Then
             ' The style is cut to the first letter of its enum name. Both dash values are three
             ' times the width, so width 1.5 gives /D [4.5 4.5], whatever the style.
-            sb.AppendFormat("/BS <</Type /Border /S /{0} /D [{1:0.###} {1:0.###}]", annotationBorder.BorderStyle.ToString("g").Substring(0, 1), 3 * annotationBorder.Width)
+            sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/BS <</Type /Border /S /{0} /D [{1:0.###} {1:0.###}]", annotationBorder.BorderStyle.ToString("g").Substring(0, 1), 3 * annotationBorder.Width)
             ' A zero width omits /W.
             If annotationBorder.Width > 0 Then
-                sb.AppendFormat("/W {0:0.###}", annotationBorder.Width)
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/W {0:0.###}", annotationBorder.Width)
             End If
             sb.Append(">>" & (ChrW(10)))
         End If
@@ -146,13 +146,13 @@ Public Class PDFSquareAnnotation
         If _interiorColor IsNot Nothing Then
             ' When InteriorColor is unset, /IC is absent and the square is not filled. Channels
             ' are written with three fixed decimals, so 51 gives 0.200.
-            sb.AppendFormat("/IC [{0:0.000} {1:0.000} {2:0.000}]" & (ChrW(10)), _interiorColor.R / 255, _interiorColor.G / 255, _interiorColor.B / 255)
+            sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/IC [{0:0.000} {1:0.000} {2:0.000}]" & (ChrW(10)), _interiorColor.R / 255, _interiorColor.G / 255, _interiorColor.B / 255)
         End If
 
 
         'annotation border color
         If borderColor IsNot Nothing Then
-            sb.AppendFormat("/C [{0:0.000} {1:0.000} {2:0.000}]" & (ChrW(10)), borderColor.R / 255, borderColor.G / 255, borderColor.B / 255)
+            sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/C [{0:0.000} {1:0.000} {2:0.000}]" & (ChrW(10)), borderColor.R / 255, borderColor.G / 255, borderColor.B / 255)
         End If
         sb.Append(">>" & (ChrW(10)) & "endobj" & (ChrW(10)))
         WriteStringToStream(outputStream, sb.ToString())
@@ -173,7 +173,7 @@ Public Class PDFSquareAnnotation
         Dim sb As New StringBuilder
         Dim adjustedRect As PDFRect = Util.PDFUtil.MapRectangle(Rectangle, Page, rotate)
 
-        sb.AppendFormat("{0} 0 obj" & (ChrW(10)) & "<<" & (ChrW(10)) & "/Type /Annot" & (ChrW(10)) & _
+        sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0} 0 obj" & (ChrW(10)) & "<<" & (ChrW(10)) & "/Type /Annot" & (ChrW(10)) & _
                         "/Subtype /Square" & (ChrW(10)) & _
                         "/Rect [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" & (ChrW(10)) & _
                         "/F {5}" & (ChrW(10)) & _
@@ -181,9 +181,9 @@ Public Class PDFSquareAnnotation
                         adjustedRect.LLY, adjustedRect.URX, adjustedRect.URY, CInt(flags), opacity / 100)
 
         If annotationBorder IsNot Nothing Then
-            sb.AppendFormat("/BS <</Type /Border /S /{0} /D [{1:0.###} {1:0.###}]", annotationBorder.BorderStyle.ToString("g").Substring(0, 1), 3 * annotationBorder.Width)
+            sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/BS <</Type /Border /S /{0} /D [{1:0.###} {1:0.###}]", annotationBorder.BorderStyle.ToString("g").Substring(0, 1), 3 * annotationBorder.Width)
             If annotationBorder.Width > 0 Then
-                sb.AppendFormat("/W {0:0.###}", annotationBorder.Width)
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/W {0:0.###}", annotationBorder.Width)
             End If
             sb.Append(">>" & (ChrW(10)))
         End If
@@ -238,13 +238,13 @@ Public Class PDFSquareAnnotation
         If _interiorColor IsNot Nothing Then
             ' This path uses up to four decimals, while the page-content path uses a fixed three.
             ' 1/255 gives 0.0039 here and 0.004 there.
-            sb.AppendFormat("/IC [{0:0.####} {1:0.####} {2:0.####}]" & (ChrW(10)), _interiorColor.R / 255, _interiorColor.G / 255, _interiorColor.B / 255)
+            sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/IC [{0:0.####} {1:0.####} {2:0.####}]" & (ChrW(10)), _interiorColor.R / 255, _interiorColor.G / 255, _interiorColor.B / 255)
         End If
 
 
         'annotation border color
         If borderColor IsNot Nothing Then
-            sb.AppendFormat("/C [{0:0.####} {1:0.####} {2:0.####}]" & (ChrW(10)), borderColor.R / 255, borderColor.G / 255, borderColor.B / 255)
+            sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/C [{0:0.####} {1:0.####} {2:0.####}]" & (ChrW(10)), borderColor.R / 255, borderColor.G / 255, borderColor.B / 255)
         End If
         sb.Append(">>" & (ChrW(10)) & "endobj" & (ChrW(10)))
 

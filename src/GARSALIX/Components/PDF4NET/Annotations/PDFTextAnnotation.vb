@@ -125,7 +125,7 @@ Public Class PDFTextAnnotation
 
         ' Boolean.ToString gives True or False, which are lowercased to the PDF keywords true and
         ' false. /Name is left out of this header and written just below.
-        sb.AppendFormat("{0} 0 obj" & (ChrW(10)) & "<<" & (ChrW(10)) & "/Type /Annot" & (ChrW(10)) & _
+        sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0} 0 obj" & (ChrW(10)) & "<<" & (ChrW(10)) & "/Type /Annot" & (ChrW(10)) & _
                 "/Subtype /Text" & (ChrW(10)) & _
                 "/F {5}" & (ChrW(10)) & _
                 "/Rect [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" & (ChrW(10)) & _
@@ -143,9 +143,9 @@ Public Class PDFTextAnnotation
         If annotationBorder IsNot Nothing Then
             ' The style is cut to the first letter of its enum name. Both dash values are three
             ' times the width, so width 2 gives /D [6 6]. /W follows only for a non-zero width.
-            sb.AppendFormat("/BS <</Type /Border /S /{0} /D [{1:0.###} {1:0.###}]", annotationBorder.BorderStyle.ToString("g").Substring(0, 1), 3 * annotationBorder.Width)
+            sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/BS <</Type /Border /S /{0} /D [{1:0.###} {1:0.###}]", annotationBorder.BorderStyle.ToString("g").Substring(0, 1), 3 * annotationBorder.Width)
             If annotationBorder.Width > 0 Then
-                sb.AppendFormat("/W {0:0.###}", annotationBorder.Width)
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/W {0:0.###}", annotationBorder.Width)
             End If
             sb.Append(">>" & (ChrW(10)))
         End If
@@ -196,7 +196,7 @@ Public Class PDFTextAnnotation
         sb.AppendFormat("/M {0}" & (ChrW(10)), PdfUtils.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, lmData))
 
         If (Me.borderColor IsNot Nothing) Then
-            sb.AppendFormat("/C [{0:0.000} {1:0.000} {2:0.000}]" & (ChrW(10)), Me.borderColor.R / 255, Me.borderColor.G / 255, Me.borderColor.B / 255)
+            sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/C [{0:0.000} {1:0.000} {2:0.000}]" & (ChrW(10)), Me.borderColor.R / 255, Me.borderColor.G / 255, Me.borderColor.B / 255)
         End If
 
         ' /IRT refers to the annotation replied to by its object number, and /RT is only written
@@ -244,7 +244,7 @@ Public Class PDFTextAnnotation
 
         ' In this path /Name always comes from Icon and PDFName is not consulted. The security
         ' manager comes from doc, so the text entries below do not depend on page.
-        sb.AppendFormat("{0} 0 obj" & (ChrW(10)) & "<<" & (ChrW(10)) & "/Type /Annot" & (ChrW(10)) & _
+        sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0} 0 obj" & (ChrW(10)) & "<<" & (ChrW(10)) & "/Type /Annot" & (ChrW(10)) & _
                 "/Subtype /Text" & (ChrW(10)) & _
                 "/F {5}" & (ChrW(10)) & _
                 "/Rect [{1:0.###} {2:0.###} {3:0.###} {4:0.###}]" & (ChrW(10)) & _
@@ -252,9 +252,9 @@ Public Class PDFTextAnnotation
                 adjustedRect.LLY, adjustedRect.URX, adjustedRect.URY, CInt(flags), Me._icon.ToString, Me._open.ToString.ToLower, opacity / 100)
 
         If annotationBorder IsNot Nothing Then
-            sb.AppendFormat("/BS <</Type /Border /S /{0} /D [{1:0.###} {1:0.###}]", annotationBorder.BorderStyle.ToString("g").Substring(0, 1), 3 * annotationBorder.Width)
+            sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/BS <</Type /Border /S /{0} /D [{1:0.###} {1:0.###}]", annotationBorder.BorderStyle.ToString("g").Substring(0, 1), 3 * annotationBorder.Width)
             If annotationBorder.Width > 0 Then
-                sb.AppendFormat("/W {0:0.###}", annotationBorder.Width)
+                sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/W {0:0.###}", annotationBorder.Width)
             End If
             sb.Append(">>" & (ChrW(10)))
         End If
@@ -296,7 +296,7 @@ Public Class PDFTextAnnotation
         sb.AppendFormat("/M {0}" & (ChrW(10)), PdfUtils.EncryptString(doc.SecurityManager, CInt(objectID), 0, lmData))
 
         If (borderColor IsNot Nothing) Then
-            sb.AppendFormat("/C [{0:0.000} {1:0.000} {2:0.000}]" & (ChrW(10)), borderColor.R / 255, borderColor.G / 255, borderColor.B / 255)
+            sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/C [{0:0.000} {1:0.000} {2:0.000}]" & (ChrW(10)), borderColor.R / 255, borderColor.G / 255, borderColor.B / 255)
         End If
 
         If inReplyTo IsNot Nothing Then
