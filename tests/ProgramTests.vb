@@ -119,11 +119,11 @@ Public Class ProgramTests
             Dim myList As ListBox = CType(myForm.Controls.Find("lbFolders", True)(0), ListBox)
             Assert.Equal({"Rechnungen"}, myList.Items.Cast(Of String)().ToArray())
             myList.SelectedIndex = 0
-            Assert.Equal("Rechnungen", myForm.Controls.Find("TextBox1", True)(0).Text)
-            Assert.Equal("Alle Rechnungen", myForm.Controls.Find("TextBox2", True)(0).Text)
-            Assert.Equal(7D, CType(myForm.Controls.Find("NumericUpDown1", True)(0), NumericUpDown).Value)
-            Assert.False(CType(myForm.Controls.Find("CheckBox2", True)(0), CheckBox).Checked)
-            Assert.StartsWith(mySource & vbCrLf & vbCrLf & "Anzahl Quell-Pdf: 1", myForm.Controls.Find("TextBox4", True)(0).Text)
+            Assert.Equal("Rechnungen", myForm.Controls.Find("txtName", True)(0).Text)
+            Assert.Equal("Alle Rechnungen", myForm.Controls.Find("txtDescription", True)(0).Text)
+            Assert.Equal(7D, CType(myForm.Controls.Find("nudDestFileMaxSize", True)(0), NumericUpDown).Value)
+            Assert.False(CType(myForm.Controls.Find("cbSourceFileDelete", True)(0), CheckBox).Checked)
+            Assert.StartsWith(mySource & vbCrLf & vbCrLf & "Anzahl Quell-Pdf: 1", myForm.Controls.Find("txtSourceFolder", True)(0).Text)
         End Using
     End Sub
 
@@ -156,7 +156,7 @@ Public Class ProgramTests
         Using myForm As New pdfMerger2.Form1()
             myForm.Show()
             CType(myForm.Controls.Find("lbFolders", True)(0), ListBox).SelectedIndex = 0
-            CType(myForm.Controls.Find("CheckBox2", True)(0), CheckBox).Checked = False
+            CType(myForm.Controls.Find("cbSourceFileDelete", True)(0), CheckBox).Checked = False
             CType(myForm.Controls.Find("btnProcessStart", True)(0), Button).PerformClick()
         End Using
         Assert.Equal({Path.Combine(mySource, "neu.pd0")}, Directory.GetFiles(mySource))

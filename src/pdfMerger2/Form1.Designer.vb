@@ -40,24 +40,24 @@ Partial Class Form1
         Me.lblMessageProcessedItemCounter = New System.Windows.Forms.Label
         Me.lblMessageProcessedFile = New System.Windows.Forms.Label
         Me.btnProcessStart = New System.Windows.Forms.Button
-        Me.TextBox4 = New System.Windows.Forms.TextBox
+        Me.txtSourceFolder = New System.Windows.Forms.TextBox
         Me.Label6 = New System.Windows.Forms.Label
         Me.ProgressBar1 = New System.Windows.Forms.ProgressBar
-        Me.NumericUpDown1 = New System.Windows.Forms.NumericUpDown
-        Me.CheckBox2 = New System.Windows.Forms.CheckBox
+        Me.nudDestFileMaxSize = New System.Windows.Forms.NumericUpDown
+        Me.cbSourceFileDelete = New System.Windows.Forms.CheckBox
         Me.Label5 = New System.Windows.Forms.Label
-        Me.btnMegerDestination = New System.Windows.Forms.Button
-        Me.TextBox3 = New System.Windows.Forms.TextBox
+        Me.btnMergeDestination = New System.Windows.Forms.Button
+        Me.txtDestFileName = New System.Windows.Forms.TextBox
         Me.Label4 = New System.Windows.Forms.Label
-        Me.TextBox2 = New System.Windows.Forms.TextBox
+        Me.txtDescription = New System.Windows.Forms.TextBox
         Me.Label3 = New System.Windows.Forms.Label
         Me.Label2 = New System.Windows.Forms.Label
-        Me.TextBox1 = New System.Windows.Forms.TextBox
+        Me.txtName = New System.Windows.Forms.TextBox
         Me.OpenFileDialog1 = New System.Windows.Forms.OpenFileDialog
-        Me.lblAddIetmLastSelectedFolder = New System.Windows.Forms.Label
+        Me.lblAddItemLastSelectedFolder = New System.Windows.Forms.Label
         Me.gbFolders.SuspendLayout()
         Me.gbFolder.SuspendLayout()
-        CType(Me.NumericUpDown1, System.ComponentModel.ISupportInitialize).BeginInit()
+        CType(Me.nudDestFileMaxSize, System.ComponentModel.ISupportInitialize).BeginInit()
         Me.SuspendLayout()
         '
         'gbFolders
@@ -101,7 +101,7 @@ Partial Class Form1
         '
         'gbFolder
         '
-        Me.gbFolder.Controls.Add(Me.lblAddIetmLastSelectedFolder)
+        Me.gbFolder.Controls.Add(Me.lblAddItemLastSelectedFolder)
         Me.gbFolder.Controls.Add(Me.lblDestFileSize)
         Me.gbFolder.Controls.Add(Me.lblSourceFilesCount)
         Me.gbFolder.Controls.Add(Me.rbAppend)
@@ -112,19 +112,19 @@ Partial Class Form1
         Me.gbFolder.Controls.Add(Me.lblMessageProcessedItemCounter)
         Me.gbFolder.Controls.Add(Me.lblMessageProcessedFile)
         Me.gbFolder.Controls.Add(Me.btnProcessStart)
-        Me.gbFolder.Controls.Add(Me.TextBox4)
+        Me.gbFolder.Controls.Add(Me.txtSourceFolder)
         Me.gbFolder.Controls.Add(Me.Label6)
         Me.gbFolder.Controls.Add(Me.ProgressBar1)
-        Me.gbFolder.Controls.Add(Me.NumericUpDown1)
-        Me.gbFolder.Controls.Add(Me.CheckBox2)
+        Me.gbFolder.Controls.Add(Me.nudDestFileMaxSize)
+        Me.gbFolder.Controls.Add(Me.cbSourceFileDelete)
         Me.gbFolder.Controls.Add(Me.Label5)
-        Me.gbFolder.Controls.Add(Me.btnMegerDestination)
-        Me.gbFolder.Controls.Add(Me.TextBox3)
+        Me.gbFolder.Controls.Add(Me.btnMergeDestination)
+        Me.gbFolder.Controls.Add(Me.txtDestFileName)
         Me.gbFolder.Controls.Add(Me.Label4)
-        Me.gbFolder.Controls.Add(Me.TextBox2)
+        Me.gbFolder.Controls.Add(Me.txtDescription)
         Me.gbFolder.Controls.Add(Me.Label3)
         Me.gbFolder.Controls.Add(Me.Label2)
-        Me.gbFolder.Controls.Add(Me.TextBox1)
+        Me.gbFolder.Controls.Add(Me.txtName)
         Me.gbFolder.Location = New System.Drawing.Point(308, 12)
         Me.gbFolder.Name = "gbFolder"
         Me.gbFolder.Size = New System.Drawing.Size(460, 654)
@@ -235,16 +235,16 @@ Partial Class Form1
         Me.btnProcessStart.Text = "Starten"
         Me.btnProcessStart.UseVisualStyleBackColor = True
         '
-        'TextBox4
+        'txtSourceFolder
         '
-        Me.TextBox4.AutoCompleteSource = System.Windows.Forms.AutoCompleteSource.CustomSource
-        Me.TextBox4.Location = New System.Drawing.Point(103, 154)
-        Me.TextBox4.Multiline = True
-        Me.TextBox4.Name = "TextBox4"
-        Me.TextBox4.ReadOnly = True
-        Me.TextBox4.ScrollBars = System.Windows.Forms.ScrollBars.Vertical
-        Me.TextBox4.Size = New System.Drawing.Size(343, 88)
-        Me.TextBox4.TabIndex = 14
+        Me.txtSourceFolder.AutoCompleteSource = System.Windows.Forms.AutoCompleteSource.CustomSource
+        Me.txtSourceFolder.Location = New System.Drawing.Point(103, 154)
+        Me.txtSourceFolder.Multiline = True
+        Me.txtSourceFolder.Name = "txtSourceFolder"
+        Me.txtSourceFolder.ReadOnly = True
+        Me.txtSourceFolder.ScrollBars = System.Windows.Forms.ScrollBars.Vertical
+        Me.txtSourceFolder.Size = New System.Drawing.Size(343, 88)
+        Me.txtSourceFolder.TabIndex = 14
         '
         'Label6
         '
@@ -263,25 +263,25 @@ Partial Class Form1
         Me.ProgressBar1.TabIndex = 12
         Me.ProgressBar1.Visible = False
         '
-        'NumericUpDown1
+        'nudDestFileMaxSize
         '
-        Me.NumericUpDown1.Location = New System.Drawing.Point(103, 286)
-        Me.NumericUpDown1.Maximum = New Decimal(New Integer() {1000, 0, 0, 0})
-        Me.NumericUpDown1.Minimum = New Decimal(New Integer() {1, 0, 0, 0})
-        Me.NumericUpDown1.Name = "NumericUpDown1"
-        Me.NumericUpDown1.Size = New System.Drawing.Size(75, 20)
-        Me.NumericUpDown1.TabIndex = 11
-        Me.NumericUpDown1.Value = New Decimal(New Integer() {10, 0, 0, 0})
+        Me.nudDestFileMaxSize.Location = New System.Drawing.Point(103, 286)
+        Me.nudDestFileMaxSize.Maximum = New Decimal(New Integer() {1000, 0, 0, 0})
+        Me.nudDestFileMaxSize.Minimum = New Decimal(New Integer() {1, 0, 0, 0})
+        Me.nudDestFileMaxSize.Name = "nudDestFileMaxSize"
+        Me.nudDestFileMaxSize.Size = New System.Drawing.Size(75, 20)
+        Me.nudDestFileMaxSize.TabIndex = 11
+        Me.nudDestFileMaxSize.Value = New Decimal(New Integer() {10, 0, 0, 0})
         '
-        'CheckBox2
+        'cbSourceFileDelete
         '
-        Me.CheckBox2.AutoSize = True
-        Me.CheckBox2.Location = New System.Drawing.Point(103, 393)
-        Me.CheckBox2.Name = "CheckBox2"
-        Me.CheckBox2.Size = New System.Drawing.Size(199, 17)
-        Me.CheckBox2.TabIndex = 10
-        Me.CheckBox2.Text = "Quell-Pdf nach Verarbeitung löschen"
-        Me.CheckBox2.UseVisualStyleBackColor = True
+        Me.cbSourceFileDelete.AutoSize = True
+        Me.cbSourceFileDelete.Location = New System.Drawing.Point(103, 393)
+        Me.cbSourceFileDelete.Name = "cbSourceFileDelete"
+        Me.cbSourceFileDelete.Size = New System.Drawing.Size(199, 17)
+        Me.cbSourceFileDelete.TabIndex = 10
+        Me.cbSourceFileDelete.Text = "Quell-Pdf nach Verarbeitung löschen"
+        Me.cbSourceFileDelete.UseVisualStyleBackColor = True
         '
         'Label5
         '
@@ -292,22 +292,22 @@ Partial Class Form1
         Me.Label5.TabIndex = 8
         Me.Label5.Text = "Max. Größe (MB):"
         '
-        'btnMegerDestination
+        'btnMergeDestination
         '
-        Me.btnMegerDestination.Location = New System.Drawing.Point(417, 260)
-        Me.btnMegerDestination.Name = "btnMegerDestination"
-        Me.btnMegerDestination.Size = New System.Drawing.Size(29, 20)
-        Me.btnMegerDestination.TabIndex = 7
-        Me.btnMegerDestination.Text = "..."
-        Me.btnMegerDestination.UseVisualStyleBackColor = True
+        Me.btnMergeDestination.Location = New System.Drawing.Point(417, 260)
+        Me.btnMergeDestination.Name = "btnMergeDestination"
+        Me.btnMergeDestination.Size = New System.Drawing.Size(29, 20)
+        Me.btnMergeDestination.TabIndex = 7
+        Me.btnMergeDestination.Text = "..."
+        Me.btnMergeDestination.UseVisualStyleBackColor = True
         '
-        'TextBox3
+        'txtDestFileName
         '
-        Me.TextBox3.Location = New System.Drawing.Point(103, 260)
-        Me.TextBox3.Name = "TextBox3"
-        Me.TextBox3.ReadOnly = True
-        Me.TextBox3.Size = New System.Drawing.Size(310, 20)
-        Me.TextBox3.TabIndex = 6
+        Me.txtDestFileName.Location = New System.Drawing.Point(103, 260)
+        Me.txtDestFileName.Name = "txtDestFileName"
+        Me.txtDestFileName.ReadOnly = True
+        Me.txtDestFileName.Size = New System.Drawing.Size(310, 20)
+        Me.txtDestFileName.TabIndex = 6
         '
         'Label4
         '
@@ -318,13 +318,13 @@ Partial Class Form1
         Me.Label4.TabIndex = 5
         Me.Label4.Text = "Archiv-Pdf:"
         '
-        'TextBox2
+        'txtDescription
         '
-        Me.TextBox2.Location = New System.Drawing.Point(103, 50)
-        Me.TextBox2.Multiline = True
-        Me.TextBox2.Name = "TextBox2"
-        Me.TextBox2.Size = New System.Drawing.Size(343, 88)
-        Me.TextBox2.TabIndex = 4
+        Me.txtDescription.Location = New System.Drawing.Point(103, 50)
+        Me.txtDescription.Multiline = True
+        Me.txtDescription.Name = "txtDescription"
+        Me.txtDescription.Size = New System.Drawing.Size(343, 88)
+        Me.txtDescription.TabIndex = 4
         '
         'Label3
         '
@@ -344,26 +344,26 @@ Partial Class Form1
         Me.Label2.TabIndex = 2
         Me.Label2.Text = "Bezeichnung:"
         '
-        'TextBox1
+        'txtName
         '
-        Me.TextBox1.Location = New System.Drawing.Point(103, 24)
-        Me.TextBox1.Name = "TextBox1"
-        Me.TextBox1.Size = New System.Drawing.Size(343, 20)
-        Me.TextBox1.TabIndex = 1
+        Me.txtName.Location = New System.Drawing.Point(103, 24)
+        Me.txtName.Name = "txtName"
+        Me.txtName.Size = New System.Drawing.Size(343, 20)
+        Me.txtName.TabIndex = 1
         '
         'OpenFileDialog1
         '
         Me.OpenFileDialog1.FileName = "OpenFileDialog1"
         '
-        'lblAddIetmLastSelectedFolder
+        'lblAddItemLastSelectedFolder
         '
-        Me.lblAddIetmLastSelectedFolder.AutoSize = True
-        Me.lblAddIetmLastSelectedFolder.Location = New System.Drawing.Point(15, 144)
-        Me.lblAddIetmLastSelectedFolder.Name = "lblAddIetmLastSelectedFolder"
-        Me.lblAddIetmLastSelectedFolder.Size = New System.Drawing.Size(13, 13)
-        Me.lblAddIetmLastSelectedFolder.TabIndex = 28
-        Me.lblAddIetmLastSelectedFolder.Text = "0"
-        Me.lblAddIetmLastSelectedFolder.Visible = False
+        Me.lblAddItemLastSelectedFolder.AutoSize = True
+        Me.lblAddItemLastSelectedFolder.Location = New System.Drawing.Point(15, 144)
+        Me.lblAddItemLastSelectedFolder.Name = "lblAddItemLastSelectedFolder"
+        Me.lblAddItemLastSelectedFolder.Size = New System.Drawing.Size(13, 13)
+        Me.lblAddItemLastSelectedFolder.TabIndex = 28
+        Me.lblAddItemLastSelectedFolder.Text = "0"
+        Me.lblAddItemLastSelectedFolder.Visible = False
         '
         'Form1
         '
@@ -380,7 +380,7 @@ Partial Class Form1
         Me.gbFolders.ResumeLayout(False)
         Me.gbFolder.ResumeLayout(False)
         Me.gbFolder.PerformLayout()
-        CType(Me.NumericUpDown1, System.ComponentModel.ISupportInitialize).EndInit()
+        CType(Me.nudDestFileMaxSize, System.ComponentModel.ISupportInitialize).EndInit()
         Me.ResumeLayout(False)
 
     End Sub
@@ -391,20 +391,20 @@ Partial Class Form1
     Friend WithEvents btnFolderAdd As System.Windows.Forms.Button
     Friend WithEvents FolderBrowserDialog1 As System.Windows.Forms.FolderBrowserDialog
     Friend WithEvents gbFolder As System.Windows.Forms.GroupBox
-    Friend WithEvents btnMegerDestination As System.Windows.Forms.Button
-    Friend WithEvents TextBox3 As System.Windows.Forms.TextBox
+    Friend WithEvents btnMergeDestination As System.Windows.Forms.Button
+    Friend WithEvents txtDestFileName As System.Windows.Forms.TextBox
     Friend WithEvents Label4 As System.Windows.Forms.Label
-    Friend WithEvents TextBox2 As System.Windows.Forms.TextBox
+    Friend WithEvents txtDescription As System.Windows.Forms.TextBox
     Friend WithEvents Label3 As System.Windows.Forms.Label
     Friend WithEvents Label2 As System.Windows.Forms.Label
-    Friend WithEvents TextBox1 As System.Windows.Forms.TextBox
+    Friend WithEvents txtName As System.Windows.Forms.TextBox
     Friend WithEvents ProgressBar1 As System.Windows.Forms.ProgressBar
-    Friend WithEvents NumericUpDown1 As System.Windows.Forms.NumericUpDown
-    Friend WithEvents CheckBox2 As System.Windows.Forms.CheckBox
+    Friend WithEvents nudDestFileMaxSize As System.Windows.Forms.NumericUpDown
+    Friend WithEvents cbSourceFileDelete As System.Windows.Forms.CheckBox
     Friend WithEvents Label5 As System.Windows.Forms.Label
     Friend WithEvents OpenFileDialog1 As System.Windows.Forms.OpenFileDialog
     Friend WithEvents Label6 As System.Windows.Forms.Label
-    Friend WithEvents TextBox4 As System.Windows.Forms.TextBox
+    Friend WithEvents txtSourceFolder As System.Windows.Forms.TextBox
     Friend WithEvents btnProcessStart As System.Windows.Forms.Button
     Friend WithEvents lblMessageProcessedFile As System.Windows.Forms.Label
     Friend WithEvents lblMessageProcessedItemCounter As System.Windows.Forms.Label
@@ -415,7 +415,7 @@ Partial Class Form1
     Friend WithEvents rbInsert As System.Windows.Forms.RadioButton
     Friend WithEvents lblSourceFilesCount As System.Windows.Forms.Label
     Friend WithEvents lblDestFileSize As System.Windows.Forms.Label
-    Friend WithEvents lblAddIetmLastSelectedFolder As System.Windows.Forms.Label
+    Friend WithEvents lblAddItemLastSelectedFolder As System.Windows.Forms.Label
 
 End Class
 End Namespace

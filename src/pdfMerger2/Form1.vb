@@ -28,7 +28,7 @@ Public Class Form1
         btnFolderAdd.Enabled = True
         btnFolderRemove.Enabled = False
 
-        btnMegerDestination.Enabled = False
+        btnMergeDestination.Enabled = False
 
         btnPdf.Visible = False
         btnPdf.Enabled = False
@@ -47,9 +47,9 @@ Public Class Form1
             .ShowNewFolderButton = False
             .SelectedPath = My.Application.Info.DirectoryPath
             ' The dialog reopens at the last added folder while that folder still exists.
-            If lblAddIetmLastSelectedFolder.Text.Length > 0 Then
-                If IO.Directory.Exists(lblAddIetmLastSelectedFolder.Text) Then
-                    .SelectedPath = lblAddIetmLastSelectedFolder.Text
+            If lblAddItemLastSelectedFolder.Text.Length > 0 Then
+                If IO.Directory.Exists(lblAddItemLastSelectedFolder.Text) Then
+                    .SelectedPath = lblAddItemLastSelectedFolder.Text
                 End If
             End If
             If .ShowDialog() = Windows.Forms.DialogResult.OK Then
@@ -59,7 +59,7 @@ Public Class Form1
                 If mySelectedPath.Length > 0 Then
                     lbFolders.SelectedIndex = lbFolders.Items.Count - 1
                 End If
-                lblAddIetmLastSelectedFolder.Text = mySelectedPath
+                lblAddItemLastSelectedFolder.Text = mySelectedPath
             End If
         End With
 
@@ -99,7 +99,7 @@ Public Class Form1
         If myLBFoldersLastSelectedIndex >= 0 Then
             ConfigurationGetItem(myLBFoldersLastSelectedIndex)
             btnFolderRemove.Enabled = True
-            btnMegerDestination.Enabled = True
+            btnMergeDestination.Enabled = True
         End If
 
     End Sub
@@ -107,13 +107,13 @@ Public Class Form1
 #End Region
 
 #Region "gbOrdner Actions (edit of folder list item and a app. archive pdf.. )"
-    Private Sub btnMegerDestination_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnMegerDestination.Click
+    Private Sub btnMergeDestination_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnMergeDestination.Click
 
         With Me.FolderBrowserDialog1
             .ShowNewFolderButton = False
             ' Without an archive path the dialog starts in the source folder, otherwise in the
             ' archive's folder.
-            If Me.TextBox3.Text = "" Then
+            If Me.txtDestFileName.Text = "" Then
                 ' List box positions double as dictionary positions via ElementAt, so both must
                 ' always be filled in the same order.
                 Dim myFWF As KeyValuePair(Of String, WatchFolder) = myFoldersList.ElementAt(lbFolders.SelectedIndex)
@@ -123,7 +123,7 @@ Public Class Form1
                 End If
                 myWatchFolder = Nothing
             Else
-                .SelectedPath = System.IO.Path.GetDirectoryName(Me.TextBox3.Text)
+                .SelectedPath = System.IO.Path.GetDirectoryName(Me.txtDestFileName.Text)
             End If
 
             If .ShowDialog() = Windows.Forms.DialogResult.OK Then
@@ -137,28 +137,28 @@ Public Class Form1
 
     End Sub
 
-    Private Sub TextBox1_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBox1.TextChanged
+    Private Sub txtName_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtName.TextChanged
         ' Start stays disabled until the entry is validated again. A blank name is refilled with
         ' Archiv_ plus the tick count; setting the text raises this event again, but the second
         ' pass finds text and stops.
         btnProcessStart.Enabled = False
-        If Me.TextBox1.Text.Length = 0 And Me.lbFolders.Items.Count > 0 Then
-            TextBox1.Text = "Archiv_" & System.DateTime.Now.Ticks
+        If Me.txtName.Text.Length = 0 And Me.lbFolders.Items.Count > 0 Then
+            txtName.Text = "Archiv_" & System.DateTime.Now.Ticks
         End If
         BuildDestFileName("")
     End Sub
 
-    Private Sub TextBox1_LostFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBox1.LostFocus
-        If Me.TextBox1.Text.Length = 0 And Me.lbFolders.Items.Count > 0 Then
-            TextBox1.Text = "Archiv_" & System.DateTime.Now.Ticks
+    Private Sub txtName_LostFocus(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txtName.LostFocus
+        If Me.txtName.Text.Length = 0 And Me.lbFolders.Items.Count > 0 Then
+            txtName.Text = "Archiv_" & System.DateTime.Now.Ticks
         End If
         If myLBFoldersLastSelectedIndex >= 0 Then
             Dim myFWF As KeyValuePair(Of String, WatchFolder) = myFoldersList.ElementAt(myLBFoldersLastSelectedIndex)
             Dim myWatchFolder As WatchFolder = myFWF.Value
             If Not (myWatchFolder Is Nothing) Then
                 BuildDestFileName("")
-                myWatchFolder.Name = Me.TextBox1.Text
-                myWatchFolder.DestFileName = Me.TextBox3.Text
+                myWatchFolder.Name = Me.txtName.Text
+                myWatchFolder.DestFileName = Me.txtDestFileName.Text
             End If
             myWatchFolder = Nothing
             ' The file is rewritten and the list reloaded so the list box shows the edited name,
@@ -178,7 +178,7 @@ Public Class Form1
 
         Dim myString As String = ""
         Dim myInvalidChars As String = ",;.:"
-        For Each MyChar As Char In Me.TextBox1.Text.ToCharArray()
+        For Each MyChar As Char In Me.txtName.Text.ToCharArray()
             If Array.IndexOf(myInvalidChars.ToCharArray, MyChar) = -1 Then
                 myString &= MyChar
             Else
@@ -188,14 +188,14 @@ Public Class Form1
 
         myString &= ".pdf"
 
-        If (TextBox3.Text.Length + SelectedPath.Length) > 0 Then
+        If (txtDestFileName.Text.Length + SelectedPath.Length) > 0 Then
             Dim myDestPath As String = ""
             If SelectedPath.Length > 0 Then
                 myDestPath = SelectedPath
             Else
-                myDestPath = System.IO.Path.GetDirectoryName(TextBox3.Text)
+                myDestPath = System.IO.Path.GetDirectoryName(txtDestFileName.Text)
             End If
-            TextBox3.Text = myDestPath & "\" & myString
+            txtDestFileName.Text = myDestPath & "\" & myString
         End If
 
     End Sub
@@ -219,18 +219,18 @@ Public Class Form1
 #Region "Configuration Actions (get,update,values during runtime)"
     Private Sub ClearInputArea()
         With Me
-            .TextBox1.Text = ""
-            .TextBox2.Text = ""
-            .TextBox3.Text = ""
-            .TextBox4.Text = ""
+            .txtName.Text = ""
+            .txtDescription.Text = ""
+            .txtDestFileName.Text = ""
+            .txtSourceFolder.Text = ""
             ' These match the defaults for a new entry: 10 MB, and source files deleted after
             ' merging.
-            .NumericUpDown1.Value = 10
-            .CheckBox2.Checked = True
+            .nudDestFileMaxSize.Value = 10
+            .cbSourceFileDelete.Checked = True
 
             .btnFolderRemove.Enabled = False
 
-            .btnMegerDestination.Enabled = False
+            .btnMergeDestination.Enabled = False
             .btnProcessStart.Enabled = False
 
             .btnPdf.Visible = False
@@ -280,12 +280,12 @@ Public Class Form1
         Dim myWatchFolder As WatchFolder = myFWF.Value
         If Not (myWatchFolder Is Nothing) Then
             With (myWatchFolder)
-                TextBox1.Text = .Name
-                TextBox2.Text = .Description
-                TextBox3.Text = .DestFileName
-                NumericUpDown1.Value = .DestFileMaxSize
-                CheckBox2.Checked = .SourceFileDelete
-                TextBox4.Text = .SourceFolderPath
+                txtName.Text = .Name
+                txtDescription.Text = .Description
+                txtDestFileName.Text = .DestFileName
+                nudDestFileMaxSize.Value = .DestFileMaxSize
+                cbSourceFileDelete.Checked = .SourceFileDelete
+                txtSourceFolder.Text = .SourceFolderPath
                 Me.lblSourceFilesCount.Text = "0"
                 Me.lblDestFileSize.Text = ""
                 If System.IO.Directory.Exists(.SourceFolderPath) Then
@@ -306,7 +306,7 @@ Public Class Form1
                         End If
                     End If
                     Me.lblSourceFilesCount.Text = myCount
-                    TextBox4.Text &= vbCrLf & vbCrLf & "Anzahl Quell-Pdf: " & lblSourceFilesCount.Text
+                    txtSourceFolder.Text &= vbCrLf & vbCrLf & "Anzahl Quell-Pdf: " & lblSourceFilesCount.Text
                 End If
             End With
         End If
@@ -321,11 +321,11 @@ Public Class Form1
         Dim myWatchFolder As WatchFolder = myFWF.Value
         If Not (myWatchFolder Is Nothing) Then
             With (myWatchFolder)
-                .Name = TextBox1.Text
-                .Description = TextBox2.Text
-                .DestFileName = TextBox3.Text
-                .DestFileMaxSize = NumericUpDown1.Value
-                .SourceFileDelete = CheckBox2.Checked
+                .Name = txtName.Text
+                .Description = txtDescription.Text
+                .DestFileName = txtDestFileName.Text
+                .DestFileMaxSize = nudDestFileMaxSize.Value
+                .SourceFileDelete = cbSourceFileDelete.Checked
             End With
         End If
         myWatchFolder = Nothing
