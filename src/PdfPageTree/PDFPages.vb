@@ -12,19 +12,19 @@ Namespace PdfPageTree
 Friend NotInheritable Class PDFPagesNode
     Inherits PDFObject
     ''' <summary>
-    ''' Holds child nodes passed to Add; the pages written as /Kids come from the pgs collection.
+    ''' Holds child nodes passed to Add; the pages written as /Kids come from the pages collection.
     ''' </summary>
     Private enumerator As PDFPagesEnumerator
-    Private pgs As PDFPages
+    Private pages As PDFPages
 
     Friend Sub New(ByVal owner As PDFDocument)
-        Me.pgs = New PDFPages(owner)
+        Me.pages = New PDFPages(owner)
         Me.enumerator = New PDFPagesEnumerator
     End Sub
 
     Public ReadOnly Property Collection() As PDFPages
         Get
-            Return Me.pgs
+            Return Me.pages
         End Get
     End Property
 
@@ -33,7 +33,7 @@ Friend NotInheritable Class PDFPagesNode
     End Sub
 
     Public Sub AddPage(ByVal pageIndex As Integer, ByVal page As PDFPage)
-        Me.pgs.AddPage(pageIndex, page)
+        Me.pages.AddPage(pageIndex, page)
     End Sub
 
     Friend Overrides Sub SaveObject(ByVal pdfStream As Stream, ByRef previousLength As Integer)
@@ -51,20 +51,20 @@ Friend NotInheritable Class PDFPagesNode
     End Sub
 
     Private Function AdjustKids() As String
-        Dim localArray As New System.Text.StringBuilder(512)
+        Dim kids As New System.Text.StringBuilder(512)
         Dim i As Integer
         ' A line break is added after the reference at every index that is a multiple of 10 (other
         ' than 0). The first line therefore holds 11 references (indices 0..10) and later lines
         ' hold 10.
         For i = 0 To Me.Collection.Count - 1
-            localArray.AppendFormat("{0} 0 R ", Me.Collection(i).ObjectNumber)
+            kids.AppendFormat("{0} 0 R ", Me.Collection(i).ObjectNumber)
             If i <> 0 Then
                 If i Mod 10 = 0 Then
-                    localArray.Append(vbLf)
+                    kids.Append(vbLf)
                 End If
             End If
         Next
-        Return localArray.ToString
+        Return kids.ToString
     End Function
 
 #Region "Version2: with internal enumerator"

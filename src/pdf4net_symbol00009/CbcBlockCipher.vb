@@ -97,9 +97,9 @@ Friend Class CbcBlockCipher
         ' and decrypting in place would overwrite it. It becomes the next block's chaining value.
         Array.Copy(input, inputOffset, nextVector, 0, blockSize)
 
-        Dim num As Integer
+        Dim result As Integer
 
-        num = cipher.btk(input, inputOffset, output, outputOffset)
+        result = cipher.btk(input, inputOffset, output, outputOffset)
 
 
         Dim i As Integer
@@ -115,7 +115,7 @@ Friend Class CbcBlockCipher
         currentVector = nextVector
         nextVector = temp
 
-        Return num
+        Return result
 
     End Function
 End Class

@@ -736,7 +736,7 @@ Namespace GARSALIX.Components.PDF4NET
             End If
             ' Optional content: page backgrounds (printed ones before the bar, others after; all
             ' shown) and the pages' layers, shown or hidden as each layer is visible.
-            Dim backgrounds() As String = m_PageTree.Collection.egr().Split("|"c)
+            Dim backgrounds() As String = m_PageTree.Collection.GetBackgroundReferences().Split("|"c)
             Dim groupsOn As New StringBuilder(backgrounds(0) & backgrounds(1))
             Dim groupsOff As New StringBuilder
             For Each page As PDFPage In GetPagesArray()

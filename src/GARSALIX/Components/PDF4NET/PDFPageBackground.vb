@@ -20,10 +20,10 @@ Public Class PDFPageBackground
     ''' below is forwarded to it.
     ''' </summary>
     Private formX As PDFFormXObject
-    Private loc As RectangleF
+    Private backgroundLocation As RectangleF
     Private displayObject As Boolean
     Private printObject As Boolean
-    Private ext As PDFGraphicState
+    Private extGState As PDFGraphicState
 
 
 #Region "public fields"
@@ -78,10 +78,10 @@ Public Class PDFPageBackground
     ''' <remarks></remarks>
     Public Property Location() As RectangleF
         Get
-            Return loc
+            Return backgroundLocation
         End Get
         Set(ByVal Value As RectangleF)
-            loc = Value
+            backgroundLocation = Value
         End Set
     End Property
 
@@ -142,20 +142,20 @@ Public Class PDFPageBackground
     ''' <remarks></remarks>
     Public Property Opacity() As Single
         Get
-            Return Me.ext.Transparency.FillOpacity * 100
+            Return Me.extGState.Transparency.FillOpacity * 100
         End Get
         Set(ByVal Value As Single)
             ' Values are clamped to 0..100 and stored as a 0..1 fraction. For example, 150 is
             ' stored as 1.0 and 40 as 0.4.
-            Dim t As Single = Value
-            If t < 0 Then t = 0
-            If t > 100 Then t = 100
+            Dim percent As Single = Value
+            If percent < 0 Then percent = 0
+            If percent > 100 Then percent = 100
 
-            Me.ext.Transparency.FillOpacity = t / 100
+            Me.extGState.Transparency.FillOpacity = percent / 100
 
             ' Fill and stroke opacity always get the same value, so the getter can read fill
             ' opacity alone.
-            Me.ext.Transparency.StrokeOpacity = t / 100
+            Me.extGState.Transparency.StrokeOpacity = percent / 100
         End Set
     End Property
 #End Region
@@ -163,10 +163,10 @@ Public Class PDFPageBackground
 
     Friend Property GraphicsState() As PDFGraphicState
         Get
-            Return Me.ext
+            Return Me.extGState
         End Get
         Set(ByVal Value As PDFGraphicState)
-            Me.ext = Value
+            Me.extGState = Value
         End Set
     End Property
 
@@ -220,10 +220,10 @@ Public Class PDFPageBackground
 
         Me.formX.ContentProperties.PropertyResources = rc
 
-        ext = New PDFGraphicState
-        ext.Transparency = New PDFTransparency
-        ext.Transparency.FillOpacity = 1.0F
-        ext.Transparency.StrokeOpacity = 1.0F
+        extGState = New PDFGraphicState
+        extGState.Transparency = New PDFTransparency
+        extGState.Transparency.FillOpacity = 1.0F
+        extGState.Transparency.StrokeOpacity = 1.0F
     End Sub
 #End Region
 
@@ -235,8 +235,8 @@ Public Class PDFPageBackground
         MyBase.AssignObjectToFirstPage(firstPageID)
 
         Me.formX.AssignObjectToFirstPage(firstPageID)
-        If Not Me.ext Is Nothing Then
-            Me.ext.AssignObjectToFirstPage(firstPageID)
+        If Not Me.extGState Is Nothing Then
+            Me.extGState.AssignObjectToFirstPage(firstPageID)
         End If
     End Sub
 End Class

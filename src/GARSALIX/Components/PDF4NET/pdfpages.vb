@@ -165,27 +165,26 @@ Namespace GARSALIX.Components.PDF4NET
         Public Function Remove(ByVal page As PDFPage) As Boolean
             ' Returns False and changes nothing when the page is not in the collection.
             If m_pagesArray.IndexOf(page) <> -1 Then
-                Dim clouserObject1 As PDFFields = page.Fields
+                Dim fields As PDFFields = page.Fields
                 ' Field names are copied first, so the removal loop does not index into the
                 ' collection it is removing from. Each field is removed together with all its
                 ' widgets.
-                Dim clouserObject2 As New ArrayList
-                Dim clouserCount1 As Integer = 0
-                Do While clouserCount1 < clouserObject1.Count
-                    clouserObject2.Add(clouserObject1(clouserCount1).Name)
+                Dim fieldNames As New ArrayList
+                Dim fieldIndex As Integer = 0
+                Do While fieldIndex < fields.Count
+                    fieldNames.Add(fields(fieldIndex).Name)
 
-                    clouserCount1 = clouserCount1 + 1
+                    fieldIndex = fieldIndex + 1
                 Loop
-                Dim clouserCount2 As Integer = 0
-                Do While clouserCount2 < clouserObject2.Count
-                    page.Fields.Remove(CType(clouserObject2(clouserCount2), String), FieldRemoveOptions.RemoveAllWidgets)
+                Dim nameIndex As Integer = 0
+                Do While nameIndex < fieldNames.Count
+                    page.Fields.Remove(CType(fieldNames(nameIndex), String), FieldRemoveOptions.RemoveAllWidgets)
 
-                    clouserCount2 = clouserCount2 + 1
+                    nameIndex = nameIndex + 1
                 Loop
                 m_pagesArray.Remove(page)
-                Dim clouserObject3 As PDFDocument = m_document
                 ' Each removed page lowers the document counter by 3.
-                clouserObject3.NextObjectID = clouserObject3.NextObjectID - 3
+                m_document.NextObjectID = m_document.NextObjectID - 3
                 Return True
             Else
                 Return False
@@ -199,43 +198,41 @@ Namespace GARSALIX.Components.PDF4NET
         Public Sub RemoveAt(ByVal index As Integer)
             ' There is no bounds check here. An invalid index throws ArgumentOutOfRangeException
             ' from the ArrayList before any field is removed.
-            Dim clouserObject1 As PDFPage = CType(m_pagesArray.Item(index), PDFPage)
-            Dim clouserObject2 As PDFFields = clouserObject1.Fields
-            Dim clouserObject3 As New ArrayList
-            Dim clouserCount1 As Integer = 0
-            Do While clouserCount1 < clouserObject2.Count
-                clouserObject3.Add(clouserObject2(clouserCount1).Name)
+            Dim page As PDFPage = CType(m_pagesArray.Item(index), PDFPage)
+            Dim fields As PDFFields = page.Fields
+            Dim fieldNames As New ArrayList
+            Dim fieldIndex As Integer = 0
+            Do While fieldIndex < fields.Count
+                fieldNames.Add(fields(fieldIndex).Name)
 
-                clouserCount1 = clouserCount1 + 1
+                fieldIndex = fieldIndex + 1
             Loop
-            Dim clouserCount2 As Integer = 0
-            Do While clouserCount2 < clouserObject3.Count
-                clouserObject1.Fields.Remove(CType(clouserObject3(clouserCount2), String), FieldRemoveOptions.RemoveAllWidgets)
+            Dim nameIndex As Integer = 0
+            Do While nameIndex < fieldNames.Count
+                page.Fields.Remove(CType(fieldNames(nameIndex), String), FieldRemoveOptions.RemoveAllWidgets)
 
-                clouserCount2 = clouserCount2 + 1
+                nameIndex = nameIndex + 1
             Loop
             m_pagesArray.RemoveAt(index)
-            Dim clouserObject4 As PDFDocument = m_document
             ' Same adjustment of 3 per page as in Remove.
-            clouserObject4.NextObjectID = clouserObject4.NextObjectID - 3
+            m_document.NextObjectID = m_document.NextObjectID - 3
         End Sub
 
         ''' <summary>
         ''' Removes all pages from the collection.
         ''' </summary>
         Public Sub Clear()
-            Dim clouserObject1 As PDFDocument = m_document
             ' The counter is reduced by 3 per page before the list is emptied; 4 pages lower it by
             ' 12. Count must be read before Clear runs, or the adjustment would be 0.
-            clouserObject1.NextObjectID = clouserObject1.NextObjectID - (3 * m_pagesArray.Count)
-            Dim clouserCount As Integer = 0
-            Do While clouserCount < Count
+            m_document.NextObjectID = m_document.NextObjectID - (3 * m_pagesArray.Count)
+            Dim pageIndex As Integer = 0
+            Do While pageIndex < Count
                 ' Each page gets pdf4net_symbol00005() and its slot is set to Nothing before the
                 ' list itself is cleared.
-                Me(clouserCount).Clear()
-                m_pagesArray(clouserCount) = Nothing
+                Me(pageIndex).Clear()
+                m_pagesArray(pageIndex) = Nothing
 
-                clouserCount = clouserCount + 1
+                pageIndex = pageIndex + 1
             Loop
             m_pagesArray.Clear()
         End Sub
@@ -250,11 +247,11 @@ Namespace GARSALIX.Components.PDF4NET
         End Function
 
         ''' <summary>
-        ''' Returns co, which this method never changes, so the result is always 0. The objectId
+        ''' Returns result, which this method never changes, so the result is always 0. The objectId
         ''' argument is updated through ByRef.
         ''' </summary>
         Friend Function pdf4net_symbol00001(ByRef objectId As Integer) As Integer
-            Dim co As Integer = 0
+            Dim result As Integer = 0
 
             For i As Integer = 0 To m_pagesArray.Count - 1
                 Dim page As PDFPage = CType(m_pagesArray(i), PDFPage)
@@ -267,7 +264,7 @@ Namespace GARSALIX.Components.PDF4NET
                     pa.pdf4net_symbol00002(objectId)
                 Next
             Next
-            Return co
+            Return result
         End Function
 
         Friend Sub pdf4net_symbol00001(ByRef progress As Single, ByVal outputStream As Stream, ByRef objectId As Integer)
@@ -347,45 +344,45 @@ Namespace GARSALIX.Components.PDF4NET
         End Sub
 
         Friend Sub pdf4net_symbol00003(ByVal outputStream As Stream, ByRef objectId As Integer)
-            For co As Integer = 0 To m_pagesArray.Count - 1
+            For pageIndex As Integer = 0 To m_pagesArray.Count - 1
                 Dim brush As PDFHatchBrush
                 Dim brush2 As PDFGradientBrush
                 ' Imported pages have their under-canvas handled before the page canvas. Imported
                 ' pages are PDFPage too, so their page canvas is handled by the code that follows
                 ' as well.
-                If TypeOf m_pagesArray(co) Is PDFImportedPage Then
-                    Dim clouserObject2 As PDFImportedPage = CType(m_pagesArray(co), PDFImportedPage)
+                If TypeOf m_pagesArray(pageIndex) Is PDFImportedPage Then
+                    Dim importedPage As PDFImportedPage = CType(m_pagesArray(pageIndex), PDFImportedPage)
                     Dim i As Integer = 0
-                    Do While (i < CType(clouserObject2.UnderCanvas, PDFBasicCanvas).Patterns.Count)
-                        If (TypeOf CType(clouserObject2.UnderCanvas, PDFBasicCanvas).Patterns.Item(i) Is PDFHatchBrush) Then
-                            brush = CType(CType(clouserObject2.UnderCanvas, PDFBasicCanvas).Patterns.Item(i), PDFHatchBrush)
+                    Do While (i < importedPage.UnderCanvas.Patterns.Count)
+                        If (TypeOf importedPage.UnderCanvas.Patterns.Item(i) Is PDFHatchBrush) Then
+                            brush = CType(importedPage.UnderCanvas.Patterns.Item(i), PDFHatchBrush)
                             CType(brush.Pattern, pdf4net_symbol00004.HatchPattern).ForegroundColor = brush.HatchColor
-                            brush.Pattern.pdf4net_symbol00001(clouserObject2.Document)
+                            brush.Pattern.pdf4net_symbol00001(importedPage.Document)
                             brush.Pattern.pdf4net_symbol00003(outputStream, objectId)
                         Else
-                            If (TypeOf CType(clouserObject2.UnderCanvas, PDFBasicCanvas).Patterns.Item(i) Is PDFGradientBrush) Then
-                                brush2 = CType(CType(clouserObject2.UnderCanvas, PDFBasicCanvas).Patterns.Item(i), PDFGradientBrush)
-                                CType(brush2, PDFCustomBrush).Pattern.pdf4net_symbol00001(clouserObject2.Document)
-                                CType(brush2, PDFCustomBrush).Pattern.pdf4net_symbol00003(outputStream, objectId)
+                            If (TypeOf importedPage.UnderCanvas.Patterns.Item(i) Is PDFGradientBrush) Then
+                                brush2 = CType(importedPage.UnderCanvas.Patterns.Item(i), PDFGradientBrush)
+                                brush2.Pattern.pdf4net_symbol00001(importedPage.Document)
+                                brush2.Pattern.pdf4net_symbol00003(outputStream, objectId)
                             End If
                         End If
                         i = (i + 1)
                     Loop
-                    clouserObject2.UnderCanvas.Layers.PrepareHatchBrushColorSpaceResourcesReferences(outputStream, objectId)
+                    importedPage.UnderCanvas.Layers.PrepareHatchBrushColorSpaceResourcesReferences(outputStream, objectId)
                 End If
-                Dim page As PDFPage = CType(m_pagesArray(co), PDFPage)
+                Dim page As PDFPage = CType(m_pagesArray(pageIndex), PDFPage)
                 Dim j As Integer = 0
-                Do While (j < CType(page.Canvas, PDFBasicCanvas).Patterns.Count)
-                    If (TypeOf CType(page.Canvas, PDFBasicCanvas).Patterns.Item(j) Is PDFHatchBrush) Then
-                        Dim brush3 As PDFHatchBrush = CType(CType(page.Canvas, PDFBasicCanvas).Patterns.Item(j), PDFHatchBrush)
+                Do While (j < page.Canvas.Patterns.Count)
+                    If (TypeOf page.Canvas.Patterns.Item(j) Is PDFHatchBrush) Then
+                        Dim brush3 As PDFHatchBrush = CType(page.Canvas.Patterns.Item(j), PDFHatchBrush)
                         CType(brush3.Pattern, pdf4net_symbol00004.HatchPattern).ForegroundColor = brush3.HatchColor
                         brush3.Pattern.pdf4net_symbol00001(page.Document)
                         brush3.Pattern.pdf4net_symbol00003(outputStream, objectId)
                     Else
-                        If (TypeOf CType(page.Canvas, PDFBasicCanvas).Patterns.Item(j) Is PDFGradientBrush) Then
-                            Dim brush4 As PDFGradientBrush = CType(CType(page.Canvas, PDFBasicCanvas).Patterns.Item(j), PDFGradientBrush)
-                            CType(brush4, PDFCustomBrush).Pattern.pdf4net_symbol00001(page.Document)
-                            CType(brush4, PDFCustomBrush).Pattern.pdf4net_symbol00003(outputStream, objectId)
+                        If (TypeOf page.Canvas.Patterns.Item(j) Is PDFGradientBrush) Then
+                            Dim brush4 As PDFGradientBrush = CType(page.Canvas.Patterns.Item(j), PDFGradientBrush)
+                            brush4.Pattern.pdf4net_symbol00001(page.Document)
+                            brush4.Pattern.pdf4net_symbol00003(outputStream, objectId)
                         End If
                     End If
                     j = (j + 1)
@@ -398,24 +395,24 @@ Namespace GARSALIX.Components.PDF4NET
             Dim i As Integer = 0
             Do While i < m_pagesArray.Count
                 If TypeOf m_pagesArray(i) Is PDFImportedPage Then
-                    Dim page2 As PDFImportedPage = CType(m_pagesArray(i), PDFImportedPage)
+                    Dim importedPage As PDFImportedPage = CType(m_pagesArray(i), PDFImportedPage)
                     Dim j As Integer = 0
-                    Do While j < CType(page2.UnderCanvas, PDFBasicCanvas).Patterns.Count
+                    Do While j < importedPage.UnderCanvas.Patterns.Count
                         ' Every entry is cast to PDFCustomBrush, so an entry of any other type
                         ' throws InvalidCastException. The objectId pass handles only hatch and
                         ' gradient brushes.
-                        Dim b2 As PDFCustomBrush = CType(CType(page2.UnderCanvas, PDFBasicCanvas).Patterns.Item(j), PDFCustomBrush)
-                        b2.Pattern.pdf4net_symbol00004(outputStream)
+                        Dim underBrush As PDFCustomBrush = CType(importedPage.UnderCanvas.Patterns.Item(j), PDFCustomBrush)
+                        underBrush.Pattern.pdf4net_symbol00004(outputStream)
 
                         j = j + 1
                     Loop
-                    page2.UnderCanvas.Layers.PrepareHatchBrushColorSpaceResourcesReferences(outputStream)
+                    importedPage.UnderCanvas.Layers.PrepareHatchBrushColorSpaceResourcesReferences(outputStream)
                 End If
                 Dim page As PDFPage = CType(m_pagesArray(i), PDFPage)
                 Dim k As Integer = 0
-                Do While k < CType(page.Canvas, PDFBasicCanvas).Patterns.Count
-                    Dim b3 As PDFCustomBrush = CType(CType(page.Canvas, PDFBasicCanvas).Patterns.Item(k), PDFCustomBrush)
-                    b3.Pattern.pdf4net_symbol00004(outputStream)
+                Do While k < page.Canvas.Patterns.Count
+                    Dim brush As PDFCustomBrush = CType(page.Canvas.Patterns.Item(k), PDFCustomBrush)
+                    brush.Pattern.pdf4net_symbol00004(outputStream)
 
                     k = k + 1
                 Loop
@@ -426,23 +423,23 @@ Namespace GARSALIX.Components.PDF4NET
         End Sub
 
         Friend Sub pdf4net_symbol00004(ByVal outputStream As Stream, ByRef objectId As Integer)
-            For co As Integer = 0 To (m_pagesArray.Count - 1)
-                If TypeOf m_pagesArray(co) Is PDFImportedPage Then
-                    Dim clouserObject2 As PDFImportedPage = CType(m_pagesArray(co), PDFImportedPage)
+            For pageIndex As Integer = 0 To (m_pagesArray.Count - 1)
+                If TypeOf m_pagesArray(pageIndex) Is PDFImportedPage Then
+                    Dim importedPage As PDFImportedPage = CType(m_pagesArray(pageIndex), PDFImportedPage)
                     Dim i As Integer = 0
-                    Do While (i < CType(clouserObject2.UnderCanvas, PDFBasicCanvas).Images.Count)
-                        CType(CType(clouserObject2.UnderCanvas, PDFBasicCanvas).Images.Item(i), PDFImageData).SaveObject(outputStream, objectId)
+                    Do While (i < importedPage.UnderCanvas.Images.Count)
+                        CType(importedPage.UnderCanvas.Images.Item(i), PDFImageData).SaveObject(outputStream, objectId)
                         i = (i + 1)
                     Loop
-                    clouserObject2.UnderCanvas.Layers.WritePenBrushImagesReferences(outputStream, objectId)
+                    importedPage.UnderCanvas.Layers.WritePenBrushImagesReferences(outputStream, objectId)
                 End If
-                Dim clouserObject3 As PDFPage = CType(m_pagesArray(co), PDFPage)
+                Dim page As PDFPage = CType(m_pagesArray(pageIndex), PDFPage)
                 Dim j As Integer = 0
-                Do While (j < CType(clouserObject3.Canvas, PDFBasicCanvas).Images.Count)
-                    CType(CType(clouserObject3.Canvas, PDFBasicCanvas).Images.Item(j), PDFImageData).SaveObject(outputStream, objectId)
+                Do While (j < page.Canvas.Images.Count)
+                    CType(page.Canvas.Images.Item(j), PDFImageData).SaveObject(outputStream, objectId)
                     j = (j + 1)
                 Loop
-                clouserObject3.Canvas.Layers.WritePenBrushImagesReferences(outputStream, objectId)
+                page.Canvas.Layers.WritePenBrushImagesReferences(outputStream, objectId)
             Next
         End Sub
 
@@ -452,38 +449,38 @@ Namespace GARSALIX.Components.PDF4NET
                 If (TypeOf m_pagesArray(i) Is PDFImportedPage) Then
                     Dim underpage As PDFImportedPage = CType(m_pagesArray(i), PDFImportedPage)
                     Dim j As Integer = 0
-                    Do While j < CType(underpage.UnderCanvas, PDFBasicCanvas).Images.Count
-                        Dim annot As PDFImageData = CType(CType(underpage.UnderCanvas, PDFBasicCanvas).Images.Item(j), PDFImageData)
-                        annot.SaveXRefStream(outputStream)
+                    Do While j < underpage.UnderCanvas.Images.Count
+                        Dim underImage As PDFImageData = CType(underpage.UnderCanvas.Images.Item(j), PDFImageData)
+                        underImage.SaveXRefStream(outputStream)
 
                         j = j + 1
                     Loop
                     underpage.UnderCanvas.Layers.WritePenBrushImagesReferences(outputStream)
                 End If
-                Dim clouserObject2 As PDFPage = CType(m_pagesArray(i), PDFPage)
+                Dim page As PDFPage = CType(m_pagesArray(i), PDFPage)
                 Dim k As Integer = 0
-                Do While k < CType(clouserObject2.Canvas, PDFBasicCanvas).Images.Count
-                    Dim clouserObject3 As PDFImageData = CType(CType(clouserObject2.Canvas, PDFBasicCanvas).Images.Item(k), PDFImageData)
-                    clouserObject3.SaveXRefStream(outputStream)
+                Do While k < page.Canvas.Images.Count
+                    Dim image As PDFImageData = CType(page.Canvas.Images.Item(k), PDFImageData)
+                    image.SaveXRefStream(outputStream)
 
                     k = k + 1
                 Loop
-                clouserObject2.Canvas.Layers.WritePenBrushImagesReferences(outputStream)
+                page.Canvas.Layers.WritePenBrushImagesReferences(outputStream)
 
                 i = i + 1
             Loop
         End Sub
 
         Friend Sub pdf4net_symbol00005(ByVal outputStream As Stream, ByRef objectId As Integer)
-            For co As Integer = 0 To m_pagesArray.Count - 1
-                If TypeOf m_pagesArray(co) Is PDFImportedPage Then
-                    Dim clouserObject2 As PDFImportedPage = CType(m_pagesArray(co), PDFImportedPage)
+            For pageIndex As Integer = 0 To m_pagesArray.Count - 1
+                If TypeOf m_pagesArray(pageIndex) Is PDFImportedPage Then
+                    Dim importedPage As PDFImportedPage = CType(m_pagesArray(pageIndex), PDFImportedPage)
                     Dim i As Integer = 0
-                    Do While (i < CType(clouserObject2.UnderCanvas, PDFBasicCanvas).ColorSpaces.Count)
+                    Do While (i < importedPage.UnderCanvas.ColorSpaces.Count)
                         ' Color spaces of type PDFImportedSeparationColorSpace are skipped here
                         ' and in the stream-only overload.
-                        If Not TypeOf CType(clouserObject2.UnderCanvas, PDFBasicCanvas).ColorSpaces.Item(i) Is PDFImportedSeparationColorSpace Then
-                            Dim space As Graphics.ColorSpaces.PDFColorSpace = CType(CType(clouserObject2.UnderCanvas, PDFBasicCanvas).ColorSpaces.Item(i), Graphics.ColorSpaces.PDFColorSpace)
+                        If Not TypeOf importedPage.UnderCanvas.ColorSpaces.Item(i) Is PDFImportedSeparationColorSpace Then
+                            Dim space As Graphics.ColorSpaces.PDFColorSpace = CType(importedPage.UnderCanvas.ColorSpaces.Item(i), Graphics.ColorSpaces.PDFColorSpace)
                             ' The document is attached only while the color space is written, and
                             ' is set back to Nothing right afterwards.
                             space.pdf4net_symbol00001(m_document)
@@ -492,20 +489,20 @@ Namespace GARSALIX.Components.PDF4NET
                         End If
                         i = (i + 1)
                     Loop
-                    clouserObject2.UnderCanvas.Layers.WriteContentColorSpaceResourcesReferences(outputStream, objectId)
+                    importedPage.UnderCanvas.Layers.WriteContentColorSpaceResourcesReferences(outputStream, objectId)
                 End If
-                Dim clouserObject3 As PDFPage = CType(m_pagesArray(co), PDFPage)
+                Dim page As PDFPage = CType(m_pagesArray(pageIndex), PDFPage)
                 Dim j As Integer = 0
-                Do While (j < CType(clouserObject3.Canvas, PDFBasicCanvas).ColorSpaces.Count)
-                    If Not TypeOf CType(clouserObject3.Canvas, PDFBasicCanvas).ColorSpaces.Item(j) Is PDFImportedSeparationColorSpace Then
-                        Dim clouserObject4 As Graphics.ColorSpaces.PDFColorSpace = CType(CType(clouserObject3.Canvas, PDFBasicCanvas).ColorSpaces.Item(j), Graphics.ColorSpaces.PDFColorSpace)
-                        clouserObject4.pdf4net_symbol00001(m_document)
-                        clouserObject4.pdf4net_symbol00003(outputStream, objectId)
-                        clouserObject4.pdf4net_symbol00001(CType(Nothing, PDFDocument))
+                Do While (j < page.Canvas.ColorSpaces.Count)
+                    If Not TypeOf page.Canvas.ColorSpaces.Item(j) Is PDFImportedSeparationColorSpace Then
+                        Dim pageSpace As Graphics.ColorSpaces.PDFColorSpace = CType(page.Canvas.ColorSpaces.Item(j), Graphics.ColorSpaces.PDFColorSpace)
+                        pageSpace.pdf4net_symbol00001(m_document)
+                        pageSpace.pdf4net_symbol00003(outputStream, objectId)
+                        pageSpace.pdf4net_symbol00001(CType(Nothing, PDFDocument))
                     End If
                     j = (j + 1)
                 Loop
-                clouserObject3.Canvas.Layers.WriteContentColorSpaceResourcesReferences(outputStream, objectId)
+                page.Canvas.Layers.WriteContentColorSpaceResourcesReferences(outputStream, objectId)
             Next
         End Sub
 
@@ -515,10 +512,10 @@ Namespace GARSALIX.Components.PDF4NET
                 If TypeOf m_pagesArray(i) Is PDFImportedPage Then
                     Dim underpage As PDFImportedPage = CType(m_pagesArray(i), PDFImportedPage)
                     Dim j As Integer = 0
-                    Do While j < CType(underpage.UnderCanvas, PDFBasicCanvas).ColorSpaces.Count
-                        If Not TypeOf CType(underpage.UnderCanvas, PDFBasicCanvas).ColorSpaces.Item(j) Is PDFImportedSeparationColorSpace Then
-                            Dim space2 As Graphics.ColorSpaces.PDFColorSpace = CType(CType(underpage.UnderCanvas, PDFBasicCanvas).ColorSpaces.Item(j), Graphics.ColorSpaces.PDFColorSpace)
-                            space2.pdf4net_symbol00004(outputStream)
+                    Do While j < underpage.UnderCanvas.ColorSpaces.Count
+                        If Not TypeOf underpage.UnderCanvas.ColorSpaces.Item(j) Is PDFImportedSeparationColorSpace Then
+                            Dim underSpace As Graphics.ColorSpaces.PDFColorSpace = CType(underpage.UnderCanvas.ColorSpaces.Item(j), Graphics.ColorSpaces.PDFColorSpace)
+                            underSpace.pdf4net_symbol00004(outputStream)
                         End If
                         j = j + 1
                     Loop
@@ -526,10 +523,10 @@ Namespace GARSALIX.Components.PDF4NET
                 End If
                 Dim page As PDFPage = CType(m_pagesArray(i), PDFPage)
                 Dim k As Integer = 0
-                Do While k < CType(page.Canvas, PDFBasicCanvas).ColorSpaces.Count
-                    If Not TypeOf CType(page.Canvas, PDFBasicCanvas).ColorSpaces.Item(k) Is PDFImportedSeparationColorSpace Then
-                        Dim space3 As Graphics.ColorSpaces.PDFColorSpace = CType(CType(page.Canvas, PDFBasicCanvas).ColorSpaces.Item(k), Graphics.ColorSpaces.PDFColorSpace)
-                        space3.pdf4net_symbol00004(outputStream)
+                Do While k < page.Canvas.ColorSpaces.Count
+                    If Not TypeOf page.Canvas.ColorSpaces.Item(k) Is PDFImportedSeparationColorSpace Then
+                        Dim space As Graphics.ColorSpaces.PDFColorSpace = CType(page.Canvas.ColorSpaces.Item(k), Graphics.ColorSpaces.PDFColorSpace)
+                        space.pdf4net_symbol00004(outputStream)
                     End If
                     k = k + 1
                 Loop
@@ -540,13 +537,13 @@ Namespace GARSALIX.Components.PDF4NET
         End Sub
 
         Friend Sub pdf4net_symbol00006(ByVal outputStream As Stream, ByRef objectId As Integer)
-            For co As Integer = 0 To m_pagesArray.Count - 1
-                If TypeOf m_pagesArray(co) Is PDFImportedPage Then
-                    Dim clouserObject2 As PDFImportedPage = CType(m_pagesArray(co), PDFImportedPage)
-                    clouserObject2.UnderCanvas.Layers.WriteReferences(outputStream, objectId)
+            For pageIndex As Integer = 0 To m_pagesArray.Count - 1
+                If TypeOf m_pagesArray(pageIndex) Is PDFImportedPage Then
+                    Dim importedPage As PDFImportedPage = CType(m_pagesArray(pageIndex), PDFImportedPage)
+                    importedPage.UnderCanvas.Layers.WriteReferences(outputStream, objectId)
                 End If
-                Dim clouserObject3 As PDFPage = CType(m_pagesArray(co), PDFPage)
-                clouserObject3.Canvas.Layers.WriteReferences(outputStream, objectId)
+                Dim page As PDFPage = CType(m_pagesArray(pageIndex), PDFPage)
+                page.Canvas.Layers.WriteReferences(outputStream, objectId)
             Next
         End Sub
 
@@ -557,20 +554,20 @@ Namespace GARSALIX.Components.PDF4NET
                     Dim underpage As PDFImportedPage = CType(m_pagesArray(i), PDFImportedPage)
                     underpage.UnderCanvas.Layers.SaveXRef(outputStream)
                 End If
-                Dim clouserObject2 As PDFPage = CType(m_pagesArray(i), PDFPage)
-                clouserObject2.Canvas.Layers.SaveXRef(outputStream)
+                Dim page As PDFPage = CType(m_pagesArray(i), PDFPage)
+                page.Canvas.Layers.SaveXRef(outputStream)
 
                 i = i + 1
             Loop
         End Sub
 
         Friend Sub pdf4net_symbol00007(ByVal outputStream As Stream, ByRef objectId As Integer)
-            For co As Integer = 0 To (m_pagesArray.Count - 1)
-                Dim clouserObject2 As PDFPage = CType(m_pagesArray(co), PDFPage)
-                If (clouserObject2.PageSeparationInfo IsNot Nothing) Then
-                    clouserObject2.PageSeparationInfo.SourceDocument = m_document
-                    clouserObject2.PageSeparationInfo.pdf4net_symbol00003(outputStream, objectId)
-                    CType(clouserObject2.PageSeparationInfo, PDFImportedObject).SourceDocument = Nothing
+            For pageIndex As Integer = 0 To (m_pagesArray.Count - 1)
+                Dim page As PDFPage = CType(m_pagesArray(pageIndex), PDFPage)
+                If (page.PageSeparationInfo IsNot Nothing) Then
+                    page.PageSeparationInfo.SourceDocument = m_document
+                    page.PageSeparationInfo.pdf4net_symbol00003(outputStream, objectId)
+                    page.PageSeparationInfo.SourceDocument = Nothing
                 End If
             Next
         End Sub
@@ -616,29 +613,29 @@ Namespace GARSALIX.Components.PDF4NET
             Dim index As Integer = 0
             Do While index < m_pagesArray.Count
                 If TypeOf m_pagesArray(index) Is PDFImportedPage Then
-                    Dim page2 As PDFImportedPage = CType(m_pagesArray(index), PDFImportedPage)
+                    Dim importedPage As PDFImportedPage = CType(m_pagesArray(index), PDFImportedPage)
 
-                    If page2.UnderCanvas.ImportedLayers.Count > 0 Then
+                    If importedPage.UnderCanvas.ImportedLayers.Count > 0 Then
                         Dim j As Integer = 0
-                        Do While j < page2.UnderCanvas.ImportedLayers.Count
-                            Dim annot As PDFImportedContentLayer = CType(page2.UnderCanvas.ImportedLayers.Item(j), PDFImportedContentLayer)
-                            annot.Layer.SourceDocument = m_document
-                            annot.Layer.pdf4net_symbol00003(outputStream, objectId)
-                            CType(annot.Layer, PDFImportedObject).SourceDocument = Nothing
+                        Do While j < importedPage.UnderCanvas.ImportedLayers.Count
+                            Dim contentLayer As PDFImportedContentLayer = CType(importedPage.UnderCanvas.ImportedLayers.Item(j), PDFImportedContentLayer)
+                            contentLayer.Layer.SourceDocument = m_document
+                            contentLayer.Layer.pdf4net_symbol00003(outputStream, objectId)
+                            contentLayer.Layer.SourceDocument = Nothing
                             j = j + 1
                         Loop
                     End If
 
-                    page2.UnderCanvas.Layers.WriteImportedContentsReferences(outputStream, objectId)
+                    importedPage.UnderCanvas.Layers.WriteImportedContentsReferences(outputStream, objectId)
                 End If
                 Dim page As PDFPage = CType(m_pagesArray(index), PDFPage)
 
                 If page.Canvas.ImportedLayers.Count > 0 Then
                     For j As Integer = 0 To page.Canvas.ImportedLayers.Count - 1
-                        Dim annot As PDFImportedContentLayer = CType(page.Canvas.ImportedLayers.Item(j), PDFImportedContentLayer)
-                        annot.Layer.SourceDocument = m_document
-                        annot.Layer.pdf4net_symbol00003(outputStream, objectId)
-                        CType(annot.Layer, PDFImportedObject).SourceDocument = Nothing
+                        Dim contentLayer As PDFImportedContentLayer = CType(page.Canvas.ImportedLayers.Item(j), PDFImportedContentLayer)
+                        contentLayer.Layer.SourceDocument = m_document
+                        contentLayer.Layer.pdf4net_symbol00003(outputStream, objectId)
+                        contentLayer.Layer.SourceDocument = Nothing
 
                     Next
                 End If
@@ -649,10 +646,10 @@ Namespace GARSALIX.Components.PDF4NET
                 If page.ApplyTemplate AndAlso page.Template IsNot Nothing Then
                     If page.Template.Canvas.ImportedLayers.Count > 0 Then
                         For j As Integer = 0 To page.Template.Canvas.ImportedLayers.Count - 1
-                            Dim annot As PDFImportedContentLayer = CType(page.Template.Canvas.ImportedLayers.Item(j), PDFImportedContentLayer)
-                            annot.Layer.SourceDocument = m_document
-                            annot.Layer.pdf4net_symbol00003(outputStream, objectId)
-                            CType(annot.Layer, PDFImportedObject).SourceDocument = Nothing
+                            Dim contentLayer As PDFImportedContentLayer = CType(page.Template.Canvas.ImportedLayers.Item(j), PDFImportedContentLayer)
+                            contentLayer.Layer.SourceDocument = m_document
+                            contentLayer.Layer.pdf4net_symbol00003(outputStream, objectId)
+                            contentLayer.Layer.SourceDocument = Nothing
                         Next
                     End If
                 End If
@@ -675,23 +672,23 @@ Namespace GARSALIX.Components.PDF4NET
                     If underPage.PageSeparationInfo IsNot Nothing Then
                         underPage.PageSeparationInfo.SourceDocument = m_document
                         underPage.PageSeparationInfo.pdf4net_symbol00003(outputStream, objectId)
-                        CType(underPage.PageSeparationInfo, PDFImportedObject).SourceDocument = Nothing
+                        underPage.PageSeparationInfo.SourceDocument = Nothing
                     End If
                 End If
 
                 ' Unlike the annotation passes, this sorts the page's own list in place.
                 ' pdf4net_symbol000031 walks the same list without sorting it.
                 If page.RawAnnotationsList IsNot Nothing Then
-                    Dim sorter2 As New pdf4net_symbol00001.ParentFirstComparer()
-                    page.RawAnnotationsList.Sort(sorter2)
-                    Dim co As Integer = 0
-                    Do While co < page.RawAnnotationsList.Count
-                        Dim page3 As PDFImportedObject = CType(page.RawAnnotationsList.Item(co), PDFImportedObject)
-                        page3.SourceDocument = m_document
-                        page3.pdf4net_symbol00003(outputStream, objectId)
-                        page3.SourceDocument = Nothing
+                    Dim sorter As New pdf4net_symbol00001.ParentFirstComparer()
+                    page.RawAnnotationsList.Sort(sorter)
+                    Dim annotIndex As Integer = 0
+                    Do While annotIndex < page.RawAnnotationsList.Count
+                        Dim rawAnnotation As PDFImportedObject = CType(page.RawAnnotationsList.Item(annotIndex), PDFImportedObject)
+                        rawAnnotation.SourceDocument = m_document
+                        rawAnnotation.pdf4net_symbol00003(outputStream, objectId)
+                        rawAnnotation.SourceDocument = Nothing
 
-                        co = (co + 1)
+                        annotIndex = (annotIndex + 1)
                     Loop
                 End If
 
@@ -813,34 +810,34 @@ Namespace GARSALIX.Components.PDF4NET
                 If page.RawAnnotationsList IsNot Nothing Then
                     For j As Integer = 0 To page.RawAnnotationsList.Count - 1
                         If TypeOf page.RawAnnotationsList(j) Is PDFImportedAnnotation Then
-                            Dim better As PDFImportedAnnotation = CType(page.RawAnnotationsList.Item(j), PDFImportedAnnotation)
-                            If better.GetChild("/Popup") IsNot Nothing Then
-                                Dim clouserObject3 As Long = CType(better, PDFBaseObject).ObjectNumber
+                            Dim annotation As PDFImportedAnnotation = CType(page.RawAnnotationsList.Item(j), PDFImportedAnnotation)
+                            If annotation.GetChild("/Popup") IsNot Nothing Then
+                                Dim objectNumber As Long = annotation.ObjectNumber
                                 ' The offset is the digit count of this object's own number plus
                                 ' 26. Object 1234 lands 30 bytes past the position recorded by
                                 ' pdf4net_symbol00006().
-                                Dim offset As Integer = clouserObject3.ToString(System.Globalization.CultureInfo.InvariantCulture).Length + 26
-                                outputStream.Position = CLng((CType(better, PDFImportedObject).StreamOffset + offset))
-                                Dim ns As String = String.Format("{0} 0 R", CType(better.GetChild("/Popup"), PDFBaseObject).ObjectNumber)
+                                Dim offset As Integer = objectNumber.ToString(System.Globalization.CultureInfo.InvariantCulture).Length + 26
+                                outputStream.Position = CLng((CType(annotation, PDFImportedObject).StreamOffset + offset))
+                                Dim reference As String = String.Format("{0} 0 R", CType(annotation.GetChild("/Popup"), PDFBaseObject).ObjectNumber)
                                 ' The reference is padded to at least 12 characters. "57 0 R" gets
                                 ' six trailing spaces. A reference longer than 12 characters is
                                 ' written in full.
-                                ns = ns.PadRight(12, " "c)
-                                writeStringToStream(outputStream, ns)
+                                reference = reference.PadRight(12, " "c)
+                                writeStringToStream(outputStream, reference)
                             End If
-                            If better.GetChild("/Parent") IsNot Nothing Then
+                            If annotation.GetChild("/Parent") IsNot Nothing Then
                                 Dim baseOffset As Integer = 47
-                                If better.GetChild("/Parent") Is Nothing Then
+                                If annotation.GetChild("/Parent") Is Nothing Then
                                     baseOffset -= 16
                                 End If
-                                Dim clouserObject6 As Long = CType(better, PDFBaseObject).ObjectNumber
+                                Dim objectNumber As Long = annotation.ObjectNumber
                                 ' Same scheme with a base of 47. Object 1234 lands 51 bytes past
                                 ' the recorded position.
-                                Dim offset As Integer = clouserObject6.ToString(System.Globalization.CultureInfo.InvariantCulture).Length + baseOffset
-                                outputStream.Position = CLng((CType(better, PDFImportedObject).StreamOffset + offset))
-                                Dim ns As String = String.Format("{0} 0 R", CType(better.GetChild("/Parent"), PDFBaseObject).ObjectNumber)
-                                ns = ns.PadRight(12, " "c)
-                                writeStringToStream(outputStream, ns)
+                                Dim offset As Integer = objectNumber.ToString(System.Globalization.CultureInfo.InvariantCulture).Length + baseOffset
+                                outputStream.Position = CLng((CType(annotation, PDFImportedObject).StreamOffset + offset))
+                                Dim reference As String = String.Format("{0} 0 R", CType(annotation.GetChild("/Parent"), PDFBaseObject).ObjectNumber)
+                                reference = reference.PadRight(12, " "c)
+                                writeStringToStream(outputStream, reference)
                             End If
                         End If
                     Next
@@ -863,62 +860,62 @@ Namespace GARSALIX.Components.PDF4NET
             Dim separations As New Hashtable
             Dim index As Integer = 0
             Do While index < m_pagesArray.Count
-                Dim clouserObject2 As PDFPage = CType(m_pagesArray(index), PDFPage)
+                Dim page As PDFPage = CType(m_pagesArray(index), PDFPage)
                 ' SeparationID is read with .Length, so it must not be Nothing. Pages with an
                 ' empty SeparationID are skipped here and in the other separation passes.
-                If ((clouserObject2.PageSeparationInfo IsNot Nothing) AndAlso (clouserObject2.PageSeparationInfo.SeparationID.Length > 0)) Then
+                If ((page.PageSeparationInfo IsNot Nothing) AndAlso (page.PageSeparationInfo.SeparationID.Length > 0)) Then
                     ' Hashtable keys compare as strings, so pages share a group only when their
                     ' SeparationID strings are equal.
-                    Dim list As ArrayList = CType(separations.Item(clouserObject2.PageSeparationInfo.SeparationID), ArrayList)
+                    Dim list As ArrayList = CType(separations.Item(page.PageSeparationInfo.SeparationID), ArrayList)
                     If (list Is Nothing) Then
                         list = New ArrayList
-                        separations.Item(clouserObject2.PageSeparationInfo.SeparationID) = list
+                        separations.Item(page.PageSeparationInfo.SeparationID) = list
                     End If
-                    list.Add(clouserObject2)
+                    list.Add(page)
                 End If
 
                 index = (index + 1)
             Loop
             Dim i As Integer = 0
             Do While i < m_pagesArray.Count
-                Dim clouserObject3 As PDFPage = CType(m_pagesArray(i), PDFPage)
-                If ((clouserObject3.PageSeparationInfo IsNot Nothing) AndAlso (clouserObject3.PageSeparationInfo.SeparationID.Length > 0)) Then
-                    Dim clouserObject4 As Object = separations.Item(clouserObject3.PageSeparationInfo.SeparationID)
-                    Dim arr As String
-                    Dim pages As ArrayList = TryCast(clouserObject4, ArrayList)
+                Dim page As PDFPage = CType(m_pagesArray(i), PDFPage)
+                If ((page.PageSeparationInfo IsNot Nothing) AndAlso (page.PageSeparationInfo.SeparationID.Length > 0)) Then
+                    Dim groupEntry As Object = separations.Item(page.PageSeparationInfo.SeparationID)
+                    Dim kidsArray As String
+                    Dim pages As ArrayList = TryCast(groupEntry, ArrayList)
 
                     ' After the first page of a group is handled, the group's value in the table
                     ' changes from an ArrayList to the finished string. TryCast returns Nothing
                     ' for that string, so later pages in the group reuse it through CStr instead
                     ' of building it again.
                     If (pages IsNot Nothing) Then
-                        Dim clouserObject6 As New System.Text.StringBuilder
-                        clouserObject6.Append("[")
+                        Dim kids As New System.Text.StringBuilder
+                        kids.Append("[")
 
-                        Dim h As Integer = 0
-                        Do While (h < pages.Count)
-                            Dim page2 As PDFPage = CType(pages.Item(h), PDFPage)
-                            clouserObject6.AppendFormat("{0} 0 R ", CType(page2, PDFBaseObject).ObjectNumber)
+                        Dim groupIndex As Integer = 0
+                        Do While (groupIndex < pages.Count)
+                            Dim groupPage As PDFPage = CType(pages.Item(groupIndex), PDFPage)
+                            kids.AppendFormat("{0} 0 R ", groupPage.ObjectNumber)
 
-                            h = (h + 1)
+                            groupIndex = (groupIndex + 1)
                         Loop
-                        clouserObject6.Append("]")
+                        kids.Append("]")
                         ' The array is padded to at least 130 characters. For pages 12 and 15 it
                         ' reads "[12 0 R 15 0 R ]" followed by spaces up to 130. An array longer
                         ' than 130 characters is written in full.
-                        arr = clouserObject6.ToString.PadRight(130, " "c)
-                        separations.Item(clouserObject3.PageSeparationInfo.SeparationID) = arr
+                        kidsArray = kids.ToString.PadRight(130, " "c)
+                        separations.Item(page.PageSeparationInfo.SeparationID) = kidsArray
                     Else
-                        arr = CStr(clouserObject4)
+                        kidsArray = CStr(groupEntry)
                     End If
 
-                    Dim clouserObject5 As Long = CType(clouserObject3.PageSeparationInfo, PDFBaseObject).ObjectNumber
+                    Dim objectNumber As Long = page.PageSeparationInfo.ObjectNumber
                     ' The write position is the recorded position plus the object number's digit
                     ' count plus 17. Object 845 gives 3 + 17 = 20 bytes past it.
-                    Dim offset As Integer = clouserObject5.ToString(System.Globalization.CultureInfo.InvariantCulture).Length + 17
+                    Dim offset As Integer = objectNumber.ToString(System.Globalization.CultureInfo.InvariantCulture).Length + 17
 
-                    outputStream.Position = CLng((CType(clouserObject3.PageSeparationInfo, PDFImportedObject).StreamOffset + offset))
-                    writeStringToStream(outputStream, arr)
+                    outputStream.Position = CLng((CType(page.PageSeparationInfo, PDFImportedObject).StreamOffset + offset))
+                    writeStringToStream(outputStream, kidsArray)
                 End If
 
                 i = (i + 1)
@@ -943,9 +940,9 @@ Namespace GARSALIX.Components.PDF4NET
         ''' backgrounds come first, then " | ", then the rest. The separator is always present, even
         ''' when one or both lists are empty.
         ''' </summary>
-        Friend Function egr() As String
-            Dim gsc As New System.Text.StringBuilder
-            Dim gsp As New System.Text.StringBuilder
+        Friend Function GetBackgroundReferences() As String
+            Dim printed As New System.Text.StringBuilder
+            Dim notPrinted As New System.Text.StringBuilder
             Dim previous As String = ""
             For i As Integer = 0 To m_pagesArray.Count - 1
                 If Me.Item(i).Background IsNot Nothing Then
@@ -956,12 +953,12 @@ Namespace GARSALIX.Components.PDF4NET
                     ' 0 R 41 0 R 40 0 R ". The surrounding pipes keep "|4|" from matching inside
                     ' "|40|".
                     If previous.IndexOf("|" & sn & "|") = -1 Then
-                        If Me.Item(i).Background.Print Then gsc.AppendFormat("{0} 0 R ", sn) Else gsp.AppendFormat("{0} 0 R ", sn)
+                        If Me.Item(i).Background.Print Then printed.AppendFormat("{0} 0 R ", sn) Else notPrinted.AppendFormat("{0} 0 R ", sn)
                         previous = "|" & sn & "|"
                     End If
                 End If
             Next
-            Return gsc.ToString & " | " & gsp.ToString
+            Return printed.ToString & " | " & notPrinted.ToString
         End Function
 
         Friend Sub pdf4net_symbol00010(ByVal outputStream As Stream)
@@ -991,8 +988,8 @@ Namespace GARSALIX.Components.PDF4NET
                     If underpage.UnderCanvas.ImportedLayers.Count > 0 Then
                         Dim j As Integer = 0
                         Do While j < underpage.UnderCanvas.ImportedLayers.Count
-                            Dim annot As PDFImportedContentLayer = CType(underpage.UnderCanvas.ImportedLayers.Item(j), PDFImportedContentLayer)
-                            annot.Layer.pdf4net_symbol00004(outputStream)
+                            Dim contentLayer As PDFImportedContentLayer = CType(underpage.UnderCanvas.ImportedLayers.Item(j), PDFImportedContentLayer)
+                            contentLayer.Layer.pdf4net_symbol00004(outputStream)
 
                             j = j + 1
                         Loop
@@ -1002,8 +999,8 @@ Namespace GARSALIX.Components.PDF4NET
                 Dim page As PDFPage = CType(m_pagesArray(i), PDFPage)
                 If page.Canvas.ImportedLayers.Count > 0 Then
                     For j As Integer = 0 To page.Canvas.ImportedLayers.Count - 1
-                        Dim annot As PDFImportedContentLayer = CType(page.Canvas.ImportedLayers.Item(j), PDFImportedContentLayer)
-                        annot.Layer.pdf4net_symbol00004(outputStream)
+                        Dim contentLayer As PDFImportedContentLayer = CType(page.Canvas.ImportedLayers.Item(j), PDFImportedContentLayer)
+                        contentLayer.Layer.pdf4net_symbol00004(outputStream)
                     Next
                 End If
                 page.Canvas.Layers.WriteImportedContentsReferences(outputStream)
@@ -1011,8 +1008,8 @@ Namespace GARSALIX.Components.PDF4NET
                 If page.ApplyTemplate AndAlso page.Template IsNot Nothing Then
                     If page.Template.Canvas.ImportedLayers.Count > 0 Then
                         For j As Integer = 0 To page.Template.Canvas.ImportedLayers.Count - 1
-                            Dim annot As PDFImportedContentLayer = CType(page.Template.Canvas.ImportedLayers.Item(j), PDFImportedContentLayer)
-                            annot.Layer.pdf4net_symbol00004(outputStream)
+                            Dim contentLayer As PDFImportedContentLayer = CType(page.Template.Canvas.ImportedLayers.Item(j), PDFImportedContentLayer)
+                            contentLayer.Layer.pdf4net_symbol00004(outputStream)
                         Next
                     End If
                 End If
@@ -1020,8 +1017,8 @@ Namespace GARSALIX.Components.PDF4NET
         End Sub
 
         Friend Sub pdf4net_symbol000031(ByVal outputStream As Stream)
-            For co As Integer = 0 To m_pagesArray.Count - 1
-                Dim page As PDFPage = CType(m_pagesArray(co), PDFPage)
+            For pageIndex As Integer = 0 To m_pagesArray.Count - 1
+                Dim page As PDFPage = CType(m_pagesArray(pageIndex), PDFPage)
                 If (TypeOf page Is PDFImportedPage) Then
                     Dim underpage As PDFImportedPage = CType(page, PDFImportedPage)
 

@@ -206,7 +206,7 @@ Namespace GARSALIX.Components.PDF4NET.Security
         Private doPassD() As Byte = New Byte(31) {}
 
         Private encryptionKey As Byte()
-        Private cfn As Integer
+        Private objectKeyLength As Integer
         Private hasher As pdf4net_symbol000021.Md5Hash
 
 #End Region
@@ -233,16 +233,16 @@ Namespace GARSALIX.Components.PDF4NET.Security
             fEncryptMetadata = True
         End Sub
 
-        Friend Sub CreateRTO(ByVal o1 As Byte())
+        Friend Sub CreateRTO(ByVal ownerValue As Byte())
             hasher = New pdf4net_symbol000021.Md5Hash()
             generateKey()
-            CreateRTU(o1)
+            CreateRTU(ownerValue)
             CreateRTIDAndEFK()
             computeEfka()
             If EncryptionKeySize.Use128BitKey = fKeySize Then
-                cfn = 16
+                objectKeyLength = 16
             Else
-                cfn = 10
+                objectKeyLength = 10
             End If
         End Sub
 
@@ -306,8 +306,8 @@ Namespace GARSALIX.Components.PDF4NET.Security
             End If
         End Sub
 
-        Private Sub CreateRTU(ByVal o1 As Byte())
-            If o1 Is Nothing Then
+        Private Sub CreateRTU(ByVal ownerValue As Byte())
+            If ownerValue Is Nothing Then
                 ' calculate the O value from the owner password
                 Dim m_RTOValue As Byte() = Me.hasher.ComputeHash(Me.tmpO)
 
@@ -342,7 +342,7 @@ Namespace GARSALIX.Components.PDF4NET.Security
             End If
 
             ' copy actual O value
-            Array.Copy(o1, 0, Me.RTO, 0, Me.RTO.Length)
+            Array.Copy(ownerValue, 0, Me.RTO, 0, Me.RTO.Length)
         End Sub
 
         Private Sub computeEfka()
@@ -403,8 +403,8 @@ Namespace GARSALIX.Components.PDF4NET.Security
             End If
 
             Dim hash As Byte() = hasher.ComputeHash(AesCompKey.ToArray())
-            Dim result As Byte() = New Byte((cfn) - 1) {}
-            Array.Copy(hash, 0, result, 0, cfn)
+            Dim result As Byte() = New Byte((objectKeyLength) - 1) {}
+            Array.Copy(hash, 0, result, 0, objectKeyLength)
 
             Return result
         End Function
@@ -445,10 +445,10 @@ Namespace GARSALIX.Components.PDF4NET.Security
         ''' Checks a U value against the one computed from the user password.
         ''' </summary>
         ''' <param name="inpUserPassword">The U value to check</param>
-        ''' <param name="o1">The O value of the document</param>
+        ''' <param name="ownerValue">The O value of the document</param>
         ''' <returns>True if the values match, False otherwise.</returns>
-        Friend Function CompareUserPassword(ByVal inpUserPassword As Byte(), ByVal o1 As Byte()) As Boolean
-            CreateRTO(o1)
+        Friend Function CompareUserPassword(ByVal inpUserPassword As Byte(), ByVal ownerValue As Byte()) As Boolean
+            CreateRTO(ownerValue)
             Dim res As Boolean = True
             Dim len As Integer = If(Me.fKeySize = EncryptionKeySize.Use128BitKey OrElse Revision = 3, 16, 32)
             For i As Integer = 0 To len - 1
@@ -460,7 +460,7 @@ Namespace GARSALIX.Components.PDF4NET.Security
             Return res
         End Function
 
-        Friend Function CompareOwnerPassword(ByVal inpOwnerPassword As Byte(), ByVal o1 As Byte()) As Boolean
+        Friend Function CompareOwnerPassword(ByVal inpOwnerPassword As Byte(), ByVal ownerValue As Byte()) As Boolean
             Me.hasher = New pdf4net_symbol000021.Md5Hash()
 
             generateKey()
@@ -478,9 +478,9 @@ Namespace GARSALIX.Components.PDF4NET.Security
             Dim ownerPass As Byte() = New Byte(31) {}
             If fKeySize = EncryptionKeySize.Use40BitKey AndAlso Revision <> 3 Then
                 rc4init(reducedPassW, 0, reducedPassW.Length)
-                rc4Crypt(o1, 0, o1.Length, ownerPass)
+                rc4Crypt(ownerValue, 0, ownerValue.Length, ownerPass)
             Else
-                Array.Copy(o1, 0, ownerPass, 0, ownerPass.Length)
+                Array.Copy(ownerValue, 0, ownerPass, 0, ownerPass.Length)
                 i = 19
                 Do While i >= 0
                     Dim j As Integer = 0
@@ -497,7 +497,7 @@ Namespace GARSALIX.Components.PDF4NET.Security
 
             Me.fUserPassword = ownerPass
 
-            Return Me.CompareUserPassword(inpOwnerPassword, o1)
+            Return Me.CompareUserPassword(inpOwnerPassword, ownerValue)
         End Function
 
         Friend Function encryptData(ByVal data As Byte(), ByVal objId As Integer, ByVal objRevision As Integer) As Byte()
@@ -576,30 +576,30 @@ Namespace GARSALIX.Components.PDF4NET.Security
             MyBase.pdf4net_symbol00003(outStream, len)
 
             Dim length As Integer
-            Dim cfm As Integer
-            Dim v As Integer
+            Dim handlerRevision As Integer
+            Dim algorithmVersion As Integer
             Dim strCfm As String
 
             If algorithm = GARSALIX.Components.PDF4NET.Security.EncryptionAlgorithm.AES Then
                 length = 128
-                v = 4
-                cfm = 4
+                algorithmVersion = 4
+                handlerRevision = 4
                 strCfm = "AESV2"
             Else
                 strCfm = "V2"
                 If Not fEncryptMetadata Then
                     length = 128
-                    v = 4
-                    cfm = 4
+                    algorithmVersion = 4
+                    handlerRevision = 4
                 Else
                     If (fKeySize = EncryptionKeySize.Use128BitKey) Then
                         length = 128
-                        v = 2
-                        cfm = 3
+                        algorithmVersion = 2
+                        handlerRevision = 3
                     Else
                         length = 40
-                        v = 1
-                        cfm = 2
+                        algorithmVersion = 1
+                        handlerRevision = 2
                     End If
                 End If
             End If
@@ -610,8 +610,8 @@ Namespace GARSALIX.Components.PDF4NET.Security
             contentBuffer.AppendFormat(ObjToFormattedString, DirectCast(Me, PDFBaseObject).ObjectNumber, length,
                                        encodeByteArrayAsHex(Me.RTO),
                                        encodeByteArrayAsHex(Me.RTU),
-                                       CInt((perms And &H7FFFFFFFL) - (perms And &H80000000L)), v, cfm)
-            If v = 4 AndAlso cfm = 4 Then
+                                       CInt((perms And &H7FFFFFFFL) - (perms And &H80000000L)), algorithmVersion, handlerRevision)
+            If algorithmVersion = 4 AndAlso handlerRevision = 4 Then
                 contentBuffer.AppendFormat(cfBlock, strCfm, length)
                 If Not Me.fEncryptMetadata Then
                     contentBuffer.Append(EncryptMetadataFalse)
@@ -635,30 +635,30 @@ Namespace GARSALIX.Components.PDF4NET.Security
             If IsSaved(doc.GetSaveSessionID()) Then Return
             MyBase.SaveObject(doc, pdfStream)
             Dim length As Integer
-            Dim cfm As Integer
-            Dim v As Integer
+            Dim handlerRevision As Integer
+            Dim algorithmVersion As Integer
             Dim strCfm As String
 
             If algorithm = GARSALIX.Components.PDF4NET.Security.EncryptionAlgorithm.AES Then
                 length = 128
-                v = 4
-                cfm = 4
+                algorithmVersion = 4
+                handlerRevision = 4
                 strCfm = "AESV2"
             Else
                 strCfm = "V2"
                 If Not fEncryptMetadata Then
                     length = 128
-                    v = 4
-                    cfm = 4
+                    algorithmVersion = 4
+                    handlerRevision = 4
                 Else
                     If (fKeySize = EncryptionKeySize.Use128BitKey) Then
                         length = 128
-                        v = 2
-                        cfm = 3
+                        algorithmVersion = 2
+                        handlerRevision = 3
                     Else
                         length = 40
-                        v = 1
-                        cfm = 2
+                        algorithmVersion = 1
+                        handlerRevision = 2
                     End If
                 End If
             End If
@@ -669,9 +669,9 @@ Namespace GARSALIX.Components.PDF4NET.Security
             contentBuffer.AppendFormat(ObjToFormattedString, DirectCast(Me, PDFBaseObject).ObjectNumber, length,
                                        encodeByteArrayAsHex(Me.RTO),
                                        encodeByteArrayAsHex(Me.RTU),
-                                       CInt((perms And &H7FFFFFFFL) - (perms And &H80000000L)), v, cfm)
+                                       CInt((perms And &H7FFFFFFFL) - (perms And &H80000000L)), algorithmVersion, handlerRevision)
 
-            If (v = 4 AndAlso cfm = 4) Then
+            If (algorithmVersion = 4 AndAlso handlerRevision = 4) Then
                 contentBuffer.AppendFormat(cfBlock, strCfm, length)
                 If Not Me.fEncryptMetadata Then
                     contentBuffer.Append(EncryptMetadataFalse)
