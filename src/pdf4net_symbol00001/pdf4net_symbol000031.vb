@@ -1541,8 +1541,8 @@ Namespace pdf4net_symbol00001
             While pdfTokenType <> Global.pdf4net_symbol00006.pdf4net_symbol00002.None
 
                 If pdfTokenType = Global.pdf4net_symbol00006.pdf4net_symbol00002.Number Then
-                    Dim nr As Single = Global.pdf4net_symbol000011.pdf4net_symbol00002.egj(data, offset, offset)
-                    arguments.Add(nr)
+                    Dim number As Single = Global.pdf4net_symbol000011.pdf4net_symbol00002.egj(data, offset, offset)
+                    arguments.Add(number)
 
 
                 Else

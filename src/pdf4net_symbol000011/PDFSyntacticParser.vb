@@ -279,14 +279,14 @@ Friend Class PDFSyntacticParser
       ' Only lowercase spellings match; a 'T' or 'F' start falls through to Invalid.
       Case Asc("f"c), Asc("t"c), Asc("F"c), Asc("T"c)
         '' false or true
-        Dim b1 = (s + 3 < len) AndAlso (buff(s) = Asc("t"c)) AndAlso (buff(s + 1) = Asc("r"c)) AndAlso (buff(s + 2) = Asc("u"c)) AndAlso (buff(s + 3) = Asc("e"c))
-        Dim b2 = (s + 4 < len) AndAlso (buff(s) = Asc("f"c)) AndAlso (buff(s + 1) = Asc("a"c)) AndAlso (buff(s + 2) = Asc("l"c)) AndAlso (buff(s + 3) = Asc("s"c)) AndAlso (buff(s + 4) = Asc("e"c))
-        Dim b3 = (s + 6 < len) AndAlso (buff(s) = Asc("t"c)) AndAlso (buff(s + 1) = Asc("r"c)) AndAlso (buff(s + 2) = Asc("a"c)) AndAlso (buff(s + 3) = Asc("i"c)) AndAlso (buff(s + 4) = Asc("l"c)) AndAlso (buff(s + 5) = Asc("e"c)) AndAlso (buff(s + 6) = Asc("r"c))
+        Dim isTrue = (s + 3 < len) AndAlso (buff(s) = Asc("t"c)) AndAlso (buff(s + 1) = Asc("r"c)) AndAlso (buff(s + 2) = Asc("u"c)) AndAlso (buff(s + 3) = Asc("e"c))
+        Dim isFalse = (s + 4 < len) AndAlso (buff(s) = Asc("f"c)) AndAlso (buff(s + 1) = Asc("a"c)) AndAlso (buff(s + 2) = Asc("l"c)) AndAlso (buff(s + 3) = Asc("s"c)) AndAlso (buff(s + 4) = Asc("e"c))
+        Dim isTrailer = (s + 6 < len) AndAlso (buff(s) = Asc("t"c)) AndAlso (buff(s + 1) = Asc("r"c)) AndAlso (buff(s + 2) = Asc("a"c)) AndAlso (buff(s + 3) = Asc("i"c)) AndAlso (buff(s + 4) = Asc("l"c)) AndAlso (buff(s + 5) = Asc("e"c)) AndAlso (buff(s + 6) = Asc("r"c))
 
-        If b1 OrElse b2 Then
+        If isTrue OrElse isFalse Then
           res = PDFTokenType.Boolean
         Else
-          If b3 Then
+          If isTrailer Then
             res = PDFTokenType.Trailer
           Else
             res = PDFTokenType.Invalid

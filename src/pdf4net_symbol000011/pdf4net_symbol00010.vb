@@ -46,17 +46,17 @@ Friend Class pdf4net_symbol00010
 
     End Function
 
-    Public Overrides Function pdf4net_symbol00003(ByVal b As Single()) As Global.pdf4net_symbol000021.pdf4net_symbol000031
+    Public Overrides Function pdf4net_symbol00003(ByVal tint As Single()) As Global.pdf4net_symbol000021.pdf4net_symbol000031
         Dim result As Global.pdf4net_symbol000021.pdf4net_symbol000031 = New Global.pdf4net_symbol00004.ae(0.0F, 0.0F, 0.0F)
 
-        If Me.cache.ContainsKey(b(0)) Then
-            result = Me.cache(b(0))
+        If Me.cache.ContainsKey(tint(0)) Then
+            result = Me.cache(tint(0))
 
         ElseIf Not (Me.tintTransform Is Nothing) AndAlso Me.tintTransform.pdf4net_symbol00001() = 1 Then
             Dim cacheable As Boolean = False
 
             If Me.tintTransform.pdf4net_symbol00002() = 4 Then
-                Dim cmyk As Single() = Me.tintTransform.pdf4net_symbol00005(b)
+                Dim cmyk As Single() = Me.tintTransform.pdf4net_symbol00005(tint)
 
                 If Me.alternateSpace.pdf4net_symbol00004() = "/DeviceCMYK" OrElse Me.alternateSpace.pdf4net_symbol00004() = "/ICCBased" Then
                     result = New Global.pdf4net_symbol00002.pdf4net_symbol00009(cmyk(0), cmyk(1), cmyk(2), cmyk(3))
@@ -64,7 +64,7 @@ Friend Class pdf4net_symbol00010
                 End If
 
             ElseIf Me.tintTransform.pdf4net_symbol00002() = 3 Then
-                Dim components As Single() = Me.tintTransform.pdf4net_symbol00005(b)
+                Dim components As Single() = Me.tintTransform.pdf4net_symbol00005(tint)
 
                 If Me.alternateSpace.pdf4net_symbol00004() = "/DeviceRGB" OrElse Me.alternateSpace.pdf4net_symbol00004() = "/CalRGB" OrElse Me.alternateSpace.pdf4net_symbol00004() = "/ICCBased" Then
                     result = New Global.pdf4net_symbol00004.ae(components(0), components(1), components(2))
@@ -75,7 +75,7 @@ Friend Class pdf4net_symbol00010
                 End If
             End If
 
-            If cacheable Then Me.cache(b(0)) = result
+            If cacheable Then Me.cache(tint(0)) = result
         End If
 
         Return result

@@ -77,9 +77,8 @@ Namespace pdf4net_symbol00002
             Dim green As Integer = CInt((255.0F * rgb.pdf4net_symbol00004()))
             Dim blue As Integer = CInt((255.0F * rgb.pdf4net_symbol00005()))
             Dim a As Integer = CInt((255.0F * alpha))
-            Dim cs As System.Drawing.Color = System.Drawing.Color.FromArgb(a, red, green, blue)
 
-            Return cs
+            Return System.Drawing.Color.FromArgb(a, red, green, blue)
 
         End Function
 

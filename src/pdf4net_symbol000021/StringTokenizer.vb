@@ -25,15 +25,15 @@ Friend Class StringTokenizer
     Friend Function NextToken() As String
         Dim st As String = data.Substring(idx)
         Dim rest As String = st.TrimStart(seps)
-        Dim ls As Integer = st.Length - rest.Length
+        Dim skippedLength As Integer = st.Length - rest.Length
         Dim res As String = ""
-        Dim aidx As Integer = rest.IndexOfAny(seps)
-        If aidx = -1 Then
-            idx = idx + rest.Length + ls
+        Dim separatorIndex As Integer = rest.IndexOfAny(seps)
+        If separatorIndex = -1 Then
+            idx = idx + rest.Length + skippedLength
             res = rest.Trim()
         Else
-            res = rest.Substring(0, aidx)
-            idx = idx + aidx + ls
+            res = rest.Substring(0, separatorIndex)
+            idx = idx + separatorIndex + skippedLength
         End If
         Return res
     End Function

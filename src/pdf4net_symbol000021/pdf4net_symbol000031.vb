@@ -9,9 +9,7 @@ Namespace pdf4net_symbol000021
         ''' </summary>
         Public Overridable Function pdf4net_symbol00001() As System.Drawing.Color
 
-            Dim cs As System.Drawing.Color = pdf4net_symbol00002(1)
-
-            Return cs
+            Return pdf4net_symbol00002(1)
         End Function
 
         ''' <summary>
@@ -20,10 +18,9 @@ Namespace pdf4net_symbol000021
         ''' </summary>
         Public Overridable Function pdf4net_symbol00002(ByVal alpha As Single) As System.Drawing.Color
 
-            Dim g As Integer = CInt((255.0F * alpha))
-            Dim cs As System.Drawing.Color = System.Drawing.Color.FromArgb(g, 0, 0, 0)
+            Dim alphaByte As Integer = CInt((255.0F * alpha))
 
-            Return cs
+            Return System.Drawing.Color.FromArgb(alphaByte, 0, 0, 0)
         End Function
 
         ''' <summary>
@@ -65,8 +62,7 @@ Namespace pdf4net_symbol000021
             End If
             black = minimum
 
-            Dim d As Double() = {cyan, magenta, yellow, black}
-            Return d
+            Return New Double() {cyan, magenta, yellow, black}
         End Function
 
         Public Shared Function pdf4net_symbol00004(ByVal cValue As Double, ByVal mValue As Double, ByVal yValue As Double, ByVal kValue As Double) As Byte()
@@ -80,9 +76,7 @@ Namespace pdf4net_symbol000021
             Dim g As Byte = CByte(Fix((1 - mValue) * 255 + 0.5))
             Dim b As Byte = CByte(Fix((1 - yValue) * 255 + 0.5))
 
-            Dim ret As Byte() = {r, g, b}
-
-            Return ret
+            Return New Byte() {r, g, b}
         End Function
 
         Protected Sub New()

@@ -67,7 +67,7 @@ Namespace pdf4net_symbol00003
 				End If
 			End If
 
-			Dim rez As Single = itemsArray(top)
+			Dim result As Single = itemsArray(top)
 			top -= 1
 			' Once the stack is empty, both indexes reset, which reclaims the space Deque consumed
 			' below bottom.
@@ -75,7 +75,7 @@ Namespace pdf4net_symbol00003
 				Clear()
 			End If
 
-			Return rez
+			Return result
 		End Function
 
 		Public Function Deque() As Global.System.Single
@@ -83,13 +83,13 @@ Namespace pdf4net_symbol00003
 				Throw New System.InvalidOperationException("Invalid pop operation. Stack is empty.")
 			End If
 
-			Dim rez As Single = itemsArray(bottom)
+			Dim result As Single = itemsArray(bottom)
 			bottom += 1
 			If (count = 0) Then
 				Clear()
 			End If
 
-			Return rez
+			Return result
 		End Function
 
 		Public Sub Clear()

@@ -63,11 +63,11 @@ Friend Class ad
 
 #End Region  'public methods
 
-    Public Overrides Function pdf4net_symbol00003(ByVal b As Single()) As Global.pdf4net_symbol000021.pdf4net_symbol000031
+    Public Overrides Function pdf4net_symbol00003(ByVal components As Single()) As Global.pdf4net_symbol000021.pdf4net_symbol000031
         Dim result As Global.pdf4net_symbol000021.pdf4net_symbol000031 = Nothing
 
-        If b.Length > 0 Then
-            Dim item As Int32 = CInt(Fix(b(0)))
+        If components.Length > 0 Then
+            Dim item As Int32 = CInt(Fix(components(0)))
             If item >= 0 AndAlso item <= Me.maxIndex AndAlso Not (Me.lookupTable Is Nothing) Then
                 If Me.baseSpaceName = "/DeviceRGB" AndAlso item * 3 + 2 < Me.lookupTable.Length Then
                     Dim offset As Int32 = item * 3

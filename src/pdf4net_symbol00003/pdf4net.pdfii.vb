@@ -75,8 +75,8 @@ Namespace pdf4net_symbol00003
          ' An empty or Nothing base URL leaves /BU out. Otherwise its ASCII bytes are encoded
          ' against objectID and generation 0, with non-ASCII characters becoming "?".
          If _baseUrl <> "" Then
-            Dim nt As String = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwd(document.SecurityManager, CInt(objectID), 0, Encoding.ASCII.GetBytes(_baseUrl))
-            sb.AppendFormat("/BU {0}" & vbLf, nt)
+            Dim encryptedBaseUrl As String = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwd(document.SecurityManager, CInt(objectID), 0, Encoding.ASCII.GetBytes(_baseUrl))
+            sb.AppendFormat("/BU {0}" & vbLf, encryptedBaseUrl)
          End If
 
          If _beginOffset IsNot Nothing Then
@@ -166,8 +166,8 @@ Namespace pdf4net_symbol00003
          Dim sb As New StringBuilder
          sb.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf, objectID)
          If _baseUrl <> "" Then
-            Dim nt As String = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwd(doc.SecurityManager, CInt(objectID), 0, Encoding.ASCII.GetBytes(_baseUrl))
-            sb.AppendFormat("/BU {0}" & vbLf, nt)
+            Dim encryptedBaseUrl As String = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwd(doc.SecurityManager, CInt(objectID), 0, Encoding.ASCII.GetBytes(_baseUrl))
+            sb.AppendFormat("/BU {0}" & vbLf, encryptedBaseUrl)
          End If
 
          If _beginOffset IsNot Nothing Then

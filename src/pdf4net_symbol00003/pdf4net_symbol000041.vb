@@ -80,7 +80,7 @@ Friend Class pdf4net_symbol000041
   ''' Saves the group object to the stream
   ''' </summary>
   ''' <remarks></remarks>
-  Friend Overrides Sub pdf4net_symbol00003(ByVal stream As IO.Stream, ByRef b As Integer)
+  Friend Overrides Sub pdf4net_symbol00003(ByVal stream As IO.Stream, ByRef nextObjectID As Integer)
     ' A repeat call for the same stream writes nothing. A different stream gets its own copy.
     If isObjectSaved AndAlso lastSaveObjectStream Is stream Then
       Exit Sub
@@ -90,11 +90,11 @@ Friend Class pdf4net_symbol000041
       ' The colour space is given this object's document only while it writes, then detached
       ' again.
       mainObject.SourceDocument = Me.document
-      mainObject.pdf4net_symbol00003(stream, b)
-      DirectCast(mainObject, GARSALIX.Components.PDF4NET.PDFFile.PDFImportedObject).SourceDocument = Nothing
+      mainObject.pdf4net_symbol00003(stream, nextObjectID)
+      mainObject.SourceDocument = Nothing
     End If
 
-    MyBase.pdf4net_symbol00003(stream, b)
+    MyBase.pdf4net_symbol00003(stream, nextObjectID)
 
     ' Entries are emitted only for non-empty values. Each value is written as given, so it must
     ' already be valid PDF syntax, e.g. a name with its leading slash.
@@ -113,7 +113,7 @@ Friend Class pdf4net_symbol000041
     If IsNothing(mainObject) = False Then
       ' The reference uses the colour space's object number, so that number must already be
       ' assigned.
-      sb.AppendFormat("/CS {0} 0 R{1}", DirectCast(mainObject, GARSALIX.Components.PDF4NET.PDFBaseObject).ObjectNumber, ControlChars.Lf)
+      sb.AppendFormat("/CS {0} 0 R{1}", mainObject.ObjectNumber, ControlChars.Lf)
     End If
 
     If intent <> "" Then
@@ -199,7 +199,7 @@ Friend Class pdf4net_symbol000041
     End If
 
     If IsNothing(mainObject) = False Then
-      sb.AppendFormat("/CS {0} 0 R{1}", DirectCast(mainObject, GARSALIX.Components.PDF4NET.PDFBaseObject).ObjectNumber, ControlChars.Lf)
+      sb.AppendFormat("/CS {0} 0 R{1}", mainObject.ObjectNumber, ControlChars.Lf)
     End If
 
     If intent <> "" Then

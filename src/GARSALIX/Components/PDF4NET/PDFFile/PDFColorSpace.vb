@@ -205,10 +205,10 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
                 If Me.m_LookupTableName IsNot Nothing Then
                     ' Encryption takes this object's number and generation 0, so ObjectID must
                     ' already hold its final value before this line runs.
-                    Dim lu As String = CryptoManager.Encrypt(Me.document.SecurityManager, CInt(Me.ObjectID), 0, Me.m_LookupTableName)
+                    Dim lookupString As String = CryptoManager.Encrypt(Me.document.SecurityManager, CInt(Me.ObjectID), 0, Me.m_LookupTableName)
                     ' Every "<" in the encoded text gets a CRLF after it, not only the first one.
-                    lu = lu.Replace("<", "<" & vbCrLf)
-                    strBuilder.AppendFormat("{0}", lu)
+                    lookupString = lookupString.Replace("<", "<" & vbCrLf)
+                    strBuilder.AppendFormat("{0}", lookupString)
                 End If
                 ' If both an inline table and a stream are set, both are emitted.
                 If Me.m_LookupTable IsNot Nothing Then
@@ -532,9 +532,9 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
                 End If
                 strBuilder.AppendFormat("{0} ", Me.HiVal)
                 If Me.m_LookupTableName IsNot Nothing Then
-                    Dim lu As String = CryptoManager.Encrypt(doc.SecurityManager, CInt(Me.ObjectID), 0, Me.m_LookupTableName)
-                    lu = lu.Replace("<", "<" & vbCrLf)
-                    strBuilder.AppendFormat("{0}", lu)
+                    Dim lookupString As String = CryptoManager.Encrypt(doc.SecurityManager, CInt(Me.ObjectID), 0, Me.m_LookupTableName)
+                    lookupString = lookupString.Replace("<", "<" & vbCrLf)
+                    strBuilder.AppendFormat("{0}", lookupString)
                 End If
                 If Me.m_LookupTable IsNot Nothing Then
                     Me.m_LookupTable.SaveObject(doc, pdfStream)
@@ -598,13 +598,13 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
             End If
 
             ' It is an array object containing a name and values
-            Dim arother As New PDFArray()
-            arother.Items.Add(New PDFName(Me.ColorSpaceName))
+            Dim colorSpaceArray As New PDFArray()
+            colorSpaceArray.Items.Add(New PDFName(Me.ColorSpaceName))
 
             If Me.ColorSpaceName = "/CalGray" OrElse Me.ColorSpaceName = "/CalRGB" OrElse Me.ColorSpaceName = "/Lab" OrElse Me.ColorSpaceName = "/Pattern" Then
                 ' it's based on a base color space, is can also be a simple name
                 If Me.m_BaseColorSpace IsNot Nothing Then
-                    arother.Items.Add(m_BaseColorSpace.toPDFObject())
+                    colorSpaceArray.Items.Add(m_BaseColorSpace.toPDFObject())
                 Else
                     ' ColorSpaceBW is read as ASCII and used only when it parses as a dictionary;
                     ' otherwise the array holds only the family name.
@@ -616,129 +616,129 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
                         Dim xobj As New PDFObjectDictionary()
                         If Me.ColorSpaceName = "/CalGray" Then
                             ' WhitePoint 
-                            Dim ob As Byte() = cs.getPairValue("/WhitePoint")
-                            If ob IsNot Nothing Then
-                                Dim r() As Single = PDFParser.getFloatArray(ob)
+                            Dim valueBytes As Byte() = cs.getPairValue("/WhitePoint")
+                            If valueBytes IsNot Nothing Then
+                                Dim r() As Single = PDFParser.getFloatArray(valueBytes)
                                 xobj.Add("/WhitePoint", r)
                             End If
                             ' BlackPoint 
-                            ob = cs.getPairValue("/BlackPoint")
-                            If ob IsNot Nothing Then
-                                Dim r() As Single = PDFParser.getFloatArray(ob)
+                            valueBytes = cs.getPairValue("/BlackPoint")
+                            If valueBytes IsNot Nothing Then
+                                Dim r() As Single = PDFParser.getFloatArray(valueBytes)
                                 xobj.Add("/BlackPoint", r)
                             End If
                             ' Gamma
-                            ob = cs.getPairValue("/Gamma")
+                            valueBytes = cs.getPairValue("/Gamma")
                             ' /CalGray Gamma is a single number stored through AddNumeric; the
                             ' /CalRGB branch reads Gamma as an array.
-                            If ob IsNot Nothing Then
-                                Dim gamma As Single = Single.Parse(Encoding.ASCII.GetString(ob), System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture)
+                            If valueBytes IsNot Nothing Then
+                                Dim gamma As Single = Single.Parse(Encoding.ASCII.GetString(valueBytes), System.Globalization.NumberStyles.Float, System.Globalization.CultureInfo.InvariantCulture)
                                 xobj.AddNumeric("/Gamma", gamma)
                             End If
                         End If
                         If Me.ColorSpaceName = "/CalRGB" Then
-                            Dim ob As Byte() = cs.getPairValue("/WhitePoint")
-                            If ob IsNot Nothing Then
-                                Dim r() As Single = PDFParser.getFloatArray(ob)
+                            Dim valueBytes As Byte() = cs.getPairValue("/WhitePoint")
+                            If valueBytes IsNot Nothing Then
+                                Dim r() As Single = PDFParser.getFloatArray(valueBytes)
                                 xobj.Add("/WhitePoint", r)
                             End If
-                            ob = cs.getPairValue("/BlackPoint")
-                            If ob IsNot Nothing Then
-                                Dim r() As Single = PDFParser.getFloatArray(ob)
+                            valueBytes = cs.getPairValue("/BlackPoint")
+                            If valueBytes IsNot Nothing Then
+                                Dim r() As Single = PDFParser.getFloatArray(valueBytes)
                                 xobj.Add("/BlackPoint", r)
                             End If
-                            ob = cs.getPairValue("/Matrix")
-                            If ob IsNot Nothing Then
-                                Dim r() As Single = PDFParser.getFloatArray(ob)
+                            valueBytes = cs.getPairValue("/Matrix")
+                            If valueBytes IsNot Nothing Then
+                                Dim r() As Single = PDFParser.getFloatArray(valueBytes)
                                 xobj.Add("/Matrix", r)
                             End If
-                            ob = cs.getPairValue("/Gamma")
-                            If ob IsNot Nothing Then
-                                Dim r() As Single = PDFParser.getFloatArray(ob)
+                            valueBytes = cs.getPairValue("/Gamma")
+                            If valueBytes IsNot Nothing Then
+                                Dim r() As Single = PDFParser.getFloatArray(valueBytes)
                                 xobj.Add("/Gamma", r)
                             End If
                         End If
                         If Me.ColorSpaceName = "/Lab" Then
-                            Dim ob As Byte() = cs.getPairValue("/WhitePoint")
-                            If ob IsNot Nothing Then
-                                Dim r() As Single = PDFParser.getFloatArray(ob)
+                            Dim valueBytes As Byte() = cs.getPairValue("/WhitePoint")
+                            If valueBytes IsNot Nothing Then
+                                Dim r() As Single = PDFParser.getFloatArray(valueBytes)
                                 xobj.Add("/WhitePoint", r)
                             End If
-                            ob = cs.getPairValue("/BlackPoint")
-                            If ob IsNot Nothing Then
-                                Dim r() As Single = PDFParser.getFloatArray(ob)
+                            valueBytes = cs.getPairValue("/BlackPoint")
+                            If valueBytes IsNot Nothing Then
+                                Dim r() As Single = PDFParser.getFloatArray(valueBytes)
                                 xobj.Add("/BlackPoint", r)
                             End If
-                            ob = cs.getPairValue("/Range")
-                            If ob IsNot Nothing Then
-                                Dim r() As Single = PDFParser.getFloatArray(ob)
+                            valueBytes = cs.getPairValue("/Range")
+                            If valueBytes IsNot Nothing Then
+                                Dim r() As Single = PDFParser.getFloatArray(valueBytes)
                                 xobj.Add("/Range", r)
                             End If
                         End If
 
-                        arother.Items.Add(CType(xobj, PDFObject))
+                        colorSpaceArray.Items.Add(CType(xobj, PDFObject))
                     End If
                 End If
             End If
             If Me.ColorSpaceName = "/ICCBased" Then
                 ' it's based on an ICC profile
-                arother.Items.Add(CType(Me.m_ICCProfile.toPDFObject(), PDFObject))
+                colorSpaceArray.Items.Add(CType(Me.m_ICCProfile.toPDFObject(), PDFObject))
             End If
             If Me.ColorSpaceName = "/Indexed" Then
                 ' it's based on a base color space, a hival and a lookup table
                 If Me.m_BaseColorSpace IsNot Nothing Then
                     If Me.m_BaseColorSpace.ColorSpaceName = "/DeviceGray" OrElse Me.m_BaseColorSpace.ColorSpaceName = "/DeviceRGB" OrElse Me.m_BaseColorSpace.ColorSpaceName = "/DeviceCMYK" Then
-                        arother.Items.Add(New PDFName(Me.m_BaseColorSpace.ColorSpaceName))
+                        colorSpaceArray.Items.Add(New PDFName(Me.m_BaseColorSpace.ColorSpaceName))
                     Else
-                        arother.Items.Add(Me.m_BaseColorSpace.toPDFObject())
+                        colorSpaceArray.Items.Add(Me.m_BaseColorSpace.toPDFObject())
                     End If
                 End If
                 ' HiVal is stored as a double-valued PDFNumeric.
-                arother.Items.Add(New PDFNumeric(CDbl(Me.HiVal)))
+                colorSpaceArray.Items.Add(New PDFNumeric(CDbl(Me.HiVal)))
                 ' The inline table goes in as stored and unencrypted, unlike in both save paths.
                 If Me.m_LookupTableName IsNot Nothing Then
-                    Dim np As New PDFString()
-                    np.FromByteArray(Me.m_LookupTableName)
-                    arother.Items.Add(np)
+                    Dim lookupString As New PDFString()
+                    lookupString.FromByteArray(Me.m_LookupTableName)
+                    colorSpaceArray.Items.Add(lookupString)
                 End If
                 If Me.m_LookupTable IsNot Nothing Then
-                    Dim np As New PDFString()
+                    Dim lookupString As New PDFString()
                     ' The stream data is decoded through its filters and inlined as a string, so
                     ' the result carries no stream object.
-                    np.FromByteArray(CryptoManager.DecodeStream(Me.m_LookupTable.Data, Me.m_LookupTable.Filters))
-                    arother.Items.Add(np)
+                    lookupString.FromByteArray(CryptoManager.DecodeStream(Me.m_LookupTable.Data, Me.m_LookupTable.Filters))
+                    colorSpaceArray.Items.Add(lookupString)
                 End If
             End If
             If Me.ColorSpaceName = "/Separation" Then
                 ' it's based on a tint transformation function applied to a color space
-                arother.Items.Add(New PDFName(Me.ColorSpaceBW))
+                colorSpaceArray.Items.Add(New PDFName(Me.ColorSpaceBW))
                 If Me.m_BaseColorSpace IsNot Nothing Then
                     If Me.m_BaseColorSpace.ColorSpaceName = "/DeviceGray" OrElse Me.m_BaseColorSpace.ColorSpaceName = "/DeviceRGB" OrElse Me.m_BaseColorSpace.ColorSpaceName = "/DeviceCMYK" Then
-                        arother.Items.Add(New PDFName(Me.m_BaseColorSpace.ColorSpaceName))
+                        colorSpaceArray.Items.Add(New PDFName(Me.m_BaseColorSpace.ColorSpaceName))
                     Else
-                        arother.Items.Add(Me.m_BaseColorSpace.toPDFObject())
+                        colorSpaceArray.Items.Add(Me.m_BaseColorSpace.toPDFObject())
                     End If
                 End If
                 If Me.Ranges IsNot Nothing Then
                     ' The tint function is nested as a direct object.
-                    arother.Items.Add(CType(Me.Ranges.toPDFObject(), PDFObject))
+                    colorSpaceArray.Items.Add(CType(Me.Ranges.toPDFObject(), PDFObject))
                 End If
             End If
             If Me.ColorSpaceName = "/DeviceN" Then
                 ' the same as for separation
-                arother.Items.Add(New PDFName(Me.ColorSpaceBW))
+                colorSpaceArray.Items.Add(New PDFName(Me.ColorSpaceBW))
                 If Me.m_BaseColorSpace IsNot Nothing Then
                     If Me.m_BaseColorSpace.ColorSpaceName = "/DeviceGray" OrElse Me.m_BaseColorSpace.ColorSpaceName = "/DeviceRGB" OrElse Me.m_BaseColorSpace.ColorSpaceName = "/DeviceCMYK" Then
-                        arother.Items.Add(New PDFName(Me.m_BaseColorSpace.ColorSpaceName))
+                        colorSpaceArray.Items.Add(New PDFName(Me.m_BaseColorSpace.ColorSpaceName))
                     Else
-                        arother.Items.Add(Me.m_BaseColorSpace.toPDFObject())
+                        colorSpaceArray.Items.Add(Me.m_BaseColorSpace.toPDFObject())
                     End If
                 End If
                 If Me.Ranges IsNot Nothing Then
-                    arother.Items.Add(CType(Me.Ranges.toPDFObject(), PDFObject))
+                    colorSpaceArray.Items.Add(CType(Me.Ranges.toPDFObject(), PDFObject))
                 End If
             End If
-            Return arother
+            Return colorSpaceArray
 
         End Function
 

@@ -93,11 +93,11 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 			Get
 				Return _X
 			End Get
-			Friend Set(ByVal b As Single)
+			Friend Set(ByVal value As Single)
 				' Each position or size setter also overwrites the matching clip field. Set the
 				' Clip properties after these setters, never before.
-				_X = b
-				_ClipLeft = b
+				_X = value
+				_ClipLeft = value
 			End Set
 		End Property
 
@@ -105,9 +105,9 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 			Get
 				Return _Y
 			End Get
-			Friend Set(ByVal b As Single)
-				_Y = b
-				_ClipTop = b
+			Friend Set(ByVal value As Single)
+				_Y = value
+				_ClipTop = value
 			End Set
 		End Property
 
@@ -115,9 +115,9 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 			Get
 				Return _Width
 			End Get
-			Friend Set(ByVal b As Single)
-				_Width = b
-				_ClipWidth = b
+			Friend Set(ByVal value As Single)
+				_Width = value
+				_ClipWidth = value
 			End Set
 		End Property
 
@@ -125,9 +125,9 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
 			Get
 				Return _Height
 			End Get
-			Friend Set(ByVal b As Single)
-				_Height = b
-				_ClipHeight = b
+			Friend Set(ByVal value As Single)
+				_Height = value
+				_ClipHeight = value
 			End Set
 		End Property
 

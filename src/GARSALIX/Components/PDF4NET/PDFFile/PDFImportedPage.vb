@@ -430,8 +430,7 @@ Public Class PDFImportedPage
         Dim currentObject As PDFImportedReference = TryCast(Me.m_rawResources.XObjectsReferences(i), PDFImportedReference)
         Dim xObject As PDFXObjectStream = TryCast(currentObject.ReferedObject, PDFXObjectStream)
         If xObject.Subtype <> "/Form" Then
-          Dim imageData As PDFXObjectStream = xObject
-          Dim imageProps As ImageProperties = New ImageProperties(imageData)
+          Dim imageProps As ImageProperties = New ImageProperties(xObject)
           Dim alphaExist As Boolean = False
           Dim imageBmp As Bitmap = imageProps.GetImage(alphaExist, True)
           If Not imageBmp Is Nothing Then
@@ -1053,9 +1052,9 @@ Public Class PDFImportedPage
       For i As Integer = 0 To Me.m_rawResources.PatternsReferences.Count - 1
 
         Dim currentObject As PDFImportedReference = CType(Me.m_rawResources.PatternsReferences(i), PDFImportedReference)
-        Dim adt As PDFArtificialTiling = CType(currentObject.ReferedObject, PDFArtificialTiling)
+        Dim tiling As PDFArtificialTiling = CType(currentObject.ReferedObject, PDFArtificialTiling)
 
-        patternsReferences.AppendFormat("{0} {1} 0 R" & vbLf, currentObject.ReferenceName, adt.ObjectID)
+        patternsReferences.AppendFormat("{0} {1} 0 R" & vbLf, currentObject.ReferenceName, tiling.ObjectID)
       Next
 
       patternsReferences.Append(">>" & vbLf)
@@ -1425,20 +1424,20 @@ Public Class PDFImportedPage
         Dim ret As Boolean = False
         If Not Me.m_rawResources Is Nothing AndAlso Not Me.m_rawResources.FontsReferences Is Nothing Then
             For j As Integer = 0 To Me.m_rawResources.FontsReferences.Count - 1
-                Dim imref As PDFImportedReference = CType(Me.m_rawResources.FontsReferences(j), PDFImportedReference)
-                Dim fo As PDFFontObject = CType(imref.ReferedObject, PDFFontObject)
+                Dim fontReference As PDFImportedReference = CType(Me.m_rawResources.FontsReferences(j), PDFImportedReference)
+                Dim fontObject As PDFFontObject = CType(fontReference.ReferedObject, PDFFontObject)
 
-                If fo.FontName = "/" + fontName AndAlso fo.FontType = "/TrueType" AndAlso _
-                    Not fo.FontData Is Nothing Then
+                If fontObject.FontName = "/" + fontName AndAlso fontObject.FontType = "/TrueType" AndAlso _
+                    Not fontObject.FontData Is Nothing Then
 
-                    If overrideExistingData OrElse fo.FontData.Buffer Is Nothing Then
+                    If overrideExistingData OrElse fontObject.FontData.Buffer Is Nothing Then
                         Dim fontStream As New PDFImportedStream
                         ' StreamLength keeps the uncompressed size, while Contents holds the
                         ' Flate-encoded bytes declared by Filter.
                         fontStream.StreamLength = fontFile.Length
                         fontStream.Filter = "/FlateDecode"
                         fontStream.Contents = Util.PDFUtil.EncryptBytes(fontFile, Nothing, 0)
-                        fo.FontData.Buffer = fontStream
+                        fontObject.FontData.Buffer = fontStream
                         ret = True
                         Exit For
                     End If

@@ -24,13 +24,13 @@ Namespace GARSALIX.Components.PDF4NET.PDFFile
             End Set
         End Property
 
-        Friend Overrides Sub pdf4net_symbol00003(ByVal pdfStream As Stream, ByRef b As Integer)
+        Friend Overrides Sub pdf4net_symbol00003(ByVal pdfStream As Stream, ByRef nextObjectID As Integer)
             ' Skips a repeat write to the same stream, which would duplicate the object.
             If isObjectSaved AndAlso lastSaveObjectStream Is pdfStream Then
                 Exit Sub
             End If
 
-            MyBase.pdf4net_symbol00003(pdfStream, b)
+            MyBase.pdf4net_symbol00003(pdfStream, nextObjectID)
 
             Dim sb As New StringBuilder()
             sb.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf, Me.objectID)

@@ -54,7 +54,7 @@ Public Class PDFSeparationInfo
         m_colorSpace = value
     End Sub
 
-    Friend Overrides Sub pdf4net_symbol00003(ByVal stream As System.IO.Stream, ByRef cur As Integer)
+    Friend Overrides Sub pdf4net_symbol00003(ByVal stream As System.IO.Stream, ByRef nextObjectID As Integer)
         ' An object already written to this same stream is skipped. A different stream gets a
         ' fresh copy.
         If Me.isObjectSaved AndAlso Me.lastSaveObjectStream Is stream Then Return
@@ -62,10 +62,10 @@ Public Class PDFSeparationInfo
             ' The child receives this object's document before it writes and Nothing afterwards,
             ' so it is bound to that document only for this write.
             Me.ColorantsFunctionsArray.SourceDocument = document
-            Me.ColorantsFunctionsArray.pdf4net_symbol00003(stream, cur)
-            CType(Me.ColorantsFunctionsArray, PDFImportedObject).SourceDocument = Nothing
+            Me.ColorantsFunctionsArray.pdf4net_symbol00003(stream, nextObjectID)
+            Me.ColorantsFunctionsArray.SourceDocument = Nothing
         End If
-        MyBase.pdf4net_symbol00003(stream, cur)
+        MyBase.pdf4net_symbol00003(stream, nextObjectID)
         Dim sb As New System.Text.StringBuilder()
         sb.AppendFormat("{0} 0 obj" + ControlChars.Lf + "<<" + ControlChars.Lf, objectID)
         sb.AppendFormat("/Pages [00000000000000000000000000000000000000000000000000000000000000000000000000000000000000000000000000000000000000000000000000000000]" + ControlChars.Lf)
@@ -79,7 +79,7 @@ Public Class PDFSeparationInfo
             sb.AppendFormat("/DeviceColorant {0}" + ControlChars.Lf, Me.m_deviceColorant)
         End If
         If Not Me.ColorantsFunctionsArray Is Nothing Then
-            sb.AppendFormat("/ColorSpace {0} 0 R" + ControlChars.Lf, CType(Me.ColorantsFunctionsArray, PDFBaseObject).ObjectNumber)
+            sb.AppendFormat("/ColorSpace {0} 0 R" + ControlChars.Lf, Me.ColorantsFunctionsArray.ObjectNumber)
         End If
         sb.Append(">>" + ControlChars.Lf + "endobj" + ControlChars.Lf)
         writeStringToStream(stream, sb.ToString())
@@ -138,7 +138,7 @@ Public Class PDFSeparationInfo
             sb.AppendFormat("/DeviceColorant {0}" + ControlChars.Lf, Me.m_deviceColorant)
         End If
         If Not Me.ColorantsFunctionsArray Is Nothing Then
-            sb.AppendFormat("/ColorSpace {0} 0 R" + ControlChars.Lf, CType(Me.ColorantsFunctionsArray, PDFBaseObject).ObjectNumber)
+            sb.AppendFormat("/ColorSpace {0} 0 R" + ControlChars.Lf, Me.ColorantsFunctionsArray.ObjectNumber)
         End If
         sb.Append(">>" + ControlChars.Lf + "endobj" + ControlChars.Lf)
 
