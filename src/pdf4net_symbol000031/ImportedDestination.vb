@@ -127,18 +127,18 @@ Friend Class ImportedDestination
 		End If
 		sb.AppendFormat("/{0} ", m_magnification)
 		' Operand order is fixed by these checks: left, then bottom right top for FitR, then top,
-		' then zoom for mode 0. Coordinates are strings written as given, so an empty one leaves
+		' then zoom for XYZ. Coordinates are strings written as given, so an empty one leaves
 		' its slot blank and the array loses an operand.
-		If CInt(m_magnification) = 0 OrElse m_magnification = MagnificationMode.FitV OrElse m_magnification = MagnificationMode.FitR OrElse m_magnification = MagnificationMode.FitBV Then
+		If m_magnification = MagnificationMode.XYZ OrElse m_magnification = MagnificationMode.FitV OrElse m_magnification = MagnificationMode.FitR OrElse m_magnification = MagnificationMode.FitBV Then
 			sb.AppendFormat(" {0}", m_left)
 		End If
 		If m_magnification = MagnificationMode.FitR Then
 			sb.AppendFormat(" {0} {1} {2}", m_bottom, m_right, m_top)
 		End If
-		If CInt(m_magnification) = 0 OrElse m_magnification = MagnificationMode.FitH OrElse m_magnification = MagnificationMode.FitBH Then
+		If m_magnification = MagnificationMode.XYZ OrElse m_magnification = MagnificationMode.FitH OrElse m_magnification = MagnificationMode.FitBH Then
 			sb.AppendFormat(" {0}", m_top)
 		End If
-		If CInt(m_magnification) = 0 Then
+		If m_magnification = MagnificationMode.XYZ Then
 			sb.AppendFormat(" {0}", m_zoom)
 		End If
 		sb.Append("]")

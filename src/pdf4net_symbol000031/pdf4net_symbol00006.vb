@@ -13,8 +13,8 @@ Namespace pdf4net_symbol000031
             Me.New(0)
         End Sub
 
-        Public Sub New(ByVal g As Single)
-            pdf4net_symbol00001 = g
+        Public Sub New(ByVal gray As Single)
+            pdf4net_symbol00001 = gray
         End Sub
 
         Public Property pdf4net_symbol00001() As Single
@@ -40,10 +40,8 @@ Namespace pdf4net_symbol000031
             Dim red As Integer = CInt((255.0F * pdf4net_symbol00001))
             Dim green As Integer = CInt((255.0F * pdf4net_symbol00001))
             Dim blue As Integer = CInt((255.0F * pdf4net_symbol00001))
-            Dim a As Integer = CInt((255.0F * alpha))
-            Dim cs As System.Drawing.Color = System.Drawing.Color.FromArgb(a, red, green, blue)
-
-            Return cs
+            Dim alphaValue As Integer = CInt((255.0F * alpha))
+            Return System.Drawing.Color.FromArgb(alphaValue, red, green, blue)
         End Function
 
         ''' <summary>

@@ -88,17 +88,17 @@ Friend Class pdf4net_symbol00009
     End Function
 
     ''' <exclude/>
-    Friend Function dxv(ByVal b As Byte()) As Short
+    Friend Function BytesToShort(ByVal b As Byte()) As Short
         Return (CShort(b(0)) << 8) + CShort(b(1))
     End Function
 
     ''' <exclude/>
-    Friend Function dxw(ByVal b As Byte()) As UShort
+    Friend Function BytesToUShort(ByVal b As Byte()) As UShort
         Return (CUShort(b(0)) << 8) + CUShort(b(1))
     End Function
 
     ''' <exclude/>
-    Friend Function dxx(ByVal b As Byte()) As String
+    Friend Function BytesToUnicodeString(ByVal b As Byte()) As String
         Dim len As Integer = (b.Length \ 2)
         Dim sb As StringBuilder = New StringBuilder(b.Length)
         For i As Integer = 0 To len - 1
@@ -168,7 +168,7 @@ Friend Class pdf4net_symbol00009
     End Function
 
     ''' <exclude/>
-    Friend Function dxt() As Global.pdf4net_symbol00006.pdf4net_symbol000041
+    Friend Function ReadFontDefinition() As Global.pdf4net_symbol00006.pdf4net_symbol000041
         Dim br As BinaryReader = Nothing
         Dim hfont As IntPtr = IntPtr.Zero
         If _font Is Nothing Then
@@ -191,11 +191,11 @@ Friend Class pdf4net_symbol00009
 
                 'read tables
                 pdf4net_symbol00001(br)
-                fontDef.pdf4net_symbol00001(dyb(br))
+                fontDef.pdf4net_symbol00001(ReadPostScriptName(br))
                 _fontName = fontDef.pdf4net_symbol00001()
 
-                Dim head As pdf4net_symbol00003.pdf4net_symbol00007 = dxz(br)
-                Dim hhea As Global.pdf4net_symbol00009.pdf4net_symbol000011 = dya(br)
+                Dim head As pdf4net_symbol00003.pdf4net_symbol00007 = ReadHeadTable(br)
+                Dim hhea As Global.pdf4net_symbol00009.pdf4net_symbol000011 = ReadHheaTable(br)
 
                 Dim os2 As Global.pdf4net_symbol000041.pdf4net_symbol00007 = pdf4net_symbol00001(br, head.pdf4net_symbol00002)
                 Dim italicAngle As Single = 0.0F
@@ -225,7 +225,7 @@ Friend Class pdf4net_symbol00009
                 fontDef.pdf4net_symbol00008(CSng(os2.pdf4net_symbol000071 * 1000 \ head.pdf4net_symbol00002))
                 fontDef.pdf4net_symbol00001(New PDFRect(CSng(head.wa * 1000 \ head.pdf4net_symbol00002), CSng(head.wb * 1000 \ head.pdf4net_symbol00002), CSng(head.pdf4net_symbol00003 * 1000 \ head.pdf4net_symbol00002), CSng(head.pdf4net_symbol00004 * 1000 \ head.pdf4net_symbol00002)))
                 fontDef.pdf4net_symbol00010(80.0F)
-                fontDef.pdf4net_symbol00001(dxu())
+                fontDef.pdf4net_symbol00001(GetCharWidths())
                 If br IsNot Nothing Then
                     fontDef.pdf4net_symbol00003(_tables("CFF ") IsNot Nothing)
                 Else
@@ -263,7 +263,7 @@ Friend Class pdf4net_symbol00009
     Protected Sub pdf4net_symbol00001(ByVal br As BinaryReader)
         If br Is Nothing Then Return
         _tables = New Hashtable()
-        Dim tableCount As Integer = dxw(br.ReadBytes(2))
+        Dim tableCount As Integer = BytesToUShort(br.ReadBytes(2))
         br.BaseStream.Seek(6, SeekOrigin.Current)
         For z As Integer = 0 To tableCount - 1
             Dim name As String = System.Text.Encoding.ASCII.GetString(br.ReadBytes(4))
@@ -276,7 +276,7 @@ Friend Class pdf4net_symbol00009
     End Sub
 
     ''' <exclude/>
-    Friend Function dxz(ByVal br As BinaryReader) As pdf4net_symbol00003.pdf4net_symbol00007
+    Friend Function ReadHeadTable(ByVal br As BinaryReader) As pdf4net_symbol00003.pdf4net_symbol00007
         Dim head As New pdf4net_symbol00003.pdf4net_symbol00007()
         If br IsNot Nothing Then
             Dim headTable As Global.pdf4net_symbol000041.pdf4net_symbol00006 = DirectCast(_tables("head"), Global.pdf4net_symbol000041.pdf4net_symbol00006)
@@ -285,30 +285,30 @@ Friend Class pdf4net_symbol00009
             End If
 
             br.BaseStream.Seek(headTable.pdf4net_symbol00001 + 16, SeekOrigin.Begin)
-            head.pdf4net_symbol00001 = (dxw(br.ReadBytes(2)))
-            head.pdf4net_symbol00002 = (dxw(br.ReadBytes(2)))
+            head.pdf4net_symbol00001 = (BytesToUShort(br.ReadBytes(2)))
+            head.pdf4net_symbol00002 = (BytesToUShort(br.ReadBytes(2)))
             br.BaseStream.Seek(16, SeekOrigin.Current)
-            head.wa = dxv(br.ReadBytes(2))
-            head.wb = dxv(br.ReadBytes(2))
-            head.pdf4net_symbol00003 = dxv(br.ReadBytes(2))
-            head.pdf4net_symbol00004 = dxv(br.ReadBytes(2))
-            head.wc = (dxw(br.ReadBytes(2)))
+            head.wa = BytesToShort(br.ReadBytes(2))
+            head.wb = BytesToShort(br.ReadBytes(2))
+            head.pdf4net_symbol00003 = BytesToShort(br.ReadBytes(2))
+            head.pdf4net_symbol00004 = BytesToShort(br.ReadBytes(2))
+            head.wc = (BytesToUShort(br.ReadBytes(2)))
         Else
             Dim raw As Byte() = GetFontData("head")
-            head.pdf4net_symbol00001 = dxw(SubArray(raw, 16, 2))
-            head.pdf4net_symbol00002 = dxw(SubArray(raw, 18, 2))
-            head.wa = dxv(SubArray(raw, 36, 2))
-            head.wb = dxv(SubArray(raw, 38, 2))
-            head.pdf4net_symbol00003 = dxv(SubArray(raw, 40, 2))
-            head.pdf4net_symbol00004 = dxv(SubArray(raw, 42, 2))
-            head.wc = (dxw(SubArray(raw, 44, 2)))
+            head.pdf4net_symbol00001 = BytesToUShort(SubArray(raw, 16, 2))
+            head.pdf4net_symbol00002 = BytesToUShort(SubArray(raw, 18, 2))
+            head.wa = BytesToShort(SubArray(raw, 36, 2))
+            head.wb = BytesToShort(SubArray(raw, 38, 2))
+            head.pdf4net_symbol00003 = BytesToShort(SubArray(raw, 40, 2))
+            head.pdf4net_symbol00004 = BytesToShort(SubArray(raw, 42, 2))
+            head.wc = (BytesToUShort(SubArray(raw, 44, 2)))
         End If
 
         Return head
     End Function
 
     ''' <exclude/>
-    Friend Function dya(ByVal br As BinaryReader) As Global.pdf4net_symbol00009.pdf4net_symbol000011
+    Friend Function ReadHheaTable(ByVal br As BinaryReader) As Global.pdf4net_symbol00009.pdf4net_symbol000011
         Dim hhea As New Global.pdf4net_symbol00009.pdf4net_symbol000011()
         If br IsNot Nothing Then
             Dim hheaTable As Global.pdf4net_symbol000041.pdf4net_symbol00006 = DirectCast(_tables("hhea"), Global.pdf4net_symbol000041.pdf4net_symbol00006)
@@ -316,29 +316,29 @@ Friend Class pdf4net_symbol00009
                 Throw New Exception("Invalid font file: " & _fileName & ". Table 'hhea' does not exist.")
             End If
             br.BaseStream.Seek(hheaTable.pdf4net_symbol00001 + 4, SeekOrigin.Begin)
-            hhea.pdf4net_symbol00001 = dxv(br.ReadBytes(2))
-            hhea.pdf4net_symbol00002 = dxv(br.ReadBytes(2))
-            hhea.pdf4net_symbol00003 = dxv(br.ReadBytes(2))
-            hhea.wd = (dxw(br.ReadBytes(2)))
-            hhea.pdf4net_symbol00004 = dxv(br.ReadBytes(2))
-            hhea.pdf4net_symbol00005 = dxv(br.ReadBytes(2))
-            hhea.pdf4net_symbol00006 = dxv(br.ReadBytes(2))
-            hhea.pdf4net_symbol00007 = dxv(br.ReadBytes(2))
-            hhea.pdf4net_symbol00008 = dxv(br.ReadBytes(2))
+            hhea.pdf4net_symbol00001 = BytesToShort(br.ReadBytes(2))
+            hhea.pdf4net_symbol00002 = BytesToShort(br.ReadBytes(2))
+            hhea.pdf4net_symbol00003 = BytesToShort(br.ReadBytes(2))
+            hhea.wd = (BytesToUShort(br.ReadBytes(2)))
+            hhea.pdf4net_symbol00004 = BytesToShort(br.ReadBytes(2))
+            hhea.pdf4net_symbol00005 = BytesToShort(br.ReadBytes(2))
+            hhea.pdf4net_symbol00006 = BytesToShort(br.ReadBytes(2))
+            hhea.pdf4net_symbol00007 = BytesToShort(br.ReadBytes(2))
+            hhea.pdf4net_symbol00008 = BytesToShort(br.ReadBytes(2))
             br.BaseStream.Seek(12, SeekOrigin.Current)
-            hhea.we = (dxw(br.ReadBytes(2)))
+            hhea.we = (BytesToUShort(br.ReadBytes(2)))
         Else
             Dim raw As Byte() = GetFontData("hhea")
-            hhea.pdf4net_symbol00001 = dxv(SubArray(raw, 4, 2))
-            hhea.pdf4net_symbol00002 = dxv(SubArray(raw, 6, 2))
-            hhea.pdf4net_symbol00003 = dxv(SubArray(raw, 8, 2))
-            hhea.wd = (dxw(SubArray(raw, 10, 2)))
-            hhea.pdf4net_symbol00004 = dxv(SubArray(raw, 12, 2))
-            hhea.pdf4net_symbol00005 = dxv(SubArray(raw, 14, 2))
-            hhea.pdf4net_symbol00006 = dxv(SubArray(raw, 16, 2))
-            hhea.pdf4net_symbol00007 = dxv(SubArray(raw, 18, 2))
-            hhea.pdf4net_symbol00008 = dxv(SubArray(raw, 20, 2))
-            hhea.we = (dxw(SubArray(raw, 34, 2)))
+            hhea.pdf4net_symbol00001 = BytesToShort(SubArray(raw, 4, 2))
+            hhea.pdf4net_symbol00002 = BytesToShort(SubArray(raw, 6, 2))
+            hhea.pdf4net_symbol00003 = BytesToShort(SubArray(raw, 8, 2))
+            hhea.wd = (BytesToUShort(SubArray(raw, 10, 2)))
+            hhea.pdf4net_symbol00004 = BytesToShort(SubArray(raw, 12, 2))
+            hhea.pdf4net_symbol00005 = BytesToShort(SubArray(raw, 14, 2))
+            hhea.pdf4net_symbol00006 = BytesToShort(SubArray(raw, 16, 2))
+            hhea.pdf4net_symbol00007 = BytesToShort(SubArray(raw, 18, 2))
+            hhea.pdf4net_symbol00008 = BytesToShort(SubArray(raw, 20, 2))
+            hhea.we = (BytesToUShort(SubArray(raw, 34, 2)))
         End If
 
         Return hhea
@@ -357,34 +357,34 @@ Friend Class pdf4net_symbol00009
 
             br.BaseStream.Seek(os2Table.pdf4net_symbol00001, SeekOrigin.Begin)
 
-            Dim version As Integer = dxw(br.ReadBytes(2))
-            os2.pdf4net_symbol00001 = dxv(br.ReadBytes(2))
-            os2.wf = (dxw(br.ReadBytes(2)))
-            os2.pdf4net_symbol00002 = (dxw(br.ReadBytes(2)))
-            os2.wg = dxv(br.ReadBytes(2))
-            os2.pdf4net_symbol00003 = dxv(br.ReadBytes(2))
-            os2.pdf4net_symbol00004 = dxv(br.ReadBytes(2))
-            os2.pdf4net_symbol00005 = dxv(br.ReadBytes(2))
-            os2.pdf4net_symbol00006 = dxv(br.ReadBytes(2))
-            os2.wh = dxv(br.ReadBytes(2))
-            os2.pdf4net_symbol00008 = dxv(br.ReadBytes(2))
-            os2.pdf4net_symbol00009 = dxv(br.ReadBytes(2))
-            os2.pdf4net_symbol00010 = dxv(br.ReadBytes(2))
-            os2.pdf4net_symbol000011 = dxv(br.ReadBytes(2))
-            os2.pdf4net_symbol000021 = dxv(br.ReadBytes(2))
-            os2.pdf4net_symbol000031 = dxv(br.ReadBytes(2))
+            Dim version As Integer = BytesToUShort(br.ReadBytes(2))
+            os2.pdf4net_symbol00001 = BytesToShort(br.ReadBytes(2))
+            os2.wf = (BytesToUShort(br.ReadBytes(2)))
+            os2.pdf4net_symbol00002 = (BytesToUShort(br.ReadBytes(2)))
+            os2.wg = BytesToShort(br.ReadBytes(2))
+            os2.pdf4net_symbol00003 = BytesToShort(br.ReadBytes(2))
+            os2.pdf4net_symbol00004 = BytesToShort(br.ReadBytes(2))
+            os2.pdf4net_symbol00005 = BytesToShort(br.ReadBytes(2))
+            os2.pdf4net_symbol00006 = BytesToShort(br.ReadBytes(2))
+            os2.wh = BytesToShort(br.ReadBytes(2))
+            os2.pdf4net_symbol00008 = BytesToShort(br.ReadBytes(2))
+            os2.pdf4net_symbol00009 = BytesToShort(br.ReadBytes(2))
+            os2.pdf4net_symbol00010 = BytesToShort(br.ReadBytes(2))
+            os2.pdf4net_symbol000011 = BytesToShort(br.ReadBytes(2))
+            os2.pdf4net_symbol000021 = BytesToShort(br.ReadBytes(2))
+            os2.pdf4net_symbol000031 = BytesToShort(br.ReadBytes(2))
             os2.wi = br.ReadBytes(10)
             br.BaseStream.Seek(16, SeekOrigin.Current)
             os2.wj = br.ReadBytes(4)
-            os2.wk = (dxw(br.ReadBytes(2)))
-            os2.wl = (dxw(br.ReadBytes(2)))
-            os2.wm = (dxw(br.ReadBytes(2)))
-            os2.pdf4net_symbol000041 = dxv(br.ReadBytes(2))
-            os2.pdf4net_symbol000051 = dxv(br.ReadBytes(2))
-            os2.pdf4net_symbol000061 = dxv(br.ReadBytes(2))
+            os2.wk = (BytesToUShort(br.ReadBytes(2)))
+            os2.wl = (BytesToUShort(br.ReadBytes(2)))
+            os2.wm = (BytesToUShort(br.ReadBytes(2)))
+            os2.pdf4net_symbol000041 = BytesToShort(br.ReadBytes(2))
+            os2.pdf4net_symbol000051 = BytesToShort(br.ReadBytes(2))
+            os2.pdf4net_symbol000061 = BytesToShort(br.ReadBytes(2))
             os2.pdf4net_symbol000071 = CShort(os2.pdf4net_symbol000041 - os2.pdf4net_symbol000051 + os2.pdf4net_symbol000061)
-            os2.wn = (dxw(br.ReadBytes(2)))
-            os2.wo = (dxw(br.ReadBytes(2)))
+            os2.wn = (BytesToUShort(br.ReadBytes(2)))
+            os2.wo = (BytesToUShort(br.ReadBytes(2)))
             os2.wp = 0
             os2.wq = 0
             If version > 0 Then
@@ -392,40 +392,40 @@ Friend Class pdf4net_symbol00009
                 os2.wq = pdf4net_symbol00001(br.ReadBytes(4))
             End If
             If version > 1 Then
-                os2.wr = (dxv(br.ReadBytes(2)))
-                os2.ws = (dxv(br.ReadBytes(2)))
+                os2.wr = (BytesToShort(br.ReadBytes(2)))
+                os2.ws = (BytesToShort(br.ReadBytes(2)))
             Else
                 os2.ws = CInt(Fix(0.7 * defaultSbTypoAscender))
             End If
         Else
             Dim raw As Byte() = GetFontData("OS/2")
-            Dim version As Integer = dxw(SubArray(raw, 0, 2))
-            os2.pdf4net_symbol00001 = dxv(SubArray(raw, 2, 2))
-            os2.wf = (dxw(SubArray(raw, 4, 2)))
-            os2.pdf4net_symbol00002 = (dxw(SubArray(raw, 6, 2)))
-            os2.wg = dxv(SubArray(raw, 8, 2))
-            os2.pdf4net_symbol00003 = dxv(SubArray(raw, 10, 2))
-            os2.pdf4net_symbol00004 = dxv(SubArray(raw, 12, 2))
-            os2.pdf4net_symbol00005 = dxv(SubArray(raw, 14, 2))
-            os2.pdf4net_symbol00006 = dxv(SubArray(raw, 16, 2))
-            os2.wh = dxv(SubArray(raw, 18, 2))
-            os2.pdf4net_symbol00008 = dxv(SubArray(raw, 20, 2))
-            os2.pdf4net_symbol00009 = dxv(SubArray(raw, 22, 2))
-            os2.pdf4net_symbol00010 = dxv(SubArray(raw, 24, 2))
-            os2.pdf4net_symbol000011 = dxv(SubArray(raw, 26, 2))
-            os2.pdf4net_symbol000021 = dxv(SubArray(raw, 28, 2))
-            os2.pdf4net_symbol000031 = dxv(SubArray(raw, 30, 2))
+            Dim version As Integer = BytesToUShort(SubArray(raw, 0, 2))
+            os2.pdf4net_symbol00001 = BytesToShort(SubArray(raw, 2, 2))
+            os2.wf = (BytesToUShort(SubArray(raw, 4, 2)))
+            os2.pdf4net_symbol00002 = (BytesToUShort(SubArray(raw, 6, 2)))
+            os2.wg = BytesToShort(SubArray(raw, 8, 2))
+            os2.pdf4net_symbol00003 = BytesToShort(SubArray(raw, 10, 2))
+            os2.pdf4net_symbol00004 = BytesToShort(SubArray(raw, 12, 2))
+            os2.pdf4net_symbol00005 = BytesToShort(SubArray(raw, 14, 2))
+            os2.pdf4net_symbol00006 = BytesToShort(SubArray(raw, 16, 2))
+            os2.wh = BytesToShort(SubArray(raw, 18, 2))
+            os2.pdf4net_symbol00008 = BytesToShort(SubArray(raw, 20, 2))
+            os2.pdf4net_symbol00009 = BytesToShort(SubArray(raw, 22, 2))
+            os2.pdf4net_symbol00010 = BytesToShort(SubArray(raw, 24, 2))
+            os2.pdf4net_symbol000011 = BytesToShort(SubArray(raw, 26, 2))
+            os2.pdf4net_symbol000021 = BytesToShort(SubArray(raw, 28, 2))
+            os2.pdf4net_symbol000031 = BytesToShort(SubArray(raw, 30, 2))
             os2.wi = SubArray(raw, 32, 10)
             os2.wj = SubArray(raw, 58, 4)
-            os2.wk = (dxw(SubArray(raw, 62, 2)))
-            os2.wl = (dxw(SubArray(raw, 64, 2)))
-            os2.wm = (dxw(SubArray(raw, 66, 2)))
-            os2.pdf4net_symbol000041 = dxv(SubArray(raw, 68, 2))
-            os2.pdf4net_symbol000051 = dxv(SubArray(raw, 70, 2))
-            os2.pdf4net_symbol000061 = dxv(SubArray(raw, 72, 2))
+            os2.wk = (BytesToUShort(SubArray(raw, 62, 2)))
+            os2.wl = (BytesToUShort(SubArray(raw, 64, 2)))
+            os2.wm = (BytesToUShort(SubArray(raw, 66, 2)))
+            os2.pdf4net_symbol000041 = BytesToShort(SubArray(raw, 68, 2))
+            os2.pdf4net_symbol000051 = BytesToShort(SubArray(raw, 70, 2))
+            os2.pdf4net_symbol000061 = BytesToShort(SubArray(raw, 72, 2))
             os2.pdf4net_symbol000071 = CShort(os2.pdf4net_symbol000041 - os2.pdf4net_symbol000051 + os2.pdf4net_symbol000061)
-            os2.wn = (dxw(SubArray(raw, 74, 2)))
-            os2.wo = (dxw(SubArray(raw, 76, 2)))
+            os2.wn = (BytesToUShort(SubArray(raw, 74, 2)))
+            os2.wo = (BytesToUShort(SubArray(raw, 76, 2)))
             os2.wp = 0
             os2.wq = 0
             If version > 0 Then
@@ -433,8 +433,8 @@ Friend Class pdf4net_symbol00009
                 os2.wq = pdf4net_symbol00001(SubArray(raw, 82, 4))
             End If
             If version > 1 Then
-                os2.wr = dxv(SubArray(raw, 86, 2))
-                os2.ws = (dxv(SubArray(raw, 88, 2)))
+                os2.wr = BytesToShort(SubArray(raw, 86, 2))
+                os2.ws = (BytesToShort(SubArray(raw, 88, 2)))
             Else
                 os2.ws = CInt(Fix(0.7 * defaultSbTypoAscender))
             End If
@@ -454,8 +454,8 @@ Friend Class pdf4net_symbol00009
             End If
 
             br.BaseStream.Seek(postTable.pdf4net_symbol00001 + 4, SeekOrigin.Begin)
-            Dim intpart As Short = (dxv(br.ReadBytes(2)))
-            Dim fraction As Integer = (dxw(br.ReadBytes(2)))
+            Dim intpart As Short = (BytesToShort(br.ReadBytes(2)))
+            Dim fraction As Integer = (BytesToUShort(br.ReadBytes(2)))
             ItalicAngle = CType(intpart + fraction / 65536.0F, Single)
             br.BaseStream.Seek(4, SeekOrigin.Current)
             isFixedPitch = (pdf4net_symbol00001(br.ReadBytes(4)) <> 0)
@@ -467,8 +467,8 @@ Friend Class pdf4net_symbol00009
                 Return
             End If
 
-            Dim intpart As Short = dxv(SubArray(raw, 4, 2))
-            Dim fraction As Integer = (dxw(SubArray(raw, 6, 2)))
+            Dim intpart As Short = BytesToShort(SubArray(raw, 4, 2))
+            Dim fraction As Integer = (BytesToUShort(SubArray(raw, 6, 2)))
             ItalicAngle = CType(intpart + fraction / 65536.0F, Single)
             isFixedPitch = pdf4net_symbol00001(SubArray(raw, 12, 4)) <> 0
 
@@ -476,29 +476,29 @@ Friend Class pdf4net_symbol00009
     End Sub
 
     ''' <exclude/>
-    Protected Function dyb(ByVal br As BinaryReader) As String
+    Protected Function ReadPostScriptName(ByVal br As BinaryReader) As String
         If br IsNot Nothing Then
             Dim nameTable As Global.pdf4net_symbol000041.pdf4net_symbol00006 = DirectCast(_tables("name"), Global.pdf4net_symbol000041.pdf4net_symbol00006)
             If nameTable Is Nothing Then
                 Throw New PDFException("Invalid font file: " & _fileName & ". Table 'name' does not exist.")
             End If
             br.BaseStream.Seek(nameTable.pdf4net_symbol00001 + 2, SeekOrigin.Begin)
-            Dim count As Integer = dxw(br.ReadBytes(2))
-            Dim length1 As Integer = dxw(br.ReadBytes(2))
+            Dim count As Integer = BytesToUShort(br.ReadBytes(2))
+            Dim length1 As Integer = BytesToUShort(br.ReadBytes(2))
             For z As Integer = 0 To count - 1
-                Dim platformId As Integer = dxw(br.ReadBytes(2))
-                Dim encodingId As Integer = dxw(br.ReadBytes(2))
-                Dim languageId As Integer = dxw(br.ReadBytes(2))
-                Dim nameId As Integer = dxw(br.ReadBytes(2))
-                Dim length As Integer = dxw(br.ReadBytes(2))
-                Dim offset As Integer = dxw(br.ReadBytes(2))
+                Dim platformId As Integer = BytesToUShort(br.ReadBytes(2))
+                Dim encodingId As Integer = BytesToUShort(br.ReadBytes(2))
+                Dim languageId As Integer = BytesToUShort(br.ReadBytes(2))
+                Dim nameId As Integer = BytesToUShort(br.ReadBytes(2))
+                Dim length As Integer = BytesToUShort(br.ReadBytes(2))
+                Dim offset As Integer = BytesToUShort(br.ReadBytes(2))
                 If nameId = 6 Then
                     ' postscript name
                     br.BaseStream.Seek(nameTable.pdf4net_symbol00001 + length1 + offset, SeekOrigin.Begin)
                     Dim raw As Byte() = br.ReadBytes(length)
                     Dim fontElement As String
                     If platformId = 0 OrElse platformId = 3 Then
-                        fontElement = If((length Mod 2 = 0), dxx(raw), System.Text.Encoding.ASCII.GetString(raw))
+                        fontElement = If((length Mod 2 = 0), BytesToUnicodeString(raw), System.Text.Encoding.ASCII.GetString(raw))
                     Else
                         fontElement = System.Text.Encoding.ASCII.GetString(raw)
                     End If
@@ -510,21 +510,21 @@ Friend Class pdf4net_symbol00009
             Return fi.Name.Replace(" "c, "-"c)
         Else
             Dim raw As Byte() = GetFontData("name")
-            Dim count As Integer = dxw(SubArray(raw, 2, 2))
-            Dim stringOffset As Integer = dxw(SubArray(raw, 4, 2))
+            Dim count As Integer = BytesToUShort(SubArray(raw, 2, 2))
+            Dim stringOffset As Integer = BytesToUShort(SubArray(raw, 4, 2))
             Dim rec_size As Integer = 12
             For z As Integer = 0 To count - 1
-                Dim platformId As Integer = dxw(SubArray(raw, 6 + rec_size * z, 2))
-                Dim encodingId As Integer = dxw(SubArray(raw, 8 + rec_size * z, 2))
-                Dim languageId As Integer = dxw(SubArray(raw, 10 + rec_size * z, 2))
-                Dim nameId As Integer = dxw(SubArray(raw, 12 + rec_size * z, 2))
-                Dim length As Integer = dxw(SubArray(raw, 14 + rec_size * z, 2))
-                Dim offset As Integer = dxw(SubArray(raw, 16 + rec_size * z, 2))
+                Dim platformId As Integer = BytesToUShort(SubArray(raw, 6 + rec_size * z, 2))
+                Dim encodingId As Integer = BytesToUShort(SubArray(raw, 8 + rec_size * z, 2))
+                Dim languageId As Integer = BytesToUShort(SubArray(raw, 10 + rec_size * z, 2))
+                Dim nameId As Integer = BytesToUShort(SubArray(raw, 12 + rec_size * z, 2))
+                Dim length As Integer = BytesToUShort(SubArray(raw, 14 + rec_size * z, 2))
+                Dim offset As Integer = BytesToUShort(SubArray(raw, 16 + rec_size * z, 2))
                 If nameId = 6 Then
                     Dim data As Byte() = SubArray(raw, stringOffset + offset, length)
                     Dim font As String
                     If platformId = 0 OrElse platformId = 3 Then
-                        font = If((length Mod 2 = 0), dxx(data), System.Text.Encoding.ASCII.GetString(data))
+                        font = If((length Mod 2 = 0), BytesToUnicodeString(data), System.Text.Encoding.ASCII.GetString(data))
                     Else
                         font = System.Text.Encoding.ASCII.GetString(data)
                     End If
@@ -545,7 +545,7 @@ Friend Class pdf4net_symbol00009
             End If
             br.BaseStream.Seek(hmtxTable.pdf4net_symbol00001, SeekOrigin.Begin)
             For i As Integer = 0 To numberOfHMetrics - 1
-                widths(i) = dxw(br.ReadBytes(2)) * 1000 \ unitsPerEm
+                widths(i) = BytesToUShort(br.ReadBytes(2)) * 1000 \ unitsPerEm
                 br.ReadBytes(2)
             Next
         Else
@@ -554,7 +554,7 @@ Friend Class pdf4net_symbol00009
                 Throw New PDFException("Invalid font: " & _font.Name & ". Table 'hmtx' does not exist.")
             End If
             For i As Integer = 0 To numberOfHMetrics - 1
-                widths(i) = dxw(SubArray(raw, i * 4, 2)) * 1000 \ unitsPerEm
+                widths(i) = BytesToUShort(SubArray(raw, i * 4, 2)) * 1000 \ unitsPerEm
             Next
         End If
         Return widths
@@ -577,13 +577,13 @@ Friend Class pdf4net_symbol00009
             End If
             br.BaseStream.Seek(cmapTable.pdf4net_symbol00001, SeekOrigin.Begin)
             br.BaseStream.Seek(2, SeekOrigin.Current)
-            Dim tableCount As Integer = dxw(br.ReadBytes(2))
+            Dim tableCount As Integer = BytesToUShort(br.ReadBytes(2))
             _symbolic = False
             Dim unicodeOffset As Integer = 0
             Dim windowsOffset As Integer = 0
             For i As Integer = 0 To tableCount - 1
-                Dim platformID As Integer = dxw(br.ReadBytes(2))
-                Dim encodingID As Integer = dxw(br.ReadBytes(2))
+                Dim platformID As Integer = BytesToUShort(br.ReadBytes(2))
+                Dim encodingID As Integer = BytesToUShort(br.ReadBytes(2))
                 Dim offset As Integer = pdf4net_symbol00001(br.ReadBytes(4))
                 If platformID = 3 AndAlso encodingID = 0 Then
                     _symbolic = True
@@ -596,7 +596,7 @@ Friend Class pdf4net_symbol00009
             Next
             If unicodeOffset > 0 Then
                 br.BaseStream.Seek(cmapTable.pdf4net_symbol00001 + unicodeOffset, SeekOrigin.Begin)
-                Dim format As Integer = dxw(br.ReadBytes(2))
+                Dim format As Integer = BytesToUShort(br.ReadBytes(2))
                 Select Case format
                     Case 0
                         _macCharMap = pdf4net_symbol00001(br, DirectCast(Nothing, Byte()), 0)
@@ -610,7 +610,7 @@ Friend Class pdf4net_symbol00009
             End If
             If windowsOffset > 0 Then
                 br.BaseStream.Seek(cmapTable.pdf4net_symbol00001 + windowsOffset, SeekOrigin.Begin)
-                Dim format As Integer = dxw(br.ReadBytes(2))
+                Dim format As Integer = BytesToUShort(br.ReadBytes(2))
                 If format <> 4 Then Return
                 _unicodeCharMap = pdf4net_symbol00002(br, Nothing, 0)
             End If
@@ -621,14 +621,14 @@ Friend Class pdf4net_symbol00009
             End If
 
 
-            Dim count As Integer = dxw(SubArray(raw, 2, 2))
+            Dim count As Integer = BytesToUShort(SubArray(raw, 2, 2))
             _symbolic = False
             Dim unicodeOffset As Integer = 0
             Dim windowsOffset As Integer = 0
             Dim rec_size As Integer = 8
             For i As Integer = 0 To count - 1
-                Dim platformID As Integer = dxw(SubArray(raw, 4 + rec_size * i, 2))
-                Dim encodingID As Integer = dxw(SubArray(raw, 6 + rec_size * i, 2))
+                Dim platformID As Integer = BytesToUShort(SubArray(raw, 4 + rec_size * i, 2))
+                Dim encodingID As Integer = BytesToUShort(SubArray(raw, 6 + rec_size * i, 2))
                 Dim offset As Integer = pdf4net_symbol00001(SubArray(raw, 8 + rec_size * i, 4))
                 If platformID = 3 AndAlso encodingID = 0 Then
                     _symbolic = True
@@ -640,7 +640,7 @@ Friend Class pdf4net_symbol00009
                 End If
             Next
             If unicodeOffset > 0 Then
-                Dim format As Integer = dxw(SubArray(raw, unicodeOffset, 2))
+                Dim format As Integer = BytesToUShort(SubArray(raw, unicodeOffset, 2))
                 Select Case format
                     Case 0
                         _macCharMap = pdf4net_symbol00001(Nothing, raw, unicodeOffset + 2)
@@ -653,7 +653,7 @@ Friend Class pdf4net_symbol00009
                 End Select
             End If
             If windowsOffset > 0 Then
-                Dim format As Integer = dxw(SubArray(raw, windowsOffset, 2))
+                Dim format As Integer = BytesToUShort(SubArray(raw, windowsOffset, 2))
                 If format <> 4 Then Return
                 _unicodeCharMap = pdf4net_symbol00002(Nothing, raw, windowsOffset + 2)
             End If
@@ -688,34 +688,34 @@ Friend Class pdf4net_symbol00009
     Friend Function pdf4net_symbol00002(ByVal br As BinaryReader, ByVal raw As Byte(), ByVal start As Integer) As Hashtable
         Dim codeToUnicode As Hashtable = New Hashtable()
         If br IsNot Nothing Then
-            Dim length As Integer = dxw(br.ReadBytes(2))
+            Dim length As Integer = BytesToUShort(br.ReadBytes(2))
             br.BaseStream.Seek(2, SeekOrigin.Current)
-            Dim segCount As Integer = dxw(br.ReadBytes(2)) >> 1
+            Dim segCount As Integer = BytesToUShort(br.ReadBytes(2)) >> 1
             br.BaseStream.Seek(6, SeekOrigin.Current)
             Dim endCount As Integer() = New Integer((segCount) - 1) {}
             Dim endIndex As Integer
             For endIndex = 0 To segCount - 1
-                endCount(endIndex) = CInt(dxw(br.ReadBytes(2)))
+                endCount(endIndex) = CInt(BytesToUShort(br.ReadBytes(2)))
             Next
             br.BaseStream.Seek(2, SeekOrigin.Current)
             Dim startCount As Integer() = New Integer((segCount) - 1) {}
             Dim startIndex As Integer
             For startIndex = 0 To segCount - 1
-                startCount(startIndex) = CInt(dxw(br.ReadBytes(2)))
+                startCount(startIndex) = CInt(BytesToUShort(br.ReadBytes(2)))
             Next
             Dim idDelta As Integer() = New Integer((segCount) - 1) {}
             Dim deltaIndex As Integer
             For deltaIndex = 0 To segCount - 1
-                idDelta(deltaIndex) = CInt(dxw(br.ReadBytes(2)))
+                idDelta(deltaIndex) = CInt(BytesToUShort(br.ReadBytes(2)))
             Next
             Dim idRangeOffset As Integer() = New Integer((segCount) - 1) {}
             Dim rangeIndex As Integer
             For rangeIndex = 0 To segCount - 1
-                idRangeOffset(rangeIndex) = CInt(dxw(br.ReadBytes(2)))
+                idRangeOffset(rangeIndex) = CInt(BytesToUShort(br.ReadBytes(2)))
             Next
             Dim glyphIdArray As Integer() = New Integer(Math.Max(0, (length >> 1) - 8 - segCount * 4) - 1) {}
             For z As Integer = 0 To glyphIdArray.Length - 1
-                glyphIdArray(z) = CInt(dxw(br.ReadBytes(2)))
+                glyphIdArray(z) = CInt(BytesToUShort(br.ReadBytes(2)))
             Next
             For z As Integer = 0 To segCount - 1
                 Dim charCode As Integer = startCount(z)
@@ -739,39 +739,39 @@ Friend Class pdf4net_symbol00009
                 End While
             Next
         Else
-            Dim length As Integer = dxw(SubArray(raw, start, 2))
+            Dim length As Integer = BytesToUShort(SubArray(raw, start, 2))
             start += 4
-            Dim segCount As Integer = dxw(SubArray(raw, start, 2)) >> 1
+            Dim segCount As Integer = BytesToUShort(SubArray(raw, start, 2)) >> 1
             start += 2
             start += 6
             Dim endCount As Integer() = New Integer((segCount) - 1) {}
             Dim endIndex As Integer
             For endIndex = 0 To segCount - 1
-                endCount(endIndex) = CInt(dxw(SubArray(raw, start, 2)))
+                endCount(endIndex) = CInt(BytesToUShort(SubArray(raw, start, 2)))
                 start += 2
             Next
             start += 2
             Dim startCount As Integer() = New Integer((segCount) - 1) {}
             Dim startIndex As Integer
             For startIndex = 0 To segCount - 1
-                startCount(startIndex) = CInt(dxw(SubArray(raw, start, 2)))
+                startCount(startIndex) = CInt(BytesToUShort(SubArray(raw, start, 2)))
                 start += 2
             Next
             Dim idDelta As Integer() = New Integer((segCount) - 1) {}
             Dim deltaIndex As Integer
             For deltaIndex = 0 To segCount - 1
-                idDelta(deltaIndex) = CInt(dxw(SubArray(raw, start, 2)))
+                idDelta(deltaIndex) = CInt(BytesToUShort(SubArray(raw, start, 2)))
                 start += 2
             Next
             Dim idRangeOffset As Integer() = New Integer((segCount) - 1) {}
             Dim rangeIndex As Integer
             For rangeIndex = 0 To segCount - 1
-                idRangeOffset(rangeIndex) = CInt(dxw(SubArray(raw, start, 2)))
+                idRangeOffset(rangeIndex) = CInt(BytesToUShort(SubArray(raw, start, 2)))
                 start += 2
             Next
             Dim glyphIdArray As Integer() = New Integer(Math.Max(0, (length >> 1) - 8 - segCount * 4) - 1) {}
             For z As Integer = 0 To glyphIdArray.Length - 1
-                glyphIdArray(z) = CInt(dxw(SubArray(raw, start, 2)))
+                glyphIdArray(z) = CInt(BytesToUShort(SubArray(raw, start, 2)))
                 start += 2
             Next
             For z As Integer = 0 To segCount - 1
@@ -806,23 +806,23 @@ Friend Class pdf4net_symbol00009
         Dim entryCount As Integer
         If br IsNot Nothing Then
             br.BaseStream.Seek(4, SeekOrigin.Current)
-            firstCode = dxw(br.ReadBytes(2))
-            entryCount = dxw(br.ReadBytes(2))
+            firstCode = BytesToUShort(br.ReadBytes(2))
+            entryCount = BytesToUShort(br.ReadBytes(2))
             For z As Integer = 0 To entryCount - 1
                 Dim characterToCode As Global.pdf4net_symbol00002.pdf4net_symbol00006 = New Global.pdf4net_symbol00002.pdf4net_symbol00006()
-                characterToCode.pdf4net_symbol00001 = dxw(br.ReadBytes(2))
+                characterToCode.pdf4net_symbol00001 = BytesToUShort(br.ReadBytes(2))
                 characterToCode.pdf4net_symbol00002 = pdf4net_symbol00001(characterToCode.pdf4net_symbol00001)
                 codeToUnicode.Add((z + firstCode).ToString(CultureInfo.InvariantCulture), characterToCode)
             Next
         Else
             start += 4
-            firstCode = dxw(SubArray(raw, start, 2))
+            firstCode = BytesToUShort(SubArray(raw, start, 2))
             start += 2
-            entryCount = dxw(SubArray(raw, start, 2))
+            entryCount = BytesToUShort(SubArray(raw, start, 2))
             start += 2
             For z As Integer = 0 To entryCount - 1
                 Dim characterToCode As Global.pdf4net_symbol00002.pdf4net_symbol00006 = New Global.pdf4net_symbol00002.pdf4net_symbol00006()
-                characterToCode.pdf4net_symbol00001 = dxw(SubArray(raw, start, 2))
+                characterToCode.pdf4net_symbol00001 = BytesToUShort(SubArray(raw, start, 2))
                 start += 2
                 characterToCode.pdf4net_symbol00002 = pdf4net_symbol00001(characterToCode.pdf4net_symbol00001)
                 codeToUnicode.Add((z + firstCode).ToString(CultureInfo.InvariantCulture), characterToCode)
@@ -832,13 +832,13 @@ Friend Class pdf4net_symbol00009
     End Function
 
     ''' <exclude/>
-    Protected Function dxu() As Integer()
+    Protected Function GetCharWidths() As Integer()
         Dim result As Integer() = New Integer(255) {}
         _winAnsiChars = New Char(255) {}
 
         If _symbolic Then
             For i As Integer = 0 To 256 - 1
-                Dim c As Global.pdf4net_symbol00002.pdf4net_symbol00006 = dyc(i)
+                Dim c As Global.pdf4net_symbol00002.pdf4net_symbol00006 = GetCharacterEntry(i)
                 result(i) = If((c Is Nothing), 0, c.pdf4net_symbol00002)
             Next
         Else
@@ -854,11 +854,11 @@ Friend Class pdf4net_symbol00009
                 End If
                 _winAnsiChars(i) = ch
 
-                Dim characterToCode As Global.pdf4net_symbol00002.pdf4net_symbol00006 = dyc(AscW(ch))
+                Dim characterToCode As Global.pdf4net_symbol00002.pdf4net_symbol00006 = GetCharacterEntry(AscW(ch))
                 If characterToCode IsNot Nothing Then
                     result(i) = characterToCode.pdf4net_symbol00002
                 Else
-                    characterToCode = dyc(32)
+                    characterToCode = GetCharacterEntry(32)
                     result(i) = If((characterToCode Is Nothing), 0, characterToCode.pdf4net_symbol00002)
                 End If
             Next
@@ -877,7 +877,7 @@ Friend Class pdf4net_symbol00009
                 If _symbolic OrElse isUnicode Then
                     Dim originalCode As Integer = DirectCast(entry.Value, Integer)
                     If originalCode = 1 Then
-                        characterToCode = dyc(code)
+                        characterToCode = GetCharacterEntry(code)
                     Else
                         characterToCode = New Global.pdf4net_symbol00002.pdf4net_symbol00006()
                         characterToCode.pdf4net_symbol00001 = code
@@ -887,7 +887,7 @@ Friend Class pdf4net_symbol00009
                         Dim message As String = String.Format("The text uses Unicode characters, but the font was not declared Unicode." & vbCrLf & "Font: {0} / Char code: {1} / Char: {2}", _fontName, code, ChrW(code))
                         Throw New Exception(message)
                     End If
-                    characterToCode = dyc(AscW(_winAnsiChars(code)))
+                    characterToCode = GetCharacterEntry(AscW(_winAnsiChars(code)))
                 End If
                 If characterToCode IsNot Nothing Then
                     glyphToCode(characterToCode.pdf4net_symbol00001) = code
@@ -898,20 +898,20 @@ Friend Class pdf4net_symbol00009
     End Function
 
     ''' <exclude/>
-    Friend Function dyd(ByVal codeToUnicode As Hashtable, ByVal isUnicode As Boolean) As String
+    Friend Function GetGlyphWidthsArray(ByVal codeToUnicode As Hashtable, ByVal isUnicode As Boolean) As String
         Dim toUnicode As StringBuilder = New StringBuilder("[")
         If codeToUnicode IsNot Nothing Then
             For Each entry As DictionaryEntry In codeToUnicode
                 Dim code As Integer = DirectCast(entry.Key, Integer)
                 Dim characterToCode As Global.pdf4net_symbol00002.pdf4net_symbol00006
                 If _symbolic OrElse isUnicode Then
-                    characterToCode = dyc(code)
+                    characterToCode = GetCharacterEntry(code)
                 Else
                     If code >= _winAnsiChars.Length Then
                         Dim message As String = String.Format("The text uses Unicode characters, but the font was not declared Unicode." & vbCrLf & "Font: {0} / Char code: {1} / Char: {2}", _fontName, code, ChrW(code))
                         Throw New Exception(message)
                     End If
-                    characterToCode = dyc(AscW(_winAnsiChars(code)))
+                    characterToCode = GetCharacterEntry(AscW(_winAnsiChars(code)))
                 End If
 
                 If characterToCode IsNot Nothing Then
@@ -929,14 +929,14 @@ Friend Class pdf4net_symbol00009
         For z As Integer = 0 To s.Length - 1
             Dim characterToCode As Global.pdf4net_symbol00002.pdf4net_symbol00006
             If _symbolic OrElse isUnicode Then
-                characterToCode = dyc(AscW(s.Chars(z)))
+                characterToCode = GetCharacterEntry(AscW(s.Chars(z)))
             Else
                 Dim code As Integer = AscW(s.Chars(z))
                 If code >= _winAnsiChars.Length Then
                     Dim message As String = String.Format("The text uses Unicode characters, but the font was not declared Unicode." & vbCrLf & "Font: {0} / Char code: {1} / Char: {2}", _fontName, code, ChrW(code))
                     Throw New Exception(message)
                 End If
-                characterToCode = dyc(AscW(_winAnsiChars(code)))
+                characterToCode = GetCharacterEntry(AscW(_winAnsiChars(code)))
             End If
 
             If characterToCode IsNot Nothing Then
@@ -949,7 +949,7 @@ Friend Class pdf4net_symbol00009
     End Function
 
     ''' <exclude/>
-    Friend Function dyc(ByVal code As Integer) As Global.pdf4net_symbol00002.pdf4net_symbol00006
+    Friend Function GetCharacterEntry(ByVal code As Integer) As Global.pdf4net_symbol00002.pdf4net_symbol00006
         If Not _symbolic AndAlso _unicodeCharMap IsNot Nothing Then
             Return CType(_unicodeCharMap(code.ToString(CultureInfo.InvariantCulture)), Global.pdf4net_symbol00002.pdf4net_symbol00006)
         End If

@@ -79,18 +79,17 @@ Friend Class ae
         Return String.Format(CultureInfo.InvariantCulture, "{0:0.######} {1:0.######} {2:0.######}", Me.red, Me.green, Me.blue)
     End Function
 
-    Public Overrides Function pdf4net_symbol00002(ByVal b As Single) As Color
+    Public Overrides Function pdf4net_symbol00002(ByVal alpha As Single) As Color
         Dim redValue As Int32 = CInt(255 * Me.red)
         Dim greenValue As Int32 = CInt(255 * Me.green)
         Dim blueValue As Int32 = CInt(255 * Me.blue)
-        Dim alphaValue As Int32 = CInt(255 * b)
+        Dim alphaValue As Int32 = CInt(255 * alpha)
         Return Color.FromArgb(alphaValue, redValue, greenValue, blueValue)
 
     End Function
 
     Public Overrides Function pdf4net_symbol00003() As Global.pdf4net_symbol000021.pdf4net_symbol000031
-        Dim copy As ae = New ae(Me.red, Me.green, Me.blue)
-        Return copy
+        Return New ae(Me.red, Me.green, Me.blue)
 
     End Function
 

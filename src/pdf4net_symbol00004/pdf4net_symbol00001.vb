@@ -505,8 +505,8 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
         ''' <summary>
         ''' The metrics a font descriptor gives.
         ''' </summary>
-        Friend Sub New(ByVal d As Global.pdf4net_symbol00005.pdf4net_symbol000041)
-            Me.New(d.FontName, d.Ascent, d.Descent, d.Leading, d.CapHeight, d.XHeight, d.StemV, d.StemH, d.AverageWidth, d.MaxWidth, d.FontBBox)
+        Friend Sub New(ByVal descriptor As Global.pdf4net_symbol00005.pdf4net_symbol000041)
+            Me.New(descriptor.FontName, descriptor.Ascent, descriptor.Descent, descriptor.Leading, descriptor.CapHeight, descriptor.XHeight, descriptor.StemV, descriptor.StemH, descriptor.AverageWidth, descriptor.MaxWidth, descriptor.FontBBox)
         End Sub
 
         Public ReadOnly Property Name() As String

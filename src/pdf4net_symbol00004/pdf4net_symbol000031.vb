@@ -39,7 +39,7 @@ Friend Class pdf4net_symbol000031
     Private mD As String = ""
     Private mRI As String = ""
     Private mOP As String = ""
-    Private mop1 As String = ""
+    Private mOPNonStroking As String = ""
     Private mOPM As Integer = -1
     Private mImportedArray As ArrayList
     Private mBG As String = ""
@@ -73,7 +73,7 @@ Friend Class pdf4net_symbol000031
     Private msMask As String = ""
     Private mSMaskImported As pdf4net_symbol000011
     Private mCA As Single = -1
-    Private mca1 As Single = -1
+    Private mCANonStroking As Single = -1
     Private mAIS As String = ""
     Private mTK As String = ""
 
@@ -163,10 +163,10 @@ Friend Class pdf4net_symbol000031
     '/op boolean             boolean
     Public Property OPNonStroking() As String
         Get
-            Return mop1
+            Return mOPNonStroking
         End Get
         Set(ByVal Value As String)
-            mop1 = Value
+            mOPNonStroking = Value
         End Set
     End Property
 
@@ -431,10 +431,10 @@ Friend Class pdf4net_symbol000031
     '/ca number              number
     Public Property CANonStroking() As Single
         Get
-            Return mca1
+            Return mCANonStroking
         End Get
         Set(ByVal Value As Single)
-            mca1 = Value
+            mCANonStroking = Value
         End Set
     End Property
 
@@ -595,8 +595,8 @@ Friend Class pdf4net_symbol000031
             tobjString.AppendFormat("/OP {0}" & ControlChars.Lf, mOP)
         End If
 
-        If mop1 <> "" Then
-            tobjString.AppendFormat("/op {0}" & ControlChars.Lf, mop1)
+        If mOPNonStroking <> "" Then
+            tobjString.AppendFormat("/op {0}" & ControlChars.Lf, mOPNonStroking)
         End If
 
         If mOPM <> -1 Then
@@ -725,8 +725,8 @@ Friend Class pdf4net_symbol000031
             tobjString.AppendFormat(CultureInfo.InvariantCulture, "/CA {0:0.000}" & ControlChars.Lf, mCA)
         End If
 
-        If mca1 <> -1 Then
-            tobjString.AppendFormat(CultureInfo.InvariantCulture, "/ca {0:0.000}" & ControlChars.Lf, mca1)
+        If mCANonStroking <> -1 Then
+            tobjString.AppendFormat(CultureInfo.InvariantCulture, "/ca {0:0.000}" & ControlChars.Lf, mCANonStroking)
         End If
 
         If mAIS <> "" Then
@@ -1159,8 +1159,8 @@ Friend Class pdf4net_symbol000031
             tobjString.AppendFormat("/OP {0}" & ControlChars.Lf, mOP)
         End If
 
-        If mop1 <> "" Then
-            tobjString.AppendFormat("/op {0}" & ControlChars.Lf, mop1)
+        If mOPNonStroking <> "" Then
+            tobjString.AppendFormat("/op {0}" & ControlChars.Lf, mOPNonStroking)
         End If
 
         If mOPM <> -1 Then
@@ -1282,8 +1282,8 @@ Friend Class pdf4net_symbol000031
             tobjString.AppendFormat(CultureInfo.InvariantCulture, "/CA {0:0.000}" & ControlChars.Lf, mCA)
         End If
 
-        If mca1 <> -1 Then
-            tobjString.AppendFormat(CultureInfo.InvariantCulture, "/ca {0:0.000}" & ControlChars.Lf, mca1)
+        If mCANonStroking <> -1 Then
+            tobjString.AppendFormat(CultureInfo.InvariantCulture, "/ca {0:0.000}" & ControlChars.Lf, mCANonStroking)
         End If
 
         If mAIS <> "" Then
@@ -1299,14 +1299,14 @@ Friend Class pdf4net_symbol000031
 
         'write object to stream
         Dim start As Long = pdfStream.Position
-        ' start was taken just before this write and endd is taken right after it, so their
+        ' start was taken just before this write and endPosition is taken right after it, so their
         ' difference is the byte length of the object. For example, start 1000 and end 1184 record
         ' a length of 184 for objectID.
         WriteObjectToStream(pdfStream, tobjString)
-        Dim endd As Long = pdfStream.Position
+        Dim endPosition As Long = pdfStream.Position
 
         'update cross reference table for the current save
-        doc.UpdateCrossReferenceTableEntry(objectID, endd - start)
+        doc.UpdateCrossReferenceTableEntry(objectID, endPosition - start)
 
     End Sub
 

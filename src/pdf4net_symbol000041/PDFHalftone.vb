@@ -254,8 +254,8 @@ Friend Class PDFHalftone
             ' The name is passed through the document's security manager with this object's ID and
             ' generation 0, so it depends on objectID. CInt throws OverflowException when objectID
             ' exceeds Integer.MaxValue.
-            Dim u As String = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwd(Me.document.SecurityManager, CInt(objectID), 0, Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(_halftoneName))
-            s.AppendFormat("/HalftoneName {0}" & ChrW(10), u)
+            Dim encodedName As String = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwd(Me.document.SecurityManager, CInt(objectID), 0, Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(_halftoneName))
+            s.AppendFormat("/HalftoneName {0}" & ChrW(10), encodedName)
         End If
         If _frequency <> -1 Then
             ' "0.####" keeps at most four decimals and drops trailing zeros. For example, 60.125
@@ -424,8 +424,8 @@ Friend Class PDFHalftone
         If _halftoneName <> "" Then
             ' Uses the doc argument's security manager, where the stream writer above uses
             ' Me.document.
-            Dim u As String = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwd(doc.SecurityManager, CInt(objectID), 0, Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(_halftoneName))
-            s.AppendFormat("/HalftoneName {0}" & ChrW(10), u)
+            Dim encodedName As String = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwd(doc.SecurityManager, CInt(objectID), 0, Global.pdf4net_symbol00001.pdf4net_symbol00009.pdf4net_symbol00001(_halftoneName))
+            s.AppendFormat("/HalftoneName {0}" & ChrW(10), encodedName)
         End If
         If _frequency <> -1 Then
             s.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/Frequency {0:0.####}" & ChrW(10), _frequency)

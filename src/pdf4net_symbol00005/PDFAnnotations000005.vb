@@ -103,13 +103,13 @@ Namespace pdf4net_symbol00005
             ' A count of 0 gives an empty array, and GetObjectData then rejects every index.
             ReDim objectOffsets(objectCountValue * 2 - 1)
             Dim tokenList As String = System.Text.Encoding.ASCII.GetString(dataValue, 0, firstOffsetValue)
-            Dim pdfR As Global.pdf4net_symbol000021.StringTokenizer = New Global.pdf4net_symbol000021.StringTokenizer(tokenList)
+            Dim tokenizer As Global.pdf4net_symbol000021.StringTokenizer = New Global.pdf4net_symbol000021.StringTokenizer(tokenList)
             Dim idx As Int32
             For idx = 0 To objectCountValue - 1
                 ' Int32.Parse throws FormatException on a token that is not an integer, so a
                 ' malformed header fails here instead of yielding bad offsets.
-                objectOffsets(2 * idx) = Int32.Parse(pdfR.NextToken())
-                objectOffsets(2 * idx + 1) = Int32.Parse(pdfR.NextToken())
+                objectOffsets(2 * idx) = Int32.Parse(tokenizer.NextToken())
+                objectOffsets(2 * idx + 1) = Int32.Parse(tokenizer.NextToken())
                 ' An offset may equal the body length, which yields an empty last object. The
                 ' order between entries is checked later, in GetObjectData.
                 If objectOffsets(2 * idx + 1) < 0 OrElse objectOffsets(2 * idx + 1) > dataValue.Length - firstOffsetValue Then

@@ -165,9 +165,9 @@ Namespace pdf4net_symbol00005
 
             MyBase.SaveObject(doc, pdfStream)
 
-            Dim imgData As Byte() = Me.m_Content
-            If imgData IsNot Nothing Then
-                imgData = Global.GARSALIX.Components.PDF4NET.Util.PDFUtil.EncryptBytes(doc.SecurityManager, CInt(Me.objectID), 0, imgData)
+            Dim data As Byte() = Me.m_Content
+            If data IsNot Nothing Then
+                data = Global.GARSALIX.Components.PDF4NET.Util.PDFUtil.EncryptBytes(doc.SecurityManager, CInt(Me.objectID), 0, data)
             End If
 
             Dim header As New StringBuilder
@@ -194,8 +194,8 @@ Namespace pdf4net_symbol00005
             If Filter <> "" Then
                 header.AppendFormat("/Filter {0}" & vbLf, Filter)
             End If
-            If imgData IsNot Nothing Then
-                header.AppendFormat("/Length {0}" & vbLf, imgData.Length)
+            If data IsNot Nothing Then
+                header.AppendFormat("/Length {0}" & vbLf, data.Length)
             End If
             header.Append(">>" & vbLf & "stream" & vbLf)
             ' Captured before the header, so the size recorded below covers the whole object, from
@@ -203,15 +203,15 @@ Namespace pdf4net_symbol00005
             Dim position As Long = pdfStream.Position
             WriteObjectToStream(pdfStream, header)
 
-            If imgData IsNot Nothing Then
-                pdfStream.Write(imgData, 0, imgData.Length)
+            If data IsNot Nothing Then
+                pdfStream.Write(data, 0, data.Length)
             End If
 
             WriteObjectToStream(pdfStream, vbLf & "endstream" & vbLf & "endobj" & vbLf)
 
-            Dim objLen As Long = pdfStream.Position
+            Dim endPosition As Long = pdfStream.Position
             ' Records this object's ID with its total written size in bytes.
-            doc.UpdateCrossRefList(Me.objectID, objLen - position)
+            doc.UpdateCrossRefList(Me.objectID, endPosition - position)
         End Sub
 
 

@@ -110,7 +110,7 @@ Namespace pdf4net_symbol000051
 		End Function
 
 		Public Function getRectangle() As Global.pdf4net_symbol000041.pdf4net_symbol00008
-			Dim r As Global.pdf4net_symbol000041.pdf4net_symbol00008 = Nothing
+			Dim rect As Global.pdf4net_symbol000041.pdf4net_symbol00008 = Nothing
 			' Only a four-item array yields a rectangle. Any other length returns Nothing.
 			If (itemsArray.Count = 4) Then
 				Dim x0, y0, x1, y1 As Single
@@ -136,10 +136,10 @@ Namespace pdf4net_symbol000051
 					y1 = swp
 				End If
 
-				r = New Global.pdf4net_symbol000041.pdf4net_symbol00008(x0, y0, x1, y1)
+				rect = New Global.pdf4net_symbol000041.pdf4net_symbol00008(x0, y0, x1, y1)
 			End If
 
-			Return r
+			Return rect
 		End Function
 
 #End Region

@@ -165,9 +165,9 @@ Namespace pdf4net_symbol000051
 
             ' Taken once, so every file from this call shares one yyyyMMddHHmmss prefix; files
             ' with the same name are overwritten.
-            Dim ed As DateTime = DateTime.Now
+            Dim timestamp As DateTime = DateTime.Now
 
-            Dim sDate As String = ed.ToString("yyyyMMddHHmmss")
+            Dim sDate As String = timestamp.ToString("yyyyMMddHHmmss")
 
             Dim sCompleteContent As String = ""
 

@@ -41,7 +41,7 @@ Class pdf4net_symbol000011
 	''' <summary>
 	''' Same output as SaveObject, but repeated only when the stream changes.
 	''' </summary>
-	Friend Overrides Sub pdf4net_symbol00003(ByVal pdfStream As System.IO.Stream, ByRef filelength As Integer)
+	Friend Overrides Sub pdf4net_symbol00003(ByVal pdfStream As System.IO.Stream, ByRef objectCount As Integer)
 
 
         If (isObjectSaved) Then
@@ -51,7 +51,7 @@ Class pdf4net_symbol000011
         End If
 
 
-        MyBase.pdf4net_symbol00003(pdfStream, filelength)
+        MyBase.pdf4net_symbol00003(pdfStream, objectCount)
         Dim builder As New StringBuilder()
         builder.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /Encoding" & vbLf, objectID)
 		

@@ -264,11 +264,11 @@ Namespace pdf4net_symbol00007
 
 			' The position before and after the write gives the object's length in bytes. For
 			' example, 1000 to 1085 records 85 for this object number.
-			Dim p As Long = pdfStream.Position
+			Dim startPosition As Long = pdfStream.Position
 			Me.WriteObjectToStream(pdfStream, pdfContent)
-			Dim p2 As Long = pdfStream.Position
+			Dim endPosition As Long = pdfStream.Position
 
-			doc.pdf4net_symbol00001(Me.objectID, p2 - p)
+			doc.pdf4net_symbol00001(Me.objectID, endPosition - startPosition)
 		End Sub
 #End Region
 	End Class

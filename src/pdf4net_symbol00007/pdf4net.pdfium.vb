@@ -178,7 +178,7 @@ Namespace pdf4net_symbol00007
          MyBase.pdf4net_symbol00003(stream, counter)
 
          Dim sb As New StringBuilder
-         Dim nt As String = ""
+         Dim encodedText As String = ""
          ' Object number with generation 0. For example, objectID 12 starts "12 0 obj", then "<<"
          ' and "/Type /MediaClip", each on its own line.
          sb.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /MediaClip" & vbLf, objectID)
@@ -191,8 +191,8 @@ Namespace pdf4net_symbol00007
             ' Encoding.ASCII turns non-ASCII characters into "?". The encoded text is computed
             ' from objectID and generation 0. CInt throws OverflowException if objectID exceeds
             ' Integer.MaxValue.
-            nt = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwd(document.SecurityManager, CInt(objectID), 0, Encoding.ASCII.GetBytes(_clipName))
-            sb.AppendFormat("/N {0}" & vbLf, nt)
+            encodedText = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwd(document.SecurityManager, CInt(objectID), 0, Encoding.ASCII.GetBytes(_clipName))
+            sb.AppendFormat("/N {0}" & vbLf, encodedText)
          End If
 
          ' Data object, file and clip all write under /D, in this order. Each is an indirect
@@ -213,8 +213,8 @@ Namespace pdf4net_symbol00007
             sb.AppendFormat("/P {0} 0 R" & vbLf, DirectCast(_permissions, PDFBaseObject).pdf4net_symbol00001())
          End If
          If _contentType <> "" Then
-            nt = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwd(document.SecurityManager, CInt(objectID), 0, Encoding.ASCII.GetBytes(_contentType))
-            sb.AppendFormat("/CT {0}" & vbLf, nt)
+            encodedText = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwd(document.SecurityManager, CInt(objectID), 0, Encoding.ASCII.GetBytes(_contentType))
+            sb.AppendFormat("/CT {0}" & vbLf, encodedText)
          End If
 
          If _players IsNot Nothing Then
@@ -433,14 +433,14 @@ Namespace pdf4net_symbol00007
          MyBase.SaveObject(doc, pdfStream)
 
          Dim sb As New StringBuilder
-         Dim nt As String = ""
+         Dim encodedText As String = ""
          sb.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /MediaClip" & vbLf, objectID)
          If _subtype <> "" Then
             sb.AppendFormat("/S {0}" & vbLf, _subtype)
          End If
          If _clipName <> "" Then
-            nt = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwd(doc.SecurityManager, CInt(objectID), 0, Encoding.ASCII.GetBytes(_clipName))
-            sb.AppendFormat("/N {0}" & vbLf, nt)
+            encodedText = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwd(doc.SecurityManager, CInt(objectID), 0, Encoding.ASCII.GetBytes(_clipName))
+            sb.AppendFormat("/N {0}" & vbLf, encodedText)
          End If
 
          If _dataObject IsNot Nothing Then
@@ -457,8 +457,8 @@ Namespace pdf4net_symbol00007
             sb.AppendFormat("/P {0} 0 R" & vbLf, DirectCast(_permissions, PDFBaseObject).pdf4net_symbol00001())
          End If
          If _contentType <> "" Then
-            nt = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwd(doc.SecurityManager, CInt(objectID), 0, Encoding.ASCII.GetBytes(_contentType))
-            sb.AppendFormat("/CT {0}" & vbLf, nt)
+            encodedText = Global.pdf4net_symbol00001.pdf4net_symbol00009.dwd(doc.SecurityManager, CInt(objectID), 0, Encoding.ASCII.GetBytes(_contentType))
+            sb.AppendFormat("/CT {0}" & vbLf, encodedText)
          End If
 
          If _players IsNot Nothing Then

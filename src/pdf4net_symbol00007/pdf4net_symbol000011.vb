@@ -73,7 +73,7 @@ Friend Class pdf4net_symbol000011
   ''' Saves the mask object to the stream
   ''' </summary>
   ''' <remarks></remarks>
-  Friend Overrides Sub pdf4net_symbol00003(ByVal stream As IO.Stream, ByRef b As Integer)
+  Friend Overrides Sub pdf4net_symbol00003(ByVal stream As IO.Stream, ByRef objectCount As Integer)
     ' A repeat call for the same stream writes nothing. A different stream gets its own copy.
     If isObjectSaved AndAlso lastSaveObjectStream Is stream Then
       Exit Sub
@@ -84,17 +84,17 @@ Friend Class pdf4net_symbol000011
       ' detached. The function takes it through pdf4net_symbol00001 and the form through
       ' pdf4net_symbol00006.
       maskObject.pdf4net_symbol00001(Me.document)
-      maskObject.pdf4net_symbol00003(stream, b)
+      maskObject.pdf4net_symbol00003(stream, objectCount)
       maskObject.pdf4net_symbol00001(CType(Nothing, GARSALIX.Components.PDF4NET.PDFDocument))
     End If
 
     If IsNothing(form) = False Then
       form.SourceDocument = Me.document
-      form.pdf4net_symbol00003(stream, b)
+      form.pdf4net_symbol00003(stream, objectCount)
       DirectCast(form, GARSALIX.Components.PDF4NET.PDFFile.PDFImportedObject).SourceDocument = Nothing
     End If
 
-    MyBase.pdf4net_symbol00003(stream, b)
+    MyBase.pdf4net_symbol00003(stream, objectCount)
 
     ' Entries appear only for non-empty values. The /S, /BC and /TR strings go out verbatim, so
     ' they must already be PDF syntax.

@@ -8,23 +8,23 @@ Namespace pdf4net_symbol00010
 	''' </summary>
 	Friend Class PDFBoolean
 		Inherits Global.pdf4net_symbol00005.TokenLangPart
-		Private mval As Boolean
+		Private _value As Boolean
 #Region "Constructor"
 		Public Sub New()
 		End Sub
 
-		Public Sub New(ByVal _value As Boolean)
-			mval = _value
+		Public Sub New(ByVal value As Boolean)
+			_value = value
 		End Sub
 #End Region
 
 #Region "Properties"
 		Public Property Value() As Boolean
 			Get
-				Return mval
+				Return _value
 			End Get
 			Set(ByVal value As Boolean)
-				mval = value
+				_value = value
 			End Set
 		End Property
 #End Region
@@ -32,7 +32,7 @@ Namespace pdf4net_symbol00010
 #Region "Overriden methods"
 
 		Public Overrides Function ToString() As String
-			If (mval = False) Then
+			If (_value = False) Then
 				Return "false"
 			End If
 
