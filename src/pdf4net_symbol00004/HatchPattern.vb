@@ -56,104 +56,104 @@ Namespace pdf4net_symbol00004
         End Property
 #End Region
 #Region "Internal and Private Methods"
-        Friend Overrides Function GetContentBytes(ByVal b As GARSALIX.Components.PDF4NET.ColorSpace) As Byte()
+        Friend Overrides Function GetContentBytes(ByVal colorSpace As GARSALIX.Components.PDF4NET.ColorSpace) As Byte()
             Me.m_patternHeight = Me.m_cellHeight
             Me.m_patternWidth = Me.m_cellWidth
-            Dim c As New System.Text.StringBuilder
+            Dim sb As New System.Text.StringBuilder
             ' The background rectangle covers the whole cell and is drawn before the lines, so the
             ' lines stay on top.
             If Not (Me.m_backgroundColor Is Nothing) Then
-                c.Append(PdfContentOperators.PDFOperators.SetColorSpace(b, False))
-                c.Append(ChrW(10))
-                c.Append(PdfContentOperators.PDFOperators.SetColor(Me.m_backgroundColor, b, False))
-                c.Append(ChrW(10))
-                c.Append(PdfContentOperators.PDFOperators.RectangleOperator(0, 0, Me.m_cellWidth, Me.m_cellHeight))
-                c.Append(ChrW(10))
-                c.Append(PdfContentOperators.PDFOperators.FillOperator())
-                c.Append(ChrW(10))
+                sb.Append(PdfContentOperators.PDFOperators.SetColorSpace(colorSpace, False))
+                sb.Append(ChrW(10))
+                sb.Append(PdfContentOperators.PDFOperators.SetColor(Me.m_backgroundColor, colorSpace, False))
+                sb.Append(ChrW(10))
+                sb.Append(PdfContentOperators.PDFOperators.RectangleOperator(0, 0, Me.m_cellWidth, Me.m_cellHeight))
+                sb.Append(ChrW(10))
+                sb.Append(PdfContentOperators.PDFOperators.FillOperator())
+                sb.Append(ChrW(10))
             End If
-            c.Append(PdfContentOperators.PDFOperators.SetColorSpace(b, True))
-            c.Append(ChrW(10))
-            c.Append(PdfContentOperators.PDFOperators.SetColor(Me.m_foregroundColor, b, True))
-            c.Append(ChrW(10))
+            sb.Append(PdfContentOperators.PDFOperators.SetColorSpace(colorSpace, True))
+            sb.Append(ChrW(10))
+            sb.Append(PdfContentOperators.PDFOperators.SetColor(Me.m_foregroundColor, colorSpace, True))
+            sb.Append(ChrW(10))
             ' Line width is fixed at 0.5 pattern units whatever the cell size.
-            c.Append("0.5 w" & ChrW(10))
+            sb.Append("0.5 w" & ChrW(10))
             Select Case Me.m_hatchStyle
                 Case GARSALIX.Components.PDF4NET.Graphics.HatchType.BackwardDiagonal
-                    c = Me.DrawBackwardDiagonal(c)
+                    sb = Me.DrawBackwardDiagonal(sb)
                     Exit Select
                 Case GARSALIX.Components.PDF4NET.Graphics.HatchType.ForwardDiagonal
-                    c = Me.DrawForwardDiagonal(c)
+                    sb = Me.DrawForwardDiagonal(sb)
                     Exit Select
                 Case GARSALIX.Components.PDF4NET.Graphics.HatchType.Cross
-                    c = Me.DrawCross(c)
+                    sb = Me.DrawCross(sb)
                     Exit Select
                 Case GARSALIX.Components.PDF4NET.Graphics.HatchType.DiagonalCross
-                    c = Me.DrawDiagonalCross(c)
+                    sb = Me.DrawDiagonalCross(sb)
                     Exit Select
                 Case GARSALIX.Components.PDF4NET.Graphics.HatchType.Vertical
-                    c = Me.DrawVertical(c)
+                    sb = Me.DrawVertical(sb)
                     Exit Select
                 Case GARSALIX.Components.PDF4NET.Graphics.HatchType.Horizontal
-                    c = Me.DrawHorizontal(c)
+                    sb = Me.DrawHorizontal(sb)
                     Exit Select
                 ' Any other hatch value draws horizontal lines.
                 Case Else
-                    c = Me.DrawHorizontal(c)
+                    sb = Me.DrawHorizontal(sb)
                     Exit Select
             End Select
             ' Only ASCII operators and numbers are written; any other character would be encoded
             ' as '?'.
-            Return System.Text.Encoding.ASCII.GetBytes(c.ToString)
+            Return System.Text.Encoding.ASCII.GetBytes(sb.ToString)
         End Function
-        Private Function DrawBackwardDiagonal(ByVal b As System.Text.StringBuilder) As System.Text.StringBuilder
+        Private Function DrawBackwardDiagonal(ByVal sb As System.Text.StringBuilder) As System.Text.StringBuilder
             ' All three strokes share the slope cellHeight/cellWidth. The second and third pass
             ' through the corners (w,0) and (0,h), one cell away from the first. With an 8 by 8
             ' cell they are (0,0)-(8,8), (0,-8)-(16,8) and (-8,0)-(8,16).
-            b.Append(PdfContentOperators.PDFOperators.LineToOperator2(0, 0, Me.m_cellWidth, Me.m_cellHeight))
-            b.Append(" S" & ChrW(10))
-            b.Append(PdfContentOperators.PDFOperators.LineToOperator2(0, -Me.m_cellHeight, 2 * Me.m_cellWidth, Me.m_cellHeight))
-            b.Append(" S" & ChrW(10))
-            b.Append(PdfContentOperators.PDFOperators.LineToOperator2(-Me.m_cellWidth, 0, Me.m_cellWidth, 2 * Me.m_cellHeight))
-            b.Append(" S" & ChrW(10))
-            Return b
+            sb.Append(PdfContentOperators.PDFOperators.LineToOperator2(0, 0, Me.m_cellWidth, Me.m_cellHeight))
+            sb.Append(" S" & ChrW(10))
+            sb.Append(PdfContentOperators.PDFOperators.LineToOperator2(0, -Me.m_cellHeight, 2 * Me.m_cellWidth, Me.m_cellHeight))
+            sb.Append(" S" & ChrW(10))
+            sb.Append(PdfContentOperators.PDFOperators.LineToOperator2(-Me.m_cellWidth, 0, Me.m_cellWidth, 2 * Me.m_cellHeight))
+            sb.Append(" S" & ChrW(10))
+            Return sb
         End Function
-        Private Function DrawForwardDiagonal(ByVal b As System.Text.StringBuilder) As System.Text.StringBuilder
+        Private Function DrawForwardDiagonal(ByVal sb As System.Text.StringBuilder) As System.Text.StringBuilder
             ' This mirrors the backward case with slope -cellHeight/cellWidth. The second and
             ' third strokes pass through (0,0) and (w,h).
-            b.Append(PdfContentOperators.PDFOperators.LineToOperator2(0, Me.m_cellHeight, Me.m_cellWidth, 0))
-            b.Append(" S" & ChrW(10))
-            b.Append(PdfContentOperators.PDFOperators.LineToOperator2(-Me.m_cellWidth, Me.m_cellHeight, Me.m_cellWidth, -Me.m_cellHeight))
-            b.Append(" S" & ChrW(10))
-            b.Append(PdfContentOperators.PDFOperators.LineToOperator2(0, 2 * Me.m_cellHeight, 2 * Me.m_cellWidth, 0))
-            b.Append(" S" & ChrW(10))
-            Return b
+            sb.Append(PdfContentOperators.PDFOperators.LineToOperator2(0, Me.m_cellHeight, Me.m_cellWidth, 0))
+            sb.Append(" S" & ChrW(10))
+            sb.Append(PdfContentOperators.PDFOperators.LineToOperator2(-Me.m_cellWidth, Me.m_cellHeight, Me.m_cellWidth, -Me.m_cellHeight))
+            sb.Append(" S" & ChrW(10))
+            sb.Append(PdfContentOperators.PDFOperators.LineToOperator2(0, 2 * Me.m_cellHeight, 2 * Me.m_cellWidth, 0))
+            sb.Append(" S" & ChrW(10))
+            Return sb
         End Function
-        Private Function DrawCross(ByVal b As System.Text.StringBuilder) As System.Text.StringBuilder
+        Private Function DrawCross(ByVal sb As System.Text.StringBuilder) As System.Text.StringBuilder
             ' Both lines run through the cell centre, so tiled cells form a grid spaced one cell
             ' apart.
-            b.Append(PdfContentOperators.PDFOperators.LineToOperator2(Me.m_cellWidth / 2, 0, Me.m_cellWidth / 2, Me.m_cellHeight))
-            b.Append(" S" & ChrW(10))
-            b.Append(PdfContentOperators.PDFOperators.LineToOperator2(0, Me.m_cellHeight / 2, Me.m_cellWidth, Me.m_cellHeight / 2))
-            b.Append(" S" & ChrW(10))
-            Return b
+            sb.Append(PdfContentOperators.PDFOperators.LineToOperator2(Me.m_cellWidth / 2, 0, Me.m_cellWidth / 2, Me.m_cellHeight))
+            sb.Append(" S" & ChrW(10))
+            sb.Append(PdfContentOperators.PDFOperators.LineToOperator2(0, Me.m_cellHeight / 2, Me.m_cellWidth, Me.m_cellHeight / 2))
+            sb.Append(" S" & ChrW(10))
+            Return sb
         End Function
-        Private Function DrawDiagonalCross(ByVal b As System.Text.StringBuilder) As System.Text.StringBuilder
-            b.Append(PdfContentOperators.PDFOperators.LineToOperator2(0, 0, Me.m_cellWidth, Me.m_cellHeight))
-            b.Append(" S" & ChrW(10))
-            b.Append(PdfContentOperators.PDFOperators.LineToOperator2(0, Me.m_cellHeight, Me.m_cellWidth, 0))
-            b.Append(" S" & ChrW(10))
-            Return b
+        Private Function DrawDiagonalCross(ByVal sb As System.Text.StringBuilder) As System.Text.StringBuilder
+            sb.Append(PdfContentOperators.PDFOperators.LineToOperator2(0, 0, Me.m_cellWidth, Me.m_cellHeight))
+            sb.Append(" S" & ChrW(10))
+            sb.Append(PdfContentOperators.PDFOperators.LineToOperator2(0, Me.m_cellHeight, Me.m_cellWidth, 0))
+            sb.Append(" S" & ChrW(10))
+            Return sb
         End Function
-        Private Function DrawVertical(ByVal b As System.Text.StringBuilder) As System.Text.StringBuilder
-            b.Append(PdfContentOperators.PDFOperators.LineToOperator2(Me.m_cellWidth / 2, 0, Me.m_cellWidth / 2, Me.m_cellHeight))
-            b.Append(" S" & ChrW(10))
-            Return b
+        Private Function DrawVertical(ByVal sb As System.Text.StringBuilder) As System.Text.StringBuilder
+            sb.Append(PdfContentOperators.PDFOperators.LineToOperator2(Me.m_cellWidth / 2, 0, Me.m_cellWidth / 2, Me.m_cellHeight))
+            sb.Append(" S" & ChrW(10))
+            Return sb
         End Function
-        Private Function DrawHorizontal(ByVal b As System.Text.StringBuilder) As System.Text.StringBuilder
-            b.Append(PdfContentOperators.PDFOperators.LineToOperator2(0, Me.m_cellHeight / 2, Me.m_cellWidth, Me.m_cellHeight / 2))
-            b.Append(" S" & ChrW(10))
-            Return b
+        Private Function DrawHorizontal(ByVal sb As System.Text.StringBuilder) As System.Text.StringBuilder
+            sb.Append(PdfContentOperators.PDFOperators.LineToOperator2(0, Me.m_cellHeight / 2, Me.m_cellWidth, Me.m_cellHeight / 2))
+            sb.Append(" S" & ChrW(10))
+            Return sb
         End Function
 #End Region
     End Class

@@ -30,7 +30,7 @@ Namespace pdf4net_symbol00005
 			End Try
 
 			Dim fileLen As Integer = CInt(fs.Length)
-			Dim lenght As Integer = 0
+			Dim length As Integer = 0
 
 			lengths = New Integer(2) {}
 			Dim types As Byte() = New Byte() {1, 2, 1}
@@ -49,14 +49,14 @@ Namespace pdf4net_symbol00005
 					End If
 
 					' The length is little-endian: bytes 10 27 00 00 give &H2710 = 10000.
-					lenght = br.ReadByte()
-					lenght += CInt(br.ReadByte()) << 8
-					lenght += CInt(br.ReadByte()) << 16
-					lenght += CInt(br.ReadByte()) << 24
+					length = br.ReadByte()
+					length += CInt(br.ReadByte()) << 8
+					length += CInt(br.ReadByte()) << 16
+					length += CInt(br.ReadByte()) << 24
 
-					lengths(i) = lenght
+					lengths(i) = length
 
-					Dim toread As Integer = lenght
+					Dim toread As Integer = length
 					' The last segment reads every byte left in the file, not its declared length.
 					' lengths(2) still keeps the declared value.
 					If i = 2 Then

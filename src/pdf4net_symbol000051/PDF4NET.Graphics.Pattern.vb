@@ -142,14 +142,14 @@ Friend Class TilingPatternObject
 
 #Region "Public Methods"
 
-    Friend Overrides Sub pdf4net_symbol00003(ByVal pdfStread As System.IO.Stream, ByRef objectID As Integer)
+    Friend Overrides Sub pdf4net_symbol00003(ByVal pdfStream As System.IO.Stream, ByRef objectID As Integer)
         ' Saving again to the same stream does nothing. Any other stream gets a full copy of the
         ' object.
-        If Me.isObjectSaved AndAlso Me.lastSaveObjectStream Is pdfStread Then
+        If Me.isObjectSaved AndAlso Me.lastSaveObjectStream Is pdfStream Then
             Return
         End If
 
-        MyBase.pdf4net_symbol00003(pdfStread, objectID)
+        MyBase.pdf4net_symbol00003(pdfStream, objectID)
         Dim sb As New System.Text.StringBuilder
         sb.AppendFormat("{0} 0 obj" + vbLf + "<</Type /Pattern" + vbLf, Me.objectID)
 
@@ -188,15 +188,15 @@ Friend Class TilingPatternObject
         sb.Append("/Resources <</ProcSet [/PDF]>>" + vbLf)
         sb.Append(">>" + vbLf)
 
-        Me.writeStringToStream(pdfStread, sb.ToString)
+        Me.writeStringToStream(pdfStream, sb.ToString)
         If Not content Is Nothing Then
             ' The bytes follow "stream" plus LF. The LF before "endstream" is not counted in
             ' /Length.
-            Me.writeStringToStream(pdfStread, "stream" + vbLf)
-            pdfStread.Write(content, 0, content.Length)
-            Me.writeStringToStream(pdfStread, vbLf + "endstream" + vbLf)
+            Me.writeStringToStream(pdfStream, "stream" + vbLf)
+            pdfStream.Write(content, 0, content.Length)
+            Me.writeStringToStream(pdfStream, vbLf + "endstream" + vbLf)
         End If
-        Me.writeStringToStream(pdfStread, "endobj" + vbLf)
+        Me.writeStringToStream(pdfStream, "endobj" + vbLf)
     End Sub
 
     Friend Overrides Sub pdf4net_symbol00004(ByVal pdfStream As System.IO.Stream)

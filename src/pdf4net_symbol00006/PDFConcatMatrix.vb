@@ -28,10 +28,10 @@ Namespace pdf4net_symbol00006
 			Me.saveGraphicState = saveGraphicState
 		End Sub
 
-		Friend Overrides Sub pdf4net_symbol00003(ByVal ntentsEndOffset As Stream, ByRef pageId As Integer)
-			' A local zero is passed ByRef, so the base call cannot change the caller's pageId.
-			Dim canv As Integer = 0
-			MyBase.pdf4net_symbol00003(ntentsEndOffset, canv)
+		Friend Overrides Sub pdf4net_symbol00003(ByVal pdfStream As Stream, ByRef graphicCount As Integer)
+			' A local zero is passed ByRef, so the base call cannot change the caller's graphicCount.
+			Dim ignoredCount As Integer = 0
+			MyBase.pdf4net_symbol00003(pdfStream, ignoredCount)
 			Dim stringBuilder As System.Text.StringBuilder = New System.Text.StringBuilder(64)
 
 			' Only q is written here; the matching Q has to come later in the stream.
@@ -41,7 +41,7 @@ Namespace pdf4net_symbol00006
 			' Each value gets up to ten decimals with trailing zeros dropped: 1.5F is written as
 			' 1.5 and 2F as 2.
 			stringBuilder.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.##########} {1:0.##########} {2:0.##########} {3:0.##########} {4:0.##########} {5:0.##########} cm" & vbLf, Me.m11, Me.m12, Me.m21, Me.m22, Me.dx, Me.dy)
-			writeStringToStream(ntentsEndOffset, stringBuilder.ToString)
+			writeStringToStream(pdfStream, stringBuilder.ToString)
 		End Sub
 	End Class
 End Namespace

@@ -111,8 +111,8 @@ Namespace pdf4net_symbol00007
 			' Starting minCode at 999 lets any real code replace it. If no entry has a code other
 			' than -1, FirstChar stays 999 and LastChar stays 0. SpaceWidth stays 0 when no entry
 			' has code 32.
-			Dim w As Single = 0F
-			Dim maxW As Single = 0F
+			Dim spaceWidth As Single = 0F
+			Dim maxWidth As Single = 0F
 			Dim minCode As Integer = 999
 			Dim maxCode As Integer = 0
 			Do
@@ -126,51 +126,51 @@ Namespace pdf4net_symbol00007
 					Exit Do
 				End If
 
-				Dim m As New Global.pdf4net_symbol00010.CharMetric()
+				Dim metric As New Global.pdf4net_symbol00010.CharMetric()
 
-				Dim ff As New Global.pdf4net_symbol000021.StringTokenizer(line, ";"c)
-				Dim tag1 As New Global.pdf4net_symbol000021.StringTokenizer(ff.NextToken())
+				Dim fields As New Global.pdf4net_symbol000021.StringTokenizer(line, ";"c)
+				Dim tag1 As New Global.pdf4net_symbol000021.StringTokenizer(fields.NextToken())
 				tag1.NextToken()
-				m.Code = Integer.Parse(tag1.NextToken())
+				metric.Code = Integer.Parse(tag1.NextToken())
 
-				tag1 = New Global.pdf4net_symbol000021.StringTokenizer(ff.NextToken())
+				tag1 = New Global.pdf4net_symbol000021.StringTokenizer(fields.NextToken())
 				tag1.NextToken()
-				m.Width = Single.Parse(tag1.NextToken())
+				metric.Width = Single.Parse(tag1.NextToken())
 
-				tag1 = New Global.pdf4net_symbol000021.StringTokenizer(ff.NextToken())
+				tag1 = New Global.pdf4net_symbol000021.StringTokenizer(fields.NextToken())
 				tag1.NextToken()
-				m.Name = tag1.NextToken()
+				metric.Name = tag1.NextToken()
 
 				' Entries with code -1 are still added to CharMetrics. They are left out of the
 				' code range, the space width and the max advance.
-				If m.Code <> -1 Then
-					If m.Code = 32 Then
-						w = m.Width
+				If metric.Code <> -1 Then
+					If metric.Code = 32 Then
+						spaceWidth = metric.Width
 					End If
 
-					If m.Code < minCode Then
-						minCode = m.Code
+					If metric.Code < minCode Then
+						minCode = metric.Code
 					End If
 
-					If m.Code > maxCode Then
-						maxCode = m.Code
+					If metric.Code > maxCode Then
+						maxCode = metric.Code
 					End If
 
-					If m.Width > maxW Then
-						maxW = m.Width
+					If metric.Width > maxWidth Then
+						maxWidth = metric.Width
 					End If
 				End If
 
-				info.CharMetrics.Add(m)
+				info.CharMetrics.Add(metric)
 
 			Loop While True
 
 			' These values are stored before the EndCharMetrics check, but a missing tag still
 			' throws, so the caller never receives them.
-			info.SpaceWidth = w
+			info.SpaceWidth = spaceWidth
 			info.FirstChar = minCode
 			info.LastChar = maxCode
-			info.MaxAdvance = maxW
+			info.MaxAdvance = maxWidth
 
 			If Not found Then
 				Throw New Exception("The EndCharMetrics section is missing in '" + fileName + "' file.")

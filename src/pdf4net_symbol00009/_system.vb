@@ -116,32 +116,32 @@ Friend Class PDFExtGState
     Friend Overrides Sub pdf4net_symbol00003(ByVal pdfStream As IO.Stream, ByRef graphicCount As Integer)
         If isObjectSaved Then Return
         Call MyBase.pdf4net_symbol00003(pdfStream, graphicCount)
-        Dim g As New System.Text.StringBuilder()
-        g.AppendFormat("{0} 0 obj" & Chr(10) & "<<" & Chr(10) & "/Type /ExtGState" & Chr(10), objectID)
+        Dim sb As New System.Text.StringBuilder()
+        sb.AppendFormat("{0} 0 obj" & Chr(10) & "<<" & Chr(10) & "/Type /ExtGState" & Chr(10), objectID)
         ' Alphas are written with up to four decimals, so 0.5 gives "/CA 0.5" and 0.33333 gives
         ' "/CA 0.3333".
-        If mStrokeAlpha <> -1 Then g.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/CA {0:0.####}" & Chr(10), mStrokeAlpha)
-        If mFillAlpha <> -1 Then g.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/ca {0:0.####}" & Chr(10), mFillAlpha)
+        If mStrokeAlpha <> -1 Then sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/CA {0:0.####}" & Chr(10), mStrokeAlpha)
+        If mFillAlpha <> -1 Then sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/ca {0:0.####}" & Chr(10), mFillAlpha)
         ' The enum member name becomes the PDF name, so member names must match PDF blend mode
         ' names. Normal is left out.
-        If mBlendMode <> GARSALIX.Components.PDF4NET.Graphics.Shapes.BlendMode.Normal Then g.AppendFormat("/BM /{0}" & Chr(10), mBlendMode.ToString())
+        If mBlendMode <> GARSALIX.Components.PDF4NET.Graphics.Shapes.BlendMode.Normal Then sb.AppendFormat("/BM /{0}" & Chr(10), mBlendMode.ToString())
         If (mStrokeOverprint <> -1) Or (mFillOverprint <> -1) Then
             ' /OPM 1 is written as soon as either overprint flag is set, even when both are false.
-            g.Append("/OPM 1" & Chr(10))
+            sb.Append("/OPM 1" & Chr(10))
             If mStrokeOverprint = 1 Then
-                g.Append("/OP true" & Chr(10))
+                sb.Append("/OP true" & Chr(10))
             ElseIf mStrokeOverprint = 0 Then
-                g.Append("/OP false" & Chr(10))
+                sb.Append("/OP false" & Chr(10))
             End If
             If mFillOverprint = 1 Then
-                g.Append("/op true" & Chr(10))
+                sb.Append("/op true" & Chr(10))
             ElseIf mFillOverprint = 0 Then
-                g.Append("/op false" & Chr(10))
+                sb.Append("/op false" & Chr(10))
             End If
         End If
-        g.Append(">>" & Chr(10) & "endobj" & Chr(10))
+        sb.Append(">>" & Chr(10) & "endobj" & Chr(10))
 
-        writeStringToStream(pdfStream, g.ToString())
+        writeStringToStream(pdfStream, sb.ToString())
     End Sub
     ''' <summary>
     ''' This builds the same dictionary as SaveGraphic, so any change to the entries must be made in
@@ -150,30 +150,30 @@ Friend Class PDFExtGState
     Protected Friend Overrides Sub SaveObject(ByVal doc As GARSALIX.Components.PDF4NET.PDFDocument, ByVal pdfStream As IO.Stream)
         If IsSaved(doc.GetSaveSessionID()) Then Return
         MyBase.SaveObject(doc, pdfStream)
-        Dim ah As New System.Text.StringBuilder()
-        ah.AppendFormat("{0} 0 obj" & Chr(10) & "<<" & Chr(10) & "/Type /ExtGState" & Chr(10), objectID)
-        If mStrokeAlpha <> -1 Then ah.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/CA {0:0.####}" & Chr(10), mStrokeAlpha)
-        If mFillAlpha <> -1 Then ah.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/ca {0:0.####}" & Chr(10), mFillAlpha)
-        If mBlendMode <> GARSALIX.Components.PDF4NET.Graphics.Shapes.BlendMode.Normal Then ah.AppendFormat("/BM /{0}" & Chr(10), mBlendMode.ToString())
+        Dim sb As New System.Text.StringBuilder()
+        sb.AppendFormat("{0} 0 obj" & Chr(10) & "<<" & Chr(10) & "/Type /ExtGState" & Chr(10), objectID)
+        If mStrokeAlpha <> -1 Then sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/CA {0:0.####}" & Chr(10), mStrokeAlpha)
+        If mFillAlpha <> -1 Then sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "/ca {0:0.####}" & Chr(10), mFillAlpha)
+        If mBlendMode <> GARSALIX.Components.PDF4NET.Graphics.Shapes.BlendMode.Normal Then sb.AppendFormat("/BM /{0}" & Chr(10), mBlendMode.ToString())
         If (mStrokeOverprint <> -1) Or (mFillOverprint <> -1) Then
-            ah.Append("/OPM 1" & Chr(10))
+            sb.Append("/OPM 1" & Chr(10))
             If mStrokeOverprint = 1 Then
-                ah.Append("/OP true" & Chr(10))
+                sb.Append("/OP true" & Chr(10))
             ElseIf mStrokeOverprint = 0 Then
-                ah.Append("/OP false" & Chr(10))
+                sb.Append("/OP false" & Chr(10))
             End If
             If mFillOverprint = 1 Then
-                ah.Append("/op true" & Chr(10))
+                sb.Append("/op true" & Chr(10))
             ElseIf mFillOverprint = 0 Then
-                ah.Append("/op false" & Chr(10))
+                sb.Append("/op false" & Chr(10))
             End If
         End If
-        ah.Append(">>" & Chr(10) & "endobj" & Chr(10))
+        sb.Append(">>" & Chr(10) & "endobj" & Chr(10))
 
         ' The positions bracket only the object write, so the recorded length covers exactly the
         ' bytes of this object.
         Dim startPosition As Long = pdfStream.Position
-        WriteObjectToStream(pdfStream, ah)
+        WriteObjectToStream(pdfStream, sb)
         Dim endPosition As Long = pdfStream.Position
 
         doc.UpdateCrossRefList(objectID, endPosition - startPosition)

@@ -71,20 +71,20 @@ Namespace pdf4net_symbol00010
 			fi.FirstChar = CInt(header.FirstChar)
 			fi.LastChar = CInt(header.LastChar)
 
-			Dim w As Single = 0
+			Dim spaceWidth As Single = 0
 			' There is one entry per code from FirstChar to LastChar inclusive, and widths is
 			' indexed from 0. SpaceWidth stays 0 when code 32 is outside the range, and MaxAdvance
 			' is never set here.
 			For charCode As Integer = header.FirstChar To header.LastChar
-				Dim m As New Global.pdf4net_symbol00010.CharMetric()
-				m.Code = charCode
-				m.Width = widths(charCode - header.FirstChar)
-				fi.CharMetrics.Add(m)
+				Dim metric As New Global.pdf4net_symbol00010.CharMetric()
+				metric.Code = charCode
+				metric.Width = widths(charCode - header.FirstChar)
+				fi.CharMetrics.Add(metric)
 				If charCode = &H20 Then
-					w = m.Width
+					spaceWidth = metric.Width
 				End If
 			Next
-			fi.SpaceWidth = w
+			fi.SpaceWidth = spaceWidth
 
 			' returning result 
 			Return fi

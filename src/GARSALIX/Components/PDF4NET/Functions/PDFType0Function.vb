@@ -466,7 +466,7 @@ Namespace GARSALIX.Components.PDF4NET.Functions
         Private Function GetSampleValue(ByRef offset As Integer) As UInt32
             Dim result As UInt32 = 0
             Dim strBits As String = ""
-            Dim bbyte As Byte = 0
+            Dim sampleByte As Byte = 0
             ' index is one-based, and shift is the bit position inside the first byte, from 0 to
             ' 7.
             Dim index As Integer = offset \ 8 + 1
@@ -476,18 +476,18 @@ Namespace GARSALIX.Components.PDF4NET.Functions
             Dim k As Integer
             For k = 0 To _bitsPerSample \ 8
                 If m_stream IsNot Nothing AndAlso index + k - 1 >= 0 AndAlso index + k - 1 < m_stream.Length Then
-                    bbyte = m_stream(index + k - 1)
+                    sampleByte = m_stream(index + k - 1)
                 Else
-                    bbyte = 0
+                    sampleByte = 0
                 End If
-                strBits += (If((bbyte And &H80) = &H80, "1", "0"))
-                strBits += (If((bbyte And &H40) = &H40, "1", "0"))
-                strBits += (If((bbyte And &H20) = &H20, "1", "0"))
-                strBits += (If((bbyte And &H10) = &H10, "1", "0"))
-                strBits += (If((bbyte And &H8) = &H8, "1", "0"))
-                strBits += (If((bbyte And &H4) = &H4, "1", "0"))
-                strBits += (If((bbyte And &H2) = &H2, "1", "0"))
-                strBits += (If((bbyte And &H1) = &H1, "1", "0"))
+                strBits += (If((sampleByte And &H80) = &H80, "1", "0"))
+                strBits += (If((sampleByte And &H40) = &H40, "1", "0"))
+                strBits += (If((sampleByte And &H20) = &H20, "1", "0"))
+                strBits += (If((sampleByte And &H10) = &H10, "1", "0"))
+                strBits += (If((sampleByte And &H8) = &H8, "1", "0"))
+                strBits += (If((sampleByte And &H4) = &H4, "1", "0"))
+                strBits += (If((sampleByte And &H2) = &H2, "1", "0"))
+                strBits += (If((sampleByte And &H1) = &H1, "1", "0"))
             Next k
             ' Weight of the first bit read, 2^(bits-1), halved for each later bit.
             Dim shiftValue As UInt32 = CUInt(Int32.Parse("1")) << (_bitsPerSample - 1)
@@ -523,13 +523,13 @@ Namespace GARSALIX.Components.PDF4NET.Functions
             End If
 
             If m_size IsNot Nothing Then
-                Dim a As New PDFArray()
+                Dim sizeArray As New PDFArray()
 
                 For i As Integer = 0 To m_size.Length - 1
-                    a.Items.Add(New PDFNumber(CDbl(m_size(i))))
+                    sizeArray.Items.Add(New PDFNumber(CDbl(m_size(i))))
                 Next i
 
-                result.Dictionary("/Size") = a
+                result.Dictionary("/Size") = sizeArray
             End If
 
             If _bitsPerSample <> -1 Then

@@ -238,9 +238,9 @@ Namespace GARSALIX.Components.PDF4NET.Functions
         Friend Shared Shadows Function FromPDFObject(ByVal pdfElement As PDFItem) As PDFFunction
             Dim fnDictionary As PDFDictionary = TryCast(pdfElement, PDFDictionary)
             If fnDictionary Is Nothing Then
-                Dim esPdfElement As PDFStream = TryCast(pdfElement, PDFStream)
-                If esPdfElement IsNot Nothing Then
-                    fnDictionary = esPdfElement.Dictionary
+                Dim streamElement As PDFStream = TryCast(pdfElement, PDFStream)
+                If streamElement IsNot Nothing Then
+                    fnDictionary = streamElement.Dictionary
                 End If
             End If
 

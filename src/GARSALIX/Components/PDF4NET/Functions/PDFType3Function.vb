@@ -29,13 +29,13 @@ Namespace GARSALIX.Components.PDF4NET.Functions
 			End Set
 		End Property
 
-		Private encode_Renamed() As Single
+		Private _encode() As Single
 		Public Property Encode() As Single()
 			Get
-				Return Me.encode_Renamed
+				Return Me._encode
 			End Get
 			Set(ByVal Value As Single())
-				Me.encode_Renamed = Value
+				Me._encode = Value
 			End Set
 		End Property
 
@@ -70,14 +70,14 @@ Namespace GARSALIX.Components.PDF4NET.Functions
 			If Me.functions_Renamed.Count > 0 Then
 				sb.Append("/Functions [")
 				For i = 0 To Me.functions_Renamed.Count - 1
-					sb.AppendFormat("{0} 0 R ", CType(Me.functions_Renamed(i), PDFBaseObject).ObjectNumber)
+					sb.AppendFormat("{0} 0 R ", Me.functions_Renamed(i).ObjectNumber)
 				Next
 				sb.Append("]" & ControlChars.Lf)
 			End If
-			If Me.encode_Renamed IsNot Nothing Then
+			If Me._encode IsNot Nothing Then
 				sb.Append("/Encode [")
-				For i = 0 To Me.encode_Renamed.Length - 1
-					sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###} ", Me.encode_Renamed(i))
+				For i = 0 To Me._encode.Length - 1
+					sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###} ", Me._encode(i))
 				Next
 				sb.Append("]" & ControlChars.Lf)
 			End If
@@ -142,14 +142,14 @@ Namespace GARSALIX.Components.PDF4NET.Functions
 			If Me.functions_Renamed.Count > 0 Then
 				sb.Append("/Functions [")
 				For i As Integer = 0 To Me.functions_Renamed.Count - 1
-					sb.AppendFormat("{0} 0 R ", CType(Me.functions_Renamed(i), PDFBaseObject).ObjectNumber)
+					sb.AppendFormat("{0} 0 R ", Me.functions_Renamed(i).ObjectNumber)
 				Next i
 				sb.Append("]" & ControlChars.Lf)
 			End If
-			If Me.encode_Renamed IsNot Nothing Then
+			If Me._encode IsNot Nothing Then
 				sb.Append("/Encode [")
-				For i As Integer = 0 To Me.encode_Renamed.Length - 1
-					sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###} ", Me.encode_Renamed(i))
+				For i As Integer = 0 To Me._encode.Length - 1
+					sb.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###} ", Me._encode(i))
 				Next i
 				sb.Append("]" & ControlChars.Lf)
 			End If
@@ -192,9 +192,9 @@ Namespace GARSALIX.Components.PDF4NET.Functions
 			Dim high As Single = If(Me.bounds_Renamed Is Nothing OrElse k >= Me.bounds_Renamed.Length, d1, Me.bounds_Renamed(k))
 			Dim e0 As Single = 0
 			Dim e1 As Single = 1
-			If Me.encode_Renamed IsNot Nothing AndAlso Me.encode_Renamed.Length >= 2 * k + 2 Then
-				e0 = Me.encode_Renamed(2 * k)
-				e1 = Me.encode_Renamed(2 * k + 1)
+			If Me._encode IsNot Nothing AndAlso Me._encode.Length >= 2 * k + 2 Then
+				e0 = Me._encode(2 * k)
+				e1 = Me._encode(2 * k + 1)
 			End If
 			Dim mapped As Single = If(high = low, e0, e0 + (x - low) * (e1 - e0) / (high - low))
 			Return Me.functions_Renamed(k).CalculateOutputs(New Single() {mapped})
@@ -207,7 +207,7 @@ Namespace GARSALIX.Components.PDF4NET.Functions
 			If Not ret Then Return False
 			ret = Utils.Equals(Me.bounds_Renamed, other.Bounds)
 			If Not ret Then Return False
-			ret = Utils.Equals(Me.encode_Renamed, other.Encode)
+			ret = Utils.Equals(Me._encode, other.Encode)
 			If Not ret Then Return False
 			If Me.functions_Renamed.Count <> other.Functions.Count Then Return False
 			For i As Integer = 0 To Me.functions_Renamed.Count - 1

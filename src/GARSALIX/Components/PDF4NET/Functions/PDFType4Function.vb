@@ -44,17 +44,17 @@ Namespace GARSALIX.Components.PDF4NET.Functions
 				sb.Append("]" & ControlChars.Lf)
 			End If
 
-			Dim dcont As Byte() = Util.PDFUtil.EncryptBytes(Me.m_stream, Me.document.SecurityManager, CInt(Me.objectID))
-			If dcont IsNot Nothing Then
+			Dim encodedData As Byte() = Util.PDFUtil.EncryptBytes(Me.m_stream, Me.document.SecurityManager, CInt(Me.objectID))
+			If encodedData IsNot Nothing Then
 				sb.Append("/Filter /FlateDecode" & ControlChars.Lf)
-				sb.AppendFormat("/Length {0}" & ControlChars.Lf, dcont.Length)
+				sb.AppendFormat("/Length {0}" & ControlChars.Lf, encodedData.Length)
 			End If
 			sb.Append(">>" & ControlChars.Lf)
 			WriteStringToStream(pdfStream, sb.ToString())
 
 			If Me.m_stream IsNot Nothing Then
 				WriteStringToStream(pdfStream, "stream" & ControlChars.Lf)
-				pdfStream.Write(dcont, 0, dcont.Length)
+				pdfStream.Write(encodedData, 0, encodedData.Length)
 				WriteStringToStream(pdfStream, ControlChars.Lf & "endstream" & ControlChars.Lf)
 			End If
 			WriteStringToStream(pdfStream, "endobj" & ControlChars.Lf)
@@ -87,17 +87,17 @@ Namespace GARSALIX.Components.PDF4NET.Functions
 				sb.Append("]" & ControlChars.Lf)
 			End If
 
-			Dim dcont As Byte() = Util.PDFUtil.EncryptBytes(Me.m_stream, doc.SecurityManager, CInt(Me.objectID))
-			If dcont IsNot Nothing Then
+			Dim encodedData As Byte() = Util.PDFUtil.EncryptBytes(Me.m_stream, doc.SecurityManager, CInt(Me.objectID))
+			If encodedData IsNot Nothing Then
 				sb.Append("/Filter /FlateDecode" & ControlChars.Lf)
-				sb.AppendFormat("/Length {0}" & ControlChars.Lf, dcont.Length)
+				sb.AppendFormat("/Length {0}" & ControlChars.Lf, encodedData.Length)
 			End If
 			sb.Append(">>" & ControlChars.Lf)
 			Dim startPos As Long = pdfStream.Position
 			WriteObjectToStream(pdfStream, sb)
 			If Me.m_stream IsNot Nothing Then
 				WriteObjectToStream(pdfStream, "stream" & ControlChars.Lf)
-				pdfStream.Write(dcont, 0, dcont.Length)
+				pdfStream.Write(encodedData, 0, encodedData.Length)
 				WriteObjectToStream(pdfStream, ControlChars.Lf & "endstream" & ControlChars.Lf)
 			End If
 			WriteObjectToStream(pdfStream, "endobj" & ControlChars.Lf)
@@ -134,16 +134,16 @@ Namespace GARSALIX.Components.PDF4NET.Functions
 				i = i + 1
 			End While
 			Dim cont() As Byte = Me.m_stream
-			Dim offs As Integer = 0
+			Dim offset As Integer = 0
 			'skip ws and {
-			While offs < cont.Length AndAlso IsWhiteSpace(cont(offs))
-				offs += 1
+			While offset < cont.Length AndAlso IsWhiteSpace(cont(offset))
+				offset += 1
 			End While
-			If offs < cont.Length Then
-				If cont(offs) = 123 Then
-					offs += 1
+			If offset < cont.Length Then
+				If cont(offset) = 123 Then
+					offset += 1
 				End If
-				Me.Execute(cont, offs, engine)
+				Me.Execute(cont, offset, engine)
 			End If
 			'return outputs
 			i = 0

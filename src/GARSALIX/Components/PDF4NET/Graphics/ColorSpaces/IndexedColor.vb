@@ -166,11 +166,11 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
             End Get
         End Property
 
-        Friend Overrides Sub Save(ByVal ntentsEndOffset As System.IO.Stream, _
+        Friend Overrides Sub Save(ByVal pdfStream As System.IO.Stream, _
                 ByRef offsetOfEndPrecedingObject As Integer)
 
             ' if object is saved yet
-            If isObjectSaved AndAlso lastSaveObjectStream Is ntentsEndOffset Then
+            If isObjectSaved AndAlso lastSaveObjectStream Is pdfStream Then
                 ' Writing is skipped only when this object was already written to this same
                 ' stream. Any other stream gets its own copy.
                 Return
@@ -184,7 +184,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
             If dSpace Is Nothing Then
                 ' The document is attached only for the nested save and cleared right after it.
                 _baseColorSpace.Document = document
-                _baseColorSpace.Save(ntentsEndOffset, offsetOfEndPrecedingObject)
+                _baseColorSpace.Save(pdfStream, offsetOfEndPrecedingObject)
                 _baseColorSpace.Document = Nothing
                 baseColorSpaceText = _baseColorSpace.ObjectNumber & " 0 R"
             Else
@@ -194,10 +194,10 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
             ' The lookup table is its own object, so it must be written before the array that
             ' refers to it by ID.
             Me._lookupTable.Document = document
-            Me._lookupTable.Save(ntentsEndOffset, offsetOfEndPrecedingObject)
+            Me._lookupTable.Save(pdfStream, offsetOfEndPrecedingObject)
             Me._lookupTable.Document = Nothing
 
-            MyBase.Save(ntentsEndOffset, offsetOfEndPrecedingObject)
+            MyBase.Save(pdfStream, offsetOfEndPrecedingObject)
 
             Dim value As New StringBuilder
 
@@ -208,18 +208,18 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
                     & vbLf, baseColorSpaceText, _maxIndex, _lookupTable.ObjectNumber)
             value.AppendFormat("endobj" & vbLf)
 
-            writeStringToStream(ntentsEndOffset, value.ToString())
+            writeStringToStream(pdfStream, value.ToString())
         End Sub
 
-        Friend Overrides Sub WriteTrailer(ByVal ntentsEndOffset As System.IO.Stream)
+        Friend Overrides Sub WriteTrailer(ByVal pdfStream As System.IO.Stream)
             ' if base color space is not a device color space
             If Not TypeOf _baseColorSpace Is PDFDeviceColorSpace Then
-                _baseColorSpace.WriteTrailer(ntentsEndOffset)
+                _baseColorSpace.WriteTrailer(pdfStream)
             End If
 
-            Me._lookupTable.WriteTrailer(ntentsEndOffset)
+            Me._lookupTable.WriteTrailer(pdfStream)
 
-            MyBase.WriteTrailer(ntentsEndOffset)
+            MyBase.WriteTrailer(pdfStream)
         End Sub
 
         '''<summary>

@@ -126,14 +126,14 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
 		End Function
 
 		Public Overrides Function Equals(obj As Object) As Boolean
-			Dim lobj = TryCast(obj, PDFCmykColor)
-			If lobj Is Nothing Then
+			Dim other = TryCast(obj, PDFCmykColor)
+			If other Is Nothing Then
 				Return False
 			End If
 
 			' Compares the four components exactly. The color spaces are not compared.
-			If lobj.C = m_c AndAlso lobj.M = m_m AndAlso lobj.Y = m_y AndAlso _
-				lobj.K = m_k Then
+			If other.C = m_c AndAlso other.M = m_m AndAlso other.Y = m_y AndAlso _
+				other.K = m_k Then
 
 				Return True
 			End If

@@ -51,14 +51,14 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
 		End Property
 
 		Public Overrides Function Equals(obj As Object) As Boolean
-			Dim lobj = TryCast(obj, PDFDeviceColorSpace)
-			If lobj Is Nothing Then
+			Dim other = TryCast(obj, PDFDeviceColorSpace)
+			If other Is Nothing Then
 				Return False
 			End If
 
 			' Equality is by type only, so any two DeviceCMYK instances are equal regardless of
 			' their unique IDs.
-			Return lobj.Type = m_type
+			Return other.Type = m_type
 		End Function
 
 		Public Overrides Function GetHashCode() As Integer

@@ -99,15 +99,15 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
             End Get
         End Property
 
-        Friend Overrides Sub Save(ByVal ntentsEndOffset As System.IO.Stream, _
+        Friend Overrides Sub Save(ByVal pdfStream As System.IO.Stream, _
                 ByRef offsetOfEndPrecedingObject As Integer)
 
             ' if object is saved yet
-            If isObjectSaved AndAlso lastSaveObjectStream Is ntentsEndOffset Then
+            If isObjectSaved AndAlso lastSaveObjectStream Is pdfStream Then
                 Return
             End If
 
-            MyBase.Save(ntentsEndOffset, offsetOfEndPrecedingObject)
+            MyBase.Save(pdfStream, offsetOfEndPrecedingObject)
 
             Dim value As New StringBuilder
 
@@ -132,7 +132,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.ColorSpaces
 
             value.Append(">>]" & vbLf & "endobj" & vbLf)
 
-            writeStringToStream(ntentsEndOffset, value.ToString())
+            writeStringToStream(pdfStream, value.ToString())
         End Sub
 
 

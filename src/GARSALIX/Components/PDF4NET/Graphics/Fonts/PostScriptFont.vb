@@ -10,7 +10,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
         Inherits PDFFont
 
         Friend widths As Single()
-        Private differences As Integer()
+        Private segmentLengths As Integer()
         Private mMetricsFile As String
         Private mFontDataFile As String
 
@@ -53,8 +53,8 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
             If embed Then
                 ' FontFile for Type 1 fonts
                 desc.FontFileType = 1
-                desc.SetFontFileData(Global.pdf4net_symbol00005.Type1_PfbReader.Read(fontDataFile, differences).ToArray())
-                desc.SetSegmentLengths(differences)
+                desc.SetFontFileData(Global.pdf4net_symbol00005.Type1_PfbReader.Read(fontDataFile, segmentLengths).ToArray())
+                desc.SetSegmentLengths(segmentLengths)
             End If
 
             ' loop through the font's characters and build the width table
@@ -88,13 +88,13 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
             sb.Append(" ]")
 
 
-            Dim encNm As String = "WinAnsiEncoding"
+            Dim encodingName As String = "WinAnsiEncoding"
             If metrics.EncodingScheme = "AdobeStandardEncoding" OrElse metrics.EncodingScheme = "StandardEncoding" Then
-                encNm = "WinAnsiEncoding"
+                encodingName = "WinAnsiEncoding"
             End If
 
             ' CByte throws OverflowException if the first or last code falls outside 0 to 255.
-            Me.definition = New pdf4net_symbol00004.pdf4net_symbol000021("Type1", fontName, CByte(metrics.FirstChar), CByte(metrics.LastChar), sb.ToString(), encNm, desc)
+            Me.definition = New pdf4net_symbol00004.pdf4net_symbol000021("Type1", fontName, CByte(metrics.FirstChar), CByte(metrics.LastChar), sb.ToString(), encodingName, desc)
             Dim fontObject As pdf4net_symbol00004.pdf4net_symbol000021 = Me.pdf4net_symbol00005()
             Me.fontMetrics = New PDFFontMetrics(fontObject.FontDescriptor)
         End Sub

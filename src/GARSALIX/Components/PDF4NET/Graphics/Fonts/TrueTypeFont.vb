@@ -175,12 +175,12 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
 			dynWidth = New Int32(255) {}
 			' Parse fontwidth description
 			Dim strList() As String = fontWidths.Split(New [Char]() {" "c, "["c, "]"c, Chr(13), Chr(10)})
-			Dim dync As Integer = firstChar
+			Dim charCode As Integer = firstChar
 			Dim i As Integer
 			For i = 0 To strList.Length - 1
 				If strList(i).Trim() <> "" Then
-					dynWidth(dync) = Int32.Parse(strList(i))
-					dync += 1
+					dynWidth(charCode) = Int32.Parse(strList(i))
+					charCode += 1
 				End If
 			Next i
 
@@ -356,23 +356,23 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
 				' Requires fontResource. Anything after the first comma is dropped and the current
 				' styles are appended, whatever value is set. With bold and italic on, "Arial"
 				' becomes "Arial,BoldItalic". Clearing bold on "Arial,Bold" gives "Arial".
-				Dim navn As String = Me.definition.BaseFont
-				Dim pos As Int32 = navn.IndexOf(",")
+				Dim baseFontName As String = Me.definition.BaseFont
+				Dim pos As Int32 = baseFontName.IndexOf(",")
 				Dim val As String
 				If pos = -1 Then
-					val = navn
+					val = baseFontName
 				Else
-					val = navn.Substring(0, pos)
+					val = baseFontName.Substring(0, pos)
 				End If
 				' If the base name already contains BOLD, no ",Bold" is added. Only ",Italic" is
 				' appended, and only while italic is on.
 				If val.ToUpper().IndexOf("BOLD") = -1 Then
-					navn = val + GetFontModifierString
+					baseFontName = val + GetFontModifierString
 				ElseIf MyBase.Italic Then
-					navn = val + ",Italic"
+					baseFontName = val + ",Italic"
 				End If
-				Me.definition.BaseFont = navn
-				Me.definition.FontDescriptor.FontName = navn
+				Me.definition.BaseFont = baseFontName
+				Me.definition.FontDescriptor.FontName = baseFontName
 			End Set
 		End Property
 
@@ -382,24 +382,24 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
 			End Get
 			Set(ByVal value As Boolean)
 				MyBase.Italic = value
-				Dim navn As String = Me.definition.BaseFont
-				Dim pos As Int32 = navn.IndexOf(",")
+				Dim baseFontName As String = Me.definition.BaseFont
+				Dim pos As Int32 = baseFontName.IndexOf(",")
 				Dim val As String
 				If pos = -1 Then
-					val = navn
+					val = baseFontName
 				Else
-					val = navn.Substring(0, pos)
+					val = baseFontName.Substring(0, pos)
 				End If
 				' Mirrors Bold. A base name containing ITALIC gets only ",Bold", and only while
 				' bold is on.
 				If val.ToUpper().IndexOf("ITALIC") = -1 Then
-					navn = val + GetFontModifierString
+					baseFontName = val + GetFontModifierString
 				ElseIf MyBase.Bold Then
-					navn = val + ",Bold"
+					baseFontName = val + ",Bold"
 				End If
 
-				Me.definition.BaseFont = navn
-				Me.definition.FontDescriptor.FontName = navn
+				Me.definition.BaseFont = baseFontName
+				Me.definition.FontDescriptor.FontName = baseFontName
 			End Set
 		End Property
 
@@ -468,8 +468,8 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts
 			Return cmaps.GetGlyphList(tab, unicode)
 		End Function
 
-		Friend Function GetStringBase16(ByVal str As Hashtable) As String
-			Return cmaps.GetStringBase16(str, unicode)
+		Friend Function GetStringBase16(ByVal strings As Hashtable) As String
+			Return cmaps.GetStringBase16(strings, unicode)
 		End Function
 
 		Friend Function GetStringBase16(ByVal str As String) As String

@@ -495,8 +495,8 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Fonts.TrueType
             Return sb.ToString()
         End Function
 
-        Friend Function GetStringBase16(ByVal str As Hashtable, ByVal unicode As Boolean) As String
-            Dim keys As New ArrayList(str.Keys)
+        Friend Function GetStringBase16(ByVal strings As Hashtable, ByVal unicode As Boolean) As String
+            Dim keys As New ArrayList(strings.Keys)
             keys.Sort()
             Dim sb As New StringBuilder()
             For Each key As Object In keys
