@@ -60,106 +60,106 @@ Namespace TextInfo
     Friend Class TextRunInfo
 
 #Region "Fields"
-        Private acx As String
-        Private acy As String
-        Private acz As Boolean
-        Private ada As Boolean
-        Private adb As Single
-        Private adc As Single
-        Private ade As PDFFont
-        Private adf As PDFPen
-        Private adg As PDFBrush
-        Private adh As Boolean
+        Private _textString As String
+        Private _stringLiteral As String
+        Private _firstOption As Boolean
+        Private _secondOption As Boolean
+        Private _firstSpacing As Single
+        Private _secondSpacing As Single
+        Private _font As PDFFont
+        Private _pen As PDFPen
+        Private _brush As PDFBrush
+        Private _thirdOption As Boolean
 #End Region
 
 #Region "Properties"
         Public Property TextString() As String
             Get
-                Return acx
+                Return _textString
             End Get
             Set(value As String)
-                acx = value
+                _textString = value
             End Set
         End Property
 
         Public Property StringLiteral() As String
             Get
-                Return acy
+                Return _stringLiteral
             End Get
             Set(value As String)
-                acy = value
+                _stringLiteral = value
             End Set
         End Property
 
         Public Property FirstOption() As Boolean
             Get
-                Return acz
+                Return _firstOption
             End Get
             Set(value As Boolean)
-                acz = value
+                _firstOption = value
             End Set
         End Property
 
         Public Property SecondOption() As Boolean
             Get
-                Return ada
+                Return _secondOption
             End Get
             Set(value As Boolean)
-                ada = value
+                _secondOption = value
             End Set
         End Property
 
         Public Property FirstSpacing() As Single
             Get
-                Return adb
+                Return _firstSpacing
             End Get
             Set(value As Single)
-                adb = value
+                _firstSpacing = value
             End Set
         End Property
 
         Public Property SecondSpacing() As Single
             Get
-                Return adc
+                Return _secondSpacing
             End Get
             Set(value As Single)
-                adc = value
+                _secondSpacing = value
             End Set
         End Property
 
         Public Property Font() As PDFFont
             Get
-                Return ade
+                Return _font
             End Get
             Set(value As PDFFont)
-                ade = value
+                _font = value
             End Set
         End Property
 
         Public Property Pen() As PDFPen
             Get
-                Return adf
+                Return _pen
             End Get
             Set(value As PDFPen)
-                adf = value
+                _pen = value
             End Set
         End Property
 
         Public Property Brush() As PDFBrush
             Get
-                Return adg
+                Return _brush
             End Get
             Set(value As PDFBrush)
-                adg = value
+                _brush = value
             End Set
         End Property
 
         Public Property ThirdOption() As Boolean
             Get
-                Return Me.adh
+                Return Me._thirdOption
             End Get
             Set(value As Boolean)
-                Me.adh = value
+                Me._thirdOption = value
             End Set
         End Property
 
@@ -169,8 +169,8 @@ Namespace TextInfo
                 ' Counts only the ASCII space character, not tabs or other whitespace. For
                 ' example, "a b  c" gives 3. An empty string gives 0, and a Nothing TextString
                 ' throws.
-                For i As Integer = 0 To Me.acx.Length - 1
-                    If Me.acx(i) = " "c Then
+                For i As Integer = 0 To Me._textString.Length - 1
+                    If Me._textString(i) = " "c Then
                         wordsCounted += 1
                     End If
                 Next
@@ -186,40 +186,40 @@ Namespace TextInfo
         ''' the brush uses a default color.
         ''' </summary>
         Friend Sub New()
-            Me.acx = ""
-            Me.ade = New PDFFont()
-            Me.adf = Nothing
-            Me.adg = New PDFBrush(New PDFColor())
-            Me.adb = 0
-            Me.acy = ""
+            Me._textString = ""
+            Me._font = New PDFFont()
+            Me._pen = Nothing
+            Me._brush = New PDFBrush(New PDFColor())
+            Me._firstSpacing = 0
+            Me._stringLiteral = ""
         End Sub
 
         Friend Sub New(copy As TextRunInfo)
-            Me.acx = copy.TextString
+            Me._textString = copy.TextString
             ' The font is cloned by its concrete type so the copy owns a separate font object.
             ' TrueType and PostScript fonts are rebuilt at the source size; CJK and plain fonts
             ' use their own copy constructors.
             If TypeOf copy.Font Is Fonts.TrueTypeFont Then
-                Me.ade = New Fonts.TrueTypeFont(CType(copy.Font, Fonts.TrueTypeFont), copy.Font.Size)
+                Me._font = New Fonts.TrueTypeFont(CType(copy.Font, Fonts.TrueTypeFont), copy.Font.Size)
             ElseIf TypeOf copy.Font Is Fonts.PostScriptFont Then
-                Me.ade = New Fonts.PostScriptFont(CType(copy.Font, Fonts.PostScriptFont), copy.Font.Size)
+                Me._font = New Fonts.PostScriptFont(CType(copy.Font, Fonts.PostScriptFont), copy.Font.Size)
             ElseIf TypeOf copy.Font Is Fonts.CJKFont Then
-                Me.ade = New Fonts.CJKFont(CType(copy.Font, Fonts.CJKFont))
+                Me._font = New Fonts.CJKFont(CType(copy.Font, Fonts.CJKFont))
             Else
-                Me.ade = New PDFFont(copy.Font)
+                Me._font = New PDFFont(copy.Font)
             End If
 
             ' Pen and brush are shared by reference, so changing either one also changes the run
             ' it was copied from.
-            Me.adf = copy.Pen
-            Me.adg = copy.Brush
+            Me._pen = copy.Pen
+            Me._brush = copy.Brush
 
-            Me.adb = copy.FirstSpacing
-            Me.adc = copy.SecondSpacing
-            Me.adh = copy.ThirdOption
-            Me.acz = copy.FirstOption
-            Me.ada = copy.SecondOption
-            Me.acy = copy.StringLiteral
+            Me._firstSpacing = copy.FirstSpacing
+            Me._secondSpacing = copy.SecondSpacing
+            Me._thirdOption = copy.ThirdOption
+            Me._firstOption = copy.FirstOption
+            Me._secondOption = copy.SecondOption
+            Me._stringLiteral = copy.StringLiteral
         End Sub
 #End Region
 

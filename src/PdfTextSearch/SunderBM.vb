@@ -5,14 +5,14 @@ Namespace PdfTextSearch
 Friend Class SunderBM
     ''' <param name="pattern">the sequence of bytes we are looking for
     ''' </param>
-    ''' <param name="text_Renamed">the sequence of bytes considered as the text
+    ''' <param name="text">the sequence of bytes considered as the text
     ''' </param>
     ''' <returns> the offset from 0 where first occurrence starts, -1 if pattern was not found
     ''' </returns>
-    Public Shared Function search(ByVal pattern As Byte(), ByVal text_Renamed As Byte()) As Integer
+    Public Shared Function search(ByVal pattern As Byte(), ByVal text As Byte()) As Integer
         Dim delta1 As Integer() = preprocess1(pattern)
         Dim patternLength As Integer = pattern.Length
-        Dim textLength As Integer = text_Renamed.Length
+        Dim textLength As Integer = text.Length
         ' i is one past the text position currently being compared, and limit is one past the
         ' pattern position. Comparison runs from right to left.
         Dim i As Integer = patternLength
@@ -23,7 +23,7 @@ Friend Class SunderBM
         End If
 
         While True
-            If text_Renamed(i - 1) = pattern(limit - 1) Then
+            If text(i - 1) = pattern(limit - 1) Then
                 i -= 1
                 limit -= 1
                 If limit < 1 Then
@@ -32,10 +32,10 @@ Friend Class SunderBM
             Else
                 ' The shift is the larger of the table value and the matched length plus one, so
                 ' the window always moves forward.
-                If patternLength - limit + 1 > delta1(text_Renamed(i - 1)) Then
+                If patternLength - limit + 1 > delta1(text(i - 1)) Then
                     i += patternLength - limit + 1
                 Else
-                    i += delta1(text_Renamed(i - 1))
+                    i += delta1(text(i - 1))
                 End If
                 limit = patternLength
             End If

@@ -113,15 +113,15 @@ Partial Public NotInheritable Class PDFCanvas
     End Sub
 
     Friend Function BuildLayerResources() As System.Text.StringBuilder
-        Dim stringBuilder0 As New StringBuilder("")
+        Dim sb As New StringBuilder("")
 
         ' One entry per layer: resource name L0 with object 12 gives "/L0 12 0 R". With no layers
         ' an empty builder is returned.
         For n1 As Integer = 0 To _layers.Count - 1 ' name dictionary
-            stringBuilder0.AppendFormat("/{0} {1} 0 R{2}", _layers(n1).ContentGroup.ResourceName, _layers(n1).ContentGroup.ObjectID, ControlChars.Lf)
+            sb.AppendFormat("/{0} {1} 0 R{2}", _layers(n1).ContentGroup.ResourceName, _layers(n1).ContentGroup.ObjectID, ControlChars.Lf)
         Next n1
 
-        Return stringBuilder0
+        Return sb
     End Function
 
     ''' <summary>
@@ -136,8 +136,8 @@ Partial Public NotInheritable Class PDFCanvas
         sb1.Append("/XObject <<" & ControlChars.Lf)
         Dim sb2 As New StringBuilder
         sb2.Append("/ExtGState <<" & ControlChars.Lf)
-        Dim sbC1 As New StringBuilder
-        sbC1.Append("/ColorSpace <<" & ControlChars.Lf)
+        Dim sbCS As New StringBuilder
+        sbCS.Append("/ColorSpace <<" & ControlChars.Lf)
         Dim sbPT As New StringBuilder
         sbPT.Append("/Pattern <<" & ControlChars.Lf)
         Dim sbSH As New StringBuilder
@@ -157,8 +157,8 @@ Partial Public NotInheritable Class PDFCanvas
                     Dim n2 As Integer = 0
                     Do While n2 < importedContent.Resources.FontsReferences.Count
                         Dim pdfDictionaryEntry As PDFImportedReference = CType(importedContent.Resources.FontsReferences(n2), PDFImportedReference)
-                        Dim pdfName As PDFImportedObject = pdfDictionaryEntry.ReferedObject
-                        sb.AppendFormat("{0} {1} 0 R" & ControlChars.Lf, ResourceKey(pdfDictionaryEntry), pdfName.ObjectID)
+                        Dim pdfFont As PDFImportedObject = pdfDictionaryEntry.ReferedObject
+                        sb.AppendFormat("{0} {1} 0 R" & ControlChars.Lf, ResourceKey(pdfDictionaryEntry), pdfFont.ObjectID)
                         n2 = n2 + 1
                     Loop
                 End If
@@ -175,8 +175,8 @@ Partial Public NotInheritable Class PDFCanvas
                     Dim n4 As Integer = 0
                     Do While n4 < importedContent.Resources.GraphicsStatesReferences.Count
                         Dim pdfDictionaryEntry As PDFImportedReference = CType(importedContent.Resources.GraphicsStatesReferences(n4), PDFImportedReference)
-                        Dim pDExtGState As PDFImportedObject = pdfDictionaryEntry.ReferedObject
-                        sb2.AppendFormat("{0} {1} 0 R" & ControlChars.Lf, ResourceKey(pdfDictionaryEntry), pDExtGState.ObjectID)
+                        Dim pdfExtGState As PDFImportedObject = pdfDictionaryEntry.ReferedObject
+                        sb2.AppendFormat("{0} {1} 0 R" & ControlChars.Lf, ResourceKey(pdfDictionaryEntry), pdfExtGState.ObjectID)
                         n4 = n4 + 1
                     Loop
                 End If
@@ -185,7 +185,7 @@ Partial Public NotInheritable Class PDFCanvas
                     Do While n5 < importedContent.Resources.ColorSpacesReferences.Count
                         Dim pdfDictionaryEntry As PDFImportedReference = CType(importedContent.Resources.ColorSpacesReferences(n5), PDFImportedReference)
                         Dim pdfColorSpace As PDFImportedObject = pdfDictionaryEntry.ReferedObject
-                        sbC1.AppendFormat("{0} {1} 0 R" & ControlChars.Lf, ResourceKey(pdfDictionaryEntry), pdfColorSpace.ObjectID)
+                        sbCS.AppendFormat("{0} {1} 0 R" & ControlChars.Lf, ResourceKey(pdfDictionaryEntry), pdfColorSpace.ObjectID)
                         n5 = n5 + 1
                     Loop
                 End If
@@ -221,7 +221,7 @@ Partial Public NotInheritable Class PDFCanvas
         sb1.Append(_layers.strXObject())
         sb.Append(_layers.strFont())
         sb2.Append(_layers.strExtGState())
-        sbC1.Append(_layers.strColorSpace())
+        sbCS.Append(_layers.strColorSpace())
         sbPT.Append(_layers.strPattern())
         sbSH.Append(_layers.strShading())
         sbPR.Append(_layers.strProperties())
@@ -229,11 +229,11 @@ Partial Public NotInheritable Class PDFCanvas
         sb.Append(">>" & ControlChars.Lf)
         sb1.Append(">>" & ControlChars.Lf)
         sb2.Append(">>" & ControlChars.Lf)
-        sbC1.Append(">>" & ControlChars.Lf)
+        sbCS.Append(">>" & ControlChars.Lf)
         sbPT.Append(">>" & ControlChars.Lf)
         sbSH.Append(">>" & ControlChars.Lf)
         sbPR.Append(">>" & ControlChars.Lf)
-        Dim ret As String = sb.ToString & sb1.ToString & sb2.ToString & sbC1.ToString & sbPT.ToString & sbSH.ToString & sbPR.ToString
+        Dim ret As String = sb.ToString & sb1.ToString & sb2.ToString & sbCS.ToString & sbPT.ToString & sbSH.ToString & sbPR.ToString
 
         Return ret
     End Function
@@ -379,8 +379,8 @@ Partial Public NotInheritable Class PDFCanvas
     Friend Function LinkAnnotationsStr() As String
         Dim sb As New StringBuilder
         For n1 As Integer = 0 To linkList.Count - 1
-            Dim pDFAnnotation As PDFLink = TryCast(linkList(n1), PDFLink)
-            sb.AppendFormat("{0} 0 R ", pDFAnnotation.ObjectID)
+            Dim pdfLink As PDFLink = TryCast(linkList(n1), PDFLink)
+            sb.AppendFormat("{0} 0 R ", pdfLink.ObjectID)
         Next n1
         Return sb.ToString
     End Function
@@ -401,18 +401,18 @@ Partial Public NotInheritable Class PDFCanvas
 
     Friend Sub AssignContentsIDToStream(ByVal id As Integer, ByRef objectID As Long, ByVal gen As Integer)
         For n1 As Integer = 0 To streams.Count - 1
-            Dim pdfStreams As PDFStream = TryCast(streams(n1), PDFStream)
-            If pdfStreams.Marker.Length = 0 Then
-                pdfStreams.AssignObjectID(id, objectID, gen)
+            Dim pdfStream As PDFStream = TryCast(streams(n1), PDFStream)
+            If pdfStream.Marker.Length = 0 Then
+                pdfStream.AssignObjectID(id, objectID, gen)
             End If
         Next n1
     End Sub
 
     Friend Sub AssignContentsEndIDToStream(ByVal id As Integer, ByRef objectID As Long, ByVal gen As Integer)
         For n1 As Integer = 0 To streams.Count - 1
-            Dim pdfStreams As PDFStream = TryCast(streams(n1), PDFStream)
-            If pdfStreams.Marker.Length > 0 Then
-                pdfStreams.AssignObjectID(id, objectID, gen)
+            Dim pdfStream As PDFStream = TryCast(streams(n1), PDFStream)
+            If pdfStream.Marker.Length > 0 Then
+                pdfStream.AssignObjectID(id, objectID, gen)
             End If
         Next n1
     End Sub
@@ -968,19 +968,19 @@ Partial Public NotInheritable Class PDFCanvas
 
     Friend Sub InsertContentsStreamToXrefTable(ByVal stream As Stream)
         Dim sb As New StringBuilder
-        Dim num As Integer = -1
+        Dim lastObjectNumber As Integer = -1
         For n1 As Integer = 0 To streams.Count - 1
             Dim docObj As Integer() = CType(streams(n1), Integer())
             ' Xref entries must follow ascending object numbers, so a triple whose number is not
             ' above the last one written is skipped. With numbers 10, 11, 7 only 10 and 11 get
             ' entries; the lower numbers come from streams that were saved earlier under their own
             ' ID.
-            If docObj(2) = 0 AndAlso docObj(0) > num Then
+            If docObj(2) = 0 AndAlso docObj(0) > lastObjectNumber Then
                 ' Each entry is a fixed 20-byte xref line: a 10-digit offset, generation 00000,
                 ' the n flag, a space and a line feed. Offset 1234 gives "0000001234 00000 n "
                 ' followed by Lf.
                 sb.AppendFormat("{0:0000000000} 00000 n " & ControlChars.Lf, docObj(1))
-                num = docObj(0)
+                lastObjectNumber = docObj(0)
             End If
         Next n1
         writeStringToStream(stream, sb.ToString)
@@ -1011,14 +1011,14 @@ Partial Public NotInheritable Class PDFCanvas
     Friend Overrides Sub SaveGraphics(ByVal graphic As PDFGraphic)
         ' Pen and brush overprint are switched on separately before the graphic is stored and
         ' switched off after it, so the setting covers only this graphic.
-        Dim needOverprint1 As Boolean = (graphic.Pen IsNot Nothing AndAlso graphic.Pen.UseOverprint)
-        Dim needOverprint2 As Boolean = (graphic.Brush IsNot Nothing AndAlso graphic.Brush.UseOverprint)
+        Dim needPenOverprint As Boolean = (graphic.Pen IsNot Nothing AndAlso graphic.Pen.UseOverprint)
+        Dim needBrushOverprint As Boolean = (graphic.Brush IsNot Nothing AndAlso graphic.Brush.UseOverprint)
 
-        If needOverprint1 OrElse needOverprint2 Then
-            If needOverprint1 AndAlso needOverprint2 Then
+        If needPenOverprint OrElse needBrushOverprint Then
+            If needPenOverprint AndAlso needBrushOverprint Then
                 SetOverprint(True)
             Else
-                If needOverprint1 Then
+                If needPenOverprint Then
                     SetOverprint(True, False)
                 Else
                     SetOverprint(False, True)
@@ -1028,7 +1028,7 @@ Partial Public NotInheritable Class PDFCanvas
 
         SaveGraphics(graphics.Count, graphic)
 
-        If needOverprint1 OrElse needOverprint2 Then SetOverprint(False)
+        If needPenOverprint OrElse needBrushOverprint Then SetOverprint(False)
     End Sub
 
     Friend Overloads Sub SaveGraphics(ByVal pos As Integer, ByVal graphic As PDFGraphic)
@@ -1350,12 +1350,12 @@ Partial Public NotInheritable Class PDFCanvas
             metafile.Document = ownerPage.Document
         End If
 
-        Dim pdfMetafile1 As New PDFMetafile(metafile)
-        pdfMetafile1.Left = left
-        pdfMetafile1.Top = top
-        pdfMetafile1.DisplayWidth = width
-        pdfMetafile1.DisplayHeight = height
-        SaveGraphics(pdfMetafile1)
+        Dim pdfMetafile As New PDFMetafile(metafile)
+        pdfMetafile.Left = left
+        pdfMetafile.Top = top
+        pdfMetafile.DisplayWidth = width
+        pdfMetafile.DisplayHeight = height
+        SaveGraphics(pdfMetafile)
     End Sub
 
     Public Sub DrawMetafile(ByVal metafile As PDFMetafile, ByVal left As Single, ByVal top As Single, ByVal width As Single, ByVal height As Single, ByVal orientation As Single)
@@ -1363,13 +1363,13 @@ Partial Public NotInheritable Class PDFCanvas
             metafile.Document = ownerPage.Document
         End If
 
-        Dim pdfMetafile1 As New PDFMetafile(metafile)
-        pdfMetafile1.Left = left
-        pdfMetafile1.Top = top
-        pdfMetafile1.DisplayWidth = width
-        pdfMetafile1.DisplayHeight = height
-        pdfMetafile1.Orientation = orientation
-        SaveGraphics(pdfMetafile1)
+        Dim pdfMetafile As New PDFMetafile(metafile)
+        pdfMetafile.Left = left
+        pdfMetafile.Top = top
+        pdfMetafile.DisplayWidth = width
+        pdfMetafile.DisplayHeight = height
+        pdfMetafile.Orientation = orientation
+        SaveGraphics(pdfMetafile)
     End Sub
 
     Public Sub DrawMetafile(ByVal metafile As PDFMetafile, ByVal left As Single, ByVal top As Single, ByVal width As Single, ByVal height As Single, ByVal orientation As Single, ByVal keepAspectRatio As KeepAspectRatio)
@@ -1398,13 +1398,13 @@ Partial Public NotInheritable Class PDFCanvas
             End If
         End If
 
-        Dim pdfMetafile1 As New PDFMetafile(metafile)
-        pdfMetafile1.Left = left
-        pdfMetafile1.Top = top
-        pdfMetafile1.DisplayWidth = newWidth
-        pdfMetafile1.DisplayHeight = newHeight
-        pdfMetafile1.Orientation = orientation
-        SaveGraphics(pdfMetafile1)
+        Dim pdfMetafile As New PDFMetafile(metafile)
+        pdfMetafile.Left = left
+        pdfMetafile.Top = top
+        pdfMetafile.DisplayWidth = newWidth
+        pdfMetafile.DisplayHeight = newHeight
+        pdfMetafile.Orientation = orientation
+        SaveGraphics(pdfMetafile)
     End Sub
 
 

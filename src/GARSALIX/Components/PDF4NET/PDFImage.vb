@@ -445,19 +445,19 @@ Namespace GARSALIX.Components.PDF4NET
                     ' tried in turn, and the first with enough frames is used.
                     If dms IsNot Nothing AndAlso Me.ImageFrame <> 0 Then
                         Dim k As Integer
-                        Dim fcOK As Boolean = False
+                        Dim frameSelected As Boolean = False
                         For k = 0 To dms.Length - 1
                             fd = New FrameDimension(dms(k))
                             frameCount = image.GetFrameCount(fd)
                             If Me.ImageFrame < frameCount Then
                                 image.SelectActiveFrame(fd, Me.ImageFrame)
-                                fcOK = True
+                                frameSelected = True
                                 Exit For
                             End If
                         Next k
                         ' An out-of-range frame falls back to frame 0, so ImageFrame 3 on a
                         ' two-page TIFF embeds the first page.
-                        If Not fcOK Then
+                        If Not frameSelected Then
                             fd = New FrameDimension(dms(0))
                             image.SelectActiveFrame(fd, 0)
                         End If
@@ -1427,23 +1427,23 @@ Namespace GARSALIX.Components.PDF4NET
         End Sub
 
         Protected Friend Overrides Sub AssignObjectID(ByVal saveSessionID As Integer, ByRef pdfObjectID As Long, ByVal assignMode As Integer)
-            Dim cond As Boolean
+            Dim shouldAssign As Boolean
 
             ' Mode 0 always assigns, mode 1 only for objects on the first page, mode 2 only for
             ' objects elsewhere. Any other mode assigns nothing.
             If assignMode = 0 Then
-                cond = True
+                shouldAssign = True
             ElseIf assignMode = 1 Then
-                cond = IsFirstPageObject(saveSessionID)
+                shouldAssign = IsFirstPageObject(saveSessionID)
             ElseIf assignMode = 2 Then
-                cond = Not IsFirstPageObject(saveSessionID)
+                shouldAssign = Not IsFirstPageObject(saveSessionID)
             Else
-                cond = False
+                shouldAssign = False
             End If
 
             ' Skipped when assignSessionID already equals saveSessionID, so a second call in the
             ' same session reserves nothing.
-            If cond AndAlso Me.assignSessionID <> saveSessionID Then
+            If shouldAssign AndAlso Me.assignSessionID <> saveSessionID Then
                 ' Reserve the soft mask object number
                 Me.m_smaskID = CInt(pdfObjectID)
                 ' A number is reserved for the soft mask ahead of the base class's assignment,
@@ -1609,17 +1609,17 @@ Namespace GARSALIX.Components.PDF4NET
                 Dim frameCount As Integer = -1
                 If dms IsNot Nothing AndAlso Me.ImageFrame <> 0 Then
                     Dim k As Integer
-                    Dim fcOK As Boolean = False
+                    Dim frameSelected As Boolean = False
                     For k = 0 To dms.Length - 1
                         fd = New FrameDimension(dms(k))
                         frameCount = image.GetFrameCount(fd)
                         If Me.ImageFrame < frameCount Then
                             image.SelectActiveFrame(fd, Me.ImageFrame)
-                            fcOK = True
+                            frameSelected = True
                             Exit For
                         End If
                     Next k
-                    If Not fcOK Then
+                    If Not frameSelected Then
                         fd = New FrameDimension(dms(0))
                         image.SelectActiveFrame(fd, 0)
                     End If

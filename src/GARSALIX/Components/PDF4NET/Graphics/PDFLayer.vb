@@ -164,17 +164,17 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
         ''' <summary>
         ''' This is the essence of the object management. Tiny bit change here can breake system
         ''' </summary>
-        Friend Overloads Sub AssignObjectID(ByVal objID As Integer, ByRef ntentsEndOffset As Long, ByVal generation As Integer, ByVal mode As PDFSaveMode)
+        Friend Overloads Sub AssignObjectID(ByVal saveSessionID As Integer, ByRef pdfObjectID As Long, ByVal assignMode As Integer, ByVal mode As PDFSaveMode)
 
             'We will process sublayers now
             Dim i As Integer
-            ' objID is passed by value, so every call in this method receives the same number from
-            ' the caller. Only ntentsEndOffset is ByRef and carries changes back. It threads
+            ' saveSessionID is passed by value, so every call in this method receives the same number from
+            ' the caller. Only pdfObjectID is ByRef and carries changes back. It threads
             ' through the sub-layers first, then the fonts, acro forms, soft masks, shadings and
             ' color spaces in that order, and finally the properties object. Reordering these
             ' loops changes the offset each later call sees.
             For i = 0 To Me._canvas.Layers.Count - 1
-                _canvas.Layers(i).AssignObjectID(objID, ntentsEndOffset, generation, mode)
+                _canvas.Layers(i).AssignObjectID(saveSessionID, pdfObjectID, assignMode, mode)
             Next
 
             'We will search now the collection of fonts and acroforms used on the page
@@ -188,7 +188,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
 
                     ' The mode check above keeps a font that several layers share from being
                     ' numbered again in the same pass.
-                    font.AssignObjectID(objID, ntentsEndOffset, generation)
+                    font.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
 
                 End If
 
@@ -198,7 +198,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 'Check if acro form has already been saved and if not
                 If CType(acroForm, PDFBaseObject).MatchesSaveMode(mode) = True Then
 
-                    acroForm.AssignObjectID(objID, ntentsEndOffset, generation)
+                    acroForm.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
 
                 End If
             Next
@@ -210,7 +210,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
 
                     ' The saved check is made on the soft mask object returned by the brush, not
                     ' on the brush, because that object is the one that is numbered.
-                    soft.Pattern.AssignObjectID(objID, ntentsEndOffset, generation)
+                    soft.Pattern.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
 
                 End If
             Next
@@ -220,7 +220,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                 'Check if shading has already been saved and if not
                 If CType(shading, PDFBaseObject).MatchesSaveMode(mode) = True Then
 
-                    shading.AssignObjectID(objID, ntentsEndOffset, generation)
+                    shading.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
 
                 End If
             Next
@@ -239,7 +239,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                         ' The saved check is made on the wrapper, but the inner object is what
                         ' gets the number. Code that looks at the wrapper's state to decide on
                         ' saving relies on the two staying in step.
-                        imported.ImportedObject.AssignObjectID(objID, ntentsEndOffset, generation)
+                        imported.ImportedObject.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
                     End If
 
                 Else
@@ -247,7 +247,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                     'Check if color space fas already been saved and if not
                     If CType(colorSpace, PDFBaseObject).MatchesSaveMode(mode) = True Then
 
-                        colorSpace.AssignObjectID(objID, ntentsEndOffset, generation)
+                        colorSpace.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
 
                     End If
 
@@ -255,7 +255,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
             Next
 
             'Resource management
-            _objProperties.AssignObjectID(objID, ntentsEndOffset, generation)
+            _objProperties.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
 
         End Sub
 #End Region
@@ -684,7 +684,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
         ''' <summary>
         ''' This is the essence of the object management. Tiny bit change here can breake system
         ''' </summary>
-        Friend Overloads Sub AssignImportedContentResourceManager(ByVal objID As Integer, ByRef ntentsEndOffset As Long, ByVal generation As Integer, ByVal mode As PDFSaveMode)
+        Friend Overloads Sub AssignImportedContentResourceManager(ByVal saveSessionID As Integer, ByRef pdfObjectID As Long, ByVal assignMode As Integer, ByVal mode As PDFSaveMode)
 
             'We will process sublayers now
             Dim i As Integer
@@ -692,7 +692,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
             ' walks the same sub-layer order and the same category order, and it uses the same
             ' mode checks.
             For i = 0 To Me._canvas.Layers.Count - 1
-                _canvas.Layers(i).AssignImportedContentResourceManager(objID, ntentsEndOffset, generation, mode)
+                _canvas.Layers(i).AssignImportedContentResourceManager(saveSessionID, pdfObjectID, assignMode, mode)
             Next
 
             'Imported resources
@@ -717,11 +717,11 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
 
                         If CType(o, PDFBaseObject).MatchesSaveMode(mode) = True Then
 
-                            ' The parentheses make objID an expression. If the callee's parameter
+                            ' The parentheses make saveSessionID an expression. If the callee's parameter
                             ' is ByRef, any change it makes is not passed back here.
-                            ' ntentsEndOffset is passed bare, so its updates do flow to later
+                            ' pdfObjectID is passed bare, so its updates do flow to later
                             ' calls.
-                            o.AssignObjectID((objID), ntentsEndOffset, generation)
+                            o.AssignObjectID((saveSessionID), pdfObjectID, assignMode)
                         End If
                     Next
 
@@ -740,7 +740,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                         ' SaveObjectAndResources.
                         If o.MatchesSaveMode(mode) = True Then
 
-                            o.AssignObjectID((objID), ntentsEndOffset, generation)
+                            o.AssignObjectID((saveSessionID), pdfObjectID, assignMode)
 
                         End If
                     Next
@@ -759,9 +759,9 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
 
                         If CType(o, PDFBaseObject).MatchesSaveMode(mode) = True Then
 
-                            ' objID is passed without parentheses here. It is still ByVal in this
+                            ' saveSessionID is passed without parentheses here. It is still ByVal in this
                             ' method, so the caller's variable is unaffected either way.
-                            o.AssignObjectID(objID, ntentsEndOffset, generation)
+                            o.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
 
                         End If
                     Next
@@ -780,7 +780,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
 
                         If CType(o, PDFBaseObject).MatchesSaveMode(mode) Then
 
-                            o.AssignObjectID((objID), ntentsEndOffset, generation)
+                            o.AssignObjectID((saveSessionID), pdfObjectID, assignMode)
 
                         End If
                     Next
@@ -797,7 +797,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
 
                         If CType(o, PDFBaseObject).MatchesSaveMode(mode) Then
 
-                            o.AssignObjectID((objID), ntentsEndOffset, generation)
+                            o.AssignObjectID((saveSessionID), pdfObjectID, assignMode)
 
                         End If
                     Next
@@ -816,7 +816,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
 
                         If CType(o, PDFBaseObject).MatchesSaveMode(mode) Then
 
-                            o.AssignObjectID((objID), ntentsEndOffset, generation)
+                            o.AssignObjectID((saveSessionID), pdfObjectID, assignMode)
 
                         End If
                     Next
@@ -836,7 +836,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics
                         ' ID, which matches the check used when they are written.
                         If o.MatchesSaveMode(mode) = True Then
 
-                            o.AssignObjectID((objID), ntentsEndOffset, generation)
+                            o.AssignObjectID((saveSessionID), pdfObjectID, assignMode)
 
                         End If
                     Next

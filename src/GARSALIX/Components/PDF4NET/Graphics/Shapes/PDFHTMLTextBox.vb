@@ -703,8 +703,8 @@ Public Class PDFHTMLTextBox
                 Dim txtWidth As Single = FontMetrics.GetStringWidth(tag.Font, tag.TagText)
                 Dim sw As Single
                 Dim partWidth As Single
-                Dim hyphenString As String
-                Dim sandw As Integer
+                Dim spaceAdjustment As String
+                Dim hexIndex As Integer
                 Dim builder As StringBuilder
                 Dim singleItem As String
                 If CJK Then
@@ -722,17 +722,17 @@ Public Class PDFHTMLTextBox
                         ' 10.
                         wordSpace = (txtWidth - partWidth + spaceNo * sw) / spaceNo * 1000.0F / tag.Font.Size
                         ' we use the JustifyOffset with negative sign, because we create a shift in space positions
-                        hyphenString = ">-" & wordSpace.ToString("0.####", CultureInfo.InvariantCulture) & "<"
+                        spaceAdjustment = ">-" & wordSpace.ToString("0.####", CultureInfo.InvariantCulture) & "<"
 
-                        sandw = 0
+                        hexIndex = 0
                         builder = New StringBuilder()
                         ' on space substitute, incrementing with 2 bytes
-                        While sandw < TextToDraw.Length
+                        While hexIndex < TextToDraw.Length
                             ' Steps 4 hex digits at a time, the encoded size of one two-byte code.
                             ' TextToDraw's length must be a multiple of 4, or Substring throws.
-                            singleItem = TextToDraw.Substring(sandw, 4)
-                            builder.Append(If(singleItem = spaceToDraw, hyphenString, singleItem))
-                            sandw += 4
+                            singleItem = TextToDraw.Substring(hexIndex, 4)
+                            builder.Append(If(singleItem = spaceToDraw, spaceAdjustment, singleItem))
+                            hexIndex += 4
                         End While
 
                         TextToDraw = builder.ToString()
@@ -800,8 +800,8 @@ Public Class PDFHTMLTextBox
                 ' Links are added only for unrotated text drawn on a PDFCanvas. The area is offset
                 ' from y by the font size.
                 If orientation = 0 AndAlso TypeOf ownerCanvas Is PDFCanvas AndAlso tag.WebLink.Trim() <> "" Then
-                    Dim pdfc As PDFCanvas = CType(ownerCanvas, PDFCanvas)
-                    pdfc _
+                    Dim pageCanvas As PDFCanvas = CType(ownerCanvas, PDFCanvas)
+                    pageCanvas _
                         .DrawAreaWebLink(
                             tag.WebLink,
                             x,

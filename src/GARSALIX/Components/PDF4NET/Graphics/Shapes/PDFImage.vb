@@ -518,7 +518,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             End Set
         End Property
 
-        Private cMYKinverter As Boolean
+        Private invertedCMYKValue As Boolean
 
         ''' <summary>
         ''' Every constructor sets this to True; createImageDefinition copies it into the
@@ -526,10 +526,10 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
         ''' </summary>
         Public Property InvertedCMYK() As Boolean
             Get
-                Return cMYKinverter
+                Return invertedCMYKValue
             End Get
             Set(ByVal value As Boolean)
-                cMYKinverter = value
+                invertedCMYKValue = value
             End Set
         End Property
 
@@ -705,13 +705,13 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 
                     ' Disposed straight after use, since a Bitmap loaded from a file keeps the
                     ' file locked until it is disposed.
-                    Dim immaginePDF As Bitmap = New Bitmap(Me.FileName)
+                    Dim fileBitmap As Bitmap = New Bitmap(Me.FileName)
 
                     ' / on the two Integers yields a floating value: 400 by 200 pixels gives 2. A
                     ' zero height gives Infinity or NaN rather than an exception.
-                    ratio = immaginePDF.Width / immaginePDF.Height
-                    immaginePDF.Dispose()
-                    immaginePDF = Nothing
+                    ratio = fileBitmap.Width / fileBitmap.Height
+                    fileBitmap.Dispose()
+                    fileBitmap = Nothing
 
                 ElseIf Me.Stream IsNot Nothing Then
 
@@ -737,19 +737,19 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
                 End If
 
                 ' resize the image to fit destination rectangle
-                Dim RealWidth1 As Single
+                Dim fittedWidth As Single
                 ' Example with ratio 2: KeepHeight and Height 50 give 100. KeepBoth with a 150 by
                 ' 50 box gives H = 75, which exceeds 50, so the width becomes 50 * 2 = 100.
                 ' KeepNone and KeepWidth return Width unchanged.
-                RealWidth1 = Me.Width
-                If Me.KeepAspectRatio = KeepAspectRatio.KeepHeight Then RealWidth1 = Me.Height * ratio
+                fittedWidth = Me.Width
+                If Me.KeepAspectRatio = KeepAspectRatio.KeepHeight Then fittedWidth = Me.Height * ratio
 
                 If Me.KeepAspectRatio = KeepAspectRatio.KeepBoth Then
-                    RealWidth1 = Me.Width
+                    fittedWidth = Me.Width
                     Dim H As Single = Me.Width / ratio
-                    If H > Me.Height Then RealWidth1 = Me.Height * ratio
+                    If H > Me.Height Then fittedWidth = Me.Height * ratio
                 End If
-                Return RealWidth1
+                Return fittedWidth
             End Get
         End Property
 
@@ -764,10 +764,10 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
                     If Not fileInfo.Exists Then
                         Throw New Exception("File '" + Me.FileName + "' does not exist.")
                     End If
-                    Dim immaginePDF As Bitmap = New Bitmap(Me.FileName)
-                    ratio = immaginePDF.Width / immaginePDF.Height
-                    immaginePDF.Dispose()
-                    immaginePDF = Nothing
+                    Dim fileBitmap As Bitmap = New Bitmap(Me.FileName)
+                    ratio = fileBitmap.Width / fileBitmap.Height
+                    fileBitmap.Dispose()
+                    fileBitmap = Nothing
 
                 ElseIf Me.Stream IsNot Nothing Then
                     ' the file does not exist, we will use the stream
@@ -791,19 +791,19 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
                 End If
 
                 ' resize the image to fit destination rectangle
-                Dim RealHeight1 As Single
+                Dim fittedHeight As Single
                 ' Example with ratio 2: KeepWidth and Width 150 give 75. KeepBoth with a 150 by
                 ' 100 box gives H = 200, which exceeds 150, so the height becomes 150 / 2 = 75.
                 ' KeepNone and KeepHeight return Height unchanged.
-                RealHeight1 = Me.Height
-                If Me.KeepAspectRatio = KeepAspectRatio.KeepWidth Then RealHeight1 = Me.Width / ratio
+                fittedHeight = Me.Height
+                If Me.KeepAspectRatio = KeepAspectRatio.KeepWidth Then fittedHeight = Me.Width / ratio
 
                 If Me.KeepAspectRatio = KeepAspectRatio.KeepBoth Then
-                    RealHeight1 = Me.Height
+                    fittedHeight = Me.Height
                     Dim H As Single = Me.Height * ratio
-                    If H > Me.Width Then RealHeight1 = Me.Width / ratio
+                    If H > Me.Width Then fittedHeight = Me.Width / ratio
                 End If
-                Return RealHeight1
+                Return fittedHeight
             End Get
         End Property
 
@@ -903,7 +903,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             definition.pixelHeight = pixelHeight
             definition.activeFrame = activeFrameValue
             definition.imageQuality = _imageQuality
-            definition.invertedCMYK = cMYKinverter
+            definition.invertedCMYK = invertedCMYKValue
             definition.mask = CType(Nothing, PDFBaseImageMask)
             definition.isSoftMask = False
             definition.interpolate = interpolateValue

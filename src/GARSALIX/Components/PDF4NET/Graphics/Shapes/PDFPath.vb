@@ -72,11 +72,11 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
         Public Overloads Sub MoveTo(ByVal x As Single, ByVal y As Single)
             ' Record layout is {tag, x, y}. ToString decides whether the previous subpath gets
             ' closed before this move.
-            Dim dim_ As Single() = New Single(2) {}
-            dim_(0) = 1
-            dim_(1) = x
-            dim_(2) = y
-            path.Add(dim_)
+            Dim record As Single() = New Single(2) {}
+            record(0) = Global.pdf4net_symbol00005.PathCommand.MoveTo
+            record(1) = x
+            record(2) = y
+            path.Add(record)
         End Sub
 
         ''' <summary>
@@ -85,11 +85,11 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
         ''' <param name="x">The x position of start point</param>
         ''' <param name="y">The y position of start point</param>
         Public Overloads Sub LineTo(ByVal x As Single, ByVal y As Single)
-            Dim dim_ As Single() = New Single(2) {}
-            dim_(0) = 2
-            dim_(1) = x
-            dim_(2) = y
-            path.Add(dim_)
+            Dim record As Single() = New Single(2) {}
+            record(0) = Global.pdf4net_symbol00005.PathCommand.LineTo
+            record(1) = x
+            record(2) = y
+            path.Add(record)
         End Sub
 
         ''' <summary>
@@ -104,20 +104,20 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 
             ' One tag, then an x,y pair per point. For example, 3 points give 7 elements: tag, x0,
             ' y0, x1, y1, x2, y2. An empty array records the tag alone, which draws nothing.
-            Dim dim_ As Single() = New Single(1 + points.Length * 2 - 1) {}
-            dim_(0) = 3
+            Dim record As Single() = New Single(1 + points.Length * 2 - 1) {}
+            record(0) = Global.pdf4net_symbol00005.PathCommand.PolyLineTo
             Dim i As Integer = 1
 
             ' i is always odd, so point (i - 1) \ 2 lands in slots i and i + 1. For example, i = 5
             ' reads point 2.
-            While i < dim_.Length
+            While i < record.Length
 
-                dim_(i) = points((i - 1) \ 2).X
-                dim_(i + 1) = points((i - 1) \ 2).Y
+                record(i) = points((i - 1) \ 2).X
+                record(i + 1) = points((i - 1) \ 2).Y
 
                 i += 2
             End While
-            path.Add(dim_)
+            path.Add(record)
         End Sub
 
         ''' <summary>
@@ -131,18 +131,18 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 
             ' Same layout as PolyLineTo. ToString turns the first point into a move and closes the
             ' polygon itself.
-            Dim dim_ As Single() = New Single(1 + points.Length * 2 - 1) {}
-            dim_(0) = 4
+            Dim record As Single() = New Single(1 + points.Length * 2 - 1) {}
+            record(0) = Global.pdf4net_symbol00005.PathCommand.Polygon
             Dim i As Integer = 1
 
-            While i < dim_.Length
+            While i < record.Length
 
-                dim_(i) = points((i - 1) \ 2).X
-                dim_(i + 1) = points((i - 1) \ 2).Y
+                record(i) = points((i - 1) \ 2).X
+                record(i + 1) = points((i - 1) \ 2).Y
 
                 i += 2
             End While
-            path.Add(dim_)
+            path.Add(record)
         End Sub
 
         ''' <summary>
@@ -155,13 +155,13 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
         Public Overloads Sub Rectangle(ByVal left As Single, ByVal top As Single, ByVal width As Single, ByVal height As Single)
             ' Width and height are stored rather than the opposite corner. ToString and GetCorners
             ' each add them to left and top.
-            Dim dim_ As Single() = New Single(4) {}
-            dim_(0) = 5
-            dim_(1) = left
-            dim_(2) = top
-            dim_(3) = width
-            dim_(4) = height
-            path.Add(dim_)
+            Dim record As Single() = New Single(4) {}
+            record(0) = Global.pdf4net_symbol00005.PathCommand.Rectangle
+            record(1) = left
+            record(2) = top
+            record(3) = width
+            record(4) = height
+            path.Add(record)
         End Sub
 
         ''' <summary>
@@ -175,15 +175,15 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
         ''' <param name="ellipseHeight">The height of rounded rectangle. Default value is zero.</param>
         Public Overloads Sub RoundRectangle(ByVal left As Single, ByVal top As Single, ByVal width As Single, ByVal height As Single, ByVal ellipseWidth As Single, ByVal ellipseHeight As Single)
             ' Seven values: tag, the four box values, then the two corner ellipse sizes.
-            Dim dim_ As Single() = New Single(6) {}
-            dim_(0) = 10
-            dim_(1) = left
-            dim_(2) = top
-            dim_(3) = width
-            dim_(4) = height
-            dim_(5) = ellipseWidth
-            dim_(6) = ellipseHeight
-            path.Add(dim_)
+            Dim record As Single() = New Single(6) {}
+            record(0) = Global.pdf4net_symbol00005.PathCommand.RoundRectangle
+            record(1) = left
+            record(2) = top
+            record(3) = width
+            record(4) = height
+            record(5) = ellipseWidth
+            record(6) = ellipseHeight
+            path.Add(record)
         End Sub
 
         ''' <summary>
@@ -196,15 +196,15 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
         ''' <param name="x3">The x coordinate of the ending point of the Bézier spline. </param>
         ''' <param name="y3">The y coordinate of the ending point of the Bézier spline.</param>
         Public Overloads Sub BezierTo(ByVal x1 As Single, ByVal y1 As Single, ByVal x2 As Single, ByVal y2 As Single, ByVal x3 As Single, ByVal y3 As Single)
-            Dim dim_ As Single() = New Single(6) {}
-            dim_(0) = 6
-            dim_(1) = x1
-            dim_(2) = y1
-            dim_(3) = x2
-            dim_(4) = y2
-            dim_(5) = x3
-            dim_(6) = y3
-            path.Add(dim_)
+            Dim record As Single() = New Single(6) {}
+            record(0) = Global.pdf4net_symbol00005.PathCommand.BezierTo
+            record(1) = x1
+            record(2) = y1
+            record(3) = x2
+            record(4) = y2
+            record(5) = x3
+            record(6) = y3
+            path.Add(record)
         End Sub
 
         ''' <summary>
@@ -220,17 +220,17 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 
             ' All points are stored. ToString draws only whole groups of three points, and any
             ' leftover points are ignored.
-            Dim dim_ As Single() = New Single(1 + points.Length * 2 - 1) {}
-            dim_(0) = 7
+            Dim record As Single() = New Single(1 + points.Length * 2 - 1) {}
+            record(0) = Global.pdf4net_symbol00005.PathCommand.PolyBezierTo
             Dim i As Integer = 1
 
-            While i < dim_.Length
-                dim_(i) = points((i - 1) \ 2).X
-                dim_(i + 1) = points((i - 1) \ 2).Y
+            While i < record.Length
+                record(i) = points((i - 1) \ 2).X
+                record(i + 1) = points((i - 1) \ 2).Y
 
                 i += 2
             End While
-            path.Add(dim_)
+            path.Add(record)
         End Sub
 
         ''' <summary>
@@ -241,13 +241,13 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
         ''' <param name="width">The width  of the bounding rectangle.</param>
         ''' <param name="height">The height of the bounding rectangle.</param>
         Public Overloads Sub Ellipse(ByVal left As Single, ByVal top As Single, ByVal width As Single, ByVal height As Single)
-            Dim dim_ As Single() = New Single(4) {}
-            dim_(0) = 8
-            dim_(1) = left
-            dim_(2) = top
-            dim_(3) = width
-            dim_(4) = height
-            path.Add(dim_)
+            Dim record As Single() = New Single(4) {}
+            record(0) = Global.pdf4net_symbol00005.PathCommand.Ellipse
+            record(1) = left
+            record(2) = top
+            record(3) = width
+            record(4) = height
+            path.Add(record)
         End Sub
 
 
@@ -256,9 +256,9 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
         ''' </summary>
         Public Overloads Sub CloseSubpath()
             ' Tag only, no coordinates. GetCorners skips it.
-            Dim dim_ As Single() = New Single(0) {}
-            dim_(0) = &H63
-            path.Add(dim_)
+            Dim record As Single() = New Single(0) {}
+            record(0) = Global.pdf4net_symbol00005.PathCommand.CloseSubpath
+            path.Add(record)
         End Sub
 
         ''' <summary>
@@ -267,18 +267,18 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
         Friend Overrides Sub pdf4net_symbol00003(ByVal outputStream As System.IO.Stream, ByRef objectId As Integer)
             Dim oper As String
             ' Stroking ignores the fill rule, so S never gets the "*" suffix.
-            Dim bstar As String = If(m_fillMode = FillMode.NonZeroWinding, "", "*")
+            Dim fillRuleSuffix As String = If(m_fillMode = FillMode.NonZeroWinding, "", "*")
             ' With neither pen nor brush nothing is written, not even the base output.
             If Pen Is Nothing AndAlso Brush Is Nothing Then
                 Return
             End If
             If Pen Is Nothing Then
-                oper = "f" & bstar
+                oper = "f" & fillRuleSuffix
             Else
                 If Brush Is Nothing Then
                     oper = "S"
                 Else
-                    oper = "B" & bstar
+                    oper = "B" & fillRuleSuffix
                 End If
             End If
             ' The base output goes before the path construction, and the painting operator comes
@@ -312,13 +312,13 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             End If
             ' Every converted coordinate is multiplied by these origin factors. Rectangle and
             ' ellipse sizes are not multiplied.
-            Dim dw As Integer = Me.ownerCanvas.CurrentXAxisDirection
-            Dim dh As Integer = Me.ownerCanvas.CurrentYAxisDirection
+            Dim xDirection As Integer = Me.ownerCanvas.CurrentXAxisDirection
+            Dim yDirection As Integer = Me.ownerCanvas.CurrentYAxisDirection
             Dim lu As PDFLogicalUnitBase = Me.ownerCanvas.LogicalUnit
 
             Dim sb As New System.Text.StringBuilder(128)
 
-            sb.Append(PdfContentOperators.PDFOperators.LineToOperator(dw * lu.ToPDFUnitX(m_startPoint.X), dh * lu.ToPDFUnitY(m_startPoint.Y)).ToString() & vbLf)
+            sb.Append(PdfContentOperators.PDFOperators.LineToOperator(xDirection * lu.ToPDFUnitX(m_startPoint.X), yDirection * lu.ToPDFUnitY(m_startPoint.Y)).ToString() & vbLf)
 
             For i As Integer = 0 To path.Count - 1
                 Dim oper As Single() = DirectCast(path(i), Single())
@@ -346,14 +346,14 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
                         End If
                         ' lastOper becomes False because the new subpath is open until a line,
                         ' shape or CloseSubpath ends it.
-                        sb.Append(PdfContentOperators.PDFOperators.LineToOperator(dw * lu.ToPDFUnitX(oper(1)), dh * lu.ToPDFUnitY(oper(2))).ToString() & vbLf)
+                        sb.Append(PdfContentOperators.PDFOperators.LineToOperator(xDirection * lu.ToPDFUnitX(oper(1)), yDirection * lu.ToPDFUnitY(oper(2))).ToString() & vbLf)
                         lastOper = False
                     Case Global.pdf4net_symbol00005.PathCommand.LineTo
-                        sb.Append(PdfContentOperators.PDFOperators.LineToOperator1(dw * lu.ToPDFUnitX(oper(1)), dh * lu.ToPDFUnitY(oper(2))).ToString() & vbLf)
+                        sb.Append(PdfContentOperators.PDFOperators.LineToOperator1(xDirection * lu.ToPDFUnitX(oper(1)), yDirection * lu.ToPDFUnitY(oper(2))).ToString() & vbLf)
                         lastOper = False
                     Case Global.pdf4net_symbol00005.PathCommand.PolyLineTo
                         For j As Integer = 1 To oper.Length - 1 Step 2
-                            sb.Append(PdfContentOperators.PDFOperators.LineToOperator1(dw * lu.ToPDFUnitX(oper(j)), dh * lu.ToPDFUnitY(oper(j + 1))).ToString() & vbLf)
+                            sb.Append(PdfContentOperators.PDFOperators.LineToOperator1(xDirection * lu.ToPDFUnitX(oper(j)), yDirection * lu.ToPDFUnitY(oper(j + 1))).ToString() & vbLf)
                         Next
                         lastOper = False
                     Case Global.pdf4net_symbol00005.PathCommand.Polygon
@@ -374,9 +374,9 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
                         End If
                         For j As Integer = 1 To oper.Length - 1 Step 2
                             If j = 1 Then
-                                sb.Append(PdfContentOperators.PDFOperators.LineToOperator(dw * lu.ToPDFUnitX(oper(j)), dh * lu.ToPDFUnitY(oper(j + 1))).ToString() & vbLf)
+                                sb.Append(PdfContentOperators.PDFOperators.LineToOperator(xDirection * lu.ToPDFUnitX(oper(j)), yDirection * lu.ToPDFUnitY(oper(j + 1))).ToString() & vbLf)
                             Else
-                                sb.Append(PdfContentOperators.PDFOperators.LineToOperator1(dw * lu.ToPDFUnitX(oper(j)), dh * lu.ToPDFUnitY(oper(j + 1))).ToString() & vbLf)
+                                sb.Append(PdfContentOperators.PDFOperators.LineToOperator1(xDirection * lu.ToPDFUnitX(oper(j)), yDirection * lu.ToPDFUnitY(oper(j + 1))).ToString() & vbLf)
                             End If
                         Next
                         ' The polygon closes itself, so a later shape must not close it again.
@@ -384,7 +384,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
                         lastOper = True
                         ' Moves back to the first vertex so a following LineTo continues from
                         ' there rather than from the last vertex.
-                        sb.Append(PdfContentOperators.PDFOperators.LineToOperator(dw * lu.ToPDFUnitX(oper(1)), dh * lu.ToPDFUnitY(oper(2))).ToString() & vbLf)
+                        sb.Append(PdfContentOperators.PDFOperators.LineToOperator(xDirection * lu.ToPDFUnitX(oper(1)), yDirection * lu.ToPDFUnitY(oper(2))).ToString() & vbLf)
                     Case Global.pdf4net_symbol00005.PathCommand.Rectangle
                         closePath = True
                         If i > 0 Then
@@ -403,11 +403,11 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
                         End If
                         ' The y passed is top + height, the opposite edge from top. For example,
                         ' top 20 and height 30 pass 50 before conversion.
-                        sb.Append(PdfContentOperators.PDFOperators.RectangleOperator(dw * lu.ToPDFUnitX(oper(1)), dh * lu.ToPDFUnitY(oper(2) + oper(4)), lu.ToPDFUnitX(oper(3)), lu.ToPDFUnitY(oper(4))).ToString() & vbLf)
+                        sb.Append(PdfContentOperators.PDFOperators.RectangleOperator(xDirection * lu.ToPDFUnitX(oper(1)), yDirection * lu.ToPDFUnitY(oper(2) + oper(4)), lu.ToPDFUnitX(oper(3)), lu.ToPDFUnitY(oper(4))).ToString() & vbLf)
                         lastOper = True
                         ' After the closed rectangle, the current point is reset to its left,top
                         ' corner for any following line.
-                        sb.Append(PdfContentOperators.PDFOperators.LineToOperator(dw * lu.ToPDFUnitX(oper(1)), dh * lu.ToPDFUnitY(oper(2))).ToString() & vbLf)
+                        sb.Append(PdfContentOperators.PDFOperators.LineToOperator(xDirection * lu.ToPDFUnitX(oper(1)), yDirection * lu.ToPDFUnitY(oper(2))).ToString() & vbLf)
                     Case Global.pdf4net_symbol00005.PathCommand.RoundRectangle
                         closePath = True
                         If i > 0 Then
@@ -424,11 +424,11 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
                                 sb.Append("h" & vbLf)
                             End If
                         End If
-                        sb.Append(PdfContentOperators.PDFOperators.AddRoundRectOperator(dw * lu.ToPDFUnitX(oper(1)), dh * lu.ToPDFUnitY(oper(2)), dw * lu.ToPDFUnitX(oper(3)), dh * lu.ToPDFUnitY(oper(4)), dw * lu.ToPDFUnitX(oper(5)), dh * lu.ToPDFUnitY(oper(6))).ToString() & vbLf)
+                        sb.Append(PdfContentOperators.PDFOperators.AddRoundRectOperator(xDirection * lu.ToPDFUnitX(oper(1)), yDirection * lu.ToPDFUnitY(oper(2)), xDirection * lu.ToPDFUnitX(oper(3)), yDirection * lu.ToPDFUnitY(oper(4)), xDirection * lu.ToPDFUnitX(oper(5)), yDirection * lu.ToPDFUnitY(oper(6))).ToString() & vbLf)
                         lastOper = True
-                        sb.Append(PdfContentOperators.PDFOperators.LineToOperator(dw * lu.ToPDFUnitX(oper(1)), dh * lu.ToPDFUnitY(oper(2))).ToString() & vbLf)
+                        sb.Append(PdfContentOperators.PDFOperators.LineToOperator(xDirection * lu.ToPDFUnitX(oper(1)), yDirection * lu.ToPDFUnitY(oper(2))).ToString() & vbLf)
                     Case Global.pdf4net_symbol00005.PathCommand.BezierTo
-                        sb.Append(PdfContentOperators.PDFOperators.LineToOperator3(dw * lu.ToPDFUnitX(oper(1)), dh * lu.ToPDFUnitY(oper(2)), dw * lu.ToPDFUnitX(oper(3)), dh * lu.ToPDFUnitY(oper(4)), dw * lu.ToPDFUnitX(oper(5)), dh * lu.ToPDFUnitY(oper(6))).ToString() & vbLf)
+                        sb.Append(PdfContentOperators.PDFOperators.LineToOperator3(xDirection * lu.ToPDFUnitX(oper(1)), yDirection * lu.ToPDFUnitY(oper(2)), xDirection * lu.ToPDFUnitX(oper(3)), yDirection * lu.ToPDFUnitY(oper(4)), xDirection * lu.ToPDFUnitX(oper(5)), yDirection * lu.ToPDFUnitY(oper(6))).ToString() & vbLf)
                         lastOper = False
                     Case Global.pdf4net_symbol00005.PathCommand.PolyBezierTo
                         ' Only whole curves of three points (six values) are drawn. For example, 4
@@ -438,7 +438,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
                         length = length - length Mod 6
 
                         For j As Integer = 1 To length Step 6
-                            sb.Append(PdfContentOperators.PDFOperators.LineToOperator3(dw * lu.ToPDFUnitX(oper(j)), dh * lu.ToPDFUnitY(oper(j + 1)), dw * lu.ToPDFUnitX(oper(j + 2)), dh * lu.ToPDFUnitY(oper(j + 3)), dw * lu.ToPDFUnitX(oper(j + 4)), dh * lu.ToPDFUnitY(oper(j + 5))).ToString() & vbLf)
+                            sb.Append(PdfContentOperators.PDFOperators.LineToOperator3(xDirection * lu.ToPDFUnitX(oper(j)), yDirection * lu.ToPDFUnitY(oper(j + 1)), xDirection * lu.ToPDFUnitX(oper(j + 2)), yDirection * lu.ToPDFUnitY(oper(j + 3)), xDirection * lu.ToPDFUnitX(oper(j + 4)), yDirection * lu.ToPDFUnitY(oper(j + 5))).ToString() & vbLf)
                         Next
                         lastOper = False
                     Case Global.pdf4net_symbol00005.PathCommand.Ellipse
@@ -457,9 +457,9 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
                                 sb.Append("h" & vbLf)
                             End If
                         End If
-                        sb.Append(PdfContentOperators.PDFOperators.AddEllipseOperator(dw * lu.ToPDFUnitX(oper(1)), dh * lu.ToPDFUnitY(oper(2)), lu.ToPDFUnitX(oper(3)), lu.ToPDFUnitY(oper(4))).ToString() & vbLf)
+                        sb.Append(PdfContentOperators.PDFOperators.AddEllipseOperator(xDirection * lu.ToPDFUnitX(oper(1)), yDirection * lu.ToPDFUnitY(oper(2)), lu.ToPDFUnitX(oper(3)), lu.ToPDFUnitY(oper(4))).ToString() & vbLf)
                         lastOper = True
-                        sb.Append(PdfContentOperators.PDFOperators.LineToOperator(dw * lu.ToPDFUnitX(oper(1)), dh * lu.ToPDFUnitY(oper(2))).ToString() & vbLf)
+                        sb.Append(PdfContentOperators.PDFOperators.LineToOperator(xDirection * lu.ToPDFUnitX(oper(1)), yDirection * lu.ToPDFUnitY(oper(2))).ToString() & vbLf)
                     Case Global.pdf4net_symbol00005.PathCommand.CloseSubpath
                         ' An explicit close sets lastOper, so a following shape or MoveTo does not
                         ' emit a second "h".

@@ -134,9 +134,9 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 		''' The area is recomputed on every write, so Text, Font, TextAlign, X or Y changed after
 		''' construction are all reflected in the link rectangle.
 		''' </summary>
-		Friend Overrides Sub RenderLinkObject(ByVal ntentsEndOffset As Stream, ByRef pageId As Integer)
+		Friend Overrides Sub RenderLinkObject(ByVal stream As Stream, ByRef pageId As Integer)
 			Me.pdf4net_symbol00007()
-			MyBase.RenderLinkObject(ntentsEndOffset, pageId)
+			MyBase.RenderLinkObject(stream, pageId)
 		End Sub
 
 		''' <summary>
