@@ -159,11 +159,11 @@ Namespace pdf4net_symbol00009
 			' single subtraction of 256 brings it back into a byte. Example: index 1 adds 44,
 			' because 149 * 2 = 298 and 298 mod 255 = 43.
 			Dim pseudoRandom As Integer = ((149 * (index + 1)) Mod 255) + 1
-			Dim tmp As Integer = value + pseudoRandom
-			If tmp <= 255 Then
-				Return CType(tmp, Byte)
+			Dim sum As Integer = value + pseudoRandom
+			If sum <= 255 Then
+				Return CType(sum, Byte)
 			Else
-				Return CType(tmp - 256, Byte)
+				Return CType(sum - 256, Byte)
 			End If
 		End Function
 

@@ -19,7 +19,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
 			MyBase.Initialize()
 			' The base allows ASCII 0 to 127, each at its own index. Value 100 is CODE B, 101 FNC4;
 			' the start A is value 103.
-			Me.SetSubsetSymbols(Me.allowedSymbols.Substring(32, 64) & Me.allowedSymbols.Substring(0, 32), ChrW(&HFB) & ChrW(&HF3), 103, New [Byte]() {2, 1, 1, 4, 1, 2})
+			Me.SetSubsetSymbols(Me.allowedSymbols.Substring(32, 64) & Me.allowedSymbols.Substring(0, 32), PDFCode128CBarcode.CodeBSymbol & ChrW(&HF3), 103, New [Byte]() {2, 1, 1, 4, 1, 2})
 		End Sub
 
 		''' <summary>

@@ -19,7 +19,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
 			MyBase.Initialize()
 			' The base allows ASCII 0 to 127, each at its own index. Value 100 is FNC4, 101 CODE A;
 			' the start B is value 104.
-			Me.SetSubsetSymbols(Me.allowedSymbols.Substring(32, 96), ChrW(&HF3) & ChrW(&HFA), 104, New [Byte]() {2, 1, 1, 2, 1, 4})
+			Me.SetSubsetSymbols(Me.allowedSymbols.Substring(32, 96), ChrW(&HF3) & PDFCode128CBarcode.CodeASymbol, 104, New [Byte]() {2, 1, 1, 2, 1, 4})
 		End Sub
 
 		''' <summary>

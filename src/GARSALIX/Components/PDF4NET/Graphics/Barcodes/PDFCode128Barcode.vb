@@ -269,9 +269,9 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
 						'to B
 						If i + 1 < originalData.Length AndAlso C128B.AllowedCharacters.IndexOf(originalData.Chars(i + 1)) <> -1 Then
 							tableUsed = "B"
-							resultEncoded.Append(ChrW(&HFB))
-							MyBase.barcodeSymbols(ChrW(&HFB)) = C128A.SymbolTable(ChrW(&HFB))
-							symbolUsed = DirectCast(C128A.SymbolTable(ChrW(&HFB)), PDFCodeSymbol)
+							resultEncoded.Append(PDFCode128CBarcode.CodeBSymbol)
+							MyBase.barcodeSymbols(PDFCode128CBarcode.CodeBSymbol) = C128A.SymbolTable(PDFCode128CBarcode.CodeBSymbol)
+							symbolUsed = DirectCast(C128A.SymbolTable(PDFCode128CBarcode.CodeBSymbol), PDFCodeSymbol)
 							enc128Index += (symbolUsed.Value * usedIdx)
 							usedIdx += 1
 						Else
@@ -321,10 +321,10 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
 						'to A
 						If (i + 1 < originalData.Length AndAlso C128A.AllowedCharacters.IndexOf(originalData.Chars(i + 1)) <> -1) Then
 							tableUsed = "A"
-							resultEncoded.Append(ChrW(&HFA))
+							resultEncoded.Append(PDFCode128CBarcode.CodeASymbol)
 
-							MyBase.barcodeSymbols(ChrW(&HFA)) = C128B.SymbolTable(ChrW(&HFA))
-							symbolUsed = DirectCast(C128B.SymbolTable(ChrW(&HFA)), PDFCodeSymbol)
+							MyBase.barcodeSymbols(PDFCode128CBarcode.CodeASymbol) = C128B.SymbolTable(PDFCode128CBarcode.CodeASymbol)
+							symbolUsed = DirectCast(C128B.SymbolTable(PDFCode128CBarcode.CodeASymbol), PDFCodeSymbol)
 							enc128Index += (symbolUsed.Value * usedIdx)
 							usedIdx += 1
 						Else
@@ -358,30 +358,30 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
 						usedIdx += 1
 					ElseIf (i + 1 < originalData.Length) AndAlso (C128B.AllowedCharacters.IndexOf(originalData.Chars(i)) <> -1) AndAlso (C128B.AllowedCharacters.IndexOf(originalData.Chars(i + 1)) <> -1) Then
 						tableUsed = "B"
-						resultEncoded.Append(ChrW(&HFB))
-						MyBase.barcodeSymbols(ChrW(&HFB)) = C128C.SymbolTable(ChrW(&HFB))
-						symbolUsed = DirectCast(C128C.SymbolTable(ChrW(&HFB)), PDFCodeSymbol)
+						resultEncoded.Append(PDFCode128CBarcode.CodeBSymbol)
+						MyBase.barcodeSymbols(PDFCode128CBarcode.CodeBSymbol) = C128C.SymbolTable(PDFCode128CBarcode.CodeBSymbol)
+						symbolUsed = DirectCast(C128C.SymbolTable(PDFCode128CBarcode.CodeBSymbol), PDFCodeSymbol)
 						enc128Index += (symbolUsed.Value * usedIdx)
 						usedIdx += 1
 					ElseIf (i + 1 < originalData.Length) AndAlso (C128A.AllowedCharacters.IndexOf(originalData.Chars(i)) <> -1) AndAlso (C128A.AllowedCharacters.IndexOf(originalData.Chars(i)) <> -1) Then
 						tableUsed = "A"
-						resultEncoded.Append(ChrW(&HFA))
-						MyBase.barcodeSymbols(ChrW(&HFA)) = C128C.SymbolTable(ChrW(&HFA))
-						symbolUsed = DirectCast(C128C.SymbolTable(ChrW(&HFA)), PDFCodeSymbol)
+						resultEncoded.Append(PDFCode128CBarcode.CodeASymbol)
+						MyBase.barcodeSymbols(PDFCode128CBarcode.CodeASymbol) = C128C.SymbolTable(PDFCode128CBarcode.CodeASymbol)
+						symbolUsed = DirectCast(C128C.SymbolTable(PDFCode128CBarcode.CodeASymbol), PDFCodeSymbol)
 						enc128Index += (symbolUsed.Value * usedIdx)
 						usedIdx += 1
 					ElseIf C128B.AllowedCharacters.IndexOf(originalData.Chars(i)) <> -1 Then
 						tableUsed = "B"
-						resultEncoded.Append(ChrW(&HFB))
-						MyBase.barcodeSymbols(ChrW(&HFB)) = C128C.SymbolTable(ChrW(&HFB))
-						symbolUsed = DirectCast(C128C.SymbolTable(ChrW(&HFB)), PDFCodeSymbol)
+						resultEncoded.Append(PDFCode128CBarcode.CodeBSymbol)
+						MyBase.barcodeSymbols(PDFCode128CBarcode.CodeBSymbol) = C128C.SymbolTable(PDFCode128CBarcode.CodeBSymbol)
+						symbolUsed = DirectCast(C128C.SymbolTable(PDFCode128CBarcode.CodeBSymbol), PDFCodeSymbol)
 						enc128Index += (symbolUsed.Value * usedIdx)
 						usedIdx += 1
 					Else
 						tableUsed = "A"
-						resultEncoded.Append(ChrW(&HFA))
-						MyBase.barcodeSymbols(ChrW(&HFA)) = C128C.SymbolTable(ChrW(&HFA))
-						symbolUsed = DirectCast(C128C.SymbolTable(ChrW(&HFA)), PDFCodeSymbol)
+						resultEncoded.Append(PDFCode128CBarcode.CodeASymbol)
+						MyBase.barcodeSymbols(PDFCode128CBarcode.CodeASymbol) = C128C.SymbolTable(PDFCode128CBarcode.CodeASymbol)
+						symbolUsed = DirectCast(C128C.SymbolTable(PDFCode128CBarcode.CodeASymbol), PDFCodeSymbol)
 						enc128Index += (symbolUsed.Value * usedIdx)
 						usedIdx += 1
 					End If

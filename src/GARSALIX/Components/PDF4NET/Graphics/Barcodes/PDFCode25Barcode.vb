@@ -111,23 +111,23 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
 				' Weights run 3, 1, 3 and so on from the rightmost digit. Example: "1234" gives
 				' 4*3 + 3*1 + 2*3 + 1*1 = 22, so the check digit is 10 - 2 = 8. Empty data gives
 				' "0".
-				Dim cc As Integer = 0
-				Dim w As Boolean = True
+				Dim sum As Integer = 0
+				Dim isOdd As Boolean = True
 				For i As Integer = Me.data.Length - 1 To 0 Step -1
-					Dim m As Integer = If(w, 3, 1)
+					Dim weight As Integer = If(isOdd, 3, 1)
 					' This assumes a digit; any other character adds its code offset from "0"
 					' unchecked.
-					Dim d As Integer = AscW(Me.data.Chars(i)) - AscW("0"c)
-					cc += d * m
-					w = Not w
+					Dim digit As Integer = AscW(Me.data.Chars(i)) - AscW("0"c)
+					sum += digit * weight
+					isOdd = Not isOdd
 				Next
 
 				' Without this branch a sum divisible by 10 would produce 10 - 0 = 10, the
 				' character after "9".
-				If cc Mod 10 = 0 Then
+				If sum Mod 10 = 0 Then
 					symbols(0) = "0"c
 				Else
-					symbols(0) = ChrW(AscW("0"c) + (10 - cc Mod 10))
+					symbols(0) = ChrW(AscW("0"c) + (10 - sum Mod 10))
 				End If
 
 				Return symbols
@@ -166,7 +166,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
 			Dim barcodeSymbol As PDFCodeSymbol = CType(Me.barcodeSymbols(c), PDFCodeSymbol)
 			' currentLeft arrives relative to Me.left, so the start is saved here; the return
 			' value is then the width advanced rather than an absolute position.
-			Dim code As [Single] = currentLeft
+			Dim startLeft As [Single] = currentLeft
 			currentLeft = Me.left + currentLeft
 			If barcodeSymbol IsNot Nothing Then
 				For i As Integer = 0 To barcodeSymbol.Lines.Length - 1
@@ -191,7 +191,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
 				Next
 			End If
 
-			Return currentLeft - Me.left - code
+			Return currentLeft - Me.left - startLeft
 		End Function
 	End Class 'PDFCode25Barcode
 

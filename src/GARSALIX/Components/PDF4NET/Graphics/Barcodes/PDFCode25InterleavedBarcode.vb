@@ -34,8 +34,8 @@ Public Class PDFCode25InterleavedBarcode
     ''' by two-digit pair values.
     ''' </summary>
     Protected Overrides Sub Initialize()
-        startSymbol = CChar(ChrW(254))
-        stopSymbol = CChar(ChrW(255))
+        startSymbol = ChrW(254)
+        stopSymbol = ChrW(255)
         ' Only decimal digits are accepted as data, because GetDataToEncode parses each pair as a
         ' number.
         allowedSymbols = "0123456789"

@@ -85,40 +85,40 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
             ' Seven digits: the first must be 0 or 1 (see ValidateData), then six data digits.
             requiredLength = New Integer() {7}
             ' parity patterns, selected by the check digit and the number system
-            pq = New Byte(19)() {}
+            checkDigitParity = New Byte(19)() {}
 
             ' The row is the check digit, plus 10 when the first digit is not 0. A 16 raises the
             ' digit's code by 16, selecting a different symbol entry for that position.
-            pq(0) = New Byte() {16, 16, 16, 0, 0, 0}
-            pq(1) = New Byte() {16, 16, 0, 16, 0, 0}
-            pq(2) = New Byte() {16, 16, 0, 0, 16, 0}
-            pq(3) = New Byte() {16, 16, 0, 0, 0, 16}
-            pq(4) = New Byte() {16, 0, 16, 16, 0, 0}
-            pq(5) = New Byte() {16, 0, 0, 16, 16, 0}
-            pq(6) = New Byte() {16, 0, 0, 0, 16, 16}
-            pq(7) = New Byte() {16, 0, 16, 0, 16, 0}
-            pq(8) = New Byte() {16, 0, 16, 0, 0, 16}
-            pq(9) = New Byte() {16, 0, 0, 16, 0, 16}
-            pq(10) = New Byte() {0, 0, 0, 16, 16, 16}
-            pq(11) = New Byte() {0, 0, 16, 0, 16, 16}
-            pq(12) = New Byte() {0, 0, 16, 16, 0, 16}
-            pq(13) = New Byte() {0, 0, 16, 16, 16, 0}
-            pq(14) = New Byte() {0, 16, 0, 0, 16, 16}
-            pq(15) = New Byte() {0, 16, 16, 0, 0, 16}
-            pq(16) = New Byte() {0, 16, 16, 16, 0, 0}
-            pq(17) = New Byte() {0, 16, 0, 16, 0, 16}
-            pq(18) = New Byte() {0, 16, 0, 16, 16, 0}
-            pq(19) = New Byte() {0, 16, 16, 0, 16, 0}
+            checkDigitParity(0) = New Byte() {16, 16, 16, 0, 0, 0}
+            checkDigitParity(1) = New Byte() {16, 16, 0, 16, 0, 0}
+            checkDigitParity(2) = New Byte() {16, 16, 0, 0, 16, 0}
+            checkDigitParity(3) = New Byte() {16, 16, 0, 0, 0, 16}
+            checkDigitParity(4) = New Byte() {16, 0, 16, 16, 0, 0}
+            checkDigitParity(5) = New Byte() {16, 0, 0, 16, 16, 0}
+            checkDigitParity(6) = New Byte() {16, 0, 0, 0, 16, 16}
+            checkDigitParity(7) = New Byte() {16, 0, 16, 0, 16, 0}
+            checkDigitParity(8) = New Byte() {16, 0, 16, 0, 0, 16}
+            checkDigitParity(9) = New Byte() {16, 0, 0, 16, 0, 16}
+            checkDigitParity(10) = New Byte() {0, 0, 0, 16, 16, 16}
+            checkDigitParity(11) = New Byte() {0, 0, 16, 0, 16, 16}
+            checkDigitParity(12) = New Byte() {0, 0, 16, 16, 0, 16}
+            checkDigitParity(13) = New Byte() {0, 0, 16, 16, 16, 0}
+            checkDigitParity(14) = New Byte() {0, 16, 0, 0, 16, 16}
+            checkDigitParity(15) = New Byte() {0, 16, 16, 0, 0, 16}
+            checkDigitParity(16) = New Byte() {0, 16, 16, 16, 0, 0}
+            checkDigitParity(17) = New Byte() {0, 16, 0, 16, 0, 16}
+            checkDigitParity(18) = New Byte() {0, 16, 0, 16, 16, 0}
+            checkDigitParity(19) = New Byte() {0, 16, 16, 0, 16, 0}
 
             barcodeSymbols(ChrW(&HFF)) = New SymbolLine(ChrW(&HFF), 0, New Byte() {0, 1, 1, 1, 1, 1, 1})
         End Sub
 
         Protected Overrides Function GetBarcodeText() As String
-            ' The check digit comes from the expanded form built by GetSon, not from the seven
-            ' digits themselves.
-            Dim son As String = GetSon(data)
-            Dim ckc As Char() = GetCheckSumSymbols(son)
-            Dim text As String = New String(ckc)
+            ' The check digit comes from the expanded form built by ExpandToUpcA, not from the
+            ' seven digits themselves.
+            Dim upcAData As String = ExpandToUpcA(data)
+            Dim checkSumSymbols As Char() = GetCheckSumSymbols(upcAData)
+            Dim text As String = New String(checkSumSymbols)
 
             Return data & text
         End Function
@@ -139,16 +139,16 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
         ''' </summary>
         Protected Overrides Function GetDataToEncode(ByVal originalData As String) As String
             Dim buff As New System.Text.StringBuilder
-            Dim son As String = GetSon(data)
-            Dim ckc As Char() = GetCheckSumSymbols(son)
+            Dim upcAData As String = ExpandToUpcA(data)
+            Dim checkSumSymbols As Char() = GetCheckSumSymbols(upcAData)
 
-            Dim i As Integer = AscW(ckc(0)) - AscW("0"c)
+            Dim parityRow As Integer = AscW(checkSumSymbols(0)) - AscW("0"c)
             ' Example: check digit 3 with first digit '1' uses row 13.
-            i = If(data(0) = "0"c, i, i + 10)
-            Dim parity As Byte() = pq(i)
+            parityRow = If(data(0) = "0"c, parityRow, parityRow + 10)
+            Dim parity As Byte() = checkDigitParity(parityRow)
             For k As Integer = 0 To originalData.Length - 1
-                Dim j As Integer = AscW(originalData(k)) - AscW("0"c)
-                buff.Append(ChrW(j + parity(k)))
+                Dim digit As Integer = AscW(originalData(k)) - AscW("0"c)
+                buff.Append(ChrW(digit + parity(k)))
             Next
 
             Return buff.ToString()
@@ -158,28 +158,28 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
         ''' Expands seven digits to eleven according to the last digit. "0123450" gives
         ''' "01200000345", and "0123453" gives "01230000045".
         ''' </summary>
-        Private Function GetSon(ByVal dossier As String) As String
-            Dim son As String = ""
+        Private Function ExpandToUpcA(ByVal upcEData As String) As String
+            Dim expanded As String = ""
 
             ' Needs at least seven characters. If the last one is not a digit, only the first
             ' character is returned.
-            If dossier(6) = "0"c OrElse dossier(6) = "1"c OrElse dossier(6) = "2"c Then
-                son = dossier.Substring(1, 2) & dossier.Substring(6, 1) & "0000" & dossier.Substring(3, 3)
+            If upcEData(6) = "0"c OrElse upcEData(6) = "1"c OrElse upcEData(6) = "2"c Then
+                expanded = upcEData.Substring(1, 2) & upcEData.Substring(6, 1) & "0000" & upcEData.Substring(3, 3)
             End If
 
-            If dossier(6) = "3"c Then
-                son = dossier.Substring(1, 3) & "00000" & dossier.Substring(4, 2)
+            If upcEData(6) = "3"c Then
+                expanded = upcEData.Substring(1, 3) & "00000" & upcEData.Substring(4, 2)
             End If
 
-            If dossier(6) = "4"c Then
-                son = dossier.Substring(1, 4) & "00000" & dossier.Substring(5, 1)
+            If upcEData(6) = "4"c Then
+                expanded = upcEData.Substring(1, 4) & "00000" & upcEData.Substring(5, 1)
             End If
 
-            If dossier(6) = "5"c OrElse dossier(6) = "6"c OrElse dossier(6) = "7"c OrElse dossier(6) = "8"c OrElse dossier(6) = "9"c Then
-                son = dossier.Substring(1, 5) & "0000" & dossier.Substring(6, 1)
+            If upcEData(6) = "5"c OrElse upcEData(6) = "6"c OrElse upcEData(6) = "7"c OrElse upcEData(6) = "8"c OrElse upcEData(6) = "9"c Then
+                expanded = upcEData.Substring(1, 5) & "0000" & upcEData.Substring(6, 1)
             End If
 
-            Return dossier.Substring(0, 1) & son
+            Return upcEData.Substring(0, 1) & expanded
         End Function
 
         Protected Friend Overrides Function ValidateData(ByVal rawData As String) As Boolean
@@ -191,7 +191,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
 
             Return result
         End Function
-        Private pq As Byte()()
+        Private checkDigitParity As Byte()()
     End Class
 #End Region
 End Namespace

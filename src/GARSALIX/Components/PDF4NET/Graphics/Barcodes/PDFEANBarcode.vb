@@ -246,8 +246,8 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
                 End If
 
                 If Me.separateCheckDigit Then
-                    Dim arg As Char() = Me.GetCheckSumSymbols()
-                    width += Me.font.MeasureString(New String(arg))
+                    Dim checkSumSymbols As Char() = Me.GetCheckSumSymbols()
+                    width += Me.font.MeasureString(New String(checkSumSymbols))
                 Else
                     ' Without a separate check digit, the first digit's width is added a second
                     ' time, leaving a right margin as wide as the left one. EAN-8 returns an empty
@@ -348,7 +348,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
             ' to 9 or the row lookup goes out of range. For the EAN-13 text "5901234123457", the 5
             ' selects row {0, 16, 16, 0, 0, 16}.
             Dim numberSystem As Integer = AscW(originalData(0)) - 48
-            Dim ps As Byte() = Me.parityPatterns(numberSystem)
+            Dim parity As Byte() = Me.parityPatterns(numberSystem)
 
             ' For the 13-character EAN-13 text, middle = (13 - 1) \ 2 = 6. Characters 1 to 6 form
             ' the left half, and characters 7 to 12, check digit included, form the right half.
@@ -358,7 +358,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
                 ' Adding 16 moves digit d to the symbol keyed ChrW(d + 16), and adding 0 keeps it
                 ' at ChrW(d). With row 5, "901234" becomes ChrW(9), ChrW(16), ChrW(17), ChrW(2),
                 ' ChrW(3), ChrW(20).
-                value += ps(i - 1)
+                value += parity(i - 1)
                 buffer.Append(ChrW(value))
             Next
 
@@ -385,10 +385,10 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
                 Dim secondDigit As Integer = AscW(_supplement.Chars(1)) - 48
                 Dim thirdDigit As Integer = AscW(_supplement.Chars(2)) - 48
                 Dim fourthDigit As Integer = AscW(_supplement.Chars(3)) - 48
-                Dim fiveDigit As Integer = AscW(_supplement.Chars(4)) - 48
+                Dim fifthDigit As Integer = AscW(_supplement.Chars(4)) - 48
                 ' Odd positions weigh 3 and even positions weigh 9. For "52495": (5 + 4 + 5) * 3 =
                 ' 42, (2 + 9) * 9 = 99, and 141 mod 10 = 1, which selects row {16, 0, 16, 0, 0}.
-                Dim firstSum As Integer = (firstDigit + thirdDigit + fiveDigit) * 3
+                Dim firstSum As Integer = (firstDigit + thirdDigit + fifthDigit) * 3
                 Dim secondSum As Integer = (secondDigit + fourthDigit) * 9
                 checkDigit = (firstSum + secondSum) Mod 10
             End If
@@ -733,21 +733,20 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
             Dim output As String = Me.GetDataForChecksum()
             ' The 22 characters display as 7 in parentheses, then 7, then 8; the last group ends
             ' with the check digit.
-            Dim bar As String = "(" & output.Substring(0, 7) & ") " & output.Substring(7, 7) & " " & output.Substring(14)
-            Return bar
+            Return "(" & output.Substring(0, 7) & ") " & output.Substring(7, 7) & " " & output.Substring(14)
         End Function
 
         Protected Friend Overrides Function GetDataForChecksum() As String
             ' Only characters 7 to 20 of the 21-digit data enter the check digit, so data shorter
             ' than 21 characters fails here. Even indexes weigh 1 and odd indexes weigh 3.
-            Dim pz As String = Me.data.Substring(7, 14)
+            Dim checkedDigits As String = Me.data.Substring(7, 14)
             Dim even As Integer = 0
             Dim odd As Integer = 0
-            For i As Integer = 0 To pz.Length - 1
+            For i As Integer = 0 To checkedDigits.Length - 1
                 If i Mod 2 = 0 Then
-                    even += AscW(pz.Chars(i)) - 48
+                    even += AscW(checkedDigits.Chars(i)) - 48
                 Else
-                    odd += 3 * (AscW(pz.Chars(i)) - 48)
+                    odd += 3 * (AscW(checkedDigits.Chars(i)) - 48)
                 End If
             Next
             Dim checksum As Integer = (even + odd) Mod 10

@@ -51,8 +51,8 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
                 Dim sum As Integer = 0
                 Dim factor As Integer = 2
                 For j As Integer = data.Length - 1 To 0 Step -1
-                    Dim v As Integer = AscW(data.Chars(j)) - AscW("0"c)
-                    sum += v * factor
+                    Dim digit As Integer = AscW(data.Chars(j)) - AscW("0"c)
+                    sum += digit * factor
                     factor += 1
                     If factor > 7 Then
                         factor = 2

@@ -38,8 +38,8 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
             Dim dataToEncode As String = GetDataToEncode(data)
 
             For i As Integer = 0 To dataToEncode.Length - 1
-                Dim sl As SymbolLine = DirectCast(barcodeSymbols(dataToEncode(i)), SymbolLine)
-                sum += sl.Value * weight
+                Dim symbol As SymbolLine = DirectCast(barcodeSymbols(dataToEncode(i)), SymbolLine)
+                sum += symbol.Value * weight
                 weight += 1
             Next
 
@@ -48,11 +48,11 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
             ' A remainder of 10 has no check symbol, so Nothing is returned and none is drawn or
             ' shown.
             If sum <> 10 Then
-                Dim chk As Char = GetSymbolByValue(sum)
-                If chk <> ControlChars.NullChar Then
-                    Dim ach As Char() = New Char(0) {}
-                    ach(0) = chk
-                    Return ach
+                Dim checkSymbol As Char = GetSymbolByValue(sum)
+                If checkSymbol <> ControlChars.NullChar Then
+                    Dim checkSymbols As Char() = New Char(0) {}
+                    checkSymbols(0) = checkSymbol
+                    Return checkSymbols
                 End If
             End If
 
@@ -68,18 +68,18 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
             Return symbols
         End Function
         Protected Overrides Function GetBarcodeText() As String
-            Dim chk As Char = ControlChars.NullChar, ach As Char()
+            Dim checkSymbol As Char = ControlChars.NullChar, checkSymbols As Char()
             If displayCheckSum Then
-                ach = Me.GetCheckSumSymbols()
-                If ach IsNot Nothing Then
-                    chk = ach(0)
+                checkSymbols = Me.GetCheckSumSymbols()
+                If checkSymbols IsNot Nothing Then
+                    checkSymbol = checkSymbols(0)
                 End If
             End If
             ' The visible text adds the "PZN-" prefix and the check character when there is one.
             Dim text As String = "PZN-" & data
 
-            If chk <> ControlChars.NullChar Then
-                text &= chk
+            If checkSymbol <> ControlChars.NullChar Then
+                text &= checkSymbol
             End If
 
             Return text

@@ -82,7 +82,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
         ''' </summary>
         Friend Overrides Function RenderSymbol(ByVal c As Char, ByVal x As Single, ByVal y As Single, ByVal blockHeight As Single, ByVal narrowWidth As Single) As Single
             Dim symbol As pdf4net_symbol000051.pdf4net_symbol00002 = DirectCast(barcodeSymbols(c), pdf4net_symbol000051.pdf4net_symbol00002)
-            Dim totalWidth As Single = x
+            Dim startX As Single = x
             x = left + x
             If (symbol.Lines(0) > 1) Then
                 canvas.FillRectangle(x, y, narrowWidth * wideToNarrowRatioValue, blockHeight, barColor)
@@ -91,7 +91,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
                 canvas.FillRectangle(x, y, narrowWidth, blockHeight, barColor)
                 x = x + narrowWidth
             End If
-            Return x - left - totalWidth
+            Return x - left - startX
         End Function
 
         ''' <summary>

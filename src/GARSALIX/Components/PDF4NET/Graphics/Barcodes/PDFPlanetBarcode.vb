@@ -52,8 +52,8 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
                 Dim checkSum(0) As Char
                 Dim sum As Integer = 0
                 For j As Integer = data.Length - 1 To 0 Step -1
-                    Dim v As Integer = AscW(data.Chars(j)) - AscW("0"c)
-                    sum += v
+                    Dim digit As Integer = AscW(data.Chars(j)) - AscW("0"c)
+                    sum += digit
                 Next
                 If sum Mod 10 = 0 Then
                     checkSum(0) = "0"c

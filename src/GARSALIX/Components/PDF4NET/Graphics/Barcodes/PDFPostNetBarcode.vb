@@ -48,7 +48,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
 
         Protected Friend Overrides Function GetCheckSumSymbols() As Char()
             If enableCheckSum Then
-                Dim ach As Char() = New Char(0) {}
+                Dim checkSum As Char() = New Char(0) {}
                 Dim sum As Integer = 0
 
                 ' The check digit makes the digit sum a multiple of 10. For example, "12345" sums
@@ -59,12 +59,12 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
                 Next
 
                 If 0 = (sum Mod 10) Then
-                    ach(0) = "0"c
+                    checkSum(0) = "0"c
                 Else
-                    ach(0) = ChrW(AscW("0"c) + (10 - (sum Mod 10)))
+                    checkSum(0) = ChrW(AscW("0"c) + (10 - (sum Mod 10)))
                 End If
 
-                Return ach
+                Return checkSum
             End If
 
             Return Nothing

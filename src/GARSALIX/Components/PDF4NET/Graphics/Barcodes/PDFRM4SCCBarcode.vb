@@ -8,10 +8,11 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
         Inherits PDFHeightModulatedBarcode
 
         ''' <summary>
-        ''' 6×6 check-character table. pp(r)(c) holds the character registered below with value (r
-        ''' &lt;&lt; 8) + c. For example, pp(1)(1) is "0" (&amp;H101) and pp(0)(0) is "Z" (&amp;H0).
+        ''' 6×6 check-character table. checkCharacters(r)(c) holds the character registered below
+        ''' with value (r &lt;&lt; 8) + c. For example, checkCharacters(1)(1) is "0" (&amp;H101) and
+        ''' checkCharacters(0)(0) is "Z" (&amp;H0).
         ''' </summary>
-        Private pp()() As Char
+        Private checkCharacters()() As Char
         Public Sub New()
         End Sub
         Public Sub New(ByVal data As String, ByVal left As Single, ByVal top As Single)
@@ -32,13 +33,13 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
             ' Allowed symbols
             Me.allowedSymbols = "0123456789ABCDEFGHIJKLMNOPQRSTUVWXYZ"
 
-            pp = New Char(5)() {}
-            pp(0) = New Char() {"Z"c, "U"c, "V"c, "W"c, "X"c, "Y"c}
-            pp(1) = New Char() {"5"c, "0"c, "1"c, "2"c, "3"c, "4"c}
-            pp(2) = New Char() {"B"c, "6"c, "7"c, "8"c, "9"c, "A"c}
-            pp(3) = New Char() {"H"c, "C"c, "D"c, "E"c, "F"c, "G"c}
-            pp(4) = New Char() {"N"c, "I"c, "J"c, "K"c, "L"c, "M"c}
-            pp(5) = New Char() {"T"c, "O"c, "P"c, "Q"c, "R"c, "S"c}
+            checkCharacters = New Char(5)() {}
+            checkCharacters(0) = New Char() {"Z"c, "U"c, "V"c, "W"c, "X"c, "Y"c}
+            checkCharacters(1) = New Char() {"5"c, "0"c, "1"c, "2"c, "3"c, "4"c}
+            checkCharacters(2) = New Char() {"B"c, "6"c, "7"c, "8"c, "9"c, "A"c}
+            checkCharacters(3) = New Char() {"H"c, "C"c, "D"c, "E"c, "F"c, "G"c}
+            checkCharacters(4) = New Char() {"N"c, "I"c, "J"c, "K"c, "L"c, "M"c}
+            checkCharacters(5) = New Char() {"T"c, "O"c, "P"c, "Q"c, "R"c, "S"c}
 
             ' The second argument holds a row in the high byte and a column in the low byte, each
             ' 0 to 5. GetCheckSumSymbols sums these.
@@ -88,23 +89,23 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
 
         ''' <summary>
         ''' Sums the rows and the columns of all data characters separately, takes each Mod 6 and
-        ''' looks up pp. Example "01": rows 1 + 1 = 2, columns 1 + 2 = 3, pp(2)(3) = "8". Empty data
-        ''' gives "Z".
+        ''' looks up checkCharacters. Example "01": rows 1 + 1 = 2, columns 1 + 2 = 3,
+        ''' checkCharacters(2)(3) = "8". Empty data gives "Z".
         ''' </summary>
         Protected Friend Overrides Function GetCheckSumSymbols() As Char()
             If enableCheckSum Then
                 Dim checkSum(0) As Char
-                Dim sum1 As Integer = 0 ' barcode rows
-                Dim sum2 As Integer = 0 ' barcode columns
+                Dim rowSum As Integer = 0 ' barcode rows
+                Dim columnSum As Integer = 0 ' barcode columns
                 For j As Integer = 0 To data.Length - 1
-                    Dim sc As pdf4net_symbol00004.d = DirectCast(barcodeSymbols(data.Chars(j)), pdf4net_symbol00004.d)
-                    sum1 += sc.Value >> 8
-                    sum2 += sc.Value And 255
+                    Dim symbol As pdf4net_symbol00004.d = DirectCast(barcodeSymbols(data.Chars(j)), pdf4net_symbol00004.d)
+                    rowSum += symbol.Value >> 8
+                    columnSum += symbol.Value And 255
                 Next
                 'calculate offsets for passing to 2d-array
-                sum1 = sum1 Mod 6
-                sum2 = sum2 Mod 6
-                checkSum(0) = pp(sum1)(sum2)
+                rowSum = rowSum Mod 6
+                columnSum = columnSum Mod 6
+                checkSum(0) = checkCharacters(rowSum)(columnSum)
                 Return checkSum
             End If
             ' Nothing when enableCheckSum is False.
@@ -115,29 +116,29 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
                 Dim symbol As Char = CChar(kvp.Key)
                 Dim sc As pdf4net_symbol00004.d = DirectCast(kvp.Value, pdf4net_symbol00004.d)
 
-                Dim c1 As Integer = 0
-                Dim c2 As Integer = 0
+                Dim row As Integer = 0
+                Dim column As Integer = 0
                 Dim code As Integer = 0
                 Dim factor() As Integer = New Integer() {4, 2, 1, 0}
                 For j As Integer = 0 To sc.Lines.Length - 1
                     If sc.Lines(j) = 2 Then
-                        c1 += factor(j)
-                        c2 += factor(j)
+                        row += factor(j)
+                        column += factor(j)
                     End If
                     If sc.Lines(j) = 3 Then
-                        c1 += factor(j)
+                        row += factor(j)
                     End If
                     If sc.Lines(j) = 6 Then
-                        c2 += factor(j)
+                        column += factor(j)
                     End If
                 Next
-                If c1 = 6 Then
-                    c1 = 0
+                If row = 6 Then
+                    row = 0
                 End If
-                If c2 = 6 Then
-                    c2 = 0
+                If column = 6 Then
+                    column = 0
                 End If
-                code = (c1 << 8) + c2
+                code = (row << 8) + column
                 System.Console.WriteLine("{0}: {1}", symbol, code)
             Next
         End Sub

@@ -36,7 +36,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
             If Not enableCheckSum Then
                 Return Nothing
             End If
-            Dim chk As Char()
+            Dim checkSum As Char()
             Dim sum As Integer = 0
             Dim weight As Integer
             Dim isOdd As Boolean = True
@@ -51,27 +51,27 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
                 isOdd = Not isOdd
             Next
 
-            chk = New Char(0) {}
+            checkSum = New Char(0) {}
             If sum Mod 10 = 0 Then
-                chk(0) = "0"c
+                checkSum(0) = "0"c
             Else
-                chk(0) = ChrW(AscW("0"c) + (10 - (sum Mod 10)))
+                checkSum(0) = ChrW(AscW("0"c) + (10 - (sum Mod 10)))
             End If
 
-            Return chk
+            Return checkSum
         End Function
         Protected Overrides Function GetBarcodeText() As String
-            Dim chk As String = ""
+            Dim checkDigit As String = ""
             If displayCheckSum Then
-                Dim ach As Char() = Me.GetCheckSumSymbols()
-                If ach IsNot Nothing Then
-                    chk = New String(ach(0), 1)
+                Dim checkSumSymbols As Char() = Me.GetCheckSumSymbols()
+                If checkSumSymbols IsNot Nothing Then
+                    checkDigit = New String(checkSumSymbols(0), 1)
                 End If
             End If
 
             ' The readable text shows the "(01)" prefix in parentheses; the encoded form below
             ' uses plain "01".
-            Return "(01)" & data & chk
+            Return "(01)" & data & checkDigit
 
         End Function
         ''' <summary>
@@ -87,12 +87,13 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
             ' This special symbol is placed before the "01" prefix in the encoded sequence.
             Dim special As New String(ChrW(&HF0), 1)
 
-            Dim ach As Char() = GetCheckSumSymbols()
+            Dim checkSumSymbols As Char() = GetCheckSumSymbols()
 
-            ' Requires enableCheckSum to be True; otherwise ach is Nothing and indexing it throws.
-            Dim chk As New String(ach(0), 1)
+            ' Requires enableCheckSum to be True; otherwise checkSumSymbols is Nothing and indexing it
+            ' throws.
+            Dim checkDigit As New String(checkSumSymbols(0), 1)
 
-            Return cStart & special & "01" & data & chk & cStop
+            Return cStart & special & "01" & data & checkDigit & cStop
 
         End Function
 

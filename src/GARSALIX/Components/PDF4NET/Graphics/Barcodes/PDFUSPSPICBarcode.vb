@@ -53,22 +53,22 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
                 newData = newData.Substring(8)
             End If
             Dim sum As Integer = 0
-            Dim subt As Integer = 0
+            Dim evenPositionSum As Integer = 0
             For i As Integer = 0 To newData.Length - 1
                 ' Positions 0, 2, 4, … count three times. For example, "12" sums to 3 + 2 = 5, so
                 ' the check digit is 5.
                 If i Mod 2 = 0 Then
-                    subt += 3 * (AscW(newData(i)) - AscW("0"c))
+                    evenPositionSum += 3 * (AscW(newData(i)) - AscW("0"c))
                 Else
                     sum += (AscW(newData(i)) - AscW("0"c))
                 End If
             Next
 
-            Dim chk As Integer = (sum + subt) Mod 10
+            Dim checkDigit As Integer = (sum + evenPositionSum) Mod 10
             ' The second Mod maps a remainder of 0 to check digit 0 instead of 10.
-            chk = (10 - chk) Mod 10
+            checkDigit = (10 - checkDigit) Mod 10
 
-            Return data & ChrW(chk + AscW("0"c))
+            Return data & ChrW(checkDigit + AscW("0"c))
         End Function
         ''' <summary>
         ''' Returns the final string containing barcode symbols, concatenating
@@ -81,11 +81,11 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
 
             Dim special As New String(ChrW(&HF0), 1)
 
-            Dim ach As Char() = GetCheckSumSymbols()
+            Dim checkSumSymbols As Char() = GetCheckSumSymbols()
             Dim dataForChecksum As String = GetDataForChecksum()
             ' Requires GetCheckSumSymbols to return a value; its first character follows the
             ' encoded data and check digit.
-            dataForChecksum = cStart & special & GetDataToEncode(dataForChecksum) & ach(0) & cStop
+            dataForChecksum = cStart & special & GetDataToEncode(dataForChecksum) & checkSumSymbols(0) & cStop
 
             Return dataForChecksum
         End Function

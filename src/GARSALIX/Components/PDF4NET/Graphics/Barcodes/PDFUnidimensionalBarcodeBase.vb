@@ -74,7 +74,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
                 Return m_dataDisplayLocation
             End Get
             Set(ByVal Value As BarcodeTextLocation)
-                m_dataDisplayLocation = CType(Value, BarcodeTextLocation)
+                m_dataDisplayLocation = Value
             End Set
         End Property
 
@@ -407,19 +407,19 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
 
             ' data is rendered here
             If m_dataDisplayLocation <> BarcodeTextLocation.None Then
-                Dim _align As GARSALIX.Components.PDF4NET.Graphics.Shapes.TextAlign
+                Dim textAlignment As GARSALIX.Components.PDF4NET.Graphics.Shapes.TextAlign
 
                 If m_dataDisplayLocation = BarcodeTextLocation.Above OrElse m_dataDisplayLocation = BarcodeTextLocation.AboveEmbedded Then
-                    _align = GARSALIX.Components.PDF4NET.Graphics.Shapes.TextAlign.TopCenter
+                    textAlignment = GARSALIX.Components.PDF4NET.Graphics.Shapes.TextAlign.TopCenter
                 Else
-                    _align = GARSALIX.Components.PDF4NET.Graphics.Shapes.TextAlign.BottomCenter
+                    textAlignment = GARSALIX.Components.PDF4NET.Graphics.Shapes.TextAlign.BottomCenter
                 End If
 
                 ' The text box spans the full barcode width, quiet zones included, and the height
                 ' between the top and bottom quiet zones. The text is therefore centred over the
                 ' whole symbol.
                 Me.canvas.DrawText(barcodeData, m_font, Me.left, Me.top + topQuietZone * xDimension, _
-                    barcodeWidth, height, textWidth, _align, textColor, backColor)
+                    barcodeWidth, height, textWidth, textAlignment, textColor, backColor)
             End If
 
         End Sub
