@@ -46,24 +46,24 @@ Namespace pdf4net
         ''' element, FieldsCollection stays Nothing.
         ''' </summary>
         Public Sub Parse()
-            Dim xnm As New XmlNamespaceManager(xfdfDocument.NameTable)
-            xnm.AddNamespace("xfdf", "http://ns.adobe.com/xfdf/")
+            Dim namespaceManager As New XmlNamespaceManager(xfdfDocument.NameTable)
+            namespaceManager.AddNamespace("xfdf", "http://ns.adobe.com/xfdf/")
 
             Dim xfdf As XmlElement = xfdfDocument.DocumentElement
-            Dim xfdfFile As XmlNode = xfdf.SelectSingleNode("xfdf:f", xnm)
+            Dim xfdfFile As XmlNode = xfdf.SelectSingleNode("xfdf:f", namespaceManager)
             If xfdfFile IsNot Nothing AndAlso xfdfFile.Attributes("href") IsNot Nothing Then
                 _href = xfdfFile.Attributes("href").Value.Trim()
             End If
 
-            Dim fields As XmlNode = xfdf.SelectSingleNode("xfdf:fields", xnm)
+            Dim fields As XmlNode = xfdf.SelectSingleNode("xfdf:fields", namespaceManager)
 
             If Not fields Is Nothing Then
-                _fieldsCollection = ParseFields(fields.ChildNodes, xnm)
+                _fieldsCollection = ParseFields(fields.ChildNodes, namespaceManager)
             End If
         End Sub
 
-        Private Function ParseFields(ByVal fields As XmlNodeList, ByVal xnm As XmlNamespaceManager) As XFDFFieldCollection
-            Dim oCol As XFDFFieldCollection = ParseFieldsFlatCollection(fields, xnm)
+        Private Function ParseFields(ByVal fields As XmlNodeList, ByVal namespaceManager As XmlNamespaceManager) As XFDFFieldCollection
+            Dim oCol As XFDFFieldCollection = ParseFieldsFlatCollection(fields, namespaceManager)
             oCol = ParseFieldsHierarhicalCollection(oCol)
             Return oCol
         End Function
@@ -73,7 +73,7 @@ Namespace pdf4net
         ''' together with its children. A field with child fields takes no value of its own. A leaf
         ''' takes the untrimmed text of its first value element, or "" if there is none.
         ''' </summary>
-        Private Function ParseFieldsFlatCollection(ByVal fields As XmlNodeList, ByVal xnm As XmlNamespaceManager) As XFDFFieldCollection
+        Private Function ParseFieldsFlatCollection(ByVal fields As XmlNodeList, ByVal namespaceManager As XmlNamespaceManager) As XFDFFieldCollection
 
             Dim fieldsCollection As XFDFFieldCollection = New XFDFFieldCollection
 
@@ -96,13 +96,13 @@ Namespace pdf4net
 
                         fieldsCollection.Add(newField)
 
-                        Dim childFields As XmlNodeList = fieldNode.SelectNodes("xfdf:field", xnm)
+                        Dim childFields As XmlNodeList = fieldNode.SelectNodes("xfdf:field", namespaceManager)
 
                         If childFields.Count > 0 Then
                             ' populate childs
-                            newField.Children = ParseFieldsFlatCollection(childFields, xnm)
+                            newField.Children = ParseFieldsFlatCollection(childFields, namespaceManager)
                         Else
-                            Dim fieldValue As XmlNode = fieldNode.SelectSingleNode("xfdf:value", xnm)
+                            Dim fieldValue As XmlNode = fieldNode.SelectSingleNode("xfdf:value", namespaceManager)
                             If fieldValue IsNot Nothing Then
                                 ' set field value
                                 newField.Value = fieldValue.InnerText

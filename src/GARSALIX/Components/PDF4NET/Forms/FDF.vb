@@ -77,7 +77,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 		Friend Property FieldFlags() As Long = Long.MaxValue
 		Friend Property SetFieldFlags() As Long = Long.MaxValue
 		Friend Property ClearFieldFlags() As Long = Long.MaxValue
-		Friend Property KidF() As Long = Long.MaxValue
+		Friend Property WidgetFlags() As Long = Long.MaxValue
 		Friend Property SetWidgetFlags() As Long = Long.MaxValue
 		Friend Property ClearWidgetFlags() As Long = Long.MaxValue
 
@@ -92,10 +92,10 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 		''' The annotation flags of the parent field, Long.MaxValue when there is no parent or it
 		''' holds none.
 		''' </summary>
-		Friend ReadOnly Property ParentF() As Long
+		Friend ReadOnly Property ParentWidgetFlags() As Long
 			Get
 				If Parent Is Nothing Then Return Long.MaxValue
-				Return Parent.KidF
+				Return Parent.WidgetFlags
 			End Get
 		End Property
 

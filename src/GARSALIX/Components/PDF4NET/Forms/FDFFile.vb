@@ -24,7 +24,7 @@ Public Class FDFFile
     Private _IsRepaired As Boolean
     Private GenerationVersion As Integer
     Private RootDict As PDFDictionary
-    Private _fds As FDFDictionarySubsection
+    Private _Subsection As FDFDictionarySubsection
     Private _IsClosed As Boolean = True
     Private SizeOrPreviousWhithoutDocMdp As Integer = -1
 
@@ -63,7 +63,7 @@ Public Class FDFFile
 
     Friend ReadOnly Property Subsection() As FDFDictionarySubsection
         Get
-            Return _fds
+            Return _Subsection
         End Get
     End Property
 #End Region
@@ -81,7 +81,7 @@ Public Class FDFFile
     ''' </summary>
     Public ReadOnly Property Fields() As FDFFieldCollection
         Get
-            Return _fds.Fields
+            Return _Subsection.Fields
         End Get
     End Property
 
@@ -90,10 +90,10 @@ Public Class FDFFile
     ''' </summary>
     Public ReadOnly Property PDFFileName() As String
         Get
-            If _fds.Ff Is Nothing Then
+            If _Subsection.Ff Is Nothing Then
                 Return ""
             End If
-            Return _fds.Ff.F
+            Return _Subsection.Ff.F
         End Get
     End Property
 
@@ -227,7 +227,7 @@ Public Class FDFFile
             Throw New PDFParserException("File """ & _PDFFileName & """ is damaged and it could not be loaded.")
         End If
 
-        _fds = GetFDFDictionarySubsection(SizeOrPreviousWhithoutDocMdp, 0, RootDict.GetValue("/FDF"))
+        _Subsection = GetFDFDictionarySubsection(SizeOrPreviousWhithoutDocMdp, 0, RootDict.GetValue("/FDF"))
 
     End Sub
 
@@ -413,10 +413,10 @@ Public Class FDFFile
         End If
 
         Dim oObjectsInArray As ArrayList = PDFHelper.SplitValues(dContent)
-        Dim xi As Integer = 0
-        While xi < oObjectsInArray.Count
+        Dim i As Integer = 0
+        While i < oObjectsInArray.Count
 
-            Dim oValue As Byte() = CType(oObjectsInArray(xi), Byte())
+            Dim oValue As Byte() = CType(oObjectsInArray(i), Byte())
             If PDFHelper.GetTypeOfToken(oValue) = PDFTokenType.String Then
                 Dim dString As String = GetValue(oValue, "", objectNumber, generationNumber)
                 result.Add(dString)
@@ -425,7 +425,7 @@ Public Class FDFFile
                 Dim dArray As ArrayList = GetValuesInArray(oValue, objectNumber, generationNumber)
                 result.Add(dArray)
             End If
-            xi += 1
+            i += 1
         End While
 
         Return result
@@ -700,24 +700,24 @@ Public Class FDFFile
         Result.Parent = PDFFS
         Result.fieldName = GetValue(FieldDic.GetValue("/T"), "", 0, 0)
         Dim objV As Byte()
-        Dim Pd As PDFTokenType
+        Dim tokenType As PDFTokenType
 
         If PDFHelper.GetTypeOfToken(FieldDic.GetValue("/V")) = PDFTokenType.String Then
             Result.fieldValue = GetValue(FieldDic.GetValue("/V"), "", 0, 0)
         Else
             objV = FieldDic.GetValue("/V")
 
-            Pd = PDFHelper.GetTypeOfToken(objV)
-            If (Pd = PDFTokenType.IndirectReference) Then
+            tokenType = PDFHelper.GetTypeOfToken(objV)
+            If (tokenType = PDFTokenType.IndirectReference) Then
                 objV = GetIndirectValue(objV)
                 objV = PDFHelper.ReadObjectValue(objV)
             End If
-            Pd = PDFHelper.GetTypeOfToken(objV)
-            If (Pd = PDFTokenType.String) Then
+            tokenType = PDFHelper.GetTypeOfToken(objV)
+            If (tokenType = PDFTokenType.String) Then
                 Result.fieldValue = GetValue(objV, "", 0, 0)
             Else
                 Result.fieldValue = GetValue(objV, "")
-                If (Pd = PDFTokenType.Name) Then
+                If (tokenType = PDFTokenType.Name) Then
                     Result.fieldValue = Util.PDFUtil.FromPDFString(Result.fieldValue)
                 End If
             End If
@@ -725,7 +725,7 @@ Public Class FDFFile
         Result.FieldFlags = GetLong(FieldDic.GetValue("/Ff"), Long.MaxValue)
         Result.SetFieldFlags = GetLong(FieldDic.GetValue("/SetFf"), Long.MaxValue)
         Result.ClearFieldFlags = GetLong(FieldDic.GetValue("/ClrFf"), Long.MaxValue)
-        Result.KidF = GetLong(FieldDic.GetValue("/F"), Long.MaxValue)
+        Result.WidgetFlags = GetLong(FieldDic.GetValue("/F"), Long.MaxValue)
         Result.SetWidgetFlags = GetLong(FieldDic.GetValue("/SetF"), Long.MaxValue)
         Result.ClearWidgetFlags = GetLong(FieldDic.GetValue("/ClrF"), Long.MaxValue)
 
@@ -913,14 +913,14 @@ Public Class FDFFile
         If objEfinPDF Is Nothing Then
             Return Nothing
         End If
-        Dim Ef As New FDFEf
+        Dim embeddedFiles As New FDFEf
 
-        Dim _EfoDict As PDFDictionary = GetDictionary(objEfinPDF, CType(Nothing, Hashtable))
-        Ef.F = GetFDFStream(_EfoDict.GetValue("/F"))
-        Ef.DOS = GetFDFStream(_EfoDict.GetValue("/DOS"))
-        Ef.Mac = GetFDFStream(_EfoDict.GetValue("/Mac"))
-        Ef.Unix = GetFDFStream(_EfoDict.GetValue("/Unix"))
-        Return Ef
+        Dim efDictionary As PDFDictionary = GetDictionary(objEfinPDF, CType(Nothing, Hashtable))
+        embeddedFiles.F = GetFDFStream(efDictionary.GetValue("/F"))
+        embeddedFiles.DOS = GetFDFStream(efDictionary.GetValue("/DOS"))
+        embeddedFiles.Mac = GetFDFStream(efDictionary.GetValue("/Mac"))
+        embeddedFiles.Unix = GetFDFStream(efDictionary.GetValue("/Unix"))
+        Return embeddedFiles
     End Function
 
     Private Function GetFDFStream(ByVal objFDFstream As Byte()) As FDFStream

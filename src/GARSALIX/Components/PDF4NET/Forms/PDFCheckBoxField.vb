@@ -44,10 +44,10 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             Dim annotation As New PDFWidgetAnnotation(Me)
             Me.kids.Add(annotation)
 
-            Dim a1 As New PDFCheckBoxAppearance(annotation)
-            annotation.Appearances.Add(a1)
-            Dim a2 As New PDFCheckBoxAppearance(annotation)
-            annotation.Appearances.Add(a2)
+            Dim checkedNormalAppearance As New PDFCheckBoxAppearance(annotation)
+            annotation.Appearances.Add(checkedNormalAppearance)
+            Dim uncheckedNormalAppearance As New PDFCheckBoxAppearance(annotation)
+            annotation.Appearances.Add(uncheckedNormalAppearance)
             ' Slots 2 to 5 (rollover and down) stay Nothing until their setters fill them.
             ' SetDefaultAppearance skips Nothing slots.
             annotation.Appearances.Add(Nothing)
@@ -287,10 +287,10 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                             If f.Font.GetType() Is GetType(GARSALIX.Components.PDF4NET.Graphics.PDFFont) AndAlso CType(f.Font, GARSALIX.Components.PDF4NET.Graphics.PDFFont).FontFace = FontFace.Symbol Then
                                 f.Font = New GARSALIX.Components.PDF4NET.Graphics.PDFFont(FontFace.ZapfDingbats, f.Font.Size)
                             End If
-                            document = CType(f, PDFFieldAppearance).WidgetAnnotation.Page.Document
+                            document = f.WidgetAnnotation.Page.Document
                             ' The form XObject takes the appearance's size before it is drawn.
-                            CType(f, PDFFieldAppearance).FormXObject.Width = f.Width
-                            CType(f, PDFFieldAppearance).FormXObject.Height = f.Height
+                            f.FormXObject.Width = f.Width
+                            f.FormXObject.Height = f.Height
                             SetAppearance(IIf(normal, dString, ""), f)
                             f.Canvas.CacheFont(f.Font)
                         End If
@@ -307,16 +307,16 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 
                 Dim pageRotation = 0
                 ' Only imported pages supply a rotation. Any other page draws with rotation 0.
-                If TypeOf CType(checkAppearance, PDFFieldAppearance).WidgetAnnotation.Page Is pdf4net.PDFFile.PDFImportedPage Then
-                    pageRotation = CType(CType(checkAppearance, PDFFieldAppearance).WidgetAnnotation.Page, pdf4net.PDFFile.PDFImportedPage).RotationDegree
+                If TypeOf checkAppearance.WidgetAnnotation.Page Is pdf4net.PDFFile.PDFImportedPage Then
+                    pageRotation = CType(checkAppearance.WidgetAnnotation.Page, pdf4net.PDFFile.PDFImportedPage).RotationDegree
                 End If
                 Dim boundaries As SizeF = AdjustAppearanceCoordinateSystem(checkAppearance, pageRotation)
-                Dim dwz As Single = 0
-                Dim dxa As Single = 0
-                Dim dxb As Single = 0
-                Dim dxc As Single = 0
+                Dim leftMargin As Single = 0
+                Dim rightMargin As Single = 0
+                Dim topMargin As Single = 0
+                Dim bottomMargin As Single = 0
 
-                DrawFieldBackground(checkAppearance, boundaries, dwz, dxa, dxb, dxc)
+                DrawFieldBackground(checkAppearance, boundaries, leftMargin, rightMargin, topMargin, bottomMargin)
                 If Not fontSymbol = "" Then
                     ' An Align value other than Left, Center or Right keeps TopLeft.
                     Dim symbolAlign As TextAlign = TextAlign.TopLeft
@@ -363,7 +363,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                     ' returning "8" so that GetSymbolStyle maps it back to Cross.
                     BeginFieldText(checkAppearance.Canvas, boundaries.Height)
                     checkAppearance.Canvas.DrawText(If(fontSymbol = "8", "5", fontSymbol), font, fBrush, symbolAlign,
-                     checkAppearance.Width, checkAppearance.Height, 0, dwz, dxa, dxb, dxc, checkAppearance.Rotation, pageRotation, fontBuilder.ToString, False)
+                     checkAppearance.Width, checkAppearance.Height, 0, leftMargin, rightMargin, topMargin, bottomMargin, checkAppearance.Rotation, pageRotation, fontBuilder.ToString, False)
                     EndFieldText(checkAppearance.Canvas, boundaries.Height)
                 End If
             End If
@@ -460,7 +460,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             ' The base sync runs after the value is set. The widget sync applies to the active
             ' widget only.
             MyBase.Import(fieldData)
-            CType(Me.CheckedNormalAppearance, PDFFieldAppearance).WidgetAnnotation.Import(fieldData)
+            Me.CheckedNormalAppearance.WidgetAnnotation.Import(fieldData)
         End Sub
 
         Friend Overrides Sub Import(ByVal fieldData As XFDFField)
@@ -480,15 +480,15 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             Dim index As Integer = Me.activeAnnotationIndex
             Me.ActivateFirstWidget()
             If CheckedNormalAppearance.ExportValue = fieldValue Then
-                CType(CheckedNormalAppearance, PDFFieldAppearance).WidgetAnnotation.Value = fieldValue
+                CheckedNormalAppearance.WidgetAnnotation.Value = fieldValue
             ElseIf Me.Checked Then
-                CType(CheckedNormalAppearance, PDFFieldAppearance).WidgetAnnotation.Value = OFF_STATE
+                CheckedNormalAppearance.WidgetAnnotation.Value = OFF_STATE
             End If
             While Me.ActivateNextWidget()
                 If CheckedNormalAppearance.ExportValue = fieldValue Then
-                    CType(CheckedNormalAppearance, PDFFieldAppearance).WidgetAnnotation.Value = fieldValue
+                    CheckedNormalAppearance.WidgetAnnotation.Value = fieldValue
                 ElseIf Me.Checked Then
-                    CType(CheckedNormalAppearance, PDFFieldAppearance).WidgetAnnotation.Value = OFF_STATE
+                    CheckedNormalAppearance.WidgetAnnotation.Value = OFF_STATE
                 End If
             End While
             Me.activeAnnotationIndex = index

@@ -195,15 +195,15 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                     da.FormXObject.Height = da.Height
 
                     Dim pageRotation = 0
-                    If TypeOf CType(da, PDFFieldAppearance).WidgetAnnotation.Page Is pdf4net.PDFFile.PDFImportedPage Then
-                        pageRotation = CType(CType(da, PDFFieldAppearance).WidgetAnnotation.Page, pdf4net.PDFFile.PDFImportedPage).RotationDegree
+                    If TypeOf da.WidgetAnnotation.Page Is pdf4net.PDFFile.PDFImportedPage Then
+                        pageRotation = CType(da.WidgetAnnotation.Page, pdf4net.PDFFile.PDFImportedPage).RotationDegree
                     End If
                     Dim boundaries As SizeF = AdjustAppearanceCoordinateSystem(da, pageRotation)
-                    Dim dwz As Single = 0
-                    Dim dxa As Single = 0
-                    Dim dxb As Single = 0
-                    Dim dxc As Single = 0
-                    DrawFieldBackground(da, boundaries, dwz, dxa, dxb, dxc)
+                    Dim leftMargin As Single = 0
+                    Dim rightMargin As Single = 0
+                    Dim topMargin As Single = 0
+                    Dim bottomMargin As Single = 0
+                    DrawFieldBackground(da, boundaries, leftMargin, rightMargin, topMargin, bottomMargin)
 
                     Dim foreBrush As PDFBrush = Nothing
                     Dim textAlignment As TextAlign = TextAlign.TopLeft
@@ -249,7 +249,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                     ' font cached.
                     If Not selectedItemName Is Nothing AndAlso selectedItemName.Length > 0 Then
                         BeginFieldText(da.Canvas, boundaries.Height)
-                        da.Canvas.DrawText(selectedItemName, font, foreBrush, textAlignment, da.Width, da.Height, 0, dwz, dxa, dxb, dxc, da.Rotation, _
+                        da.Canvas.DrawText(selectedItemName, font, foreBrush, textAlignment, da.Width, da.Height, 0, leftMargin, rightMargin, topMargin, bottomMargin, da.Rotation, _
                                            pageRotation, _
                                            backXObjDAString, False)
                         EndFieldText(da.Canvas, boundaries.Height)

@@ -1186,13 +1186,13 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             End If
 
             If TypeOf Me Is PDFSignatureField Then
-                Dim sigatureField As PDFSignatureField = DirectCast(Me, PDFSignatureField)
-                If Not sigatureField.Signature Is Nothing Then
+                Dim signatureField As PDFSignatureField = DirectCast(Me, PDFSignatureField)
+                If Not signatureField.Signature Is Nothing Then
                     ' set document because it is already cleared
-                    sigatureField.Signature.ParentDocument = Me._document
-                    sigatureField.Signature.SaveDependentObjects(pdfStream, objNum)
+                    signatureField.Signature.ParentDocument = Me._document
+                    signatureField.Signature.SaveDependentObjects(pdfStream, objNum)
                     ' clear document
-                    sigatureField.Signature.ParentDocument = Nothing
+                    signatureField.Signature.ParentDocument = Nothing
                 End If
             End If
 
@@ -1326,9 +1326,9 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             End If
 
             If TypeOf Me Is PDFSignatureField Then
-                Dim sigatureField As PDFSignatureField = DirectCast(Me, PDFSignatureField)
-                If Not sigatureField.Signature Is Nothing Then
-                    sigatureField.Signature.SaveDependentObjectsAssemblyLine(pdfStream)
+                Dim signatureField As PDFSignatureField = DirectCast(Me, PDFSignatureField)
+                If Not signatureField.Signature Is Nothing Then
+                    signatureField.Signature.SaveDependentObjectsAssemblyLine(pdfStream)
                 End If
             End If
 
@@ -1356,9 +1356,9 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             End If
 
             If TypeOf Me Is PDFSignatureField Then
-                Dim sigatureField As PDFSignatureField = DirectCast(Me, PDFSignatureField)
-                If Not sigatureField.Signature Is Nothing Then
-                    sigatureField.Signature.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
+                Dim signatureField As PDFSignatureField = DirectCast(Me, PDFSignatureField)
+                If Not signatureField.Signature Is Nothing Then
+                    signatureField.Signature.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
                 End If
             End If
 
@@ -1394,9 +1394,9 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             End If
 
             If TypeOf Me Is PDFSignatureField Then
-                Dim sigatureField As PDFSignatureField = DirectCast(Me, PDFSignatureField)
-                If Not sigatureField.Signature Is Nothing Then
-                    sigatureField.Signature.SaveObject(doc, pdfStream)
+                Dim signatureField As PDFSignatureField = DirectCast(Me, PDFSignatureField)
+                If Not signatureField.Signature Is Nothing Then
+                    signatureField.Signature.SaveObject(doc, pdfStream)
                 End If
             End If
 

@@ -175,12 +175,12 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                     Dim currXObject As Shapes.PDFFormXObject = signatureAppearance.FormXObject
                     signatureAppearance.FormXObject = mkXObject
 
-                    Dim ba As Single = 0
-                    Dim ca As Single = 0
-                    Dim bc As Single = 0
-                    Dim bg As Single = 0
+                    Dim leftMargin As Single = 0
+                    Dim rightMargin As Single = 0
+                    Dim topMargin As Single = 0
+                    Dim bottomMargin As Single = 0
 
-                    DrawFieldBackground(signatureAppearance, newSize, ba, ca, bc, bg)
+                    DrawFieldBackground(signatureAppearance, newSize, leftMargin, rightMargin, topMargin, bottomMargin)
 
                     signatureAppearance.FormXObject = currXObject
 
@@ -718,9 +718,9 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                     End If
 
                     Dim newSize As SizeF = AdjustAppearanceCoordinateSystem(widgetAppearance, pageRotation)
-                    Dim ba, ca, bc, bg As Single
+                    Dim leftMargin, rightMargin, topMargin, bottomMargin As Single
 
-                    DrawFieldBackground(widgetAppearance, newSize, ba, ca, bc, bg)
+                    DrawFieldBackground(widgetAppearance, newSize, leftMargin, rightMargin, topMargin, bottomMargin)
 
                     'draw Comb limiters
                     If _comb AndAlso widgetAppearance.Border IsNot Nothing AndAlso widgetAppearance.Border.Color IsNot Nothing AndAlso _maxLen > 0 Then
@@ -731,9 +731,9 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                         Next
                     End If
 
-                    Dim ab As PDFBrush = Nothing
-                    Dim wa As Shapes.TextAlign = Shapes.TextAlign.TopLeft
-                    Dim ta As String = CreateDefaultAppearanceString(widgetAppearance, ab, wa)
+                    Dim textBrush As PDFBrush = Nothing
+                    Dim textAlign As Shapes.TextAlign = Shapes.TextAlign.TopLeft
+                    Dim defaultAppearance As String = CreateDefaultAppearanceString(widgetAppearance, textBrush, textAlign)
 
                     ' The displayed text falls back from text to value to default value.
                     Dim text As String = _text
@@ -744,7 +744,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                         text = _defaultValue
                     End If
                     FitAutoFontSize(widgetAppearance, text, newSize.Width, newSize.Height, _multiline)
-                    ta = GetContentAppearanceString(widgetAppearance, ta)
+                    defaultAppearance = GetContentAppearanceString(widgetAppearance, defaultAppearance)
 
                     Dim font As PDFFont = widgetAppearance.Font
 
@@ -773,8 +773,8 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                     ' Multiline fields ignore Comb here.
                     If _multiline Then
                         BeginFieldText(widgetAppearance.Canvas, newSize.Height)
-                        widgetAppearance.Canvas.DrawTextBox(text, font, ab, wa, widgetAppearance.Width, widgetAppearance.Height, _
-                            ba, ca, bc, bg, widgetAppearance.Rotation, pageRotation, ta, False, _usedSpaceForBorderWidth)
+                        widgetAppearance.Canvas.DrawTextBox(text, font, textBrush, textAlign, widgetAppearance.Width, widgetAppearance.Height, _
+                            leftMargin, rightMargin, topMargin, bottomMargin, widgetAppearance.Rotation, pageRotation, defaultAppearance, False, _usedSpaceForBorderWidth)
                         EndFieldText(widgetAppearance.Canvas, newSize.Height)
                     Else
                         ' The comb prefix carries MaxLen into DrawText. For example, MaxLen 5 and
@@ -790,7 +790,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 
                         End If
                         BeginFieldText(widgetAppearance.Canvas, newSize.Height)
-                        widgetAppearance.Canvas.DrawText(text, font, ab, wa, widgetAppearance.Width, widgetAppearance.Height, 0, ba, ca, bc, bg, widgetAppearance.Rotation, pageRotation, ta, False)
+                        widgetAppearance.Canvas.DrawText(text, font, textBrush, textAlign, widgetAppearance.Width, widgetAppearance.Height, 0, leftMargin, rightMargin, topMargin, bottomMargin, widgetAppearance.Rotation, pageRotation, defaultAppearance, False)
                         EndFieldText(widgetAppearance.Canvas, newSize.Height)
                     End If
 

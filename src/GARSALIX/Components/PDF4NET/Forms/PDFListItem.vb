@@ -566,16 +566,16 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 					Dim buttonApp As PDFPushbuttonAppearance = DirectCast(defaultState.Appearances(0), PDFPushbuttonAppearance)
 					' The document is refreshed from each appearance's page, because
 					' UpdatePushbuttonAppearance reads it for the XFA check.
-					Me.document = DirectCast(buttonApp, PDFFieldAppearance).WidgetAnnotation.Page.Document
+					Me.document = buttonApp.WidgetAnnotation.Page.Document
 
 
 					' The canvas size is copied from the appearance before drawing, so the layout
 					' uses the current widget size.
-					CType(buttonApp, PDFFieldAppearance).FormXObject.Width = buttonApp.Width
-					CType(buttonApp, PDFFieldAppearance).FormXObject.Height = buttonApp.Height
+					buttonApp.FormXObject.Width = buttonApp.Width
+					buttonApp.FormXObject.Height = buttonApp.Height
 
 					UpdatePushbuttonAppearance(buttonApp, fromXFA)
-					DirectCast(buttonApp, PDFFieldAppearance).FormXObject.Document = Me.document
+					buttonApp.FormXObject.Document = Me.document
 					buttonApp.Canvas.CacheFont(buttonApp.Font)
 
 					' Rollover and down appearances are regenerated only in Push mode. In other
@@ -590,13 +590,13 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 								Continue For
 							End If
 
-							Me.document = DirectCast(buttonApp, PDFFieldAppearance).WidgetAnnotation.Page.Document
+							Me.document = buttonApp.WidgetAnnotation.Page.Document
 
-							CType(buttonApp, PDFFieldAppearance).FormXObject.Width = buttonApp.Width
-							CType(buttonApp, PDFFieldAppearance).FormXObject.Height = buttonApp.Height
+							buttonApp.FormXObject.Width = buttonApp.Width
+							buttonApp.FormXObject.Height = buttonApp.Height
 
 							UpdatePushbuttonAppearance(buttonApp, fromXFA)
-							DirectCast(buttonApp, PDFFieldAppearance).FormXObject.Document = Me.document
+							buttonApp.FormXObject.Document = Me.document
 							buttonApp.Canvas.CacheFont(buttonApp.Font)
 						Next
 					End If
@@ -634,8 +634,8 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 			Dim pageRotation As Integer = 0
 
 			' Page rotation is taken only from imported pages. Pages created in code use 0.
-			If TypeOf DirectCast(pbAppearance, PDFFieldAppearance).WidgetAnnotation.Page Is PDFFile.PDFImportedPage Then
-				pageRotation = DirectCast(DirectCast(pbAppearance, PDFFieldAppearance).WidgetAnnotation.Page, PDFFile.PDFImportedPage).RotationDegree
+			If TypeOf pbAppearance.WidgetAnnotation.Page Is PDFFile.PDFImportedPage Then
+				pageRotation = DirectCast(pbAppearance.WidgetAnnotation.Page, PDFFile.PDFImportedPage).RotationDegree
 			End If
 
 			Dim bounds As SizeF = Me.AdjustAppearanceCoordinateSystem(pbAppearance, pageRotation)

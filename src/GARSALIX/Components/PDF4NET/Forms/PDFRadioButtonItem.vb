@@ -44,15 +44,15 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             Set(ByVal value As String)
                 If value Is Nothing OrElse value = "" Then Throw New PDFException("Value for radio button item can not be null or empty.")
                 Dim radioBtnListField As PDFRadioButtonListField = Nothing
-                Dim readOnly__1 As Boolean = False
+                Dim isReadOnly As Boolean = False
                 If Not [field] Is Nothing Then
                     ' An item attached to a field of another type throws InvalidCastException
                     ' here.
                     radioBtnListField = CType([field], PDFRadioButtonListField)
-                    readOnly__1 = radioBtnListField.ReadOnly
+                    isReadOnly = radioBtnListField.ReadOnly
                 End If
                 ' On a read-only field the assignment is silently ignored; no exception is raised.
-                If Not readOnly__1 Then _value = value
+                If Not isReadOnly Then _value = value
             End Set
         End Property
 
@@ -65,12 +65,12 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             End Get
             Set(ByVal value As Boolean)
                 Dim radioBtnListField As PDFRadioButtonListField = Nothing
-                Dim readOnly__1 As Boolean = False
+                Dim isReadOnly As Boolean = False
                 If Not [field] Is Nothing Then
                     radioBtnListField = CType([field], PDFRadioButtonListField)
-                    readOnly__1 = radioBtnListField.ReadOnly
+                    isReadOnly = radioBtnListField.ReadOnly
                 End If
-                If Not readOnly__1 Then checkedFlag = value
+                If Not isReadOnly Then checkedFlag = value
                 ' Only a checked state is pushed to the field. The field's SelectedItem setter
                 ' throws if this item is not in its Items collection.
                 If Not radioBtnListField Is Nothing AndAlso checkedFlag Then radioBtnListField.SelectedItem = Me
@@ -555,12 +555,12 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                         ' appearance type throws InvalidCastException here.
                         Dim radioButtonAppearance As PDFRadioButtonAppearance = CType(annot.AppearanceList(j), PDFRadioButtonAppearance)
                         If Not radioButtonAppearance Is Nothing Then
-                            document = CType(radioButtonAppearance, PDFFieldAppearance).WidgetAnnotation.Page.Document
+                            document = radioButtonAppearance.WidgetAnnotation.Page.Document
                             ' Sizes the form XObject to the appearance before drawing into it.
-                            CType(radioButtonAppearance, PDFFieldAppearance).FormXObject.Width = radioButtonAppearance.Width
-                            CType(radioButtonAppearance, PDFFieldAppearance).FormXObject.Height = radioButtonAppearance.Height
+                            radioButtonAppearance.FormXObject.Width = radioButtonAppearance.Width
+                            radioButtonAppearance.FormXObject.Height = radioButtonAppearance.Height
                             DrawToRadioButtonAppearance(If(isNormalAppearance, symbol, ""), radioButtonAppearance)
-                            CType(radioButtonAppearance, PDFFieldAppearance).FormXObject.Document = document
+                            radioButtonAppearance.FormXObject.Document = document
                             radioButtonAppearance.Canvas.CacheFont(radioButtonAppearance.Font)
                         End If
                     Next j
@@ -574,11 +574,11 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             If appearance.OverrideExistingAppearance Then
                 ' Remove all existing resources and content streams from the appearance stream dictionary.
                 appearance.FormXObject.Canvas.Prepare(document)
-                Dim FContent As Integer = 0
+                Dim pageRotation As Integer = 0
                 ' Imported pages pass their rotation so the appearance is drawn in the page's
                 ' orientation. Other pages use 0.
-                If TypeOf CType(appearance, PDFFieldAppearance).WidgetAnnotation.Page Is PDFImportedPage Then FContent = CType(CType(appearance, PDFFieldAppearance).WidgetAnnotation.Page, PDFImportedPage).RotationDegree
-                Dim newSize As SizeF = AdjustAppearanceCoordinateSystem(appearance, FContent)
+                If TypeOf appearance.WidgetAnnotation.Page Is PDFImportedPage Then pageRotation = CType(appearance.WidgetAnnotation.Page, PDFImportedPage).RotationDegree
+                Dim newSize As SizeF = AdjustAppearanceCoordinateSystem(appearance, pageRotation)
                 Dim borderLeft As Single = 0
                 Dim borderBottom As Single = 0
                 Dim borderRight As Single = 0
@@ -586,7 +586,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                 ' Circle style draws its own round border and dot. Other styles draw the
                 ' rectangular background and render the symbol as text.
                 If _style = SymbolStyle.Circle Then
-                    DrawRadioButtonCrossBackground(CType(appearance, PDFFieldAppearance), newSize, symbol, borderLeft, borderBottom, borderRight, borderTop)
+                    DrawRadioButtonCrossBackground(appearance, newSize, symbol, borderLeft, borderBottom, borderRight, borderTop)
                 Else
                     DrawFieldBackground(appearance, newSize, borderLeft, borderBottom, borderRight, borderTop)
 
@@ -623,7 +623,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 
                         PDFField.BeginFieldText(appearance.Canvas, newSize.Height)
                         appearance.Canvas.DrawText(symbol, font, brush, alignment, appearance.Width, _
-                                appearance.Height, 0.0F, borderLeft, borderBottom, borderRight, borderTop, appearance.Rotation, FContent, appearanceCode.ToString(), False)
+                                appearance.Height, 0.0F, borderLeft, borderBottom, borderRight, borderTop, appearance.Rotation, pageRotation, appearanceCode.ToString(), False)
                         PDFField.EndFieldText(appearance.Canvas, newSize.Height)
                     End If
                 End If
@@ -739,7 +739,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         End Function
 
         Friend Overrides Sub Import(ByVal fdfField As FDFField)
-            Dim readOnly__1 As Boolean = [ReadOnly]
+            Dim isReadOnly As Boolean = [ReadOnly]
             ' ReadOnly is lifted for the assignment and restored before the base load, so the
             ' field's read-only setting is unchanged afterward.
             [ReadOnly] = False
@@ -750,7 +750,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                 Dim start As Integer = If(fdfField.Value.StartsWith("/") = True, 1, 0)
                 SelectedValue = fdfField.Value.Substring(start)
             End If
-            [ReadOnly] = readOnly__1
+            [ReadOnly] = isReadOnly
 
             MyBase.Import(fdfField)
 
@@ -770,12 +770,12 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         End Sub
 
         Friend Overrides Sub Import(ByVal xfdfField As XFDFField)
-            Dim readOnly__1 As Boolean = [ReadOnly]
+            Dim isReadOnly As Boolean = [ReadOnly]
             [ReadOnly] = False
             ' There is no empty check here, so an empty or missing value clears the selection and
             ' an unknown value throws.
             SelectedValue = xfdfField.Value
-            [ReadOnly] = readOnly__1
+            [ReadOnly] = isReadOnly
         End Sub
 
         ''' <summary>

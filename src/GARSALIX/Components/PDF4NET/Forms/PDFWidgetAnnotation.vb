@@ -86,16 +86,16 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             ' the code treats Long.MaxValue as no widget flags. In PDF annotation flags 2 is
             ' Hidden, 4 is Print and 32 is NoView, so 6 is Hidden plus Print and 36 is NoView plus
             ' Print. Any other value leaves visibilityStatus as it was.
-            If source.KidF <> Long.MaxValue Then
-                If source.KidF = 4L Then visibilityStatus = FieldVisibilityStatus.Visible
-                If source.KidF = 6L Then visibilityStatus = FieldVisibilityStatus.Hidden
-                If source.KidF = 0L Then visibilityStatus = FieldVisibilityStatus.VisibleNonPrintable
-                If source.KidF = 36L Then visibilityStatus = FieldVisibilityStatus.HiddenPrintable
+            If source.WidgetFlags <> Long.MaxValue Then
+                If source.WidgetFlags = 4L Then visibilityStatus = FieldVisibilityStatus.Visible
+                If source.WidgetFlags = 6L Then visibilityStatus = FieldVisibilityStatus.Hidden
+                If source.WidgetFlags = 0L Then visibilityStatus = FieldVisibilityStatus.VisibleNonPrintable
+                If source.WidgetFlags = 36L Then visibilityStatus = FieldVisibilityStatus.HiddenPrintable
             Else
-                If source.ParentF = 4L Then visibilityStatus = FieldVisibilityStatus.Visible
-                If source.ParentF = 6L Then visibilityStatus = FieldVisibilityStatus.Hidden
-                If source.ParentF = 0L Then visibilityStatus = FieldVisibilityStatus.VisibleNonPrintable
-                If source.ParentF = 36L Then visibilityStatus = FieldVisibilityStatus.HiddenPrintable
+                If source.ParentWidgetFlags = 4L Then visibilityStatus = FieldVisibilityStatus.Visible
+                If source.ParentWidgetFlags = 6L Then visibilityStatus = FieldVisibilityStatus.Hidden
+                If source.ParentWidgetFlags = 0L Then visibilityStatus = FieldVisibilityStatus.VisibleNonPrintable
+                If source.ParentWidgetFlags = 36L Then visibilityStatus = FieldVisibilityStatus.HiddenPrintable
             End If
         End Sub
 

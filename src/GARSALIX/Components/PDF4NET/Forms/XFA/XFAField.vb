@@ -59,19 +59,19 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                 Return
             End If
             If TypeOf (internalValue) Is DateTime Then
-                Dim date_Renamed As DateTime = CType(internalValue, DateTime)
+                Dim dateValue As DateTime = CType(internalValue, DateTime)
                 ' Date fields keep only the calendar day, and the time part becomes 00:00:00.
                 If Me.valueType = XFAContentType.Date Then
-                    date_Renamed = date_Renamed.Date
+                    dateValue = dateValue.Date
                 End If
                 ' Time fields keep only the time of day, placed on the MinValue day: 15:30 on any
                 ' day is stored as 0001-01-01 15:30:00. DateTime fields keep the value unchanged.
                 If Me.valueType = XFAContentType.Time Then
-                    date_Renamed = DateTime.MinValue.Add(date_Renamed.TimeOfDay)
+                    dateValue = DateTime.MinValue.Add(dateValue.TimeOfDay)
                 End If
                 ' The value is normalized before the XML node and the AcroForm field are updated,
                 ' so both get the truncated value.
-                Me.internalValue = date_Renamed
+                Me.internalValue = dateValue
                 Me.UpdateXmlNode()
                 SynchronizeAcroFormField()
             Else

@@ -467,10 +467,10 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
         End Function
         ''' <summary>This method calculates a one based occurence index that will be used in field's
         ''' full path</summary>
-        ''' <param name="colection"></param>
+        ''' <param name="collection"></param>
         ''' <param name="item"></param>
         ''' <returns></returns>
-        Private Function GetOccurenceIndex(ByVal colection As IEnumerator, ByVal item As XFABasicContainer) As Integer
+        Private Function GetOccurenceIndex(ByVal collection As IEnumerator, ByVal item As XFABasicContainer) As Integer
             ' Picks the scope for counting: the nearest ancestor XML node that has a name
             ' attribute, starting at the parent. If no ancestor has a name, the direct parent is
             ' used.

@@ -468,22 +468,22 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                 Dim i As Integer
 
                 For i = 0 To dt.Count - 1
-                    Dim move_size_for_compare As Boolean = False
+                    Dim found As Boolean = False
                     If Parent Is Me Then
-                        Parent = FindDynamicChildNode(Subforms.GetEnumerator(), dt(i), -1, index, move_size_for_compare)
+                        Parent = FindDynamicChildNode(Subforms.GetEnumerator(), dt(i), -1, index, found)
                     ElseIf TypeOf Parent Is XFAExtendedContainer Then
-                        Dim ec As XFAExtendedContainer = CType(Parent, XFAExtendedContainer)
-                        With ec
-                            Parent = FindDynamicChildNode(.Subforms.GetEnumerator(), dt(i), -1, index, move_size_for_compare)
-                            If Not move_size_for_compare Then
-                                Parent = FindDynamicChildNode(.Areas.GetEnumerator(), dt(i), -1, index, move_size_for_compare)
-                                If Not move_size_for_compare Then
-                                    Parent = FindDynamicChildNode(.Fields.GetEnumerator(), dt(i), -1, index, move_size_for_compare)
-                                    If Not move_size_for_compare Then
-                                        Dim xfaSf As XFASubform = TryCast(ec, XFASubform)
+                        Dim container As XFAExtendedContainer = CType(Parent, XFAExtendedContainer)
+                        With container
+                            Parent = FindDynamicChildNode(.Subforms.GetEnumerator(), dt(i), -1, index, found)
+                            If Not found Then
+                                Parent = FindDynamicChildNode(.Areas.GetEnumerator(), dt(i), -1, index, found)
+                                If Not found Then
+                                    Parent = FindDynamicChildNode(.Fields.GetEnumerator(), dt(i), -1, index, found)
+                                    If Not found Then
+                                        Dim xfaSf As XFASubform = TryCast(container, XFASubform)
                                         If Not xfaSf Is Nothing Then
-                                            Parent = FindDynamicChildNode(xfaSf.PageSets.GetEnumerator(), dt(i), -1, index, move_size_for_compare)
-                                            If move_size_for_compare Then
+                                            Parent = FindDynamicChildNode(xfaSf.PageSets.GetEnumerator(), dt(i), -1, index, found)
+                                            If found Then
                                             End If
                                         End If
                                     End If
@@ -492,10 +492,10 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
                         End With
                     ElseIf TypeOf Parent Is XFAPageSet Then
                         With CType(Parent, XFAPageSet)
-                            Parent = FindDynamicChildNode(.PageSets.GetEnumerator(), dt(i), -1, index, move_size_for_compare)
-                            If Not move_size_for_compare Then
-                                Parent = FindDynamicChildNode(.PageAreas.GetEnumerator(), dt(i), -1, index, move_size_for_compare)
-                                If move_size_for_compare Then
+                            Parent = FindDynamicChildNode(.PageSets.GetEnumerator(), dt(i), -1, index, found)
+                            If Not found Then
+                                Parent = FindDynamicChildNode(.PageAreas.GetEnumerator(), dt(i), -1, index, found)
+                                If found Then
                                 End If
                             End If
                         End With
@@ -581,20 +581,20 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
         End Function
 
         'Imports subforms dynamic data
-        Private Sub ImportDynamicData(ByVal ec As XFAExtendedContainer, ByVal xmlData As Xml.XmlNode, ByVal isDynamicData As Boolean)
+        Private Sub ImportDynamicData(ByVal container As XFAExtendedContainer, ByVal xmlData As Xml.XmlNode, ByVal isDynamicData As Boolean)
             If xmlData Is Nothing Then
                 Exit Sub
             End If
             Dim i As Integer
-            For i = 0 To ec.Subforms.Count - 1
-                ImportDynamicData(CType(ec.Subforms(i), XFAExtendedContainer), xmlData, isDynamicData)
+            For i = 0 To container.Subforms.Count - 1
+                ImportDynamicData(CType(container.Subforms(i), XFAExtendedContainer), xmlData, isDynamicData)
             Next
-            For i = 0 To ec.Areas.Count - 1
-                ImportDynamicData(CType(ec.Areas(i), XFAExtendedContainer), xmlData, isDynamicData)
+            For i = 0 To container.Areas.Count - 1
+                ImportDynamicData(CType(container.Areas(i), XFAExtendedContainer), xmlData, isDynamicData)
             Next
-            For i = 0 To ec.Fields.Count - 1
-                If ec.Fields(i).BindRef.Length > 0 Then
-                    ImportFieldDynamicData(ec.Fields(i), xmlData, isDynamicData)
+            For i = 0 To container.Fields.Count - 1
+                If container.Fields(i).BindRef.Length > 0 Then
+                    ImportFieldDynamicData(container.Fields(i), xmlData, isDynamicData)
                 End If
             Next
         End Sub
@@ -629,16 +629,16 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
         End Sub
 
         'Updates a element bind reference path
-        Private Sub UpdateDynamicElementBindRefPath(ByVal ec As XFAExtendedContainer)
+        Private Sub UpdateDynamicElementBindRefPath(ByVal container As XFAExtendedContainer)
             Dim i As Integer
-            For i = 0 To ec.Subforms.Count - 1
-                UpdateDynamicElementBindRefPath(CType(ec.Subforms(i), XFAExtendedContainer))
+            For i = 0 To container.Subforms.Count - 1
+                UpdateDynamicElementBindRefPath(CType(container.Subforms(i), XFAExtendedContainer))
             Next
-            For i = 0 To ec.Areas.Count - 1
-                UpdateDynamicElementBindRefPath(CType(ec.Areas(i), XFAExtendedContainer))
+            For i = 0 To container.Areas.Count - 1
+                UpdateDynamicElementBindRefPath(CType(container.Areas(i), XFAExtendedContainer))
             Next
-            For i = 0 To ec.Fields.Count - 1
-                UpdateFieldBindRefPath(ec.Fields(i))
+            For i = 0 To container.Fields.Count - 1
+                UpdateFieldBindRefPath(container.Fields(i))
             Next
         End Sub
 
