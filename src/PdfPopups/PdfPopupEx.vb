@@ -51,10 +51,10 @@ Namespace PdfPopups
                 End If
                 sb.Append(">>" & vbLf)
             End If
-            Dim bytes1() As Byte
+            Dim idBytes() As Byte
             If Me.id <> "" AndAlso Not Me.id Is Nothing Then
-                bytes1 = System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & Me.id)
-                sb.AppendFormat("/NM {0}" & vbLf, PdfUtils.EncryptString(Me.page.Document.SecurityManager, CInt(Me.objectID), 0, bytes1))
+                idBytes = System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & Me.id)
+                sb.AppendFormat("/NM {0}" & vbLf, PdfUtils.EncryptString(Me.page.Document.SecurityManager, CInt(Me.objectID), 0, idBytes))
             End If
             Dim dateBytes() As Byte = System.Text.Encoding.ASCII.GetBytes(PdfCore.PdfUtils.FormatPdfDate(Me.lastModified))
             sb.AppendFormat("/M {0}" & vbLf, PdfUtils.EncryptString(Me.page.Document.SecurityManager, CInt(Me.objectID), 0, dateBytes))
@@ -87,10 +87,10 @@ Namespace PdfPopups
                 End If
                 sb.Append(">>" & vbLf)
             End If
-            Dim bytes1() As Byte
+            Dim idBytes() As Byte
             If Me.id <> "" AndAlso Not Me.id Is Nothing Then
-                bytes1 = System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & Me.id)
-                sb.AppendFormat("/NM {0}" & vbLf, PdfUtils.EncryptString(doc.SecurityManager, CInt(Me.objectID), 0, bytes1))
+                idBytes = System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & Me.id)
+                sb.AppendFormat("/NM {0}" & vbLf, PdfUtils.EncryptString(doc.SecurityManager, CInt(Me.objectID), 0, idBytes))
             End If
             Dim dateBytes() As Byte = System.Text.Encoding.ASCII.GetBytes(PdfCore.PdfUtils.FormatPdfDate(Me.lastModified))
             sb.AppendFormat("/M {0}" & vbLf, PdfUtils.EncryptString(doc.SecurityManager, CInt(Me.objectID), 0, dateBytes))

@@ -206,7 +206,7 @@ Namespace pdf4net_symbol00003
 
             MyBase.SaveObjectToStream(pdfStream, objectIndex)
             Dim sb As New System.Text.StringBuilder
-            Dim bv As String = ""
+            Dim encryptedName As String = ""
             sb.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /Rendition" & vbLf, Me.objectID)
             ' An empty type or name leaves that entry out. The type is written verbatim, so it
             ' must already be a PDF name token that includes its leading slash.
@@ -217,8 +217,8 @@ Namespace pdf4net_symbol00003
                 ' The name goes through the document's security manager, keyed by objectID and
                 ' generation 0, so objectID must already be set here. Characters outside ASCII are
                 ' replaced with "?" by the ASCII conversion.
-                bv = Global.pdf4net_symbol00001.PDFStringEncoder.EncryptString(Me.document.SecurityManager, CInt(Me.objectID), 0, System.Text.Encoding.ASCII.GetBytes(Me._renditionName))
-                sb.AppendFormat("/N {0}" & vbLf, bv)
+                encryptedName = Global.pdf4net_symbol00001.PDFStringEncoder.EncryptString(Me.document.SecurityManager, CInt(Me.objectID), 0, System.Text.Encoding.ASCII.GetBytes(Me._renditionName))
+                sb.AppendFormat("/N {0}" & vbLf, encryptedName)
             End If
 
             If Not Me._mustHonor Is Nothing Then
@@ -287,26 +287,26 @@ Namespace pdf4net_symbol00003
         Friend Overrides Function CountPDFObjects(ByVal saveSessionID As System.Guid) As Integer
             ' The base count is discarded; only the children's totals are returned.
             MyBase.CountPDFObjects(saveSessionID)
-            Dim i As Integer = 0
+            Dim count As Integer = 0
             If Not Me._mustHonor Is Nothing AndAlso Not Me._mustHonor.IsCountSaved(saveSessionID) Then
-                i += 1
-                i += Me._mustHonor.CountPDFObjects(saveSessionID)
+                count += 1
+                count += Me._mustHonor.CountPDFObjects(saveSessionID)
             End If
             If Not Me._bestEffort Is Nothing AndAlso Not Me._bestEffort.IsCountSaved(saveSessionID) Then
-                i += 1
-                i += Me._bestEffort.CountPDFObjects(saveSessionID)
+                count += 1
+                count += Me._bestEffort.CountPDFObjects(saveSessionID)
             End If
             If Not Me._mediaClip Is Nothing AndAlso Not Me._mediaClip.IsCountSaved(saveSessionID) Then
-                i += 1
-                i += Me._mediaClip.CountPDFObjects(saveSessionID)
+                count += 1
+                count += Me._mediaClip.CountPDFObjects(saveSessionID)
             End If
             If Not Me._playParameters Is Nothing AndAlso Not Me._playParameters.IsCountSaved(saveSessionID) Then
-                i += 1
-                i += Me._playParameters.CountPDFObjects(saveSessionID)
+                count += 1
+                count += Me._playParameters.CountPDFObjects(saveSessionID)
             End If
             If Not Me._screenParameters Is Nothing AndAlso Not Me._screenParameters.IsCountSaved(saveSessionID) Then
-                i += 1
-                i += Me._screenParameters.CountPDFObjects(saveSessionID)
+                count += 1
+                count += Me._screenParameters.CountPDFObjects(saveSessionID)
             End If
 
             If Not Me._renditions Is Nothing Then
@@ -315,15 +315,15 @@ Namespace pdf4net_symbol00003
                     Dim v As PDFRenditionObject
                     v = CType(Me._renditions(j), PDFRenditionObject)
                     If Not v.IsCountSaved(saveSessionID) Then
-                        i += 1
-                        i += v.CountPDFObjects(saveSessionID)
+                        count += 1
+                        count += v.CountPDFObjects(saveSessionID)
                     End If
                     j += 1
                 End While
             End If
 
             Me.isObjectCounted = True
-            Return i
+            Return count
         End Function
 
         Protected Friend Overrides Sub AssignObjectToFirstPage(ByVal firstPageID As Integer)
@@ -400,12 +400,12 @@ Namespace pdf4net_symbol00003
             If Me._renditionType <> "" Then
                 sb.AppendFormat("/S {0}" & vbLf, Me._renditionType)
             End If
-            Dim bv As String
+            Dim encryptedName As String
             ' The encryption uses doc.SecurityManager, so the key follows the document being saved
             ' rather than Me.document.
             If Me._renditionName <> "" Then
-                bv = Global.pdf4net_symbol00001.PDFStringEncoder.EncryptString(doc.SecurityManager, CInt(Me.objectID), 0, System.Text.Encoding.ASCII.GetBytes(Me._renditionName))
-                sb.AppendFormat("/N {0}" & vbLf, bv)
+                encryptedName = Global.pdf4net_symbol00001.PDFStringEncoder.EncryptString(doc.SecurityManager, CInt(Me.objectID), 0, System.Text.Encoding.ASCII.GetBytes(Me._renditionName))
+                sb.AppendFormat("/N {0}" & vbLf, encryptedName)
             End If
 
             If Not Me._mustHonor Is Nothing Then
@@ -498,13 +498,13 @@ Namespace pdf4net_symbol000031
         ''' </summary>
         Friend Overrides Function CountPDFObjects(ByVal saveSessionID As System.Guid) As Integer
             MyBase.CountPDFObjects(saveSessionID)
-            Dim i As Integer = 0
+            Dim count As Integer = 0
             If Not Me._criteria Is Nothing AndAlso Not Me._criteria.IsCountSaved(saveSessionID) Then
-                i += 1
-                i += Me._criteria.CountPDFObjects(saveSessionID)
+                count += 1
+                count += Me._criteria.CountPDFObjects(saveSessionID)
             End If
             Me.isObjectCounted = True
-            Return i
+            Return count
         End Function
 
         Protected Friend Overrides Sub AssignObjectToFirstPage(ByVal firstPageID As Integer)

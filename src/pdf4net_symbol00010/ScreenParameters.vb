@@ -83,7 +83,7 @@ Namespace pdf4net_symbol00010
             If floatingWindowValue IsNot Nothing Then
                 floatingWindowValue.SourceDocument = document
                 floatingWindowValue.pdf4net_symbol00003(stream, offset)
-                DirectCast(floatingWindowValue, GARSALIX.Components.PDF4NET.PDFFile.PDFImportedObject).SourceDocument = Nothing
+                floatingWindowValue.SourceDocument = Nothing
             End If
             MyBase.pdf4net_symbol00003(stream, offset)
             Dim sb As StringBuilder = New StringBuilder()
@@ -105,7 +105,7 @@ Namespace pdf4net_symbol00010
             If floatingWindowValue IsNot Nothing Then
                 ' An indirect reference to the floating window's object number; for example, 12
                 ' gives "/F 12 0 R".
-                sb.AppendFormat("/F {0} 0 R" & vbLf, DirectCast(floatingWindowValue, GARSALIX.Components.PDF4NET.PDFBaseObject).ObjectNumber)
+                sb.AppendFormat("/F {0} 0 R" & vbLf, floatingWindowValue.ObjectNumber)
             End If
             sb.Append(">>" & vbLf & "endobj" & vbLf)
             writeStringToStream(stream, sb.ToString())
@@ -181,7 +181,7 @@ Namespace pdf4net_symbol00010
                 sb.AppendFormat("/M {0}" & vbLf, monitorValue)
             End If
             If floatingWindowValue IsNot Nothing Then
-                sb.AppendFormat("/F {0} 0 R" & vbLf, DirectCast(floatingWindowValue, GARSALIX.Components.PDF4NET.PDFBaseObject).ObjectNumber)
+                sb.AppendFormat("/F {0} 0 R" & vbLf, floatingWindowValue.ObjectNumber)
             End If
             sb.Append(">>" & vbLf & "endobj" & vbLf)
 

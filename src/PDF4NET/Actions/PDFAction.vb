@@ -65,11 +65,11 @@ Namespace pdf4net.Actions
 
         Public Property FieldsState As pdf4net.Forms.PDFFieldsState = Nothing
 
-        Friend Overrides Sub SaveObject(ByVal objects As Stream, ByRef streamLentgth As Integer)
+        Friend Overrides Sub SaveObject(ByVal outputStream As Stream, ByRef objectIndex As Integer)
             ' A repeat call for the same stream returns at once, so an action shared by several
             ' parents is written only once per stream. A different stream gets the whole object
             ' again.
-            If isObjectSaved AndAlso lastSaveObjectStream Is objects Then
+            If isObjectSaved AndAlso lastSaveObjectStream Is outputStream Then
                 Return
             End If
 
@@ -83,38 +83,38 @@ Namespace pdf4net.Actions
                 While i < NextActions.Count
                     sa = NextActions(i)
                     sa.OwnerDocument = document
-                    sa.SaveObject(objects, streamLentgth)
+                    sa.SaveObject(outputStream, objectIndex)
                     sa.OwnerDocument = Nothing
                     i += 1
                 End While
             End If
             If JavaScriptObject IsNot Nothing Then
                 JavaScriptObject.OwnerDocument = document
-                JavaScriptObject.SaveObject(objects, streamLentgth)
+                JavaScriptObject.SaveObject(outputStream, objectIndex)
                 JavaScriptObject.OwnerDocument = Nothing
             End If
             If FileSpecification IsNot Nothing Then
                 FileSpecification.OwnerDocument = document
-                FileSpecification.SaveObject(objects, streamLentgth)
+                FileSpecification.SaveObject(outputStream, objectIndex)
                 FileSpecification.OwnerDocument = Nothing
             End If
             If Sound IsNot Nothing Then
                 Sound.OwnerDocument = document
-                Sound.SaveObject(objects, streamLentgth)
+                Sound.SaveObject(outputStream, objectIndex)
                 Sound.OwnerDocument = Nothing
             End If
             If Annotation IsNot Nothing Then
                 Annotation.OwnerDocument = document
-                Annotation.SaveObject(objects, streamLentgth)
+                Annotation.SaveObject(outputStream, objectIndex)
                 Annotation.OwnerDocument = Nothing
             End If
             If FieldsState IsNot Nothing Then
                 FieldsState.OwnerDocument = document
-                FieldsState.SaveObject(objects, streamLentgth)
+                FieldsState.SaveObject(outputStream, objectIndex)
                 FieldsState.OwnerDocument = Nothing
             End If
 
-            MyBase.SaveObject(objects, streamLentgth)
+            MyBase.SaveObject(outputStream, objectIndex)
 
             Dim ss As New StringBuilder, SpecialString As String = ""
             ' Every object header uses generation 0.
@@ -231,28 +231,28 @@ Namespace pdf4net.Actions
             End If
             ss.Append(">>" + vbLf + "endobj" + vbLf)
 
-            writeStringToStream(objects, ss.ToString())
+            writeStringToStream(outputStream, ss.ToString())
         End Sub
 
         ''' <summary>
         ''' Finish notifications reach the same children that SaveObject writes, and the base class
         ''' is notified last.
         ''' </summary>
-        Friend Overrides Sub RaiseFinished(ByVal objects As Stream)
+        Friend Overrides Sub RaiseFinished(ByVal outputStream As Stream)
             If NextActions IsNot Nothing Then
                 Dim i As Integer = 0
                 While i < NextActions.Count
                     Dim sa As PDFAction = NextActions(i)
-                    sa.RaiseFinished(objects)
+                    sa.RaiseFinished(outputStream)
                     i += 1
                 End While
             End If
-            If JavaScriptObject IsNot Nothing Then JavaScriptObject.RaiseFinished(objects)
-            If FileSpecification IsNot Nothing Then FileSpecification.RaiseFinished(objects)
-            If Sound IsNot Nothing Then Sound.RaiseFinished(objects)
-            If Annotation IsNot Nothing Then Annotation.RaiseFinished(objects)
-            If FieldsState IsNot Nothing Then FieldsState.RaiseFinished(objects)
-            MyBase.RaiseFinished(objects)
+            If JavaScriptObject IsNot Nothing Then JavaScriptObject.RaiseFinished(outputStream)
+            If FileSpecification IsNot Nothing Then FileSpecification.RaiseFinished(outputStream)
+            If Sound IsNot Nothing Then Sound.RaiseFinished(outputStream)
+            If Annotation IsNot Nothing Then Annotation.RaiseFinished(outputStream)
+            If FieldsState IsNot Nothing Then FieldsState.RaiseFinished(outputStream)
+            MyBase.RaiseFinished(outputStream)
         End Sub
 
         ''' <summary>
@@ -262,7 +262,7 @@ Namespace pdf4net.Actions
         ''' </summary>
         Friend Overrides Function CountObject(ByVal saveSession As Guid) As Integer
             MyBase.CountObject(saveSession)
-            Dim cnt As Integer = 0
+            Dim count As Integer = 0
             If NextActions IsNot Nothing Then
                 Dim i As Integer = 0
                 While i < NextActions.Count
@@ -270,34 +270,34 @@ Namespace pdf4net.Actions
                     ' The IsCounted check is what stops a shared or repeated child from being
                     ' counted twice.
                     If Not a.IsCounted(saveSession) Then
-                        cnt += 1
-                        cnt += a.CountObject(saveSession)
+                        count += 1
+                        count += a.CountObject(saveSession)
                     End If
                     i += 1
                 End While
             End If
             If JavaScriptObject IsNot Nothing AndAlso Not JavaScriptObject.IsCounted(saveSession) Then
-                cnt += 1
-                cnt += JavaScriptObject.CountObject(saveSession)
+                count += 1
+                count += JavaScriptObject.CountObject(saveSession)
             End If
             If FileSpecification IsNot Nothing AndAlso Not FileSpecification.IsCounted(saveSession) Then
-                cnt += 1
-                cnt += FileSpecification.CountObject(saveSession)
+                count += 1
+                count += FileSpecification.CountObject(saveSession)
             End If
             If Sound IsNot Nothing AndAlso Not Sound.IsCounted(saveSession) Then
-                cnt += 1
-                cnt += Sound.CountObject(saveSession)
+                count += 1
+                count += Sound.CountObject(saveSession)
             End If
             If Annotation IsNot Nothing AndAlso Not Annotation.IsCounted(saveSession) Then
-                cnt += 1
-                cnt += Annotation.CountObject(saveSession)
+                count += 1
+                count += Annotation.CountObject(saveSession)
             End If
             If FieldsState IsNot Nothing AndAlso Not FieldsState.IsCounted(saveSession) Then
-                cnt += 1
-                cnt += FieldsState.CountObject(saveSession)
+                count += 1
+                count += FieldsState.CountObject(saveSession)
             End If
             isObjectCounted = True
-            Return cnt
+            Return count
         End Function
 
         Protected Friend Overrides Sub AssignObjectToFirstPage(ByVal firstPageID As Integer)
@@ -462,11 +462,11 @@ Namespace pdf4net.Actions
 
             ' The length is the distance the stream position moves while the object is written.
             ' Going from 1000 to 1250 records 250 bytes.
-            Dim si = pdfStream.Position
+            Dim startPosition = pdfStream.Position
 
             WriteObjectToStream(pdfStream, ss)
-            Dim ei = pdfStream.Position
-            doc.AddObjectLength(objectID, ei - si)
+            Dim endPosition = pdfStream.Position
+            doc.AddObjectLength(objectID, endPosition - startPosition)
 
         End Sub
     End Class

@@ -73,7 +73,7 @@ Namespace PDF4NET.Security
                     "/AN {2} 0 R" & ControlChars.Lf, _
                     Me.objectID, m_operation, lastID)
             If Not (Me.m_rendition Is Nothing) Then
-                mySB.AppendFormat("/R {0} 0 R" & ControlChars.Lf, CType(m_rendition, PDFBaseObject).ObjectNumber)
+                mySB.AppendFormat("/R {0} 0 R" & ControlChars.Lf, m_rendition.ObjectNumber)
             End If
 
             mySB.Append(">>" & ControlChars.Lf & "endobj" & ControlChars.Lf)
@@ -119,11 +119,11 @@ Namespace PDF4NET.Security
                 ControlChars.Lf & "/Type /Action" & ControlChars.Lf & "/S /Rendition" & _
                 ControlChars.Lf & "/OP {1}" & ControlChars.Lf & _
                 "/AN {2} 0 R" & ControlChars.Lf, _
-                Me.objectID, m_operation, CType(annotation, PDFBaseObject).ObjectNumber)
+                Me.objectID, m_operation, annotation.ObjectNumber)
 
 
             If Not (Me.m_rendition Is Nothing) Then
-                sb.AppendFormat("/R {0} 0 R" & ControlChars.Lf, CType(m_rendition, PDFBaseObject).ObjectNumber)
+                sb.AppendFormat("/R {0} 0 R" & ControlChars.Lf, m_rendition.ObjectNumber)
             End If
 
             sb.Append(GetNextKey())

@@ -176,7 +176,7 @@ Namespace GARSALIX.Components.PDF4NET.Actions
             If Not m_page Is Nothing Then
                 ' -2 is the only way to make Save use the page's existing ID.
                 If NPageIndex = -2 Then
-                    NPageIndex = CInt(CType(m_page, PDFBaseObject).ObjectNumber)
+                    NPageIndex = CInt(m_page.ObjectNumber)
                 Else
                     ' Predicted page number: lastID, plus the actions still queued after this one,
                     ' plus two per preceding page. Example: lastID 10, 5 queued with this at index
@@ -297,7 +297,7 @@ Namespace GARSALIX.Components.PDF4NET.Actions
             Dim sb As New System.Text.StringBuilder
             Dim destPageRef As String
             If Not m_page Is Nothing Then
-                destPageRef = CType(m_page, PDFBaseObject).ObjectNumber.ToString() & " 0 R"
+                destPageRef = m_page.ObjectNumber.ToString() & " 0 R"
             Else
                 destPageRef = "null"
             End If

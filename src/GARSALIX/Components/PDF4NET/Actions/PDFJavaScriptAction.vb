@@ -14,11 +14,11 @@ Namespace GARSALIX.Components.PDF4NET.Actions
 #Region " Private vars "
 
         ''' <summary>
-        ''' JSObjIndex and TposOnFile serve the Save path. JSObj serves the SaveObject path.
+        ''' JSObjIndex and JSObjPosition serve the Save path. JSObj serves the SaveObject path.
         ''' </summary>
         Private isJSObjLoaded As Boolean
         Private JSObjIndex As Integer
-        Private TposOnFile As Integer
+        Private JSObjPosition As Integer
         Private JSObj As PDFDataObject = New PDFDataObject
 
         Protected m_script As String = ""
@@ -75,7 +75,7 @@ Namespace GARSALIX.Components.PDF4NET.Actions
         ''' objects were numbered. Offset 1234 gives the 20-byte line "0000001234 00000 n \n".
         ''' </summary>
         Friend Overrides Sub SetPositionInFile(ByVal pdfStream As System.IO.Stream)
-            Dim xrefEntry As String = TposOnFile.ToString("0000000000", System.Globalization.CultureInfo.InvariantCulture) & _
+            Dim xrefEntry As String = JSObjPosition.ToString("0000000000", System.Globalization.CultureInfo.InvariantCulture) & _
                                       " 00000 n " & ControlChars.Lf
             writeStringToStream(pdfStream, xrefEntry)
             MyBase.SetPositionInFile(pdfStream)
@@ -85,7 +85,7 @@ Namespace GARSALIX.Components.PDF4NET.Actions
             ' this call saves the script to the stream as a secured stream object.
             JSObjIndex = lastID
             ' CInt raises OverflowException once the stream position passes Int32.MaxValue.
-            TposOnFile = CInt(pdfStream.Position)
+            JSObjPosition = CInt(pdfStream.Position)
 
             ' UTF-16BE with a leading FEFF marks a Unicode text string, so "a" becomes FE FF 00
             ' 61.
@@ -125,7 +125,7 @@ Namespace GARSALIX.Components.PDF4NET.Actions
             sb.AppendFormat( _
                     "{0} 0 obj" & ControlChars.Lf & "<<" & _
                     ControlChars.Lf & "/Type /Action" & ControlChars.Lf & "/S /JavaScript" & _
-                    ControlChars.Lf & "/JS {1} 0 R" & ControlChars.Lf, Me.objectID, CType(JSObj, PDFBaseObject).ObjectNumber)
+                    ControlChars.Lf & "/JS {1} 0 R" & ControlChars.Lf, Me.objectID, JSObj.ObjectNumber)
 
             sb.Append(GetNextKey())
 

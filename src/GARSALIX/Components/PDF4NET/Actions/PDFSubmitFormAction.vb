@@ -281,8 +281,8 @@ Public Class PDFSubmitFormAction
 
 		' The URL goes through UnicodeToPDF, while field names use StringToPDF. /F is written on
 		' every save and is empty by default.
-		Dim f As String = PdfUtils.EncryptString(Me.Document.SecurityManager, CInt(Me.ObjectID), 0, PdfCore.PdfUtils.EncodeText(Me._url))
-		sb.AppendFormat("/F {0}" & vbLf & "/Flags {1}" & vbLf, f, Me.Flags)
+		Dim encodedUrl As String = PdfUtils.EncryptString(Me.Document.SecurityManager, CInt(Me.ObjectID), 0, PdfCore.PdfUtils.EncodeText(Me._url))
+		sb.AppendFormat("/F {0}" & vbLf & "/Flags {1}" & vbLf, encodedUrl, Me.Flags)
 
 		If (Not (Me._fields) Is Nothing) AndAlso (Me._fields.Count > 0) Then
 			sb.Append("/Fields [")
@@ -318,8 +318,8 @@ Public Class PDFSubmitFormAction
 		sb.Append(Me.GetNextKey())
 
 		' Encrypts with the doc parameter's SecurityManager, where Save uses Me.Document.
-		Dim f As String = PdfUtils.EncryptString(doc.SecurityManager, CInt(Me.ObjectID), 0, PdfCore.PdfUtils.EncodeText(Me._url))
-		sb.AppendFormat("/F {0}" & vbLf & "/Flags {1}" & vbLf, f, Me.Flags)
+		Dim encodedUrl As String = PdfUtils.EncryptString(doc.SecurityManager, CInt(Me.ObjectID), 0, PdfCore.PdfUtils.EncodeText(Me._url))
+		sb.AppendFormat("/F {0}" & vbLf & "/Flags {1}" & vbLf, encodedUrl, Me.Flags)
 
 		If (Not (Me._fields) Is Nothing) AndAlso (Me._fields.Count > 0) Then
 			sb.Append("/Fields [")

@@ -59,8 +59,8 @@ Public Class PDFURIAction
 
 		' Converted to a PDF string first, then encrypted with generation 0 to match the "0 obj"
 		' header.
-		Dim u As String = PdfUtils.EncryptString(Me.Document.SecurityManager, CInt(Me.ObjectID), 0, Util.PDFUtil.StringToAsciiBytes(Me._uri))
-		sb.AppendFormat("/URI {0}" & vbLf, u)
+		Dim encodedUri As String = PdfUtils.EncryptString(Me.Document.SecurityManager, CInt(Me.ObjectID), 0, Util.PDFUtil.StringToAsciiBytes(Me._uri))
+		sb.AppendFormat("/URI {0}" & vbLf, encodedUri)
 
 		sb.Append(">>" & vbLf & "endobj" & vbLf)
 		Me.writeStringToStream(fs, sb.ToString)

@@ -122,8 +122,8 @@ Public Class PDF3DActivation
 	''' Save and SaveObject emit the same dictionary, so a change to any key mapping has to be made
 	''' in both.
 	''' </summary>
-	Friend Overrides Sub writeStream(ByVal fs As Stream, ByRef eofPos As Integer)
-		MyBase.writeStream(fs, eofPos)
+	Friend Overrides Sub writeStream(ByVal fs As Stream, ByRef objID As Integer)
+		MyBase.writeStream(fs, objID)
 
 		Dim sb As New StringBuilder
 		sb.AppendFormat("{0} 0 obj<<" & vbLf, objectID)

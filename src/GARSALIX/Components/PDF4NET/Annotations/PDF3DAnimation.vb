@@ -93,8 +93,8 @@ Public Class PDF3DAnimation
 
 #Region " Implementation "
 
-	Friend Overrides Sub writeStream(ByVal fs As Stream, ByRef eofPos As Integer)
-		MyBase.writeStream(fs, eofPos)
+	Friend Overrides Sub writeStream(ByVal fs As Stream, ByRef objID As Integer)
+		MyBase.writeStream(fs, objID)
 
 		Dim sb As New StringBuilder
 		' The format 0.#### keeps at most four decimals: 1.5 writes 1.5, 0.33333 writes 0.3333,

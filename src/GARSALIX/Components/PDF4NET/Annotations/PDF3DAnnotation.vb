@@ -16,7 +16,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 		' represents the form xobject that defines the annotation's appearance 
 		Private appearanceFXO As PDFFormXObject
 		' specifies the 3D artwork to be imported 
-		Private pdfStream As PDF3DStream
+		Private artworkStream As PDF3DStream
 		' specifies the set of viewing options for the annotation 
 		Private pdfActivation As PDF3DActivation
 
@@ -41,10 +41,10 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 		''' </summary>
 		Public Property Stream() As PDF3DStream
 			Get
-				Return pdfStream
+				Return artworkStream
 			End Get
 			Set(ByVal Value As PDF3DStream)
-				pdfStream = Value
+				artworkStream = Value
 			End Set
 		End Property
 
@@ -76,10 +76,10 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 				appearanceFXO.XObject.WriteToStream(outputStream, objID)
 				appearanceFXO.XObject.SaveObject(MyBase.page.Document, outputStream)
 			End If
-			If Not pdfStream Is Nothing Then
-				pdfStream.Document = MyBase.page.Document
-				pdfStream.writeStream(outputStream, objID)
-				pdfStream.Document = Nothing
+			If Not artworkStream Is Nothing Then
+				artworkStream.Document = MyBase.page.Document
+				artworkStream.writeStream(outputStream, objID)
+				artworkStream.Document = Nothing
 			End If
 			If Not pdfActivation Is Nothing Then
 				pdfActivation.Document = MyBase.page.Document
@@ -152,10 +152,10 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 				aOut.AppendFormat("/AP <</N {0} 0 R>>" & ControlChars.Lf, appearanceFXO.XObject.ObjectID)
 			End If
 
-			If Not pdfStream Is Nothing Then
+			If Not artworkStream Is Nothing Then
 				' /3DD refers to the 3D artwork stream and /3DA to the activation dictionary.
 				' Either key is omitted when its object is not set.
-				aOut.AppendFormat("/3DD {0} 0 R" & ControlChars.Lf, pdfStream.ObjectID)
+				aOut.AppendFormat("/3DD {0} 0 R" & ControlChars.Lf, artworkStream.ObjectID)
 			End If
 
 			If Not pdfActivation Is Nothing Then
@@ -175,8 +175,8 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 				appearanceFXO.XObject.WriteToStream(outputStream)
 			End If
 
-			If Not pdfStream Is Nothing Then
-				pdfStream.AssignObjectsToPage(outputStream)
+			If Not artworkStream Is Nothing Then
+				artworkStream.AssignObjectsToPage(outputStream)
 			End If
 
 			If Not pdfActivation Is Nothing Then
@@ -198,7 +198,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 			If Not appearanceFXO Is Nothing Then appearanceFXO.XObject.AssignObjectToFirstPage(firstPageID)
 
 			'Assign 3D stream
-			If Not pdfStream Is Nothing Then pdfStream.AssignObjectToFirstPage(firstPageID)
+			If Not artworkStream Is Nothing Then artworkStream.AssignObjectToFirstPage(firstPageID)
 
 			'Assign 3D Activation
 			If Not pdfActivation Is Nothing Then pdfActivation.AssignObjectToFirstPage(firstPageID)
@@ -219,8 +219,8 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 			End If
 
 			'Assign object ID to 3D stream
-			If (Not Me.pdfStream Is Nothing) Then
-				Me.pdfStream.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
+			If (Not Me.artworkStream Is Nothing) Then
+				Me.artworkStream.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
 			End If
 
 			'Assign object ID to 3D actiovation
@@ -252,7 +252,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 			End If
 
 			'Save object
-			If Not Me.pdfStream Is Nothing Then Me.pdfStream.SaveObject(doc, pdfStream)
+			If Not Me.artworkStream Is Nothing Then Me.artworkStream.SaveObject(doc, pdfStream)
 			' Children are saved before the annotation dictionary, which then refers to them by
 			' object ID.
 			If Not pdfActivation Is Nothing Then pdfActivation.SaveObject(doc, pdfStream)
@@ -307,8 +307,8 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 				aOut.AppendFormat("/AP <</N {0} 0 R>>" & ControlChars.Lf, appearanceFXO.XObject.ObjectID)
 			End If
 
-			If Not Me.pdfStream Is Nothing Then
-				aOut.AppendFormat("/3DD {0} 0 R" & ControlChars.Lf, Me.pdfStream.ObjectID)
+			If Not Me.artworkStream Is Nothing Then
+				aOut.AppendFormat("/3DD {0} 0 R" & ControlChars.Lf, Me.artworkStream.ObjectID)
 			End If
 
 			If Not pdfActivation Is Nothing Then

@@ -110,10 +110,10 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
         ''' <summary>
         ''' Writes object to output stream
         ''' </summary>
-        ''' <param name="ntentsEndOffset">Stream to write object to</param>
-        ''' <param name="b">Current genereation number</param>
-        Friend Overrides Sub SaveObject(ByVal ntentsEndOffset As System.IO.Stream, ByRef b As Integer)
-            MyBase.SaveObject(ntentsEndOffset, b)
+        ''' <param name="outStream">Stream to write object to</param>
+        ''' <param name="objectNumber">Running object number</param>
+        Friend Overrides Sub SaveObject(ByVal outStream As System.IO.Stream, ByRef objectNumber As Integer)
+            MyBase.SaveObject(outStream, objectNumber)
 
             Dim sb As New StringBuilder()
             ' The enum member name is written as the /Subtype name, so renaming a member changes
@@ -135,7 +135,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
 
             sb.Append(">>" & vbLf & "endobj" & vbLf)
 
-            Me.writeStringToStream(ntentsEndOffset, sb.ToString())
+            Me.writeStringToStream(outStream, sb.ToString())
         End Sub
 
         Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As Stream)

@@ -84,9 +84,9 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
         ''' <summary>
         ''' Writes object to output stream
         ''' </summary>
-        ''' <param name="ntentsEndOffset">Stream to write object to</param>
-        ''' <param name="b">Current genereation number</param>
-        Friend Overrides Sub writeStream(ByVal ntentsEndOffset As System.IO.Stream, ByRef b As Integer)
+        ''' <param name="outputStream">Stream to write object to</param>
+        ''' <param name="objID">Running object number</param>
+        Friend Overrides Sub writeStream(ByVal outputStream As System.IO.Stream, ByRef objID As Integer)
 
             If Not String.IsNullOrEmpty(_onInstantiate) Then
                 ' The script is encoded as UTF-16BE with a leading U+FEFF mark, the form PDF uses
@@ -95,7 +95,7 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
                 ' The document reference is set only while the child is being saved and is cleared
                 ' afterwards.
                 _onInstantiateReference.document = document
-                _onInstantiateReference.SaveObject(ntentsEndOffset, b)
+                _onInstantiateReference.SaveObject(outputStream, objID)
                 _onInstantiateReference.document = Nothing
             End If
 
@@ -104,17 +104,17 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             Dim i As Integer
             For i = 0 To _viewCollection.Count - 1
                 _viewCollection(i).document = document
-                _viewCollection(i).writeStream(ntentsEndOffset, b)
+                _viewCollection(i).writeStream(outputStream, objID)
                 _viewCollection(i).document = Nothing
             Next
 
             If Not _animation Is Nothing Then
                 _animation.document = document
-                _animation.writeStream(ntentsEndOffset, b)
+                _animation.writeStream(outputStream, objID)
                 _animation.document = Nothing
             End If
 
-            MyBase.writeStream(ntentsEndOffset, b)
+            MyBase.writeStream(outputStream, objID)
 
             Dim sb As New StringBuilder
             sb.AppendFormat("{0} 0 obj<<" & vbLf & "/Type /3D" & vbLf & "/Subtype /U3D" & vbLf, objectID)
@@ -152,37 +152,37 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             sb.AppendFormat("/Length {0}" & vbLf, If(encodedData IsNot Nothing, encodedData.Length, 0))
             sb.Append(">>" & vbLf & "stream" & vbLf)
 
-            writeStringToStream(ntentsEndOffset, sb.ToString())
+            writeStringToStream(outputStream, sb.ToString())
 
             If encodedData IsNot Nothing Then
-                ntentsEndOffset.Write(encodedData, 0, encodedData.Length)
+                outputStream.Write(encodedData, 0, encodedData.Length)
             End If
             ' The leading line feed separates the binary data from the endstream keyword.
-            writeStringToStream(ntentsEndOffset, vbLf & "endstream" & vbLf & "endobj" & vbLf)
+            writeStringToStream(outputStream, vbLf & "endstream" & vbLf & "endobj" & vbLf)
         End Sub
 
-        Friend Overrides Sub AssignObjectsToPage(ByVal ntentsEndOffset As System.IO.Stream)
+        Friend Overrides Sub AssignObjectsToPage(ByVal outputStream As System.IO.Stream)
 
             ' The same non-empty test is used in AssignObjectID, AssignObjectToFirstPage and both
             ' SaveObject overloads. The script stream therefore takes part in every step or in
             ' none.
             If Not String.IsNullOrEmpty(_onInstantiate) Then
 
-                _onInstantiateReference.AssignObjectsToPage(ntentsEndOffset)
+                _onInstantiateReference.AssignObjectsToPage(outputStream)
             End If
 
             Dim i As Integer
             For i = 0 To _viewCollection.Count - 1
 
-                _viewCollection(i).AssignObjectsToPage(ntentsEndOffset)
+                _viewCollection(i).AssignObjectsToPage(outputStream)
             Next
 
             If Not _animation Is Nothing Then
 
-                _animation.AssignObjectsToPage(ntentsEndOffset)
+                _animation.AssignObjectsToPage(outputStream)
             End If
 
-            MyBase.AssignObjectsToPage(ntentsEndOffset)
+            MyBase.AssignObjectsToPage(outputStream)
 
         End Sub
 

@@ -224,8 +224,8 @@ Public Class PDFFileAttachmentAnnotation
 
 		' The name is UTF-16BE with a byte order mark only when NeedUnicode reports it; otherwise
 		' EncodeData is used. With only FileData set, File may be empty, and then so is the name.
-		Dim tempUnicueName As Byte() = If(PdfCore.PdfUtils.IsUnicode(System.IO.Path.GetFileName(pFile)), System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & System.IO.Path.GetFileName(pFile)), Util.PDFUtil.StringToAsciiBytes(System.IO.Path.GetFileName(pFile)))
-		Dim nameString As String = PdfUtils.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, tempUnicueName)
+		Dim fileName As Byte() = If(PdfCore.PdfUtils.IsUnicode(System.IO.Path.GetFileName(pFile)), System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & System.IO.Path.GetFileName(pFile)), Util.PDFUtil.StringToAsciiBytes(System.IO.Path.GetFileName(pFile)))
+		Dim nameString As String = PdfUtils.EncryptString(page.Document.SecurityManager, CInt(objectID), 0, fileName)
 
 		' The arguments are not in text order: {5}, the flags, is written before the rectangle {1}
 		' to {4}. /Name uses the icon's enum member name as the PDF name, so renaming a member

@@ -219,11 +219,11 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
         ''' This reverses GetMovieTypeString with encode off. The match is exact and case-sensitive,
         ''' and a string that matches no value falls back to Video_Mpeg instead of failing.
         ''' </summary>
-        Friend Shared Function GetMovieTypeEnum(ByVal m As String) As MovieType
-            Dim t As MovieType() = [Enum].GetValues(GetType(MovieType))
-            For index As Integer = 0 To t.Length - 1
-                If m = GetMovieTypeString(t(index), False) Then
-                    Return t(index)
+        Friend Shared Function GetMovieTypeEnum(ByVal typeString As String) As MovieType
+            Dim movieTypes As MovieType() = [Enum].GetValues(GetType(MovieType))
+            For index As Integer = 0 To movieTypes.Length - 1
+                If typeString = GetMovieTypeString(movieTypes(index), False) Then
+                    Return movieTypes(index)
                 End If
             Next
             Return MovieType.Video_Mpeg
@@ -250,15 +250,15 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
                 rect = New RectangleF(0, 0, _posterContents.Width, _posterContents.Height)
             End If
 
-            Dim w As Single = width
-            Dim h As Single = height
+            Dim formWidth As Single = width
+            Dim formHeight As Single = height
             ' For imported pages turned by 90, -90 or 270 degrees, width and height are swapped so
             ' the form box follows the rotated page.
             If TypeOf page Is PDFImportedPage Then
                 Dim ip As PDFImportedPage = page
                 If ip.RotationDegree = 90 OrElse ip.RotationDegree = -90 OrElse ip.RotationDegree = 270 Then
-                    w = height
-                    h = width
+                    formWidth = height
+                    formHeight = width
                 End If
             End If
             Dim strm As New MemoryStream
@@ -266,22 +266,22 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             ' The MK form is centred on the origin by its /Matrix, so this step scales it to the
             ' annotation size and moves its centre to the middle. Example: a 200x100 poster in a
             ' 400x300 annotation gives "2.000 0 0 3.000 200.000 150.000 cm".
-            Util.PDFUtil.WriteToStream(strm, String.Format(System.Globalization.CultureInfo.InvariantCulture, "{0:0.000} 0 0 {1:0.000} {2:0.000} {3:0.000} cm" & vbLf, w / rect.Width, h / rect.Height, w / 2, h / 2), Encoding.ASCII)
+            Util.PDFUtil.WriteToStream(strm, String.Format(System.Globalization.CultureInfo.InvariantCulture, "{0:0.000} 0 0 {1:0.000} {2:0.000} {3:0.000} cm" & vbLf, formWidth / rect.Width, formHeight / rect.Height, formWidth / 2, formHeight / 2), Encoding.ASCII)
             Util.PDFUtil.WriteToStream(strm, "/FormPoster Do" & vbLf & "Q", Encoding.ASCII)
 
             Dim form As New PdfStreams.PDFStream
-            form.BBox = String.Format(System.Globalization.CultureInfo.InvariantCulture, "[0 0 {0:0.000} {1:0.000}]", w, h)
+            form.BBox = String.Format(System.Globalization.CultureInfo.InvariantCulture, "[0 0 {0:0.000} {1:0.000}]", formWidth, formHeight)
             form.Subtype = "/Form"
             form.Filter = ""
             form.SetData(strm.ToArray)
 
-            Dim k As New PdfDictionaries.PDFDictionaryEntry
-            k.Option = "/FormPoster"
-            k.Value = MK.FormStream
+            Dim resourceEntry As New PdfDictionaries.PDFDictionaryEntry
+            resourceEntry.Option = "/FormPoster"
+            resourceEntry.Value = MK.FormStream
             form.Resources = New PdfStreams.PDFResources()
             form.Resources.ProcSet = "[/PDF /ImageC /ImageB]"
             form.Resources.StreamList = New ArrayList
-            form.Resources.StreamList.Add(k)
+            form.Resources.StreamList.Add(resourceEntry)
 
             AP = New PdfAppearances.PDFAppearance()
             AP.SetStream(form)
@@ -310,15 +310,15 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             form.Filter = ""
             form.SetData(strm.ToArray)
 
-            Dim k As New PdfDictionaries.PDFDictionaryEntry
-            k.Option = "/Poster"
+            Dim resourceEntry As New PdfDictionaries.PDFDictionaryEntry
+            resourceEntry.Option = "/Poster"
             ' Without poster contents, an empty stream stands in here. WriteToStream and
             ' SaveObject point it at the poster image object before writing.
-            k.Value = If(_posterContents Is Nothing, New PdfStreams.PDFStream(), _posterContents)
+            resourceEntry.Value = If(_posterContents Is Nothing, New PdfStreams.PDFStream(), _posterContents)
             form.Resources = New PdfStreams.PDFResources()
             form.Resources.ProcSet = "[/PDF /ImageC /ImageB]"
             form.Resources.StreamList = New ArrayList
-            form.Resources.StreamList.Add(k)
+            form.Resources.StreamList.Add(resourceEntry)
 
             MK = New PdfDictionaries.PDFAppearanceCharacteristics()
             MK.FormStream = form
@@ -447,12 +447,12 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             If Not (Me.MK Is Nothing) Then
                 sb.AppendFormat("/MK {0} 0 R" & vbLf, Me.MK.ObjectNumber)
             End If
-            Dim bytes1() As Byte
+            Dim idBytes() As Byte
             ' The name is always written as UTF-16BE with a byte order mark, whatever characters
             ' it holds.
             If Me.id <> "" AndAlso Not Me.id Is Nothing Then
-                bytes1 = System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & Me.id)
-                sb.AppendFormat("/NM {0}" & vbLf, PdfUtils.EncryptString(page.Document.SecurityManager, CInt(Me.objectID), 0, bytes1))
+                idBytes = System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & Me.id)
+                sb.AppendFormat("/NM {0}" & vbLf, PdfUtils.EncryptString(page.Document.SecurityManager, CInt(Me.objectID), 0, idBytes))
             End If
             ' /M is always written, taken from lastModified.
             Dim dateBytes() As Byte = System.Text.Encoding.ASCII.GetBytes(PdfCore.PdfUtils.FormatPdfDate(lastModified))
@@ -590,10 +590,10 @@ Namespace GARSALIX.Components.PDF4NET.Annotations
             If Not Me.MK Is Nothing Then
                 sb.AppendFormat("/MK {0} 0 R" & vbLf, Me.MK.ObjectNumber)
             End If
-            Dim bytes1() As Byte
+            Dim idBytes() As Byte
             If Me.id <> "" AndAlso Not Me.id Is Nothing Then
-                bytes1 = System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & Me.id)
-                sb.AppendFormat("/NM {0}" & vbLf, PdfUtils.EncryptString(doc.SecurityManager, CInt(Me.objectID), 0, bytes1))
+                idBytes = System.Text.Encoding.BigEndianUnicode.GetBytes(ChrW(&HFEFF) & Me.id)
+                sb.AppendFormat("/NM {0}" & vbLf, PdfUtils.EncryptString(doc.SecurityManager, CInt(Me.objectID), 0, idBytes))
             End If
             Dim dateBytes() As Byte = System.Text.Encoding.ASCII.GetBytes(PdfCore.PdfUtils.FormatPdfDate(Me.lastModified))
             sb.AppendFormat("/M {0}" & vbLf, PdfUtils.EncryptString(doc.SecurityManager, CInt(Me.objectID), 0, dateBytes))
