@@ -184,11 +184,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
 				' Odd digit runs are padded the same way as in GetDataToEncode so that checksum pairs
 				' line up with the drawn pairs. Without the padding, "123" would leave a single
 				' character at the end, and Substring would throw on that last pair.
-				Dim runs As [String]() = checkSumData.Split(ChrW(&HF0))
-				For r As Integer = 0 To runs.Length - 1
-					If runs(r).Length Mod 2 = 1 Then runs(r) = "0" & runs(r)
-				Next
-				checkSumData = [String].Join(ChrW(&HF0), runs)
+				checkSumData = PadDigitRuns(checkSumData)
 
 				Dim position As Integer = 0
 				For i As Integer = 0 To checkSumData.Length - 1 Step 2
@@ -238,6 +234,19 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
 		End Function
 
 		''' <summary>
+		''' Gives each run of digits between FNC1 characters with an odd length a leading zero, so
+		''' it splits into whole pairs without changing the number. Example: "123" becomes "0123"
+		''' and encodes as ChrW(1), ChrW(23).
+		''' </summary>
+		Private Shared Function PadDigitRuns(ByVal data As [String]) As [String]
+			Dim runs As [String]() = data.Split(ChrW(&HF0))
+			For r As Integer = 0 To runs.Length - 1
+				If runs(r).Length Mod 2 = 1 Then runs(r) = "0" & runs(r)
+			Next
+			Return [String].Join(ChrW(&HF0), runs)
+		End Function
+
+		''' <summary>
 		''' Tranforms the input string in the one having always even number of digits.
 		''' </summary>
 		''' <param name="originalData">The input string.</param>
@@ -245,15 +254,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
 		Protected Overrides Function GetDataToEncode(ByVal originalData As [String]) As [String]
 			Dim stringBuilder As New System.Text.StringBuilder()
 
-			Dim dataString As [String] = originalData
-			' Each run of digits between FNC1 characters with an odd length gets a leading zero so
-			' it splits into whole pairs without changing the number. Example: "123" becomes
-			' "0123" and encodes as ChrW(1), ChrW(23).
-			Dim runs As [String]() = originalData.Split(ChrW(&HF0))
-			For r As Integer = 0 To runs.Length - 1
-				If runs(r).Length Mod 2 = 1 Then runs(r) = "0" & runs(r)
-			Next
-			dataString = [String].Join(ChrW(&HF0), runs)
+			Dim dataString As [String] = PadDigitRuns(originalData)
 
 			For i As Integer = 0 To dataString.Length - 1 Step 2
 				If dataString(i) = ChrW(&HF0) Then
