@@ -120,6 +120,17 @@ Public Class PartBTests
     End Sub
 
     <Fact>
+    Public Sub AesEncryptedTextHoldsItsIvAndAPaddedBlockEvenWhenEmpty()
+        Dim myFile As String = SaveNewDocument(Sub(d)
+                                                   d.SecurityManager = New PDFSecurityManager()
+                                                   d.SecurityManager.EncryptionAlgorithm = EncryptionAlgorithm.AES
+                                               End Sub)
+        ' The nine bytes of the title and the empty keywords each take 16 bytes of IV and one block.
+        Assert.Matches("/Title <[0-9A-F]{64}>", myFile)
+        Assert.Matches("/Keywords <[0-9A-F]{64}>", myFile)
+    End Sub
+
+    <Fact>
     Public Sub PageLabelsAndViewerSettingsGoIntoTheCatalog()
         Dim myFile As String = SaveNewDocument(Sub(d)
                                                    Dim myRange As New PageNumberingRange()

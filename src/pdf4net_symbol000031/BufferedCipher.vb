@@ -51,13 +51,12 @@ Class BufferedCipher
     Public Function Process(ByVal buf() As Byte) As Byte()
         Using ms As New IO.MemoryStream
             Dim temp As Byte() = DoUpdate(buf, 0, buf.Length)
-            ' If the update step yields no bytes, the final step is skipped and an empty array is
-            ' returned.
+            ' The update step yields no bytes for less than a block; the final step runs anyway.
             If (Not temp Is Nothing AndAlso temp.Length > 0) Then
                 ms.Write(temp, 0, temp.Length)
-                temp = DoFinal()
-                ms.Write(temp, 0, temp.Length)
             End If
+            temp = DoFinal()
+            ms.Write(temp, 0, temp.Length)
             Return ms.ToArray
         End Using
     End Function
