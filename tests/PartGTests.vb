@@ -114,6 +114,25 @@ Public Class PartGTests
     End Sub
 
     <Fact>
+    Public Sub AnAccentedRemoteFileKeepsItsLettersAndANonLatinOneIsUtf16()
+        Dim myFile As String = SaveOnePage(Sub(d, p)
+                                               For Each myName As String In New String() {"é.pdf", "Ω.pdf"}
+                                                   Dim myLink As New PDFLinkAnnotation()
+                                                   Dim myRemote As New PDFRemoteGoToAction()
+                                                   myRemote.RemoteFile = myName
+                                                   myLink.Action = myRemote
+                                                   p.Annotations.Add(myLink)
+                                               Next
+                                           End Sub)
+        Dim myActions As New List(Of String)
+        For Each myLink As String In GetPageAnnotations(myFile)
+            myActions.Add(GetObject(myFile, Integer.Parse(Regex.Match(myLink, "/A (\d+) 0 R").Groups(1).Value)))
+        Next
+        Assert.Contains("/F <</Type /FileSpec /F (\351.pdf)", myActions(0))
+        Assert.Contains("/F <</Type /FileSpec /F (\376\377\003\251\000.\000p\000d\000f)", myActions(1))
+    End Sub
+
+    <Fact>
     Public Sub APopupIsWrittenBeforeItsNoteAndPointsBackAtIt()
         Dim myFile As String = SaveOnePage(Sub(d, p)
                                                Dim myNote As New PDFTextAnnotation("Reviewer", "See below")

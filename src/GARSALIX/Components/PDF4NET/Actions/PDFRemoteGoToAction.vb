@@ -189,7 +189,7 @@ Namespace GARSALIX.Components.PDF4NET.Actions
 
             ' The file name is encrypted with this object's number and generation 0, so the key
             ' depends on the ID assigned before this point.
-            Dim strFile As String = PdfUtils.EncryptString(document.SecurityManager, Me.objectID, 0, Util.PDFUtil.StringToAsciiBytes(m_remoteFile))
+            Dim strFile As String = PdfUtils.EncryptString(document.SecurityManager, Me.objectID, 0, PdfCore.PdfUtils.EncodeText(m_remoteFile))
             mySB.AppendFormat("/F <</Type /FileSpec /F {0}" & ControlChars.Lf & ">>" & ControlChars.Lf & _
                               "/NewWindow {1}" & ControlChars.Lf, strFile, IIf(m_newWindow, "true", "false"))
 
@@ -200,8 +200,7 @@ Namespace GARSALIX.Components.PDF4NET.Actions
         End Sub
 
         ''' <summary>
-        ''' Writes the action once per save session. The file name is converted with Encoding.ASCII
-        ''' here.
+        ''' Writes the action once per save session.
         ''' </summary>
         Protected Friend Overrides Sub SaveObject(ByVal doc As PDFDocument, ByVal pdfStream As System.IO.Stream)
             If IsSaved(doc.GetSaveSessionID()) Then
@@ -245,8 +244,7 @@ Namespace GARSALIX.Components.PDF4NET.Actions
             sb.Append("]" & ControlChars.Lf)
             sb.Append(GetNextKey())
 
-            ' Encoding.ASCII turns every non-ASCII character in the path into '?'.
-            Dim strFile As String = PdfUtils.EncryptString(doc.SecurityManager, CInt(Me.objectID), 0, Encoding.ASCII.GetBytes(m_remoteFile))
+            Dim strFile As String = PdfUtils.EncryptString(doc.SecurityManager, CInt(Me.objectID), 0, PdfCore.PdfUtils.EncodeText(m_remoteFile))
             sb.AppendFormat("/F <</Type /FileSpec /F {0}" & ControlChars.Lf & ">>" & ControlChars.Lf & _
                               "/NewWindow {1}" & ControlChars.Lf, strFile, IIf(m_newWindow, "true", "false"))
 
