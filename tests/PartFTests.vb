@@ -348,4 +348,24 @@ Public Class PartFTests
         Assert.Matches("1 0 0 1 0 -20 cm\s*/Tx BMC", myForm)
     End Sub
 
+    <Fact>
+    Public Sub RemovingANestedFieldKeepsItsSiblingsAndAPageLookupKeepsTheWidget()
+        Dim myFile As String = PartGTests.SaveOnePage(Sub(d, p)
+                                                          p.Fields.Add(NewTextBox("address.city", "Bern"))
+                                                          p.Fields.Add(NewTextBox("address.zip", "3000"))
+                                                          d.Fields.Remove("address.city")
+                                                          ' A page without the field finds nothing and leaves its widget active.
+                                                          Dim myOther As New PDFPage()
+                                                          d.Pages.Add(myOther)
+                                                          Assert.NotNull(d.Fields("address.zip"))
+                                                          Assert.Null(myOther.Fields("address.zip"))
+                                                          Assert.Equal(50.0F, CType(d.Fields("address.zip"), PDFTextBoxField).Appearance.Rectangle.Left)
+                                                      End Sub)
+        Dim myGroup As String = GetFormFields(myFile)(0)
+        Assert.Contains("/T (address)", myGroup)
+        Dim myKids As List(Of String) = GetReferenced(myFile, myGroup, "/Kids")
+        Assert.Equal(1, myKids.Count)
+        Assert.Contains("/T (zip)", myKids(0))
+    End Sub
+
 End Class

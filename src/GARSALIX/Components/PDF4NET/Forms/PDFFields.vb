@@ -228,14 +228,16 @@ Namespace GARSALIX.Components.PDF4NET.Forms
                     ElseIf Not (field.OwnerPage Is Me.page) Then
                         '// Before returning the field check if its page assignment has changed
                         Dim previousPage As PDFPage = field.OwnerPage
+                        Dim previousIndex As Integer = field.ActiveAnnotationIndex
                         field.OwnerPage = Me.page
                         field.ActivateFirstWidget()
 
                         ' -1 after rebinding means the field has no widget on this page. The
-                        ' previous binding is restored and Nothing is returned, so a page
-                        ' collection only yields fields that appear on it.
+                        ' previous binding and active widget are restored and Nothing is
+                        ' returned, so a page collection only yields fields that appear on it.
                         If (field.ActiveAnnotationIndex = -1) Then
                             field.OwnerPage = previousPage
+                            field.ActiveAnnotationIndex = previousIndex
                             field = Nothing
                         End If
                     End If
@@ -483,15 +485,17 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 
                     '// Detach the field itself
                     Dim childField As PDFField
-                    ' Each level is unlinked from its parent's Kids and the walk goes on upward,
-                    ' so the ancestors are unlinked as well. It ends holding the top-level
-                    ' ancestor, which is then dropped from the root list.
+                    ' Each level is unlinked from its parent's Kids and the walk goes on upward
+                    ' while the parent is left with no kids, so emptied ancestors are unlinked as
+                    ' well. A parent that keeps other kids stays. Otherwise the walk ends holding
+                    ' the top-level ancestor, which is then dropped from the root list.
                     Do While Not field.Parent Is Nothing
                         field.Parent.Kids.Remove(field)
                         childField = field
                         field = field.Parent
                         childField.Parent = Nothing
                         childField = Nothing
+                        If field.Kids.Count > 0 Then Return
                     Loop
 
                     Dim rootList As ArrayList = Nothing
