@@ -368,4 +368,14 @@ Public Class PartFTests
         Assert.Contains("/T (zip)", myKids(0))
     End Sub
 
+    <Fact>
+    Public Sub TheFormsDefaultAppearanceNamesAFontWhenFieldsShareIt()
+        Dim myFile As String = PartGTests.SaveOnePage(Sub(d, p)
+                                                          p.Fields.Add(NewTextBox("first", "a"))
+                                                          p.Fields.Add(NewTextBox("second", "b"))
+                                                      End Sub)
+        Dim myForm As String = PartGTests.GetObject(myFile, Integer.Parse(Regex.Match(myFile, "/AcroForm (\d+) 0 R").Groups(1).Value))
+        Assert.Matches("/DA \(/\w+ 0 Tf\)", myForm)
+    End Sub
+
 End Class

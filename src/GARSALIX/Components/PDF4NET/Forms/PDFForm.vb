@@ -692,8 +692,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 
 		''' <summary>
 		''' Walks widgets depth-first and adds each font name to sb once. It returns the last name
-		''' this call added, but a later non-widget kid replaces that with its own subtree's result,
-		''' which is empty when the subtree adds no new font.
+		''' this call or one of its subtrees added, or "" when none added a new font.
 		''' </summary>
 		Private Function GetFontResources(ByVal arrayOfKids As ArrayList, ByVal sb As StringBuilder) As String
 			If arrayOfKids Is Nothing Then
@@ -716,7 +715,8 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 					End If
 				Else
 					Dim field As PDFField = DirectCast(arrayOfKids(i), PDFField)
-					defaultFont = GetFontResources(field.Kids, sb)
+					Dim subtreeFont As String = GetFontResources(field.Kids, sb)
+					If subtreeFont.Length > 0 Then defaultFont = subtreeFont
 				End If
 			Next
 
