@@ -378,4 +378,30 @@ Public Class PartFTests
         Assert.Matches("/DA \(/\w+ 0 Tf\)", myForm)
     End Sub
 
+    <Fact>
+    Public Sub RemovingItemsKeepsTheSelectionOnItsItem()
+        Dim myRadio As New PDFRadioButtonListField("color")
+        For i As Integer = 0 To 2
+            Dim myItem As New PDFRadioButtonItem()
+            myItem.Value = "c" & i
+            myRadio.Items.Add(myItem)
+        Next
+        myRadio.Items(2).Checked = True
+        myRadio.Items.RemoveAt(0)
+        Assert.Equal("c2", myRadio.SelectedItem.Value)
+        myRadio.Items.Remove(myRadio.Items(1))
+        Assert.Null(myRadio.SelectedItem)
+        myRadio.Items(0).Checked = True
+        myRadio.Items.Clear()
+        Assert.Equal(-1, myRadio.SelectedIndex)
+        Dim myList As New PDFListBoxField("fruit")
+        myList.Items.Add(New PDFListItem("Apple", "a"))
+        myList.Items.Add(New PDFListItem("Pear", "p"))
+        myList.SelectedIndex = 1
+        myList.Items.RemoveAt(0)
+        Assert.Equal("p", myList.SelectedValue)
+        myList.Items.RemoveAt(0)
+        Assert.Null(myList.SelectedItem)
+    End Sub
+
 End Class

@@ -15,7 +15,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         Protected isUnlistedValue As Boolean
         Protected edit As Boolean = False
         Protected _items As PDFListItemCollection
-        Protected _selectedIndex As Integer = -1
+        Protected Friend _selectedIndex As Integer = -1
 #End Region
 
 #Region "Constructors"

@@ -221,6 +221,13 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 			' The item is removed locally first, so an out-of-range index throws before the XFA
 			' list is changed.
 			Me.m_items.RemoveAt(index)
+			' The selection moves down when an earlier item goes, and none is left when the
+			' selected item goes, so it never points past the end.
+			If index < m_listField._selectedIndex Then
+				m_listField._selectedIndex -= 1
+			ElseIf index = m_listField._selectedIndex Then
+				m_listField._selectedIndex = -1
+			End If
 
 			If DirectCast(m_listField, PDFField).Document IsNot Nothing AndAlso DirectCast(m_listField, PDFField).Document.XFAForm.Dataset IsNot Nothing AndAlso Not DirectCast(m_listField, PDFField).UpdateInProgress Then
 				Dim field As XFAField = DirectCast(m_listField, PDFField).Document.XFAForm.GetIndexedField(m_listField.Name)

@@ -279,8 +279,8 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         ''' Removes the specified PDFRadioButtonItem object from the collection.
         ''' </summary>
         Public Sub Remove(ByVal item As PDFRadioButtonItem)
-            itemList.Remove(item)
-            radioBtnListField.Kids.Remove(item)
+            Dim index As Integer = IndexOf(item)
+            If index <> -1 Then RemoveAt(index)
         End Sub
 
         ''' <summary>
@@ -291,6 +291,13 @@ Namespace GARSALIX.Components.PDF4NET.Forms
             ' Removes by the same index from KidsList. This matches only while KidsList and the
             ' item list hold the items in the same order.
             radioBtnListField.Kids.RemoveAt(index)
+            ' The selection stays on its item, as in Insert: it moves down when an earlier item
+            ' goes, and none is left when the selected item goes.
+            If index < radioBtnListField._selectedIndex Then
+                radioBtnListField._selectedIndex -= 1
+            ElseIf index = radioBtnListField._selectedIndex Then
+                radioBtnListField._selectedIndex = -1
+            End If
         End Sub
 
         ''' <summary>
@@ -299,6 +306,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         Public Sub Clear()
             itemList.Clear()
             radioBtnListField.Kids.Clear()
+            radioBtnListField._selectedIndex = -1
         End Sub
     End Class
 
@@ -313,7 +321,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
         Private exportValuesList As System.Collections.Specialized.StringCollection
         Protected _items As PDFRadioButtonItemCollection
         Protected _style As SymbolStyle
-        Protected _selectedIndex As Integer
+        Protected Friend _selectedIndex As Integer
         ''' <summary>
         ''' Creates a radio button field with specified field name.
         ''' </summary>
