@@ -400,7 +400,7 @@ Public Class PartFTests
         myList.SelectedIndex = 1
         myList.Items.RemoveAt(0)
         Assert.Equal("p", myList.SelectedValue)
-        myList.Items.RemoveAt(0)
+        myList.Items.Remove(myList.Items(0))
         Assert.Null(myList.SelectedItem)
     End Sub
 

@@ -209,7 +209,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms
 		Public Sub Remove(ByVal item As PDFListItem)
 			Dim index As Integer = IndexOf(item)
 			If index <> -1 Then
-				Me.m_items.RemoveAt(index)
+				RemoveAt(index)
 			End If
 		End Sub
 

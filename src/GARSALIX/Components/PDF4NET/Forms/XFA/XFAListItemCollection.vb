@@ -141,7 +141,7 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
 		Public Sub Remove(ByVal item As XFAListItem)
 			Dim index As Integer = IndexOf(item)
 			If index <> -1 Then
-				Me.items.RemoveAt(index)
+				Me.RemoveAt(index)
 			End If
 		End Sub
 
@@ -153,9 +153,10 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
 			Me.items.RemoveAt(index)
 
 			'remove item from acroform field items
-			If Me.owner.OwnerForm IsNot Nothing Then
+			If Me.owner.OwnerForm IsNot Nothing AndAlso Not Me.owner.IsUpdateInProgress Then
 				' The AcroForm item is removed at the same index as here, which relies on both
-				' lists still lining up item for item.
+				' lists still lining up item for item. As in Insert, a removal that the AcroForm
+				' list itself passed on is not sent back to it.
 				Dim acroField As PDFField = Me.owner.OwnerForm.AcroForm.Fields(Me.owner.FullPath)
 				If acroField IsNot Nothing AndAlso TypeOf acroField Is PDFListField Then
 					Dim acroListField As PDFListField = CType(acroField, PDFListField)
