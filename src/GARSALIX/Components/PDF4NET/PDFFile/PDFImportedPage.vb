@@ -1571,7 +1571,7 @@ Public Class PDFImportedPage
 
         End If
 
-        For Each fontentry As DictionaryEntry In canvas.Fonts
+        For Each fontentry As DictionaryEntry In m_canvas.Fonts
             Dim currPDFFont As PDFFontResource = TryCast(fontentry.Value, PDFFontResource)
             currPDFFont.AssignObjectToFirstPage(firstPageID)
         Next
@@ -1769,7 +1769,7 @@ Public Class PDFImportedPage
 
         End If
 
-        For Each fontentry As DictionaryEntry In canvas.Fonts
+        For Each fontentry As DictionaryEntry In m_canvas.Fonts
             Dim currPDFFont As PDFFontResource = TryCast(fontentry.Value, PDFFontResource)
             If currPDFFont.MatchesSaveMode(objectMode) Then
                 currPDFFont.AssignObjectID(saveSessionID, pdfObjectID, assignMode)
