@@ -81,7 +81,7 @@ Namespace pdf4net_symbol00008
 				Me.resolutionValue = Value
 			End Set
 		End Property
-		Private resolutionValue As Single = -1
+		Private resolutionValue As Single = 300
 
 		' <summary>
 		' Gets or sets barcode type.
@@ -176,9 +176,8 @@ Namespace pdf4net_symbol00008
 			MyBase.pdf4net_symbol00003(pdfStream, totalObjects)
 
 			Dim pdfContent As New StringBuilder()
-			' The entries after the object number are fixed text, written the same way on every
-			' save.
-			pdfContent.AppendFormat("{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /PaperMetaData" & vbLf & "/Version 1" & vbLf & "/Resolution 300" & vbLf, Me.objectID)
+			' The resolution is 300 unless set, written like the width below.
+			pdfContent.AppendFormat(CultureInfo.InvariantCulture, "{0} 0 obj" & vbLf & "<<" & vbLf & "/Type /PaperMetaData" & vbLf & "/Version 1" & vbLf & "/Resolution {1:0.#####}" & vbLf, Me.objectID, Me.resolutionValue)
 
 			' Symbology is inserted verbatim, so it must include its leading slash, e.g.
 			' "/PDF417".
