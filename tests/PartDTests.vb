@@ -208,4 +208,14 @@ Public Class PartDTests
         Assert.Matches("/Font\s*<<\s*/Courier \d+ 0 R", myFile)
     End Sub
 
+    <Fact>
+    Public Sub AMetricsFileIsClosedAfterItIsRead()
+        Dim myMetrics As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".afm")
+        File.WriteAllText(myMetrics, "StartFontMetrics 4.1" & vbLf & "FontName Sample" & vbLf)
+        Assert.ThrowsAny(Of Exception)(Function() New Fonts.PostScriptFont(myMetrics, myMetrics & ".pfb", 10, False))
+        Using myStream As New FileStream(myMetrics, FileMode.Open, FileAccess.ReadWrite, FileShare.None)
+        End Using
+        File.Delete(myMetrics)
+    End Sub
+
 End Class

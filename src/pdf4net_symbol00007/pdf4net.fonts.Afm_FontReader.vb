@@ -30,6 +30,7 @@ Namespace pdf4net_symbol00007
 				Throw New Exception("Can not open file '" + fileName + "' for reading. Error: " + exc.Message)
 			End Try
 
+			Try
 			Dim line As String = sr.ReadLine()
 			If line Is Nothing Then
 				Throw New Exception("The '" + fileName + "' file is empty.")
@@ -197,6 +198,9 @@ Namespace pdf4net_symbol00007
 			End If
 
 			Return info
+			Finally
+				sr.Close()
+			End Try
 		End Function
 	End Class
 End Namespace
