@@ -343,8 +343,8 @@ Namespace GARSALIX.Components.PDF4NET.Functions
 					If i = 1 AndAlso procedures.Count > 0 Then
 						Dim bytes() As Byte = System.Text.Encoding.ASCII.GetBytes(procedures.Item(0))
 						Me.Execute(bytes, 0, engine)
-						procedures.Clear()
 					End If
+					procedures.Clear()
 					'ifelse
 				ElseIf token = "ifelse" Then
 					i = CInt(Fix(engine.PopNumber()))
