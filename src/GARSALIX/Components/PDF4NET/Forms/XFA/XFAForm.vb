@@ -1023,7 +1023,13 @@ Namespace GARSALIX.Components.PDF4NET.Forms.XFA
         Protected Friend Overrides Sub SetCanonicalValue(ByVal canonicalValue As String)
             If Not canonicalValue Is Nothing Then
                 If canonicalValue.StartsWith("imagehref:") Then
-                    Me.ImagePath = canonicalValue.Substring(10)
+                    ' A reference from data is kept only where it stays inside the current folder,
+                    ' against which a relative reference is read.
+                    Try
+                        Dim folder As String = Path.GetFullPath(".").TrimEnd(Path.DirectorySeparatorChar) & Path.DirectorySeparatorChar
+                        If Path.GetFullPath(Path.Combine(folder, canonicalValue.Substring(10))).StartsWith(folder) Then Me.ImagePath = canonicalValue.Substring(10)
+                    Catch
+                    End Try
                 Else
                     Try
                         Me.ImageData = Convert.FromBase64String(canonicalValue)
