@@ -162,10 +162,12 @@ Public Class Form1
             End If
             myWatchFolder = Nothing
             ' The file is rewritten and the list reloaded so the list box shows the edited name,
-            ' and then the same entry is selected again.
+            ' and then the same entry is selected again. Its index is kept first, as clearing the
+            ' list can raise SelectedIndexChanged, which sets myLBFoldersLastSelectedIndex to -1.
+            Dim mySelectedIndex As Int32 = myLBFoldersLastSelectedIndex
             ConfigurationsWriteItemsToFile()
             ConfigurationGetItems()
-            lbFolders.SelectedIndex = myLBFoldersLastSelectedIndex
+            lbFolders.SelectedIndex = mySelectedIndex
         End If
     End Sub
 
