@@ -72,12 +72,16 @@ Public Class PartETests
 
     <Fact>
     Public Sub Code128AndEan13BarsOnASavedPageAreThoseOfTheStandardsTables()
-        Dim myBars As String() = DrawAndReadBars(New PDFCode128Barcode("ABC123456"), New PDFEAN13Barcode("590123412345"))
+        Dim myBars As String() = DrawAndReadBars(New PDFCode128Barcode("ABC123456"), New PDFEAN13Barcode("590123412345"),
+                                                 New PDFEAN13Barcode("590123412345") With {.Supplement = "12"})
         ' Start B, "A", "B", "C", Code C, "12", "34", "56", check symbol 23, stop.
         Assert.Equal("211214" & "111323" & "131123" & "131321" & "113141" & "112232" & "131123" & "331121" & "312131" & "2331112", myBars(0))
         ' Guard, 9 A, 0 B, 1 B, 2 A, 3 A, 4 B (parity of the first digit 5), centre guard, 1 2 3 4 5
         ' and the check digit 7 in set C, guard.
         Assert.Equal("111" & "3112" & "1123" & "1222" & "2122" & "1411" & "2311" & "11111" & "2221" & "2122" & "1411" & "1132" & "1231" & "1312" & "111", myBars(1))
+        ' A supplement "12" (12 Mod 4 = 0: both digits in set A) follows: guard, 1, separator, 2.
+        Assert.StartsWith(myBars(1), myBars(2))
+        Assert.EndsWith("112" & "2221" & "11" & "2122", myBars(2))
     End Sub
 
     <Theory>

@@ -144,6 +144,8 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Barcodes
             ' set the dataDisplayLocation in case that is not set
             dataDisplayLocation = BarcodeTextLocation.BelowEmbedded
             _supplementDisplayLocation = BarcodeTextLocation.Above
+            ' the supplement's bars start as tall as the barcode's bars
+            _supplementYDimension = Me.yDimension
             ' build the pattern array
             parityPatterns = New Byte(9)() {}
             ' Row 0 is all zeros, so a leading 0 keeps every left-half digit in the ChrW(0) to
