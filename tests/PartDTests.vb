@@ -218,4 +218,16 @@ Public Class PartDTests
         File.Delete(myMetrics)
     End Sub
 
+    <Fact>
+    Public Sub AGrayHatchColorIsWrittenAsAFractionInAGrayDocument()
+        Dim myContent As String = StreamData(SaveDocumentPage(Sub(myPage)
+                                                                  myPage.Document.ColorSpace = ColorSpace.Grayscale
+                                                                  Dim myBrush As New PDFHatchBrush(HatchType.Cross)
+                                                                  myBrush.HatchColor = New PDFColor(0.5F)
+                                                                  myPage.Canvas.DrawRectangle(myBrush, 10, 10, 100, 100)
+                                                              End Sub))
+        Assert.Contains("0.498 SC", myContent)
+        Assert.DoesNotContain("127 SC", myContent)
+    End Sub
+
 End Class

@@ -63,7 +63,7 @@ Namespace PdfContentOperators
                         str.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###} {1:0.###} {2:0.###} {3:0.###}", c.C, c.M, c.Y, c.K)
                         Exit Select
                     Case colorSpace.Grayscale
-                        str.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###}", c.G)
+                        str.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "{0:0.###}", c.Gray)
                         Exit Select
                 End Select
                 str.Append(op)
@@ -91,7 +91,7 @@ Namespace PdfContentOperators
                     str.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "[{0:0.###} {1:0.###} {2:0.###} {3:0.###}]", c.C, c.M, c.Y, c.K)
                     Exit Select
                 Case colorSpace.Grayscale
-                    str.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "[{0:0.###}]", c.G)
+                    str.AppendFormat(System.Globalization.CultureInfo.InvariantCulture, "[{0:0.###}]", c.Gray)
                     Exit Select
             End Select
             Return str
