@@ -131,6 +131,46 @@ Public Class PartBTests
     End Sub
 
     <Fact>
+    Public Sub Rc4WithPlainMetadataWritesTheUValueOfTheRevision4KeyItNames()
+        Dim myFile As String = SaveNewDocument(Sub(d)
+                                                   d.SecurityManager = New PDFSecurityManager()
+                                                   d.SecurityManager.KeySize = EncryptionKeySize.Use40BitKey
+                                                   d.SecurityManager.EncryptMetadata = False
+                                               End Sub)
+        Dim myDictionary As Match = Regex.Match(myFile, "/Length 128\n/O <([0-9A-F]{64})>\n/U <([0-9A-F]{32})[0-9A-F]{32}>\n/P (-?\d+)\n/V 4\n/R 4\n")
+        Assert.True(myDictionary.Success)
+        Dim Hex As Func(Of String, Byte()) = Function(h) Enumerable.Range(0, h.Length \ 2).Select(Function(i) Convert.ToByte(h.Substring(2 * i, 2), 16)).ToArray()
+        Dim myPad As Byte() = Hex("28BF4E5E4E758A4164004E56FFFA01082E2E00B6D0683E802F0CA9FE6453697A")
+        Dim myId As Byte() = Hex(Regex.Match(myFile, "/ID \[<([0-9A-F]{32})>").Groups(1).Value)
+        Dim Rc4 As Func(Of Byte(), Byte(), Byte()) = Function(k, data)
+                                                           Dim s As Integer() = Enumerable.Range(0, 256).ToArray()
+                                                           Dim j As Integer = 0
+                                                           For i As Integer = 0 To 255
+                                                               j = (j + s(i) + k(i Mod k.Length)) And 255
+                                                               Dim t As Integer = s(i) : s(i) = s(j) : s(j) = t
+                                                           Next
+                                                           Dim x As Integer = 0, y As Integer = 0
+                                                           Return data.Select(Function(b)
+                                                                                  x = (x + 1) And 255 : y = (y + s(x)) And 255
+                                                                                  Dim t As Integer = s(x) : s(x) = s(y) : s(y) = t
+                                                                                  Return CByte(b Xor s((s(x) + s(y)) And 255))
+                                                                              End Function).ToArray()
+                                                       End Function
+        ' The key of revision 4 as a reader makes it from an empty user password: 16 bytes hashed 50 more times.
+        Using myMd5 As System.Security.Cryptography.MD5 = System.Security.Cryptography.MD5.Create()
+            Dim myKey As Byte() = myMd5.ComputeHash(myPad.Concat(Hex(myDictionary.Groups(1).Value)).Concat(BitConverter.GetBytes(Integer.Parse(myDictionary.Groups(3).Value))).Concat(myId).Concat({CByte(255), CByte(255), CByte(255), CByte(255)}).ToArray())
+            For i As Integer = 1 To 50
+                myKey = myMd5.ComputeHash(myKey)
+            Next
+            Dim myU As Byte() = myMd5.ComputeHash(myPad.Concat(myId).ToArray())
+            For i As Integer = 0 To 19
+                myU = Rc4(myKey.Select(Function(b) CByte(b Xor i)).ToArray(), myU)
+            Next
+            Assert.Equal(myDictionary.Groups(2).Value, BitConverter.ToString(myU).Replace("-", ""))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub PageLabelsAndViewerSettingsGoIntoTheCatalog()
         Dim myFile As String = SaveNewDocument(Sub(d)
                                                    Dim myRange As New PageNumberingRange()

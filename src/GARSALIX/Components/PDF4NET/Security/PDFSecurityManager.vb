@@ -32,6 +32,10 @@ Namespace GARSALIX.Components.PDF4NET.Security
             End Get
             Set(ByVal value As Boolean)
                 fEncryptMetadata = value
+                ' Plain metadata is written as revision 4, whose RC4 key is 128 bits
+                If Not fEncryptMetadata Then
+                    fKeySize = EncryptionKeySize.Use128BitKey
+                End If
             End Set
         End Property
 
@@ -70,7 +74,7 @@ Namespace GARSALIX.Components.PDF4NET.Security
                 Return fKeySize
             End Get
             Set(ByVal value As EncryptionKeySize)
-                If algorithm <> GARSALIX.Components.PDF4NET.Security.EncryptionAlgorithm.AES Then
+                If algorithm <> GARSALIX.Components.PDF4NET.Security.EncryptionAlgorithm.AES AndAlso fEncryptMetadata Then
                     fKeySize = value
                 End If
             End Set
