@@ -26,7 +26,7 @@ Friend Class PDFTransparencyGroup
         Dim builder As New StringBuilder
         ' Boolean.ToString gives "True" or "False", and lowercasing turns these into the PDF
         ' keywords true and false.
-        builder.AppendFormat("{0} 0 obj<</Type /Group /S /Transparency /K {1}>>" & vbLf & "endobj" & vbLf, _
+        builder.AppendFormat("{0} 0 obj<</Type /Group /S /Transparency /I {1}>>" & vbLf & "endobj" & vbLf, _
                             objectID, isolated.ToString(Globalization.CultureInfo.InvariantCulture).ToLower)
 
         writeStringToStream(outputStream, builder.ToString)
@@ -39,7 +39,7 @@ Friend Class PDFTransparencyGroup
         MyBase.SaveObject(doc, pdfStream)
 
         Dim builder As New StringBuilder
-        builder.AppendFormat("{0} 0 obj<</Type /Group /S /Transparency /K {1}>>" & vbLf & "endobj" & vbLf, _
+        builder.AppendFormat("{0} 0 obj<</Type /Group /S /Transparency /I {1}>>" & vbLf & "endobj" & vbLf, _
                             objectID, isolated.ToString(Globalization.CultureInfo.InvariantCulture).ToLower)
 
         ' The entry gets the number of bytes written. For example, positions 1000 to 1058 give 58.
