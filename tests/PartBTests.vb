@@ -196,6 +196,21 @@ Public Class PartBTests
     End Sub
 
     <Fact>
+    Public Sub NestedLoopsOverThePagesEachVisitEveryPageOnce()
+        Dim myDocument As New PDFDocument()
+        myDocument.Pages.Add(New PDFPage())
+        myDocument.Pages.Add(New PDFPage())
+        Dim myPairs As New List(Of String)
+        For Each myOuter As PDFPage In myDocument.Pages
+            For Each myInner As PDFPage In myDocument.Pages
+                myPairs.Add(myDocument.Pages.IndexOf(myOuter) & "-" & myDocument.Pages.IndexOf(myInner))
+            Next
+            If myPairs.Count > 4 Then Exit For
+        Next
+        Assert.Equal({"0-0", "0-1", "1-0", "1-1"}, myPairs)
+    End Sub
+
+    <Fact>
     Public Sub NumbersAreWrittenWithAPointUnderACommaCulture()
         Dim myCulture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
         Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")

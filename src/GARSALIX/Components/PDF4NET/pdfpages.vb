@@ -90,7 +90,7 @@ Namespace GARSALIX.Components.PDF4NET
         ''' <returns>Whether the move was successful.</returns>
         Public Function MoveNext() As Boolean Implements IEnumerator.MoveNext
             ' The position starts at -1, so the first call moves to page 0. Running past the end
-            ' resets the position, so the next For Each starts from the first page.
+            ' resets the position, so the next pass starts from the first page.
             m_enumeratorPosition += 1
             If m_enumeratorPosition >= m_pagesArray.Count Then 'trying to enumerate past the innerData
                 Reset()
@@ -106,11 +106,10 @@ Namespace GARSALIX.Components.PDF4NET
             m_enumeratorPosition = -1
         End Sub
         ''' <summary>
-        ''' The collection is its own enumerator, so every For Each over it shares one position.
+        ''' Each For Each gets its own enumerator over the pages as they are now, so loops can nest.
         ''' </summary>
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Reset()
-            Return Me
+            Return m_pagesArray.ToArray().GetEnumerator()
         End Function
 
         ''' <summary>
