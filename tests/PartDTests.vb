@@ -219,6 +219,23 @@ Public Class PartDTests
     End Sub
 
     <Fact>
+    Public Sub AMetricsFileIsReadWithPointDecimalsUnderACommaCulture()
+        Dim myMetrics As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".afm")
+        File.WriteAllText(myMetrics, "StartFontMetrics 4.1" & vbLf & "FontName Sample" & vbLf & "FontBBox -166.5 -225 1000 931" & vbLf & "CapHeight 718.5" & vbLf & _
+            "StartCharMetrics 1" & vbLf & "C 32 ; WX 278.5 ; N space ;" & vbLf & "EndCharMetrics" & vbLf & "EndFontMetrics" & vbLf)
+        Dim myCulture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
+        Try
+            Dim myFont As New Fonts.PostScriptFont(myMetrics, myMetrics & ".pfb", 10, False)
+            Assert.Equal(718.5F, myFont.Metrics.CapHeight)
+            Assert.Equal(-166.5F, myFont.Metrics.BoundingBox.LLX)
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = myCulture
+            File.Delete(myMetrics)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub AGrayHatchColorIsWrittenAsAFractionInAGrayDocument()
         Dim myContent As String = StreamData(SaveDocumentPage(Sub(myPage)
                                                                   myPage.Document.ColorSpace = ColorSpace.Grayscale

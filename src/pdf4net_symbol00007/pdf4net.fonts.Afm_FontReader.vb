@@ -65,35 +65,35 @@ Namespace pdf4net_symbol00007
 						info.Weight = tag.NextToken()
 
 					Case "FontBBox"
-						info.FontBBox.LLX = Single.Parse(tag.NextToken())
-						info.FontBBox.LLY = Single.Parse(tag.NextToken())
-						info.FontBBox.URX = Single.Parse(tag.NextToken())
-						info.FontBBox.URY = Single.Parse(tag.NextToken())
+						info.FontBBox.LLX = Single.Parse(tag.NextToken(), Globalization.CultureInfo.InvariantCulture)
+						info.FontBBox.LLY = Single.Parse(tag.NextToken(), Globalization.CultureInfo.InvariantCulture)
+						info.FontBBox.URX = Single.Parse(tag.NextToken(), Globalization.CultureInfo.InvariantCulture)
+						info.FontBBox.URY = Single.Parse(tag.NextToken(), Globalization.CultureInfo.InvariantCulture)
 
 					Case "EncodingScheme"
 						info.EncodingScheme = tag.NextToken()
 					Case "CharacterSet"
 						info.CharacterSet = tag.NextToken()
 					Case "CapHeight"
-						info.CapHeight = Single.Parse(tag.NextToken())
+						info.CapHeight = Single.Parse(tag.NextToken(), Globalization.CultureInfo.InvariantCulture)
 					Case "XHeight"
-						info.XHeight = Single.Parse(tag.NextToken())
+						info.XHeight = Single.Parse(tag.NextToken(), Globalization.CultureInfo.InvariantCulture)
 					Case "Ascender"
-						info.Ascender = Single.Parse(tag.NextToken())
+						info.Ascender = Single.Parse(tag.NextToken(), Globalization.CultureInfo.InvariantCulture)
 					Case "Descender"
-						info.Descender = Single.Parse(tag.NextToken())
+						info.Descender = Single.Parse(tag.NextToken(), Globalization.CultureInfo.InvariantCulture)
 					Case "StdHW"
-						info.StdHW = Single.Parse(tag.NextToken())
+						info.StdHW = Single.Parse(tag.NextToken(), Globalization.CultureInfo.InvariantCulture)
 					Case "StdVW"
-						info.StdVW = Single.Parse(tag.NextToken())
+						info.StdVW = Single.Parse(tag.NextToken(), Globalization.CultureInfo.InvariantCulture)
 
 					Case "UnderlinePosition"
-						info.UnderlinePosition = Single.Parse(tag.NextToken())
+						info.UnderlinePosition = Single.Parse(tag.NextToken(), Globalization.CultureInfo.InvariantCulture)
 					Case "UnderlineThickness"
-						info.UnderlineThickness = Single.Parse(tag.NextToken())
+						info.UnderlineThickness = Single.Parse(tag.NextToken(), Globalization.CultureInfo.InvariantCulture)
 
 					Case "ItalicAngle"
-						info.ItalicAngle = Single.Parse(tag.NextToken())
+						info.ItalicAngle = Single.Parse(tag.NextToken(), Globalization.CultureInfo.InvariantCulture)
 					Case "IsFixedPitch"
 						info.IsFixedPitch = Boolean.Parse(tag.NextToken())
 
@@ -136,7 +136,7 @@ Namespace pdf4net_symbol00007
 
 				tag1 = New Global.pdf4net_symbol000021.StringTokenizer(fields.NextToken())
 				tag1.NextToken()
-				metric.Width = Single.Parse(tag1.NextToken())
+				metric.Width = Single.Parse(tag1.NextToken(), Globalization.CultureInfo.InvariantCulture)
 
 				tag1 = New Global.pdf4net_symbol000021.StringTokenizer(fields.NextToken())
 				tag1.NextToken()
