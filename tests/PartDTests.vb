@@ -236,6 +236,26 @@ Public Class PartDTests
     End Sub
 
     <Fact>
+    Public Sub AProportionalPrinterFontMetricsFileIsNotReadAsFixedPitch()
+        Dim myMetrics As String = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString() & ".pfm")
+        Dim myData(699) As Byte
+        Using myWriter As New BinaryWriter(New MemoryStream(myData))
+            myWriter.Seek(74, SeekOrigin.Begin) : myWriter.Write(CUShort(900))
+            ' Pitch and family: the low bit set means variable pitch; then the average and maximum width.
+            myWriter.Seek(90, SeekOrigin.Begin) : myWriter.Write(CByte(&H21)) : myWriter.Write(CUShort(500)) : myWriter.Write(CUShort(1000))
+            myWriter.Write(CByte(32)) : myWriter.Write(CByte(33))
+            myWriter.Seek(119, SeekOrigin.Begin) : myWriter.Write(200UI) : myWriter.Write(300UI)
+            myWriter.Seek(139, SeekOrigin.Begin) : myWriter.Write(400UI)
+            myWriter.Seek(300, SeekOrigin.Begin) : myWriter.Write(CUShort(278)) : myWriter.Write(CUShort(278))
+            myWriter.Seek(400, SeekOrigin.Begin) : myWriter.Write(Text.Encoding.ASCII.GetBytes("Sample"))
+        End Using
+        File.WriteAllBytes(myMetrics, myData)
+        Dim myFont As New Fonts.PostScriptFont(myMetrics, myMetrics & ".pfb", 10, False)
+        File.Delete(myMetrics)
+        Assert.Equal(-100.0F, myFont.Metrics.BoundingBox.LLX)
+    End Sub
+
+    <Fact>
     Public Sub AGrayHatchColorIsWrittenAsAFractionInAGrayDocument()
         Dim myContent As String = StreamData(SaveDocumentPage(Sub(myPage)
                                                                   myPage.Document.ColorSpace = ColorSpace.Grayscale

@@ -51,8 +51,9 @@ Namespace pdf4net_symbol00010
 			' creating font-info
 			Dim fi As New Global.pdf4net_symbol00009.FontInfo()
 			fi.FontName = fontName
-			' Either condition alone marks the font as fixed pitch.
-			fi.IsFixedPitch = (header.PitchAndFamily And 1) = 1 OrElse header.AvgWidth = header.MaxWidth
+			' The low bit of PitchAndFamily is set for a variable-pitch font. Either a clear bit or
+			' equal average and maximum widths alone marks the font as fixed pitch.
+			fi.IsFixedPitch = (header.PitchAndFamily And 1) = 0 OrElse header.AvgWidth = header.MaxWidth
 
 			fi.Ascender = CSng(header.Ascent)
 			fi.CapHeight = CSng(extMetrics.CapHeight)
