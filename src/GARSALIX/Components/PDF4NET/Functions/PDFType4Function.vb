@@ -157,6 +157,8 @@ Namespace GARSALIX.Components.PDF4NET.Functions
 		'Simple PostScript calculator parser
 		Private Sub Execute(ByVal buf() As Byte, ByVal o As Integer, ByVal engine As FunctionStack)
 			Dim procedures As System.Collections.Specialized.StringCollection = New System.Collections.Specialized.StringCollection()
+			'booleans are held as 1 and 0; whether the top operand is one, so not turns it logically
+			Dim topIsBoolean As Boolean = False
 			Dim token As String = ReadToken(buf, o)
 			While token.Length > 0
 				'collect not executed code for if and ifelse
@@ -251,7 +253,7 @@ Namespace GARSALIX.Components.PDF4NET.Functions
 				ElseIf token = "atan" Then
 					i1 = engine.PopNumber()
 					i2 = engine.PopNumber()
-					engine.Push(CSng(Math.Atan2(i2, i1)))
+					engine.Push(CSng((Math.Atan2(i2, i1) * 180 / Math.PI + 360) Mod 360))
 					'exp
 				ElseIf token = "exp" Then
 					i1 = engine.PopNumber()
@@ -321,7 +323,7 @@ Namespace GARSALIX.Components.PDF4NET.Functions
 					'not
 				ElseIf token = "not" Then
 					i1 = engine.PopNumber()
-					engine.Push(CSng(Not CInt(Fix(i1))))
+					engine.Push(If(topIsBoolean, 1 - i1, CSng(Not CInt(Fix(i1)))))
 					'bitshift
 				ElseIf token = "bitshift" Then
 					Dim s As Integer = CInt(Fix(engine.PopNumber()))
@@ -400,6 +402,8 @@ Namespace GARSALIX.Components.PDF4NET.Functions
 						engine.Push(CSng(parsed))
 					End If
 				End If
+				topIsBoolean = token = "eq" OrElse token = "ne" OrElse token = "gt" OrElse token = "ge" OrElse token = "lt" OrElse token = "le" OrElse token = "true" OrElse token = "false" OrElse _
+					(topIsBoolean AndAlso (token = "and" OrElse token = "or" OrElse token = "xor" OrElse token = "not"))
 				token = ReadToken(buf, o)
 			End While
 		End Sub
