@@ -244,7 +244,8 @@ Namespace GARSALIX.Components.PDF4NET.Functions
                 End If
             End If
 
-            Dim n As Integer = fnDictionary.GetIntValue("/N", 1)
+            Dim n As Single
+            If Not Single.TryParse(fnDictionary.GetStringValue("/N", "1"), Globalization.NumberStyles.Float, Globalization.CultureInfo.InvariantCulture, n) Then n = 1
 
             Dim c0 As Single() = Nothing
             If fnDictionary("/C0") IsNot Nothing Then
@@ -262,7 +263,8 @@ Namespace GARSALIX.Components.PDF4NET.Functions
                 c1(0) = 1.0F
             End If
 
-            Dim fn As New PDFType2Function(c0, c1, n)
+            Dim fn As New PDFType2Function(c0, c1, 1)
+            fn.Exponent = n
             Return fn
         End Function
 
