@@ -570,12 +570,12 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
                     Case EmfPlusRecordType.WmfSetPolyFillMode
                         m_polyfill = CType(BinaryData.ReadInt16(data, 0), FillMode)
                     Case EmfPlusRecordType.WmfSelectObject
-                        BinaryData.ReadInt16(data, 0)
+                        PlayWmfSelectObject(data)
                     Case EmfPlusRecordType.WmfSetTextAlign
                         Dim wmfAlign As Integer = BinaryData.ReadInt16(data, 0)
                         SetTextAlign(wmfAlign)
                     Case EmfPlusRecordType.WmfDeleteObject
-                        BinaryData.ReadInt16(data, 0)
+                        m_objects.Remove(BinaryData.ReadInt16(data, 0).ToString(CultureInfo.InvariantCulture))
                     Case EmfPlusRecordType.WmfSetBkColor
                         m_bgcolor = New PDFColor(data(0), data(1), data(2))
                     Case EmfPlusRecordType.WmfSetTextColor
@@ -596,6 +596,9 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
                         PlayWmfCreateFontIndirect(data)
                     Case EmfPlusRecordType.WmfCreateBrushIndirect
                         PlayWmfCreateBrushIndirect(data, cs)
+                    Case EmfPlusRecordType.WmfCreatePalette, EmfPlusRecordType.WmfCreatePatternBrush, EmfPlusRecordType.WmfCreateRegion, EmfPlusRecordType.WmfDibCreatePatternBrush
+                        ' Not played, but each takes its index in the object table.
+                        m_objects(NextWmfObjectIndex().ToString(CultureInfo.InvariantCulture)) = Nothing
                     Case EmfPlusRecordType.WmfPolygon
                         PlayWmfPolygon(data)
                     Case EmfPlusRecordType.WmfPolyline
@@ -694,6 +697,15 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             m_linecolor = New PDFColor(bytes(6), bytes(7), bytes(8))
             m_linecap = LineCap.Flat
             m_linejoin = LineJoin.Miter
+
+            ' have to create the new pen; a null pen is held as its type, so selecting it draws no line.
+            Dim pPen As PDFPen = If(type = 5, Nothing, New PDFPen(m_linecolor, m_penwidth))
+            If pPen IsNot Nothing Then
+                pPen.DashStyle = m_penstyle
+                pPen.LineCap = m_linecap
+                pPen.LineJoin = m_linejoin
+            End If
+            m_objects(NextWmfObjectIndex().ToString(CultureInfo.InvariantCulture)) = If(CObj(pPen), GetType(PDFPen))
         End Sub
 
         Private Sub PlayWmfCreateBrushIndirect(ByVal bytes As Byte(), ByVal cs As ColorSpace)
@@ -705,6 +717,46 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
 
             If (m_brushstyle = BrushStyle.Null) Then
                 m_fillcolor = Nothing
+            End If
+
+            ' Now create the new brush; a null brush is held as its type, so selecting it fills nothing.
+            Dim pbrush As PDFBrush = Nothing
+            If m_brushstyle = BrushStyle.Hatched Then
+                Dim hb As New PDFHatchBrush(m_hatchstyle)
+                hb.HatchHorizontalSize = Me.Width / 100.0F
+                hb.HatchVerticalSize = Me.Width / 100.0F
+                hb.HatchColor = m_fillcolor
+                hb.Color = If(m_bgmode = BgMode.Opaque, m_bgcolor, Nothing)
+
+                pbrush = hb
+            Else
+                pbrush = If(m_fillcolor Is Nothing, Nothing, New PDFBrush(m_fillcolor))
+            End If
+            m_objects(NextWmfObjectIndex().ToString(CultureInfo.InvariantCulture)) = If(CObj(pbrush), GetType(PDFBrush))
+        End Sub
+
+        ''' <summary>
+        ''' The lowest index of the WMF object table that holds no object; a record that creates an
+        ''' object puts it there, as WMF records name no index.
+        ''' </summary>
+        Private Function NextWmfObjectIndex() As Integer
+            Dim index As Integer = 0
+            While m_objects.ContainsKey(index.ToString(CultureInfo.InvariantCulture))
+                index += 1
+            End While
+            Return index
+        End Function
+
+        Private Sub PlayWmfSelectObject(ByVal bytes As Byte())
+            Dim pobj As Object = m_objects(BinaryData.ReadInt16(bytes, 0).ToString(CultureInfo.InvariantCulture))
+            If TypeOf pobj Is PDFPen OrElse GetType(PDFPen).Equals(pobj) Then
+                m_pen = TryCast(pobj, PDFPen)
+            End If
+            If TypeOf pobj Is PDFBrush OrElse GetType(PDFBrush).Equals(pobj) Then
+                m_brush = TryCast(pobj, PDFBrush)
+            End If
+            If TypeOf pobj Is PDFFont Then
+                m_selectedFont = CType(pobj, PDFFont)
             End If
         End Sub
 
@@ -738,7 +790,7 @@ Namespace GARSALIX.Components.PDF4NET.Graphics.Shapes
             Loop While i < strn.Length AndAlso i + index < bytes.Length
             Dim fontface As String = System.Text.Encoding.GetEncoding("windows-1252").GetString(strn, 0, i).ToLower()
 
-            Me.CreateFont(0, fontface, bold, italic, underline, fontSize, m_textAngle)
+            Me.CreateFont(NextWmfObjectIndex(), fontface, bold, italic, underline, fontSize, m_textAngle)
         End Sub
 
         Private Function CreateFont(ByVal recordnumber As Integer, ByVal descriptor As String, ByVal Bold As Boolean, ByVal Italic As Boolean, ByVal Underline As Boolean, ByVal size As Single, ByVal angle As Single) As PDFFont
